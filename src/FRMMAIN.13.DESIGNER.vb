@@ -1,0 +1,53 @@
+Partial Class frmmain
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents _cmbArray_6 As System.Windows.Forms.ComboBox
+    Public WithEvents _picSplBusinessHelp_0 As System.Windows.Forms.PictureBox
+    Public WithEvents _cmbArray_3 As System.Windows.Forms.ComboBox
+    Public WithEvents _cmbArray_2 As System.Windows.Forms.ComboBox
+    Public WithEvents _cmbArray_1 As System.Windows.Forms.ComboBox
+    Public WithEvents _ChkArray_3 As System.Windows.Forms.CheckBox
+    Public WithEvents _ChkArray_5 As System.Windows.Forms.CheckBox
+    Public WithEvents _ChkArray_4 As System.Windows.Forms.CheckBox
+    Public WithEvents _ChkArray_2 As System.Windows.Forms.CheckBox
+    Public WithEvents _ChkArray_1 As System.Windows.Forms.CheckBox
+    Public WithEvents _cmbArray_5 As System.Windows.Forms.ComboBox
+    Public WithEvents _cmbArray_4 As System.Windows.Forms.ComboBox
+    Public WithEvents _cmbArray_0 As System.Windows.Forms.ComboBox
+    Public WithEvents _ChkArray_0 As System.Windows.Forms.CheckBox
+    Public WithEvents _ChkArray_8 As System.Windows.Forms.CheckBox
+    Public WithEvents _ChkArray_7 As System.Windows.Forms.CheckBox
+    Public WithEvents _ChkArray_6 As System.Windows.Forms.CheckBox
+    Public WithEvents _lblreg_1 As System.Windows.Forms.Label
+    Public WithEvents _lblHeading_5 As System.Windows.Forms.Label
+    Public WithEvents _lblHeading_2 As System.Windows.Forms.Label
+    Public WithEvents _lblHeading_4 As System.Windows.Forms.Label
+    Public WithEvents _lblHeading_3 As System.Windows.Forms.Label
+    Public WithEvents _lblHeading_0 As System.Windows.Forms.Label
+    Public WithEvents _lblHeading_1 As System.Windows.Forms.Label
+    Public WithEvents Frame2 As System.Windows.Forms.Panel
+    Public WithEvents fradetail As System.Windows.Forms.Panel
+    Public WithEvents txtdummy As System.Windows.Forms.TextBox
+    Public WithEvents __Toolbar_3_Button1 As System.Windows.Forms.ToolStripButton
+    Public WithEvents _Toolbar_3 As System.Windows.Forms.ToolStrip
+    Public WithEvents __Toolbar_4_Button1 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button2 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button3 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button4 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button5 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button6 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button7 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button8 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button9 As System.Windows.Forms.ToolStripButton
+    Public WithEvents __Toolbar_4_Button10 As System.Windows.Forms.ToolStripButton
+    Public WithEvents _Toolbar_4 As System.Windows.Forms.ToolStrip
+    Public WithEvents CmdCancelMI As System.Windows.Forms.Button
+    Public WithEvents _PbarMassImport_0 As System.Windows.Forms.ProgressBar
+    Public WithEvents _PbarMassImport_1 As System.Windows.Forms.ProgressBar
+    Public WithEvents lblResumeRecreateMIS As System.Windows.Forms.Label
+    Public WithEvents _Label2_5 As System.Windows.Forms.Label
+    Public WithEvents _Label2_3 As System.Windows.Forms.Label
+    Public WithEvents LblMassImport As System.Windows.Forms.Label
+    Public WithEvents FraMassImport As System.Windows.Forms.Panel
+    Public WithEvents __Toolbar_5_Button1 As System.Windows.Forms.ToolStripButton
+End Class

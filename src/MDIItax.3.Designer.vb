@@ -1,0 +1,80 @@
+Partial Class MDIItax
+    Inherits System.Windows.Forms.Form
+#Region "Menu creation"
+    Public WithEvents _mnu_sub_gst_udin_arr_3 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnu_gst_e_way_3 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_37 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_38 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_39 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTotherreg_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTotherreg_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTotherreg_2 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_40 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTService_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTService_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTService_2 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_41 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTLedgers_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTLedgers_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTLedgers_2 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_42 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_43 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTpasswrdSub_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTpasswrdSub_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTpasswrdSub_2 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTpasswrdSub_3 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_44 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnu_gstereturnfiledstatus_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnu_gstereturnfiledstatus_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_45 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTusrsrvcs_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTusrsrvcs_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuGSTusrsrvcs_2 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuOnlineArray_46 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuonline As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _MnuTrialBalanceView_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _MnuTrialBalanceView_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_2 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_4 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_5 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_6 As System.Windows.Forms.ToolStripSeparator
+	Public WithEvents _mnusubviews_7 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_8 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_9 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_10 As System.Windows.Forms.ToolStripSeparator
+	Public WithEvents _mnusubviews_11 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_12 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_13 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_14 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_15 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuITRMIS_0 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnuITRMIS_1 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_16 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_17 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_18 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_19 As System.Windows.Forms.ToolStripSeparator
+	Public WithEvents _mnusubviews_20 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_21 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_22 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_23 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_24 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_25 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_26 As System.Windows.Forms.ToolStripSeparator
+	Public WithEvents _mnusubviews_27 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_28 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_29 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_30 As System.Windows.Forms.ToolStripSeparator
+	Public WithEvents _mnusubviews_31 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_32 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_33 As System.Windows.Forms.ToolStripSeparator
+	Public WithEvents _mnusubviews_34 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_35 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_36 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_37 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents _mnusubviews_38 As System.Windows.Forms.ToolStripMenuItem
+	
+#End Region
+	
+End Class

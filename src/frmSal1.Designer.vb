@@ -1,0 +1,59 @@
+Partial Friend Class frmSal1
+	Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+	Public WithEvents mnuSection As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuIT_Act As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuIT_Rules As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuOther As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuExportFormat_1011B As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuExportWithData As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuExportWithoutData As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuExportFormat As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuImportData_1011B As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuImportOverwrite As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuImportAdd As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuImportData As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuexport_largedata As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuopensavedfile As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuimportfile As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnulargedatahelp As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnumoredetails As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents mnuXLImport As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents MainMenu1 As System.Windows.Forms.MenuStrip
+	Public WithEvents picPrev As System.Windows.Forms.PictureBox
+	Public WithEvents picNext As System.Windows.Forms.PictureBox
+	Public WithEvents pbtally As System.Windows.Forms.ProgressBar
+	Public WithEvents lbltally As System.Windows.Forms.Label
+	Public WithEvents fratally As System.Windows.Forms.Panel
+	Public WithEvents cmbokbutton As System.Windows.Forms.Button
+	Public WithEvents Line_bottom As Microsoft.VisualBasic.PowerPacks.LineShape
+	Public WithEvents Line_left As Microsoft.VisualBasic.PowerPacks.LineShape
+	Public WithEvents Line_right As Microsoft.VisualBasic.PowerPacks.LineShape
+	Public WithEvents Fralstfbt As System.Windows.Forms.Panel
+	Public WithEvents cmdsave As System.Windows.Forms.Button
+	Public WithEvents cmdNew As System.Windows.Forms.Button
+	Public WithEvents PicSWIcon As System.Windows.Forms.PictureBox
+	Public WithEvents PicClose As System.Windows.Forms.PictureBox
+	Public WithEvents PicMinimize As System.Windows.Forms.PictureBox
+	Public WithEvents picExcelImport As System.Windows.Forms.PictureBox
+	Public WithEvents Lstfbt As WinCheckedListbox
+	Public WithEvents cmdViewAll As System.Windows.Forms.Button
+	Public WithEvents cmdExit As System.Windows.Forms.Button
+	Public WithEvents cmdMinimizebutton As System.Windows.Forms.Button
+	Public WithEvents Cmdbck2XML As System.Windows.Forms.Button
+	Public WithEvents cmdminimize As System.Windows.Forms.Button
+	Public WithEvents cmdcls As System.Windows.Forms.Button
+	Public WithEvents CmderrValid As System.Windows.Forms.Button
+	Public WithEvents msfgxmlerr As AxwingridCAERPV1.Axwingrid
+	Public WithEvents Lblerr As System.Windows.Forms.Label
+	Public WithEvents Fraerr As System.Windows.Forms.Panel
+	Public WithEvents _optview_0 As System.Windows.Forms.RadioButton
+	Public WithEvents picprint As System.Windows.Forms.Button
+	Public WithEvents pictooltip As System.Windows.Forms.PictureBox
+	Public WithEvents lbltooltip As System.Windows.Forms.Label
+	Public WithEvents picFormedgeleft As System.Windows.Forms.PictureBox
+	Public WithEvents picFormedgeright As System.Windows.Forms.PictureBox
+	Public WithEvents picdelete As System.Windows.Forms.PictureBox
+	Public WithEvents picok As System.Windows.Forms.Panel
+#End Region 
+End Class

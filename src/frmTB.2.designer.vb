@@ -1,0 +1,76 @@
+Partial Class frmTB
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+   Public WithEvents mnuedit As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_4 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnuTbViewArray_5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_7 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_8 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnuTbViewArray_9 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_10 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_11 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_12 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_13 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnuTbViewArray_14 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_15 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_16 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_17 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_18 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnuTbViewArray_19 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_20 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_21 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_22 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_23 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuLevels_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuLevels_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuLevels_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuTbViewArray_24 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuview As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuEditVouch As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuDelVouch As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuInVouchAbove As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuadjEntry As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuEditBsPlArray_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuEditBsPlArray_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuEditBsPlArray_2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnuEditBsPlArray_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuEditBsPlArray_4 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnuEditBsPlArray_5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuEditBsPlArray_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuEditBsPlArray_7 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuEditBsPlArray_8 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuEditBsPl As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_3 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnuBsPlViewArray_4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_7 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuViewBsPlScheduleArray_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuViewBsPlScheduleArray_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuViewBsPlScheduleArray_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_8 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_9 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_10 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuBsPlViewArray_11 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuViewBsPl As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnumiscsub_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnumiscsub_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnumiscmain As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents MainMenu1 As System.Windows.Forms.MenuStrip
+    Public WithEvents PicBSvideo As System.Windows.Forms.PictureBox
+    Public WithEvents timeruserbtns As System.Windows.Forms.Timer
+    Public WithEvents txtcompany As System.Windows.Forms.TextBox
+    Public WithEvents lblcompany As System.Windows.Forms.Label
+    Public WithEvents fracompany As System.Windows.Forms.Panel
+    Public WithEvents _PicUserBtns_4 As System.Windows.Forms.Button
+#End Region
+
+End Class

@@ -1,0 +1,53 @@
+Partial Class frmTB
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents _PicUserBtns_3 As System.Windows.Forms.Button
+    Public WithEvents _PicUserBtns_2 As System.Windows.Forms.Button
+    Public WithEvents _PicUserBtns_1 As System.Windows.Forms.Button
+    Public WithEvents _PicUserBtns_0 As System.Windows.Forms.Button
+    Public WithEvents _picTallyHelp_1 As System.Windows.Forms.PictureBox
+    Public WithEvents _picTallyHelp_0 As System.Windows.Forms.PictureBox
+    Public WithEvents txtTlyPath As System.Windows.Forms.TextBox
+    Public WithEvents chkBrowse As System.Windows.Forms.CheckBox
+    Public WithEvents msfgCompany As AxwingridCAERPV1.Axwingrid
+    Public WithEvents _imgclose_3 As System.Windows.Forms.PictureBox
+    Public WithEvents lblCmpHead As System.Windows.Forms.Label
+    Public WithEvents Lblimport As System.Windows.Forms.Label
+    Public WithEvents lblnote As System.Windows.Forms.Label
+    Public WithEvents lblNw As System.Windows.Forms.Label
+    Public WithEvents FraTlyImport As System.Windows.Forms.GroupBox
+    Public WithEvents _Optnarration_2 As System.Windows.Forms.RadioButton
+    Public WithEvents _Optnarration_0 As System.Windows.Forms.RadioButton
+    Public WithEvents _Optnarration_1 As System.Windows.Forms.RadioButton
+    Public WithEvents _CmdNarration_2 As System.Windows.Forms.Button
+    Public WithEvents _CmdNarration_1 As System.Windows.Forms.Button
+    Public WithEvents _CmdNarration_0 As System.Windows.Forms.Button
+    Public WithEvents Txtnarration As System.Windows.Forms.TextBox
+    Public WithEvents lblMessage As System.Windows.Forms.Label
+    Public WithEvents lblTitle As System.Windows.Forms.Label
+    Public WithEvents _imgclose_4 As System.Windows.Forms.PictureBox
+    Public WithEvents lblNarrTitle As System.Windows.Forms.Label
+    Public WithEvents FraNarration As System.Windows.Forms.GroupBox
+    Public WithEvents msfgDefaultTbt As AxwingridCAERPV1.Axwingrid
+    Public WithEvents MsfgParentLink As AxwingridCAERPV1.Axwingrid
+    Public WithEvents _CmdSchView_3 As System.Windows.Forms.Button
+    Public WithEvents _CmdSchView_0 As System.Windows.Forms.Button
+    Public WithEvents _CmdSchView_1 As System.Windows.Forms.Button
+    Public WithEvents _CmdSchView_2 As System.Windows.Forms.Button
+    Public WithEvents MsfgSch As AxwingridCAERPV1.Axwingrid
+    Public WithEvents _imgclose_1 As System.Windows.Forms.PictureBox
+    Public WithEvents frasch As System.Windows.Forms.Panel
+    Public WithEvents picB As System.Windows.Forms.PictureBox
+    Public WithEvents picL As System.Windows.Forms.PictureBox
+    Public WithEvents picT As System.Windows.Forms.PictureBox
+    Public WithEvents picR As System.Windows.Forms.PictureBox
+    Public WithEvents PicBack As System.Windows.Forms.PictureBox
+    Public WithEvents msfgTally As AxwingridCAERPV1.Axwingrid
+    Public WithEvents MsfgMappingRes As AxwingridCAERPV1.Axwingrid
+    Public WithEvents picdrag As System.Windows.Forms.PictureBox
+    Public WithEvents picSR As System.Windows.Forms.PictureBox
+    Public WithEvents picST As System.Windows.Forms.PictureBox
+    Public WithEvents picSL As System.Windows.Forms.PictureBox
+    Public WithEvents picSB As System.Windows.Forms.PictureBox
+    Public WithEvents MSFGUserMapping As AxwingridCAERPV1.Axwingrid
+End Class

@@ -1,0 +1,74 @@
+Partial Class frmblankforms
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+
+    Public WithEvents cmdRefresh As System.Windows.Forms.Button
+    Public WithEvents txtpw As System.Windows.Forms.TextBox
+    Public WithEvents cmbDSC As System.Windows.Forms.ComboBox
+    Public WithEvents cmdcanceldsc As System.Windows.Forms.Button
+    Public WithEvents cmdsign As System.Windows.Forms.Button
+    Public WithEvents cmdbrow As System.Windows.Forms.Button
+    Public WithEvents txtpfx As System.Windows.Forms.TextBox
+    Public WithEvents rdUSB As System.Windows.Forms.RadioButton
+    Public WithEvents rdPfx As System.Windows.Forms.RadioButton
+    Public WithEvents lblnamevalue As System.Windows.Forms.Label
+    Public WithEvents lblxmlvalue As System.Windows.Forms.Label
+    Public WithEvents lblPW As System.Windows.Forms.Label
+    Public WithEvents lblassesseename As System.Windows.Forms.Label
+    Public WithEvents Label10 As System.Windows.Forms.Label
+    Public WithEvents lblxmlfile As System.Windows.Forms.Label
+    Public WithEvents FraDSC As System.Windows.Forms.Panel
+    Public WithEvents cmdCancl As System.Windows.Forms.Button
+    Public WithEvents cmdok As System.Windows.Forms.Button
+    Public WithEvents chkSecinfo As System.Windows.Forms.CheckBox
+    Public WithEvents cmbEmailid As System.Windows.Forms.ComboBox
+    Public WithEvents lblMobileValue As System.Windows.Forms.Label
+    Public WithEvents lblMobNo As System.Windows.Forms.Label
+    Public WithEvents lblNoteSec As System.Windows.Forms.Label
+    Public WithEvents lblSecEmail As System.Windows.Forms.Label
+    Public WithEvents fraSecInfo As System.Windows.Forms.Panel
+    Public WithEvents pictooltip As System.Windows.Forms.PictureBox
+    Public WithEvents lbltooltip As System.Windows.Forms.Label
+    Public WithEvents timeruserbtns As System.Windows.Forms.Timer
+    Public WithEvents _PicUserBtns_1 As System.Windows.Forms.Button
+    Public WithEvents _PicUserBtns_0 As System.Windows.Forms.Button
+    Public WithEvents Lstcmp As WinCheckedListbox
+    Public WithEvents Lblimport As System.Windows.Forms.Label
+    Public WithEvents FraCmp As System.Windows.Forms.GroupBox
+    Public WithEvents _PcOpen_3 As System.Windows.Forms.PictureBox
+    Public WithEvents _txtpath_3 As System.Windows.Forms.TextBox
+    Public WithEvents _cmdchangedatapath_1 As System.Windows.Forms.Button
+    Public WithEvents _cmdchangedatapath_0 As System.Windows.Forms.Button
+    Public WithEvents _PcOpen_2 As System.Windows.Forms.PictureBox
+    Public WithEvents _PcOpen_1 As System.Windows.Forms.PictureBox
+    Public WithEvents _PcOpen_0 As System.Windows.Forms.PictureBox
+    Public WithEvents _txtpath_1 As System.Windows.Forms.TextBox
+    Public WithEvents _txtpath_2 As System.Windows.Forms.TextBox
+    Public WithEvents _txtpath_0 As System.Windows.Forms.TextBox
+    Public WithEvents _lblDataPath_4 As System.Windows.Forms.Label
+    Public WithEvents _lblDataPath_3 As System.Windows.Forms.Label
+    Public WithEvents _lblDataPath_2 As System.Windows.Forms.Label
+    Public WithEvents _lblDataPath_1 As System.Windows.Forms.Label
+    Public WithEvents _lblDataPath_0 As System.Windows.Forms.Label
+    Public WithEvents fraDataPath As System.Windows.Forms.GroupBox
+    Public WithEvents CmbAy As System.Windows.Forms.ComboBox
+    Public WithEvents WbEscalation As System.Windows.Forms.WebBrowser
+    Public WithEvents FraEscalation As System.Windows.Forms.Panel
+    Public WithEvents PicImportHelp As System.Windows.Forms.PictureBox
+    Public WithEvents txtXmlImportPath As System.Windows.Forms.TextBox
+    Public WithEvents cmdxmlimportBrowse As System.Windows.Forms.Button
+    Public WithEvents _CmdXmlImport_0 As System.Windows.Forms.Button
+    Public WithEvents _CmdXmlImport_1 As System.Windows.Forms.Button
+    Public WithEvents lblXmlimport As System.Windows.Forms.Label
+    Public WithEvents lblxmlImportNote As System.Windows.Forms.Label
+    Public WithEvents FraImportFromXml As System.Windows.Forms.Panel
+    Public WithEvents _CmdXMLToTDS_0 As System.Windows.Forms.Button
+    Public WithEvents _CmdXMLToTDS_1 As System.Windows.Forms.Button
+    Public WithEvents txtPathXMLToTDS As System.Windows.Forms.TextBox
+    Public WithEvents lblnote As System.Windows.Forms.Label
+    Public WithEvents cmdbrowse_XMLToTDS As System.Windows.Forms.Label
+    Public WithEvents lblXMLToTDS As System.Windows.Forms.Label
+    Public WithEvents fraXMLToTDS As System.Windows.Forms.Panel
+    Public WithEvents txtpan As System.Windows.Forms.TextBox
+#End Region
+End Class

@@ -1,0 +1,63 @@
+Partial Friend Class frmfbt
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+    Public WithEvents _mnuRetunstps_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_7 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_8 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_9 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_10 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuRetunstps_11 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuOpenpath As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnucpy As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnupst As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuImportOverwriteRC1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuImportAddRC1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuExcelImportRC1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuOtherAddtoex As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuImportoverwriteother As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnu_convert_input As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnu_convert_output As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuFilterRC As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuFilterCurValRC As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuFilterAllRC As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuFilterCurRC As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuRemFilterRC As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuSortAsc As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnusortdesc As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnusort As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuRemSort As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnugetsinglename As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuOther As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnumiscsub_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnumiscsub_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuMisc As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuexprtonlydata As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuExportWithData As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuExportWithoutData As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuexportformat As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuImportOverwrite As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuImportAdd As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuImportData As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuSWpasteaddex As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuImportoverwriteSW As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuSwXlImport As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_7 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTereturn_8 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuGSTereturn As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuGSTXlXptData_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuGSTXlXptwithoutData_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuGSTXlXptwithoutData_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuGSTXlXptData_1 As System.Windows.Forms.ToolStripMenuItem
+#End Region 
+End Class

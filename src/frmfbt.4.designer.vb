@@ -1,0 +1,57 @@
+Partial Class frmfbt
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents CmderrValid As System.Windows.Forms.Button
+    Public WithEvents Cmdbck2XML As System.Windows.Forms.Button
+    Public WithEvents msfgxmlerr As AxwingridCAERPV1.Axwingrid
+    Public WithEvents Lblerr As System.Windows.Forms.Label
+    Public WithEvents Fraerr As System.Windows.Forms.Panel
+    Public WithEvents Progressbar_import As System.Windows.Forms.ProgressBar
+    Public WithEvents lblimporttext As System.Windows.Forms.Label
+    Public WithEvents fraprogress As System.Windows.Forms.GroupBox
+    Public WithEvents pb1 As System.Windows.Forms.ProgressBar
+    Public WithEvents lblpb As System.Windows.Forms.Label
+    Public WithEvents frapb As System.Windows.Forms.Panel
+    Public WithEvents optindustry As System.Windows.Forms.RadioButton
+    Public WithEvents optconsolidated As System.Windows.Forms.RadioButton
+    Public WithEvents Picexit As System.Windows.Forms.PictureBox
+    Public WithEvents txtIgn As System.Windows.Forms.TextBox
+    Public WithEvents picfilter As System.Windows.Forms.PictureBox
+    Public WithEvents picPrev As System.Windows.Forms.PictureBox
+    Public WithEvents picNext As System.Windows.Forms.PictureBox
+    Public WithEvents Pic_Name As System.Windows.Forms.PictureBox
+    Public WithEvents piccomnHelp_Reconcile As System.Windows.Forms.PictureBox
+    Public WithEvents cmdReconcile As System.Windows.Forms.Button
+    Public WithEvents cmbreconcile As System.Windows.Forms.ComboBox
+    Public WithEvents picRecosileHelp As System.Windows.Forms.PictureBox
+    Public WithEvents _optReconcile_0 As System.Windows.Forms.RadioButton
+    Public WithEvents lblreconcile As System.Windows.Forms.Label
+    Public WithEvents FraReconcile As System.Windows.Forms.GroupBox
+    Public WithEvents cmdcloseframe As System.Windows.Forms.Button
+    Public WithEvents picExcelImport As System.Windows.Forms.PictureBox
+    Public WithEvents picok As System.Windows.Forms.Panel
+    Public WithEvents picdelete As System.Windows.Forms.PictureBox
+    Public WithEvents cmdTooltip As System.Windows.Forms.Button
+    Public WithEvents picRightedge As System.Windows.Forms.PictureBox
+    Public WithEvents picLeftedge As System.Windows.Forms.PictureBox
+    Public WithEvents Prg1 As System.Windows.Forms.ProgressBar
+    Public WithEvents lblIgn As System.Windows.Forms.Label
+    Public WithEvents PicJson As System.Windows.Forms.PictureBox
+    Public WithEvents picEreturn As System.Windows.Forms.PictureBox
+    Public WithEvents Pic_QM As System.Windows.Forms.PictureBox
+    Public WithEvents Pic_Note As System.Windows.Forms.PictureBox
+    Public WithEvents lbl_Note As System.Windows.Forms.Label
+    Public WithEvents ImgPrint As System.Windows.Forms.PictureBox
+    Public WithEvents ImgRedo As System.Windows.Forms.PictureBox
+    Public WithEvents ImgUndo As System.Windows.Forms.PictureBox
+    Public WithEvents linetop As Microsoft.VisualBasic.PowerPacks.LineShape
+    Public WithEvents lblchild As System.Windows.Forms.Label
+    Public WithEvents Lineright As Microsoft.VisualBasic.PowerPacks.LineShape
+    Public WithEvents Linebottom As Microsoft.VisualBasic.PowerPacks.LineShape
+    Public WithEvents Lineleft As Microsoft.VisualBasic.PowerPacks.LineShape
+    Public WithEvents fradummy As System.Windows.Forms.Panel
+    Public WithEvents Lstfbt As WinCheckedListbox
+    Public WithEvents pictooltip As System.Windows.Forms.PictureBox
+    Public WithEvents lbltooltip As System.Windows.Forms.Label
+    Public WithEvents lstsalaryitems As WinListBox
+End Class

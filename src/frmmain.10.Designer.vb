@@ -1,0 +1,62 @@
+Partial Class frmmain
+	Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+	Public WithEvents _lblalt_4 As System.Windows.Forms.Label
+	Public WithEvents _framovepannel_2 As System.Windows.Forms.Panel
+	Public WithEvents _Label2_22 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_6 As System.Windows.Forms.Label
+	Public WithEvents _Label2_0 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_2 As System.Windows.Forms.Label
+	Public WithEvents _Label2_18 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_0 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_8 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_7 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_5 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_4 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_3 As System.Windows.Forms.Label
+	Public WithEvents _lblhot_1 As System.Windows.Forms.Label
+	Public WithEvents _Label2_1 As System.Windows.Forms.Label
+	Public WithEvents _Label2_17 As System.Windows.Forms.Label
+	Public WithEvents _Label2_19 As System.Windows.Forms.Label
+	Public WithEvents _Label2_21 As System.Windows.Forms.Label
+	Public WithEvents _Label2_23 As System.Windows.Forms.Label
+	Public WithEvents _Label2_24 As System.Windows.Forms.Label
+	Public WithEvents _framovepannel_1 As System.Windows.Forms.Panel
+	Public WithEvents _Label3_0 As System.Windows.Forms.Label
+	Public WithEvents _lblct_6 As System.Windows.Forms.Label
+	Public WithEvents _lblct_5 As System.Windows.Forms.Label
+	Public WithEvents _lblct_4 As System.Windows.Forms.Label
+	Public WithEvents _lblct_3 As System.Windows.Forms.Label
+	Public WithEvents _lblct_2 As System.Windows.Forms.Label
+	Public WithEvents _lblct_1 As System.Windows.Forms.Label
+	Public WithEvents _lblct_0 As System.Windows.Forms.Label
+	Public WithEvents _Label2_25 As System.Windows.Forms.Label
+	Public WithEvents _Label2_26 As System.Windows.Forms.Label
+	Public WithEvents _Label2_27 As System.Windows.Forms.Label
+	Public WithEvents _Label2_28 As System.Windows.Forms.Label
+	Public WithEvents _Label2_29 As System.Windows.Forms.Label
+	Public WithEvents _Label2_30 As System.Windows.Forms.Label
+	Public WithEvents _Label2_31 As System.Windows.Forms.Label
+	Public WithEvents _Label2_32 As System.Windows.Forms.Label
+	Public WithEvents _framovepannel_0 As System.Windows.Forms.Panel
+	Public WithEvents _picleft_0 As System.Windows.Forms.PictureBox
+	Public WithEvents _picleft_1 As System.Windows.Forms.PictureBox
+	Public WithEvents _Lines_0 As Microsoft.VisualBasic.PowerPacks.LineShape
+	Public WithEvents frapanel As System.Windows.Forms.Panel
+	Public WithEvents __Toolbar_1_Button1 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button2 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button3 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button4 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button5 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button6 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button7 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button8 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button9 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button10 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button11 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button12 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button13 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button14 As System.Windows.Forms.ToolStripButton
+	Public WithEvents __Toolbar_1_Button15 As System.Windows.Forms.ToolStripButton
+#End Region 
+End Class

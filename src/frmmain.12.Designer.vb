@@ -1,0 +1,67 @@
+Partial Class frmmain
+	Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+	Public WithEvents _PicCmb_1 As System.Windows.Forms.PictureBox
+	Public WithEvents _txtname_22 As System.Windows.Forms.TextBox
+	Public WithEvents chkState As System.Windows.Forms.CheckBox
+	Public WithEvents _picSplBusinessHelp_2 As System.Windows.Forms.PictureBox
+	Public WithEvents _txtname_21 As System.Windows.Forms.TextBox
+	Public WithEvents PicState As System.Windows.Forms.PictureBox
+	Public WithEvents _txtname_19 As System.Windows.Forms.TextBox
+	Public WithEvents _PicSeparateWindow_1 As System.Windows.Forms.PictureBox
+	Public WithEvents _PicSeparateWindow_0 As System.Windows.Forms.PictureBox
+	Public WithEvents PicPANvalidation As System.Windows.Forms.PictureBox
+	Public WithEvents _picSplBusinessHelp_1 As System.Windows.Forms.PictureBox
+	Public WithEvents _chkSenior_new_1 As System.Windows.Forms.CheckBox
+	Public WithEvents _chkSenior_new_0 As System.Windows.Forms.CheckBox
+	Public WithEvents chkSenior As System.Windows.Forms.CheckBox
+	Public WithEvents fraSenior As System.Windows.Forms.Panel
+	Public WithEvents _txtname_10 As System.Windows.Forms.TextBox
+	Public WithEvents _txtname_9 As System.Windows.Forms.TextBox
+	Public WithEvents chkfillingdate As System.Windows.Forms.CheckBox
+	Public WithEvents lstDuedate As System.Windows.Forms.ComboBox
+	Public WithEvents _txtname_8 As System.Windows.Forms.TextBox
+	Public WithEvents _txtname_3 As System.Windows.Forms.TextBox
+	Public WithEvents _txtname_4 As System.Windows.Forms.TextBox
+	Public WithEvents _txtname_1 As System.Windows.Forms.TextBox
+	Public WithEvents _txtname_0 As System.Windows.Forms.TextBox
+	Public WithEvents _txtname_5 As System.Windows.Forms.TextBox
+	Public WithEvents optmale As System.Windows.Forms.RadioButton
+	Public WithEvents optfemale As System.Windows.Forms.RadioButton
+	Public WithEvents Fragender As System.Windows.Forms.Panel
+	Public WithEvents cmbResStatus As System.Windows.Forms.ComboBox
+	Public WithEvents _txtname_7 As System.Windows.Forms.TextBox
+	Public WithEvents _txtname_6 As System.Windows.Forms.TextBox
+	Public WithEvents txtfildate As System.Windows.Forms.TextBox
+	Public WithEvents _Label1_36 As System.Windows.Forms.Label
+	Public WithEvents _Label1_35 As System.Windows.Forms.Label
+	Public WithEvents _Label1_34 As System.Windows.Forms.Label
+	Public WithEvents lbldemo As System.Windows.Forms.Label
+	Public WithEvents _shpTxtBorder_0 As Microsoft.VisualBasic.PowerPacks.RectangleShape
+	Public WithEvents _Label1_32 As System.Windows.Forms.Label
+	Public WithEvents _Label1_33 As System.Windows.Forms.Label
+	Public WithEvents _Label1_14 As System.Windows.Forms.Label
+	Public WithEvents lblerrlist As System.Windows.Forms.Label
+	Public WithEvents _Label8_3 As System.Windows.Forms.Label
+	Public WithEvents _Label8_2 As System.Windows.Forms.Label
+	Public WithEvents _Label8_1 As System.Windows.Forms.Label
+	Public WithEvents _Label8_0 As System.Windows.Forms.Label
+	Public WithEvents _Shape_2 As Microsoft.VisualBasic.PowerPacks.RectangleShape
+	Public WithEvents _Label1_1 As System.Windows.Forms.Label
+	Public WithEvents _Label1_2 As System.Windows.Forms.Label
+	Public WithEvents _Label1_5 As System.Windows.Forms.Label
+	Public WithEvents _Label1_4 As System.Windows.Forms.Label
+	Public WithEvents _Label1_0 As System.Windows.Forms.Label
+	Public WithEvents _Label1_3 As System.Windows.Forms.Label
+	Public WithEvents _Label1_10 As System.Windows.Forms.Label
+	Public WithEvents _Label1_6 As System.Windows.Forms.Label
+	Public WithEvents _Label1_7 As System.Windows.Forms.Label
+	Public WithEvents _Label1_8 As System.Windows.Forms.Label
+	Public WithEvents _Shape_1 As Microsoft.VisualBasic.PowerPacks.RectangleShape
+	Public WithEvents _Label1_9 As System.Windows.Forms.Label
+	Public WithEvents Frame3 As System.Windows.Forms.Panel
+	Public WithEvents _Shape_0 As Microsoft.VisualBasic.PowerPacks.RectangleShape
+	Public WithEvents _picNext_0 As System.Windows.Forms.Panel
+	Public WithEvents Timer1 As System.Windows.Forms.Timer
+#End Region
+End Class

@@ -1,0 +1,70 @@
+Partial Class frmmain
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+    Public WithEvents _mnuSrvcTxPop_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuSrvcTxPop_4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuSrvcTxPop_5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuSrvcTxPop_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuSrvcTxPop_7 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuSrvcTxPop_8 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuSrvcTxPop_9 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnumiscsubs_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnumiscmain As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnurightclick_copy As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnurightclick_ereturn As System.Windows.Forms.ToolStripMenuItem
+
+#End Region 
+    Public WithEvents _mnusubGSTPapertrn_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnusubGSTPapertrn_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_5 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents _mnusubGSTPapertrn_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_7 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_8 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_9 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_10 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_11 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_12 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_13 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_14 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_15 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_16 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_17 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_18 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTPapertrn_19 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuGST_RETURN_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_7 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_8 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_9 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_10 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_11 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_12 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_13 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_14 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_15 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGSTErtrn_16 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnuGST_RETURN_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGstr9exp_0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents _mnusubGstr9exp_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuGstr9ExcelExport As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents cmd_onlinefeaturecancel As System.Windows.Forms.Button
+    Public WithEvents lbl_onlinefeature As System.Windows.Forms.Label
+    Public WithEvents fraonlinefeature As System.Windows.Forms.GroupBox
+    Public WithEvents PicTraining As System.Windows.Forms.PictureBox
+    Public WithEvents FraTraining As System.Windows.Forms.Panel
+    Public WithEvents lblbetaedit As System.Windows.Forms.Label
+    Public WithEvents frabetaedit As System.Windows.Forms.Panel
+    Public WithEvents PicfreeOffer As System.Windows.Forms.PictureBox
+    Public WithEvents Fraoffer As System.Windows.Forms.Panel
+    Public WithEvents lstGrids As WinListBox
+    Public WithEvents __Toolbar_0_Button1 As System.Windows.Forms.ToolStripButton
+End Class
