@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports Microsoft.VisualBasic.Compatibility
 
-Friend Class frmpayment
+Partial Friend Class frmpayment
 	Inherits System.Windows.Forms.Form
 
 	Private Sub Cmdok_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdok.Click

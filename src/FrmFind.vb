@@ -1,5 +1,5 @@
 Imports Microsoft.VisualBasic.PowerPacks
-Friend Class FrmFind
+Partial Friend Class FrmFind
     Inherits System.Windows.Forms.Form
     Dim MsfgFind As Object
     Dim StartrowForFind As Integer

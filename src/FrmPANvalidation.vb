@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
-Friend Class FrmPANvalidation
+Partial Friend Class FrmPANvalidation
     Inherits System.Windows.Forms.Form
 
 

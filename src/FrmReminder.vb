@@ -1,6 +1,6 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Friend Class FrmReminder
+Partial Friend Class FrmReminder
 	Inherits System.Windows.Forms.Form
 
     Dim FrmReminder_loadcompleted As Byte = 0

@@ -4,7 +4,6 @@ Imports VB = Microsoft.VisualBasic
 Partial Module ModFilter
 	
 	
-	Public Const CSIDL_USERAPPDATA As Integer = &H1A
 
     ''' <summary>
     ''' Hands an optional component to OtherDownload.exe as one "||"-separated argument. Mode is

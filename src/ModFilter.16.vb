@@ -7,9 +7,6 @@ Partial Module ModFilter
     ''' These values match the Windows shell CSIDL folder IDs for the common desktop, application
     ''' data and user profile.
     ''' </summary>
-    Public Const CSIDL_ALLUSER_DESKTOP = &H19 '25
-    Public Const CSIDL_USERAPPDATA = &H1A '26
-    Public Const CSIDL_USER = &H28 '40
 
     ''' <summary>
     ''' Reads a binary file of 26-string records. It counts features waiting to download (started,

@@ -5,8 +5,6 @@ Imports ADODB
 
 Partial Module ModFilter
     'common vars
-    Public Const CSIDL_ALLUSER_DESKTOP = &H19
-    Public Const CSIDL_USERAPPDATA = &H1A
 
     Public Function CreateFieldsInIntimationsTable() As String
         CreateFieldsInIntimationsTable = ""

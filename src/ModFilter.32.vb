@@ -3,9 +3,7 @@ Imports Microsoft.VisualBasic.FileSystem
 
 Partial Module ModFilter
 
-    Public Const CSIDL_ALLUSER_DESKTOP = &H19
 
-    Public Const CSIDL_USERAPPDATA = &H1A
 
     ''' <summary>
     ''' Copies the cells to the left of the LastCol_str marker in row 1 and above the

@@ -4,8 +4,6 @@ Imports VB = Microsoft.VisualBasic
 Partial Module ModFilter
   'Constants
   '-- Special Folder (shell) constants
-  Public Const CSIDL_ALLUSER_DESKTOP As Integer = &H19
-  Public Const CSIDL_USERAPPDATA As Integer = &H1A
 #Region "For Init NOC Report"
   Private Sub CreateFiledsInEfilingTable(ByVal TempCon As ADODB.Connection, ByVal MISPath As String, ByVal AddFiledsYear As String, ByVal TblIdentity As String)
     On Error GoTo err_handler

@@ -5,8 +5,6 @@ Imports VB = Microsoft.VisualBasic
 
 Partial Module ModFilter
 	
-	Public Const CSIDL_ALLUSER_DESKTOP As Integer = &H19
-	Public Const CSIDL_USERAPPDATA As Integer = &H1A
 	
 	
 	''' <summary>

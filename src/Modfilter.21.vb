@@ -10,7 +10,6 @@ Imports System.Math
 Imports System.Security.Cryptography
 
 Partial Module ModFilter
-    Public Const CSIDL_USERAPPDATA As Integer = &H1A
     Public Function email_validate(ByVal str_Renamed As String) As Boolean
         Dim i As Integer
         Dim charac As String

@@ -8,7 +8,7 @@ Imports Microsoft.VisualBasic.Compatibility
 ''' About box with a diagnostics panel. Every routine traps its own errors with On Error, logs the
 ''' message with the routine name through msglog and returns, so no error reaches the caller.
 ''' </summary>
-Friend Class frmAbout
+Partial Friend Class frmAbout
 	Inherits System.Windows.Forms.Form
 	''' <summary>
 	''' A nonzero value skips the file counts when the diagnostics panel opens.

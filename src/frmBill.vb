@@ -9,7 +9,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 ''' Bill_formula, and bills start at bill_top_row. ViewBill builds either the bills view or the
 ''' receipts view.
 ''' </summary>
-Friend Class frmBill
+Partial Friend Class frmBill
     Inherits System.Windows.Forms.Form
 
     ''' <summary>

@@ -1,9 +1,7 @@
 Imports ADODB.DataTypeEnum
 Partial Friend Class frmEreturnSubmit
     Inherits System.Windows.Forms.Form
-    Private login_done As Integer,
-            UploadDone As Boolean,
-            CurTaskFlag As Byte
+    Private login_done As Integer
 
     Private Sub tmr_webPage_error_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmr_webPage_error.Tick
 

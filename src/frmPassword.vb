@@ -3,7 +3,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports System.Reflection
 Imports Microsoft.VisualBasic.Compatibility
-Friend Class frmPassword
+Partial Friend Class frmPassword
     Inherits System.Windows.Forms.Form
     Public strpassword As String
     Public strHintQuestion As String

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Friend Class frmRestore
+Partial Friend Class frmRestore
 	Inherits System.Windows.Forms.Form
 	''' <summary>
 	''' True when the browsed folder has no BuckN structure. It turns off bucket switching and

@@ -3,7 +3,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.PowerPacks
 
-Friend Class frmSplash
+Partial Friend Class frmSplash
     Inherits System.Windows.Forms.Form
     Dim foc As Boolean
     Dim bCalledFromService As Byte

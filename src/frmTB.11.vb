@@ -6,7 +6,6 @@ Imports System.Math
 Imports Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
 Partial Friend Class frmTB
     Inherits System.Windows.Forms.Form
-    Private Const TrueVal As String = "TRUE"
 
 #Region "---------------------------To LEft---------------------------"
     Private Sub mnuExpense_Click()

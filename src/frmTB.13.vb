@@ -7,7 +7,6 @@ Imports System.Drawing
 Partial Friend Class frmTB
     Inherits System.Windows.Forms.Form
 
-    Private Const InsertBlnkGrp_Cap As String = "Auto Insert Blank &Groups"
 
 #Region "KeyDown Handlers"
 #Region "Events"

@@ -11,7 +11,6 @@ Imports TelvaNix.filemodule
 
 Partial Friend Class frmTB
 	Inherits System.Windows.Forms.Form
-	Private Const InsertBlnkGrp_Cap As String = "Auto Insert Blank &Groups"
 	
 	''' <summary>
 	''' Exports the balance sheet, its schedules, the profit and loss account, its schedules and the

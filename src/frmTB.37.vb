@@ -13,7 +13,6 @@ Partial Friend Class frmTB
     ''' Arguments are read and written as "#KEY$VALUE|" pairs. A flag counts as set when its value
     ''' is this text.
     ''' </summary>
-    Const TrueVal As String = "TRUE"
 
 #End Region
 

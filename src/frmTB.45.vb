@@ -7,7 +7,6 @@ Partial Friend Class frmTB
     ''' This caption text and the one below are compared by value to tell which blank ledger state
     ''' the menu shows, so the texts must stay in step.
     ''' </summary>
-    Const InsertBlnkLedg_Cap As String = "Auto Insert Blank &Ledgers"
 
     Private Sub LoadTrailBalTemplate(ByRef TempFileName As String, Optional ByRef DefaultTB As Boolean = False, Optional ByRef ForImrtXl As Boolean = False, Optional ByRef For_import As Boolean = False, Optional ByRef DeleteTB As Boolean = False)
 

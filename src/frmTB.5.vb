@@ -4,8 +4,6 @@ Partial Friend Class frmTB
 #Region "Declaration"
 
 
-    Private Const InsertBlnkLedg_Cap As String = "Auto Insert Blank &Ledgers"
-    Private Const InsertBlnkGrp_Cap As String = "Auto Insert Blank &Groups"
 
 #End Region
 

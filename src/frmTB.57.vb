@@ -7,13 +7,10 @@ Partial Friend Class frmTB
     ''' <summary>
     ''' Compared against the uppercased DONTDELETE value.
     ''' </summary>
-    Private Const TrueVal As String = "TRUE"
 #End Region
 
     'to know that ExitRowColChange has fired
 
-    Private Const InsertBlnkLedg_Cap As String = "Auto Insert Blank &Ledgers"
-    Private Const InsertBlnkGrp_Cap As String = "Auto Insert Blank &Groups"
 
     Private Sub InsertBlankLedger()
         On Error GoTo ErrHandler

@@ -12,9 +12,7 @@ Partial Friend Class frmTB
     ''' <summary>
     ''' Column positions are held as Byte, so they must stay within 0 to 255.
     ''' </summary>
-    Dim PLPrevAmtCol1, PLPrevAmtCol2, PLPrefixCol1, PLPrefixCol2, PLDespCol1, PLDespCol2, _
-    PLTBIndexCol1, PLTBIndexCol2, PLArgCol1, PLArgCol2, PLAmtCol1, PLAmtCol2, PLMainamtCol1, _
-    PLMainamtCol2 As Byte
+    Dim PLPrevAmtCol1 As Byte
 
     Private Sub displayNegativeBalMsg()
         On Error GoTo LABEL1

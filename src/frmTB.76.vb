@@ -4,7 +4,6 @@ Option Explicit On
 Partial Friend Class frmTB
 	Inherits System.Windows.Forms.Form
 
-    Private Const TrueVal As String = "TRUE"
 
     ''' <summary>
     ''' Reads the balance-sheet rule file for the current balance-sheet type into a scratch grid,

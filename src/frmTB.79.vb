@@ -7,36 +7,12 @@ Imports Microsoft.VisualBasic.Compatibility
 Partial Friend Class frmTB
     Inherits System.Windows.Forms.Form
 
-    Dim copiedString As String
-    Const HidePYStr As String = "Hide P.Y. &figures"
-
-    Dim PrevSchDrCol As Byte, PrevSchCrCol As Byte
-    Dim SchNumCol As Byte
-    Dim SchOrgNumCol As Byte
-    Dim SchTypeCol As Byte
-    Dim SchDespCol As Byte
-    Dim SchTBIndexCol As Byte
-    Dim SchDrCol As Integer, SchDrCol1 As Integer, SchCrCol As Integer, SchCrCol1 As Integer, SchRsCol1 As Integer, SchRsCol As Integer
 
 
-    Const sFxdAsstResName As String = "Fixed Assets"
-    Const sPropPlantEquipResName As String = "Property, Plant and Equipment"
 
-    Const OptGrdSchStyle As String = "SCH_STYLE"
-    Const OptGrdSchLevel As String = "SCH_LEVEL"
-    Public Const OptGrdPrevYrView As String = "TB_PREV_VEIW"
-    Dim FinalAccountsLinks As Boolean
 
-    Dim LoadParentGrid As Byte
 
-    Public WithEvents MsfgSch As AxwingridCAERPV1.Axwingrid
-    Public WithEvents frasch As System.Windows.Forms.Panel
-    Public WithEvents MSFgTrialBalAdj As AxwingridCAERPV1.Axwingrid
-    Public WithEvents pictooltip As System.Windows.Forms.PictureBox
-    Public WithEvents MSFgTrialBal As AxwingridCAERPV1.Axwingrid
-    Public WithEvents CmdSchView As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
-    Public WithEvents imgclose As Microsoft.VisualBasic.Compatibility.VB6.PictureBoxArray
-    Public WithEvents mnuTbViewArray As Microsoft.VisualBasic.Compatibility.VB6.ToolStripMenuItemArray
+
 
     Private Sub ViewParentLinkColumn()
 

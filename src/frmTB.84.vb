@@ -4,7 +4,6 @@ Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 Partial Friend Class frmTB
 	Inherits System.Windows.Forms.Form
-    Private Const InsertBlnkLedg_Cap As String = "Auto Insert Blank &Ledgers"
     ''' <summary>
     ''' Orders rows from row 8 by the dotted index in column 11, one segment at a time numerically,
     ''' so "3.10" sorts after "3.2", unlike plain text order.

@@ -1,8 +1,6 @@
 Partial Friend Class frmTB
     Inherits System.Windows.Forms.Form
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
-    Const InsertBlnkLedg_Cap = "Auto Insert Blank &Ledgers", RemoveBlnkLedg_Cap = "Remove Blank &Ledgers"
-    Const InsertBlnkGrp_Cap = "Auto Insert Blank &Groups", RemoveBlnkGrp_Cap = "Remove Blank &Groups"
     Public Function ImportFromxl(ByRef xlSH As Object, Optional ByRef xlCopyStartRow As Integer = 1, Optional ByRef XlCopyStartCol As Integer = 1) As Boolean
         On Error GoTo errHandler
 

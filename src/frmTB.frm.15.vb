@@ -10,7 +10,6 @@ Partial Friend Class frmTB
 	''' <summary>
 	''' The comparison is case-sensitive, so the formula must return exactly "TRUE".
 	''' </summary>
-	Private Const TrueVal As String = "TRUE"
 #End Region
 	
 	' Sets Previous ITR adb links in TB adb links

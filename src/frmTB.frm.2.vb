@@ -6,7 +6,6 @@ Imports AxwingridCAERPV1
 Partial Friend Class frmTB
 	Inherits System.Windows.Forms.Form
     'Constants for True and False Value
-    Const TrueVal As String = "TRUE"
 	
 	''' <summary>
 	''' Reduces a string of nested parenthesised TRUE/FALSE groups to a single TRUE or FALSE,

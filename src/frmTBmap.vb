@@ -6,7 +6,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 ''' MsfgCrDr row. Row 1 of MSFgTree stores column numbers, not data. For example, cell (1,4) holds
 ''' the index of the tree column and cell (1,7) holds the index of the description column.
 ''' </summary>
-Friend Class frmTBMap
+Partial Friend Class frmTBMap
 	Inherits System.Windows.Forms.Form
 	''' <summary>
 	''' Set to 1 by Load. Activated clears it, so the Activated body runs at most once for each

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
-Friend Class frmTip
+Partial Friend Class frmTip
 	Inherits System.Windows.Forms.Form
 	''' <summary>
 	''' Set to 1 once the closing cleanup has run; the click handlers reset it to 0 before calling

@@ -9,7 +9,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6.Support
 ''' Dialog listing the user-made pick-list entries valid for the current assessment year, drawn from
 ''' ulistitem, ulistitemsub and listitemsfrm. Each entry can be renamed or deleted.
 ''' </summary>
-Friend Class frmUserlist
+Partial Friend Class frmUserlist
     Inherits System.Windows.Forms.Form
 
     ''' <summary>

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
-Friend Class frmassessmentyearchange
+Partial Friend Class frmassessmentyearchange
 	Inherits System.Windows.Forms.Form
 	
 	''' <summary>

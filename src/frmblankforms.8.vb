@@ -7,15 +7,6 @@ Imports Microsoft.VisualBasic.Compatibility
 Imports ADODB
 Partial Friend Class frmblankforms
     Inherits System.Windows.Forms.Form
-    Public argumentStr_ITRv As String
-    Public form_closed_in_code As Boolean
-    Public WithEvents txtpan As System.Windows.Forms.TextBox
-    Public WithEvents txtDOB As System.Windows.Forms.TextBox
-    Public WithEvents cmdITRVOpen As System.Windows.Forms.Button
-    Public WithEvents cmdDeletePassword As System.Windows.Forms.Button
-    Public WithEvents msfgDeletePassword As AxwingridCAERPV1.Axwingrid
-    Public WithEvents fraDeleteEfilingPassword As System.Windows.Forms.Panel
-    Public WithEvents lblDeleteEfilingPassword As Microsoft.VisualBasic.Compatibility.VB6.LabelArray
 
     Private Sub cmdDeletePassword_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDeletePassword.Click
         On Error GoTo UpperLevelErrorHandler

@@ -8,7 +8,7 @@ Imports Microsoft.VisualBasic.Compatibility
 ''' Asstyear, 5 inputvalidation code, 6 windowname, 7 in_dex, 8 colnum, 9 value as loaded (kept for
 ''' comparison), 10 and up the remaining table fields.
 ''' </summary>
-Friend Class frmdatesettings
+Partial Friend Class frmdatesettings
 	Inherits System.Windows.Forms.Form
 	
 	Dim crow As Integer

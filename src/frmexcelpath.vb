@@ -1,6 +1,6 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Friend Class frmexcelpath
+Partial Friend Class frmexcelpath
 	Inherits System.Windows.Forms.Form
 
     Private Sub cmddelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmddelete.Click

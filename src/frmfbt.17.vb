@@ -5,7 +5,7 @@ Imports TelvaNix.modFunction
 Imports TelvaNix.modFunction2
 Imports TelvaNix.modFunction3
 
-Partial Public Class frmfbt
+Partial Friend Class frmfbt
   Inherits System.Windows.Forms.Form
 
   Private Sub GST_ImportFromExcelMain(ByRef idamount As String, ByVal XlFlexImport As Boolean, ByRef xlWB As Object, Optional ByRef OverWrite As Boolean = False)

@@ -7,10 +7,6 @@ Imports VB = Microsoft.VisualBasic
 Partial Friend Class frmmain
     Inherits System.Windows.Forms.Form
 
-    Public CommonDialog1Save As System.Windows.Forms.SaveFileDialog
-    Public sampleclick As Boolean
-    Public WithEvents msfg1 As AxwingridCAERPV1.Axwingrid
-    Public WithEvents txtname As Microsoft.VisualBasic.Compatibility.VB6.TextBoxArray
 
 #If Not COMMON_GUI Then
     ''' <summary>

@@ -9,9 +9,6 @@ Imports VB = Microsoft.VisualBasic
 #If Not WIN64 Then
 Partial Friend Class frmmain
 	Inherits System.Windows.Forms.Form
-	Public fbtflag As Byte
-	Public WithEvents msfgxml As AxwingridCAERPV1.Axwingrid
-	Public WithEvents mnuTBItr1 As Microsoft.VisualBasic.Compatibility.VB6.ToolStripMenuItemArray
 
 	Private Sub MsfgXml_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfgxml.DblClick
 		On Error GoTo MsfgXML_DblClick_err

@@ -12,13 +12,6 @@ Imports Microsoft.Office.Interop
 Partial Friend Class frmmain
     Inherits System.Windows.Forms.Form
 
-    Public WithEvents mnucpy As System.Windows.Forms.ToolStripMenuItem
-    Public WithEvents mnupst As System.Windows.Forms.ToolStripMenuItem
-    Public WithEvents mnuOther As System.Windows.Forms.ToolStripMenuItem
-    Public WithEvents msfg1 As AxwingridCAERPV1.Axwingrid
-    Public WithEvents MsfgInter As TelvaNix.AxwingridArray
-    Public WithEvents Toolbar As Microsoft.VisualBasic.Compatibility.VB6.ToolStripArray
-    Public WithEvents mnuformlineITR As Microsoft.VisualBasic.Compatibility.VB6.ToolStripMenuItemArray
 
     Private Sub CA_LoginToIncomeTax(ByVal impcon_flag As Integer)
         On Error GoTo ErrHandler

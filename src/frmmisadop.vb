@@ -10,7 +10,7 @@ Imports Microsoft.VisualBasic.Compatibility
 ''' e-verification method, 3 imports Form 16 PDF data, 5 imports an AIS JSON file, and any other
 ''' value shows the MIS report filters.
 ''' </summary>
-Friend Class frmmisadop
+Partial Friend Class frmmisadop
 	Inherits System.Windows.Forms.Form
 	Dim FormActivateDone As Byte
     dim frmmisadop_loadcompleted as byte =0

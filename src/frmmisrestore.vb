@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports ADODB
 Imports Scripting
-Friend Class frmmisrestore
+Partial Friend Class frmmisrestore
 	Inherits System.Windows.Forms.Form
 	
 	Public Path_CurFile As String

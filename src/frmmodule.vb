@@ -5,7 +5,7 @@
 ''' (0, False or Nothing). A caller therefore cannot tell a failure apart from a genuine value of
 ''' zero, False or Nothing.
 ''' </summary>
-Public Class frmmodule
+Partial Public Class frmmodule
 
     ''' <summary>
     ''' Finds a control on one of four known forms. With a grid index, it tries the direct name

@@ -8,7 +8,7 @@ Imports Microsoft.VisualBasic.Compatibility
 ''' text in lblMore. Positions are worked out in twips through the VB6 helpers and then stored in
 ''' pixels; at 96 DPI one pixel is 15 twips.
 ''' </summary>
-Friend Class frmmsg
+Partial Friend Class frmmsg
 	Inherits System.Windows.Forms.Form
     ''' <summary>
     ''' The key under which the "Don't show this again" choice is saved. A leading $SRVR$ sends it

@@ -7,7 +7,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 ''' Column 0 holds the display name, column 1 holds the full path with width 0, and column 2 holds
 ''' the file number or the search rank.
 ''' </summary>
-Friend Class frmopengrid
+Partial Friend Class frmopengrid
 	Inherits System.Windows.Forms.Form
     ''' <summary>
     ''' Set to 1 by every type-ahead key. TimerFind clears the type-ahead buffer at the first 1800

@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6.Support
 ''' columns 1 and 3 are spacers that are never edited. Ward column 4 exists only when ay_First_part
 ''' is before 2019.
 ''' </summary>
-Friend Class frmpinlist
+Partial Friend Class frmpinlist
 	Inherits System.Windows.Forms.Form
 	
 	''' <summary>

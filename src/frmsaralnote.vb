@@ -7,7 +7,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6.Support
 ''' Notes window: the carried-forward note lives in cell (0, 31) and the current-year note in cell
 ''' (1, 9) of frmmain.msfg1.
 ''' </summary>
-Friend Class frmsaralnote
+Partial Friend Class frmsaralnote
 	Inherits System.Windows.Forms.Form
 	
 	Private Sub cmdattach_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdattach.Click

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility.VB6
-Friend Class frmskinbook
+Partial Friend Class frmskinbook
     Inherits System.Windows.Forms.Form
     ''' <summary>
     ''' Index in flset.Items of the highlighted skin. imgleft shows this index when Shape1 is over

@@ -5,7 +5,6 @@ Partial Friend Class frmTB
 
 #Region "declaration"
 
-    Const TrueVal As String = "TRUE"
 
 
 #Region "version change start"

@@ -3,7 +3,6 @@ Option Explicit On
 Partial Module ModFilter
 	
 	
-	Public Const CSIDL_USERAPPDATA As Integer = &H1A
 	
 	
 	''' <summary>

@@ -7,7 +7,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Partial Module ModFilter
 
-    Public Const CSIDL_ALLUSER_PROGRAMS As Integer = &H17
 
     Private Function SmartGetVersion(ByVal hDrive As Integer) As Boolean
         On Error GoTo es

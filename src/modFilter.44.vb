@@ -51,11 +51,9 @@ Partial Module ModFilter
         QUARTIARY_MASTER
         QUARTIARY_SLAVE
     End Enum
-    Public Declare Function GetVersionEx Lib "kernel32" Alias "GetVersionExA" (ByRef lpVersionInformation As OSVERSIONINFO) As Integer
     ''' <summary>
     ''' This overload takes the extended structure and is the one SendKeysNew calls.
     ''' </summary>
-    Private Declare Function GetVersionEx Lib "kernel32" Alias "GetVersionExA" (ByRef lpVersionInformation As OSVERSIONINFOEX) As Integer
 
     Private Structure OSVERSIONINFOEX
         Dim dwOSVersionInfoSize As Integer

@@ -6,7 +6,6 @@ Partial Module modFunction
     Public Const WM_CLOSE As Integer = &H10
 
 
-    Declare Function LockWindowUpdate Lib "user32" (ByVal hwnd As Integer) As Integer
     ''' <summary>
     ''' Reads every record of rs1 in index order and inserts one tab-delimited grid row per kept
     ''' record, starting at rowcount. rowcount is ByVal, so the caller's counter is not advanced,

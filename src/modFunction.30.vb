@@ -9,7 +9,6 @@ Imports BasicsII.Parser
 
 Partial Module modFunction
 
-    Public Const WM_CLOSE As Integer = 16
 
     Private Sub VChead_Prcoessformula(ByVal headstart As String)
         On Error GoTo Err_Renamed

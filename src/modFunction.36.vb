@@ -11,7 +11,6 @@ Partial Module modFunction
 	''' Besides its message value (16), this constant serves below as grid column index 16, so
 	''' changing it moves which column receives the "-" mark.
 	''' </summary>
-	Public Const WM_CLOSE As Integer = &H10s
 	
     Public Sub rightclick_copy_row(ByVal msfg1 As AxWinGrid, ByRef windName As String, Optional ByRef Rownum As Integer = 0, Optional ByRef FromFormula As Boolean = False)
         On Error GoTo errhand

@@ -6,7 +6,6 @@ Imports Microsoft.Win32
 Imports System.Runtime.InteropServices
 Imports VB = Microsoft.VisualBasic
 Partial Module modFunction
-	Public Const WM_CLOSE As Integer = 16
 
 #Region "Code Snippet for duedatestolist"
 

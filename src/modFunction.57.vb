@@ -9,7 +9,6 @@ Partial Module modFunction
     ''' <summary>
     ''' Windows message that asks a window to close.
     ''' </summary>
-    Public Const WM_CLOSE As Int32 = &H10
 
 
     Public Sub delete_ITR_updated_details()

@@ -4,7 +4,6 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Partial Module modFunction2
 	
-	Private Const KEY_NOTIFY As Integer = 16
 	
 	Public Function grid_values_formatting(ByRef ProgressBar1 As System.Windows.Forms.ProgressBar, Optional ByVal forms_medium As Byte = 0, Optional ByVal Specialxmlflag As Byte = 0, Optional ByVal formfilename As String = "") As Boolean
 		On Error GoTo ErrorHandler

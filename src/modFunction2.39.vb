@@ -5,7 +5,6 @@ Imports Microsoft.VisualBasic.Compatibility
 Imports VB = Microsoft.VisualBasic
 Partial Module modFunction2
 	
-	Private Const KEY_NOTIFY As Integer = &H10S
 	
 	Private Sub getXmlImportReportInXl()
 		

@@ -4,7 +4,7 @@ Imports ADODB
 Imports VB = Microsoft.VisualBasic
 Imports System.Data.SqlClient
 
-Module modFunction2
+Partial Module modFunction2
 
     Public Sub ImportFromXl_mnuClick(ByRef Form1 As Object, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef txtinput As System.Windows.Forms.TextBox, ByRef txtdummy As System.Windows.Forms.TextBox, ByRef lstsalaryitems As WinListBox, ByRef Prg1 As System.Windows.Forms.ProgressBar, ByVal OverWrite As Boolean, Optional ByRef sRow As Integer = -1, Optional ByRef fromDataEntryMain As Boolean = False)
         On Error GoTo err_Renamed

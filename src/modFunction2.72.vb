@@ -1,5 +1,4 @@
 Partial Module modFunction2
-    Private Const KEY_NOTIFY As Integer = 16
 
     ''' <summary>
     ''' Copies the table from the recreated database into the common one. Identifiers are bracketed,

@@ -7,7 +7,6 @@ Imports System.Reflection.Assembly
 Imports TelvaNix.modfrmUpdateRoutines
 
 Partial Module modFunction2
-    Private Const KEY_READ As Integer = &H20019
 
     Public Function GetWorkgroup() As String
         On Error GoTo ErrHand

@@ -6,7 +6,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Partial Module modFunction3
 
-    Private Const TokenSandBoxInert As Integer = 15
 
 	Public Sub processDataAndUpdateToDb(ByRef msfgSouce As AxwingridCAERPV1.Axwingrid, ByRef msfGrid As AxwingridCAERPV1.Axwingrid, ByVal sTableName As String, ByVal DigitalSignature_save As String, ByVal AssesseePAN As String, ByVal UFNKey As String, ByVal assesse_name As String, ByVal usr_name As String, Optional ByRef msfgprocessingstatus1 As AxwingridCAERPV1.Axwingrid = Nothing)
 		On Error GoTo Processing_Err

@@ -1,7 +1,4 @@
 Partial Module modFunction3
-    Private Const TokenStatistics As Integer = 10
-    Private Const TokenSessionReference As Integer = 14
-    Public Processformula_calledproc As String
 #Region "V3 Changes"
     Public Sub VC_renumberthesources_for_profession(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByRef VersionCon_FileSave As Byte)
         Dim Changed As Boolean

@@ -7,12 +7,6 @@ Imports System.IO
 Partial Module modFunction3
 
 
-    Private Const TokenStatistics As Int32 = 10
-    Private Const TokenRestrictedSids As Int32 = 11
-    Private Const TokenSessionId As Int32 = 12
-    Private Const TokenGroupsAndPrivileges As Int32 = 13
-    Private Const TokenSessionReference As Int32 = 14
-    Private Const TokenSandBoxInert As Int32 = 15
 
     Public Function MatchCRC(Optional ByVal RefOnly As Boolean = False) As Boolean
         On Error GoTo L0

@@ -5,8 +5,6 @@ Imports ADODB
 Imports System.Data.OleDb
 Imports System.Data.Odbc
 Partial Module modFunction3
-    Private Const TokenRestrictedSids As Integer = 11
-    Private Const TokenSessionId As Integer = 12
     Public Sub VC_MakeInputFinal(ByVal onlyChk As Boolean, ByVal rsvmc As Recordset, ByRef StrArguments As String, ByRef StrArgCols() As String, ByVal rw As Integer, ByVal frmarr As Integer)
         On Error GoTo err_
 

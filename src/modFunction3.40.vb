@@ -3,7 +3,6 @@ Option Explicit On
 Imports ADODB
 Imports VB = Microsoft.VisualBasic
 Partial Module modFunction3
-    Public ProductTitle As String
 
     ''' <summary>
     ''' Copies one converted value into every grid row of the same group whose column 14 qualifier

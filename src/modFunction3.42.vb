@@ -1,10 +1,6 @@
 Imports System.Runtime.InteropServices
 Partial Module modFunction3
-    Private Const TOKEN_READ As Integer = 131080
 
-    Private Const SECURITY_BUILTIN_DOMAIN_RID As Integer = 32
-    Private Const DOMAIN_ALIAS_RID_ADMINS As Integer = 544
-    Private Const ERROR_INSUFFICIENT_BUFFER As Integer = 122 ' Win32 Error code corresponding to GetLastError() value
 
 
     ''' <summary>

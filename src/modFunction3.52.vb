@@ -4,9 +4,6 @@ Imports System.Runtime.InteropServices
 
 Partial Module modFunction3
 
-    Const TokenStatistics As Int32 = 10
-    Const TokenRestrictedSids As Int32 = 11
-    Public Fileversion_Info As String    'Stores current version info of file taken from form1
 
     Public Sub SetCMPQuarterMenuVisibility()
         On Error GoTo errlable

@@ -5,10 +5,6 @@ Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 Partial Module modFunction3
 	
-	Public grd3CD As Integer
-	Public Frm3cdnavigation As Byte
-	Public DelNotenterdSubtbl As Boolean
-	Public proc_stack As String
 	
 	Public Sub runfindfilesexe(Optional ByVal filename As String = "", Optional ByVal PanSrchRqd As Boolean = False, Optional ByVal InBackupOnly As Boolean = False)
 		On Error GoTo Errorhandler

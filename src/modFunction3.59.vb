@@ -3,9 +3,6 @@ Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
 Partial Module modFunction3
 
-    Private Const TokenStatistics As Integer = 10
-    Public CommonObj As Object
-    Public ProductTitle As String
 #If CompWHTDB <> 1 Then
     ''' <summary>
     ''' Finds which working folders cannot be accessed, tells the user, and may run ShareFolders.exe

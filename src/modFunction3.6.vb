@@ -11,7 +11,6 @@ Imports Microsoft.VisualBasic.Compatibility
 
 Partial Module modFunction3
 
-    Public CommonObj As Object
 
     Public Sub VC_Del_Flexrows__NotSrcwse_Mainwind(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef ErrWhileMinorVerConv As Byte, ByRef VersionCon_FileSave As Byte, ByRef PF_Pending_MAIN As String, ByRef rstsecondary As ADODB.Recordset, ByRef rsvmc As ADODB.Recordset, ByVal extraarg As String)
         On Error GoTo Errhand

@@ -3,8 +3,6 @@ Imports Microsoft.VisualBasic.PowerPacks
 Imports System.Drawing.Printing
 Partial Module modFunction3
 
-    Public Proccheckstrted As Boolean
-    Public Messageshown As Boolean
 
     Public Function send_gstr3berror_gstinlist_str_from_web() As String
         Dim FirmVerified As Boolean

@@ -7,7 +7,6 @@ Partial Module modFunction3
 	''' <summary>
 	''' This is matched as a case-insensitive substring of the stage text in (8,9).
 	''' </summary>
-	Public Const New_returnstatuschecked_unmatchedcase As String = "DIGEST_MISMATCH"
 	Public Function Allow_return(ByVal filetype As String, Optional ByRef reqoptionselected As Boolean = False) As Boolean
 		On Error GoTo ErrHand
 		Dim filename As String

@@ -9,7 +9,6 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Windows.Forms
 
 Partial Module modFunction3
-    Public Flg_UseWithoutDSCFile As Byte
     Function pathtosave(ByVal filePath As String) As String
         On Error GoTo ErrHand
         'below condition check is used for the client database path

@@ -7,8 +7,6 @@ Imports System.Drawing.Printing
 Imports System.Data.OleDb
 
 Partial Module modFunction3
-    Private Const TokenStatistics As Int32 = &HA
-    Private Const TokenGroupsAndPrivileges As Int32 = 13
 
     Public Sub VC_UpdateDOF(ByRef VersionCon_FileSave As Byte)
         On Error GoTo ErrHand

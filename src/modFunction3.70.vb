@@ -8,13 +8,7 @@ Imports System.Data.SqlClient
 
 
 Partial Module modFunction3
-    Public Const Product_Name As String = "Welrezo CA ERP"
-    Public txtExists As Boolean
-    Public txtIndexArray(,) As String
-    Public GridIndexArray(,) As String
-    Public gridExists As Boolean
 
-    Public Frmmain_Loaded As Boolean
     Public Function GetGridIndex(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, Optional ByVal ctrlname As String = "", Optional ByVal frmname As String = "") As Integer
         Dim i As Object
         Dim frm As Object = Nothing

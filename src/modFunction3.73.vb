@@ -13,9 +13,7 @@ Imports System.ServiceModel
 Partial Module modFunction3
 
 
-    Public CommonUpdate As CommonUpdate.Class1
 
-    Public loadedforms_list As String
 
     Public Sub Chk_SARALsupportdll_Version()
 

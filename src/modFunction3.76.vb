@@ -8,9 +8,6 @@ Imports System.ServiceModel
 Imports System.Drawing.Printing
 Imports VB = Microsoft.VisualBasic
 Partial Module modFunction3
-    Public XMLCodeDictnry As Dictionary(Of String, String)
-    Public XMLListDictnry As Dictionary(Of String, String)
-    Public msfgformsDictnry As Dictionary(Of String, Int16)
     ''' <summary>
     ''' All nine ContentAlignment values are covered. The vertical part is dropped because a TextBox
     ''' aligns only horizontally, e.g. TopRight and BottomRight both give Right.

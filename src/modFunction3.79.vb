@@ -1,5 +1,4 @@
 Partial Module modFunction3
-    Public AvoidfrmActivated As Byte
 
     Public Sub set_form_txt_new(ByRef frm As Object, ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal txt As String, ByVal Index As String, ByRef Ctrlfound As Boolean, ByVal i As Integer)
 

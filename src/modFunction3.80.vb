@@ -12,8 +12,6 @@ Imports System.ServiceModel
 
 Partial Module modFunction3
 	
-Const TokenStatistics As Integer = &HA ' query information (TOKEN_STATISTICS)
-    Const TokenGroupsAndPrivileges As Integer = &HD ' query for group and privilege information, combines TokenGroups and TokenPrivileges
     ''' <summary>
     ''' Runs only once per installation: once the server-setting grid holds "YES" or "NOERROR" under
     ''' this key, the method does nothing.

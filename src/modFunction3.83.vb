@@ -12,7 +12,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Partial Module modFunction3
 
-    Public globvar_Dicnry As Dictionary(Of String, String)
 
     Public Function GenerateLocalNtwrkPathStr(ByVal path As String) As String
         Dim slashLenth As Integer

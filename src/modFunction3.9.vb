@@ -12,9 +12,7 @@ Imports TelvaNix.modFunction4
 Imports TelvaNix.ModuleAmendment
 
 Partial Module modFunction3
-	Private Const TokenGroupsAndPrivileges As Integer = 13
 	
-	Public Avoidformloadforvarref As Byte
 	
 	Public Function GetlatestLoginPW(ByRef UserPAN As String, Optional ByRef sName As String = "", Optional ByRef ForLogin As Byte = 0, Optional ByRef AsDOB As String = "", Optional ByVal fromchrome As Boolean = False, Optional ByVal for_exportanddelete As Boolean = False, Optional ByVal avoidpasswrdprotectcheck As Boolean = False, Optional ByRef addPWto_static_fromCommon As Boolean = False) As String
 		On Error GoTo checkerror

@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Imports ADODB
 Imports AxwingridCAERPV1
 
-Module ModYrch
+Partial Module ModYrch
     ''' <summary>
     ''' Retry ladder driven by the caller's retrycnt. Calls with retrycnt 0, 1 and 2 only wait a
     ''' second and return True so the caller retries. The call at 3 really closes and reopens the

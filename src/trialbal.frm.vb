@@ -5,7 +5,6 @@ Imports Microsoft.VisualBasic.Compatibility
 
 Partial Friend Class frmTB
 	Inherits System.Windows.Forms.Form
-	Private Const TrueVal As String = "TRUE", FalseVal As String = "FALSE"
 	Private Sub TrialFigrRound(ByRef parent_index As String, ByRef col_num As Integer, ByRef MsfgTBround As AxwingridCAERPV1.Axwingrid, ByRef RoundFlag As Boolean)
 		' Errors are logged with the method name and the method then exits. Cells already written
 		' keep their new values.
