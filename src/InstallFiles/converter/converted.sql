@@ -1,0 +1,22 @@
+-- converter\converted.mdb: the empty import database that XML/JSON/PDF import copies to the
+-- user folder (modFunction2.38, 2.82, frmblankforms.*). The import maps are the maker's content
+-- and are not shipped. The import helpers fill details, Not_Imported and Invalidfiles.
+CREATE TABLE VersionDetails (batchno TEXT, versionKey TEXT);
+INSERT INTO VersionDetails (batchno) VALUES ('1449');
+CREATE TABLE DeleteAndImport (Category TEXT, del_type TEXT, [Window_SW Name] TEXT);
+CREATE TABLE validation (validationname TEXT, convertto TEXT, resapply TEXT, alias1 TEXT,
+  alias2 TEXT, alias3 TEXT, alias4 TEXT, alias5 TEXT, alias6 TEXT, alias7 TEXT);
+CREATE TABLE details (ID NUMERIC, name TEXT);
+CREATE TABLE Not_Imported (ID NUMERIC, Xml_filename TEXT);
+CREATE TABLE Invalidfiles (FileNames TEXT);
+-- Import map of each assessment year: Formula_1516B up to 2015-2016, then Formula_<yy><yy>.
+CREATE TABLE Formula_1516B (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_1617 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_1718 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_1819 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_1920 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_2021 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_2122 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_2223 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_2324 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);
+CREATE TABLE Formula_2425 (Sl_No NUMERIC, target_col TEXT, WindowName TEXT, gr TEXT, gc TEXT, Year_applicable TEXT, listitem TEXT, SubWindow TEXT, Sw_Index TEXT, Sw_Col TEXT, SW_List TEXT, Col TEXT, validation TEXT, caerp_validation TEXT, ParentIdentification TEXT, argument TEXT, Formula TEXT, Row_Applicable TEXT, Applicable_Forms TEXT, TableName TEXT);

@@ -1,0 +1,35 @@
+-- dbmain\Others_<yy><yy>.mdb, one per assessment year (ConOtherAY): year-change and conversion
+-- definitions and the year's form layouts. Their rows are the maker's content and are not
+-- shipped: the tables are empty. The build adds the VersionDetails.batchno that
+-- check_mdb_version (ModFilter.42) expects for the year.
+CREATE TABLE VersionDetails (batchno TEXT, versionKey TEXT);
+
+CREATE TABLE yearchdel (action TEXT, windowname TEXT, category TEXT, listtext TEXT,
+  arguement TEXT, Miscellaneous TEXT, GST TEXT);
+CREATE TABLE yearchange (oldindex TEXT, oldwindowname TEXT, oldcolumn TEXT, newindex TEXT,
+  newwindowname TEXT, newcolumn TEXT, status TEXT, Updated TEXT, GST TEXT, forms TEXT,
+  PrevIpIdentity TEXT, arindexposition TEXT, listtext TEXT, msg TEXT, [values] TEXT,
+  headstartrow TEXT, Arguments TEXT);
+CREATE TABLE XML_converter (code TEXT, Description TEXT, List_items TEXT, Month TEXT);
+CREATE TABLE ver_mc (windowname TEXT, fileversion TEXT, status TEXT, exeversion TEXT,
+  ordercol NUMERIC, row TEXT, [column] TEXT, NewWindow TEXT, NewRow TEXT, newcol TEXT, value TEXT,
+  Arguments TEXT, PFAfterVC TEXT);
+
+-- The form list items, read in UNION ALL with listitemsfrm of UserList.mdb (frmforms.frm): the
+-- columns of the listitemsfrm that DoDataPathOTP_UserlistMdb creates, in its order.
+CREATE TABLE listitemsfrm1 (mainfieldname TEXT, [index] TEXT, fieldname TEXT, input TEXT,
+  category TEXT, inputvalidation TEXT, formulaflow TEXT, condition TEXT, single TEXT, status TEXT,
+  Forms TEXT, From_Year NUMERIC, To_Year NUMERIC, VCDone TEXT, BatchNum REAL, Extra1 TEXT,
+  Extra2 TEXT, Extra3 TEXT, Extra4 TEXT, Extra5 TEXT);
+
+-- Form layouts read by dataforforms_30 (modFunction2.29) and RecreateMIS (modFunction2.72).
+CREATE TABLE Form1 (slno NUMERIC, Label2d TEXT, Forms TEXT, mistable TEXT, miscol TEXT,
+  missubcol TEXT, misdatatype TEXT, misorder NUMERIC);
+CREATE TABLE Form10B (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
+  coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_10B TEXT);
+CREATE TABLE Form29B (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
+  coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_29B TEXT);
+CREATE TABLE Form3CEB (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
+  coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_F3CEB TEXT);
+CREATE TABLE FormBB (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
+  coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_BB TEXT);

@@ -1,0 +1,14 @@
+-- miscdb\UserList.mdb: the user's own list items, copied to the user folder and to
+-- <data>\OtherData. Rows are written by INSERT ... VALUES(...) with no column list (ModFilter.6),
+-- and read in UNION ALL with listitems / listitemssub of dbmain\main<yy><yy>.mdb, so the column
+-- order below is the one those statements use. citylist, pinlist, wardlist, date_setting,
+-- 234setting and listitemsfrm are made by the program itself (DoDataPathOTP_UserlistMdb).
+CREATE TABLE ulistitem ([index] TEXT, fieldname TEXT, input TEXT, category TEXT,
+  inputvalidation TEXT, formulaflow TEXT, condition TEXT, single TEXT, status TEXT, subwindow TEXT,
+  value TEXT, aliasname TEXT, subinmain TEXT, textname TEXT, From_Year NUMERIC, To_Year NUMERIC,
+  VCDone TEXT, BatchNum REAL, Extra1 TEXT, Extra2 TEXT, Extra3 TEXT, Extra4 TEXT, Extra5 TEXT);
+CREATE TABLE ulistitemsub (mainfieldname TEXT, [index] TEXT, fieldname TEXT, input TEXT,
+  category TEXT, inputvalidation TEXT, formulaflow TEXT, condition TEXT, single TEXT, status TEXT,
+  textname TEXT, subwindow TEXT, value TEXT, aliasname TEXT, subinmain TEXT, From_Year NUMERIC,
+  To_Year NUMERIC, VCDone TEXT, BatchNum REAL, Extra1 TEXT, Extra2 TEXT, Extra3 TEXT, Extra4 TEXT,
+  Extra5 TEXT);
