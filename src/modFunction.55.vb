@@ -9,7 +9,7 @@ Imports Scripting
 
 Partial Module modFunction
 
-    Public Sub msglog(ByRef msgStr As String, ByRef flg As Boolean, Optional ByRef ShowMsg As Boolean = True)
+    Public Sub msglog(ByRef msgStr As String, Optional ByRef flg As Boolean = False, Optional ByRef ShowMsg As Boolean = True)
 
         Dim msgstr2 As String
         Dim msg As VB6.FixedLengthString = New VB6.FixedLengthString(500)
