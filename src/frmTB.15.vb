@@ -192,7 +192,7 @@ Partial Friend Class frmTB
                 ' Finds the highest suffix among single-dot codes starting with the chapter digit,
                 ' so the new row gets the next one. Existing 5.1 and 5.3 give 5.4, and none gives
                 ' 5.1.
-                If InStr(1, Trim(msfgTBTotal.TextMatrix(RowCount, 11)), ChalVal) = 1 Then
+                If InStr(1, Trim(msfgTBTotal.TextMatrix(RowCount, 11)), CStr(ChalVal)) = 1 Then
                     Challen = Len(msfgTBTotal.TextMatrix(RowCount, 11))
                     temptext = Replace(msfgTBTotal.TextMatrix(RowCount, 11), ".", "")
                     DesLen = Len(temptext)

@@ -187,7 +187,7 @@ ERR1:
                     ' name.
                     If ANLFlg And Not lastLedgername = "" Then
 
-                        If Left(Trim(MSFgTrialBal.get_TextMatrix(i, 11)), Len(lastLedgername)) = lastLedgername Then
+                        If Strings.Left(Trim(MSFgTrialBal.get_TextMatrix(i, 11)), Len(lastLedgername)) = lastLedgername Then
                             MatchFlg = True
                         End If
                     End If

@@ -102,7 +102,7 @@ Partial Friend Class frmTB
                     ' A row belongs to the heading while its index text starts with the heading
                     ' level. It is copied only if it has an amount in column 8, 9, 1 or 2, or
                     ' carries #DONTDELETE$TRUE|.
-                    If InStr(1, Trim(MSFgTrialBalAdj.get_TextMatrix(H, 11)), ThisHeadLevel) = 1 And _
+                    If InStr(1, Trim(MSFgTrialBalAdj.get_TextMatrix(H, 11)), CStr(ThisHeadLevel)) = 1 And _
                         ((Trim(MSFgTrialBalAdj.get_TextMatrix(H, 8)) <> "") Or (Trim(MSFgTrialBalAdj.get_TextMatrix(H, 9)) <> "") Or _
                         (Trim(MSFgTrialBalAdj.get_TextMatrix(H, 1)) <> "") Or (Trim(MSFgTrialBalAdj.get_TextMatrix(H, 2)) <> "") Or (InStr(1, Trim(MSFgTrialBalAdj.get_TextMatrix(H, 21)), "#DONTDELETE$" & TrueVal & "|") > 0)) Then
                         h2 = -1
@@ -383,7 +383,7 @@ Partial Friend Class frmTB
                             End If
                         End If
                         TBNarr = TBNarr + 1
-                    ElseIf InStr(1, Trim(MSFgTrialBalAdj.get_TextMatrix(H, 11)), ThisHeadLevel) <> 1 Then
+                    ElseIf InStr(1, Trim(MSFgTrialBalAdj.get_TextMatrix(H, 11)), CStr(ThisHeadLevel)) <> 1 Then
                         For m = h2 + 1 To MsfgBS.Rows - 1
                             If Trim(MsfgBS.get_TextMatrix(m, iTBIndexCol)) <> "" Then
                                 h2 = h2 + 1

@@ -57,7 +57,7 @@ Partial Friend Class frmTB
                 TempSelectedRow = TempSelectedRow & i & ","
             End If
         Next
-        SaveTrialBal()
+        SaveTrialBal(0)
         ' Both flags are cleared before matching, so values from the previous company do not carry
         ' over. IsgrpComp is set only when the company is also flagged as Prime.
         IsTallyPrime = False
@@ -305,7 +305,7 @@ Erstro:
                         ' the current row are put back afterwards so the grid does not flicker or
                         ' lose its place.
                         If MSFgTrialBal.ColWidth(2) = 0 Or MSFgTrialBal.ColWidth(1) = 0 Then
-                            updateArgumentCol()
+                            updateArgumentCol(False)
                             Dim RedrawStatus As Boolean = Me.MSFgTrialBal.Redraw
                             Dim RowNoLocal As Integer
                             Me.MSFgTrialBal.Redraw = False

@@ -450,7 +450,7 @@ Partial Friend Class frmTB
                             count_msfg = InStr(1, MSFgTrialBal.TextMatrix(Min_Opening, 11), ".")
                             Min_Opening = Val(Mid(MSFgTrialBal.TextMatrix(Min_Opening, 11), count_msfg + 1, (Len_tot) - count_msfg))
                             Len_tot = Len(Trim(Min_Opening))
-                            count_msfg = InStr(1, Min_Opening, ".")
+                            count_msfg = InStr(1, CStr(Min_Opening), ".")
                             Min_Opening = Val(Mid(Min_Opening, count_msfg + 1, (Len_tot) - count_msfg))
                             Min_Opening = Min_Opening + 1
                             nature = MSFgTrialBal.TextMatrix(Index_sundryCr, 11)
@@ -540,7 +540,7 @@ Partial Friend Class frmTB
                                 ' for the parent. For a single company a row for the parent is
                                 ' inserted at i and the loop exits. L_Temp then steps i back so
                                 ' the inserted parent is processed before this row.
-                                If Left(MSFgTrialBal.TextMatrix(i, 11), 1) = "." And IsgrpComp = 0 Then
+                                If Strings.Left(MSFgTrialBal.TextMatrix(i, 11), 1) = "." And IsgrpComp = 0 Then
                                     ' The "#CREATEDROW$YES|" check on the row above stops a second
                                     ' parent row from being inserted when this row is revisited.
                                     If InStr(1, MSFgTrialBal.TextMatrix(i - 1, 21), "#CREATEDROW$YES|", vbTextCompare) = 0 Then
@@ -584,7 +584,7 @@ Partial Friend Class frmTB
                                     ' insertion, which blocks a second insertion when the ledger
                                     ' is revisited. Master rows marked "R" in col_forumila never
                                     ' get a parent row.
-                                    If Left(MSFgTrialBal.TextMatrix(i, 11), 1) = "." And flg <> 2 And IsgrpComp = 0 And msfgmainsdf.TextMatrix(inte1, col_forumila) <> "R" Then
+                                    If Strings.Left(MSFgTrialBal.TextMatrix(i, 11), 1) = "." And flg <> 2 And IsgrpComp = 0 And msfgmainsdf.TextMatrix(inte1, col_forumila) <> "R" Then
                                         If InStr(1, MSFgTrialBal.TextMatrix(i - 1, 21), "#CREATEDROW$YES|", vbTextCompare) = 0 Then
                                             MSFgTrialBal.Rows = MSFgTrialBal.Rows + 1
                                             MSFgTrialBal.RowPosition(MSFgTrialBal.Rows - 1) = i

@@ -150,7 +150,7 @@ Partial Friend Class frmTB
 				Dim Found As Boolean
 
 				Found = False
-				link = GetParentRow(MSFgTrialBal, ShiftRow)
+				link = GetParentRow(MSFgTrialBal, ShiftRow, 8)
 				temp = searchInGrid(MSFgTrialBal, MSFgTrialBal.TextMatrix(MSFgTrialBal.Row, 11), 11)
 				childPLapprRow = GetParentRow(MSFgTrialBal, temp, 8)
 
@@ -174,8 +174,8 @@ Partial Friend Class frmTB
 
 				If Not MSFgTrialBal.TextMatrix(ShiftRow, 19) = "" Then
 					Dim shiftParent, RowParent As Integer
-					shiftParent = GetParentRow(MSFgTrialBal, ShiftRow)
-					RowParent = GetParentRow(MSFgTrialBal, MSFgTrialBal.Row)
+					shiftParent = GetParentRow(MSFgTrialBal, ShiftRow, 8)
+					RowParent = GetParentRow(MSFgTrialBal, MSFgTrialBal.Row, 8)
 
 
 					If Not (MSFgTrialBal.TextMatrix(MSFgTrialBal.Row, 18) = "N") Or Not (RowParent = shiftParent) Then
@@ -223,7 +223,7 @@ Partial Friend Class frmTB
 
 				Dim link, temp, childPLapprRow As Integer
 
-				link = GetParentRow(MSFgTrialBal, ShiftRow)
+				link = GetParentRow(MSFgTrialBal, ShiftRow, 8)
 				temp = searchInGrid(MSFgTrialBal, MSFgTrialBal.TextMatrix(MSFgTrialBal.Row, 11), 11)
 				childPLapprRow = GetParentRow(MSFgTrialBal, temp, 8)
 

@@ -331,7 +331,7 @@ err_:
         '------ Copy the trial balance values to the parent link grid.
         MsfgParentLink.Rows = MSFgTrialBal.Rows
         MsfgParentLink.Cols = MSFgTrialBal.Cols
-        MsfgParentLink.set_ColAlignment(6, FlexAlignmentConstants.flexAlignLeftCenter)
+        MsfgParentLink.set_ColAlignment(6, wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter)
 
         ' Header rows are copied whole. Every column starts at width 0, so only the tree column
         ' set up later is shown.

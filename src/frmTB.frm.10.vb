@@ -162,12 +162,12 @@ ErrHand:
         MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchTypeCol) = Type_str
         MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = ""
         MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchTBIndexCol) = "TBIndex"
-        MsfgSch.ColAlignment(SchNumCol) = FlexAlignCenterCenter
-        MsfgSch.ColAlignment(SchDespCol) = FlexAlignLeftCenter
+        MsfgSch.ColAlignment(SchNumCol) = wingridCAERPV1.FlexAlignmentConstants.FlexAlignCenterCenter
+        MsfgSch.ColAlignment(SchDespCol) = wingridCAERPV1.FlexAlignmentConstants.FlexAlignLeftCenter
         If equaldestnsrce = "SEPARATE COLUMNS" Then
 
-            MsfgSch.ColAlignment(SchDrCol) = FlexAlignRightCenter
-            MsfgSch.ColAlignment(SchCrCol) = FlexAlignRightCenter
+            MsfgSch.ColAlignment(SchDrCol) = wingridCAERPV1.FlexAlignmentConstants.FlexAlignRightCenter
+            MsfgSch.ColAlignment(SchCrCol) = wingridCAERPV1.FlexAlignmentConstants.FlexAlignRightCenter
 
             ' If the option is neither YES nor NO, no Dr/Cr captions are written here.
             If UCase(Trim(splyear)) = "YES" Then
@@ -175,8 +175,8 @@ ErrHand:
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDrCol) = "Dr (Rs)"
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchCrCol1) = ""
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchCrCol) = "Cr (Rs)"
-                MsfgSch.ColAlignment(SchDrCol1) = FlexAlignRightCenter
-                MsfgSch.ColAlignment(SchCrCol1) = FlexAlignRightCenter
+                MsfgSch.ColAlignment(SchDrCol1) = wingridCAERPV1.FlexAlignmentConstants.FlexAlignRightCenter
+                MsfgSch.ColAlignment(SchCrCol1) = wingridCAERPV1.FlexAlignmentConstants.FlexAlignRightCenter
             ElseIf UCase(Trim(splyear)) = "NO" Then
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDrCol) = "Dr (Rs)"
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchCrCol) = "Cr (Rs)"
@@ -229,7 +229,7 @@ ErrHand:
                 End If
             End If
         ElseIf equaldestnsrce = "SINGLE COLUMN" Then
-            MsfgSch.ColAlignment(SchRsCol) = FlexAlignRightCenter
+            MsfgSch.ColAlignment(SchRsCol) = wingridCAERPV1.FlexAlignmentConstants.FlexAlignRightCenter
             MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchRsCol) = "Rs"
             opt = OptGrdPrevYrView
             If UCase(Trim(GetOptionsGridValue(opt))) = "YES" Then
@@ -263,7 +263,7 @@ ErrHand:
             End If
             If UCase(Trim(splyear)) = "YES" Then
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchRsCol1) = ""
-                MsfgSch.ColAlignment(SchRsCol1) = FlexAlignRightCenter
+                MsfgSch.ColAlignment(SchRsCol1) = wingridCAERPV1.FlexAlignmentConstants.FlexAlignRightCenter
             ElseIf UCase(Trim(splyear)) = "NO" Then
             End If
         End If
@@ -273,9 +273,9 @@ ErrHand:
         MsfgSch.ColSel = MsfgSch.Cols - 1
         ' FlexFillRepeat makes CellForeColor apply to the whole header selection. Setting it back
         ' to single keeps later cell formatting limited to one cell.
-        MsfgSch.FillStyle = FlexFillRepeat
+        MsfgSch.FillStyle = wingridCAERPV1.FlexFillStyleConstants.FlexFillRepeat
         MsfgSch.CellForeColor = ColorTranslator.FromOle(&H80000008)
-        MsfgSch.FillStyle = FlexFillSingle
+        MsfgSch.FillStyle = wingridCAERPV1.FlexFillStyleConstants.FlexFillSingle
         Exit Sub
 ErrHand:
         opt = Err.Description & Space(10) & "LoadSchDesign"
