@@ -100,7 +100,7 @@ Partial Friend Class frmmain
 
 
         'to trans misc db only at first startup after install software
-        If (GST_Software = 1 And OneTimeProc_gst = 1 Or GST_Software = 0 And OneTimeProc_dorlavan = 1 Or newUserdataCreated > 0) Then
+        If (GST_Software = 1 And OneTimeProc_gst = 1 Or GST_Software = 0 And OneTimeProc_saral = 1 Or newUserdataCreated > 0) Then
             ' And binds tighter than Or. This runs when the one-time flag for the running edition
             ' is 1, or when new user data was created.
             Trans_MiscDb(curdir1 & "\miscdb", True, True)
@@ -172,7 +172,7 @@ L1:
         If GST_Software = 0 Then
             ' Val reads the starting year, and the string is converted to a number for the
             ' comparison. For example, "2050-51" gives 2050, so the copy runs.
-            If Val(Mid(Fin_Year, 1, 4)) >= "2050" Then copyPincode_ToUserdata()
+            If Val(Mid(AssYear, 1, 4)) >= "2050" Then copyPincode_ToUserdata()
         End If
 
         loadInitialize()
@@ -300,7 +300,7 @@ L1:
             UpdateDPLogFile()
         End If
 
-        If OneTimeProc_dorlavan > 1 Or OneTimeProc_gst > 1 Then
+        If OneTimeProc_saral > 1 Or OneTimeProc_gst > 1 Then
             Tax_Error_ReportToWeb(False)
         End If
         Timer1.Enabled = True
@@ -308,7 +308,7 @@ L1:
         Dim bk_expiredate As String = ""
 
         If GST_Software <> 1 Then
-            If IsFirtsCopyOpen_dorlavan = 1 Then
+            If IsFirtsCopyOpen_saral = 1 Then
                 Fraoffer.Visible = True
 
                 GetCompInfoFromGrid(MDIItax.Msfg_UserInfo, "GST_OFFER_SHOWN", bk_expiredate, "", Nothing)
@@ -361,7 +361,7 @@ Error_Renamed:
         ' Error 429 is an object that cannot be created, and 91 is an object variable that is not
         ' set. Both lead to the repair dialog and the end of the program.
         If Err.Number = 429 Or Err.Number = 91 Then
-            dorlavan_repair(2, Me, Err.Description & Space(10) & "frmmain_Load", "SHOW", False, False, False)
+            saral_repair(2, Me, Err.Description & Space(10) & "frmmain_Load", "SHOW", False, False, False)
             endProg("frmMain_Form_Load4", False, False)
         ElseIf ExeRunningInHiddenMode = 11 Then
             endProg("frmMain_Form_Load_Eproceeding", True, False)

@@ -143,7 +143,7 @@ ErrHandler:
 		On Error GoTo ErrHandler
 		' Under setup option 2 the check runs only if the OTHERS feature is available.
 		If InstalledSetupOption = 2 Then
-			If Not ChkFeatureAvailable(Me, "OTHERS") Then
+			If Not ChkFeatureAvailable(Me, "OTHERS", True, False) Then
 				Exit Sub
 			End If
 		End If
@@ -269,7 +269,7 @@ ErrHandler:
                     fname = curfile
                     curfile = ""
                     setflags_forfile_edit(False)
-                    saveselect()
+                    saveselect(False, "", "", False)
                     If curfile = "" Then
                         ' A return that was already Defective goes back to Rectified plus
                         ' Defective. Otherwise the Rectified mark is removed.
@@ -359,7 +359,7 @@ ErrHandler:
                     fname = curfile
                     curfile = ""
                     setflags_forfile_edit(False)
-                    saveselect()
+                    saveselect(False, "", "", False)
                     If curfile = "" Then
                         msfg1.set_TextMatrix(6, 9, "")
                         If Not rctfed Then
@@ -410,7 +410,7 @@ ErrHandler:
         msfg1.set_TextMatrix(8, 21, strchildcellval)
         setflags_forfile_edit(False)
 
-        Call saveselect()
+        Call saveselect(False, "", "", False)
         endProg("saveparentfile")
         Exit Sub
 ErrHandler:

@@ -258,7 +258,7 @@ Partial Friend Class frmmain
                         If InstalledSetupOption = 2 Then
                             ' With setup option 2, the document is opened only if the OTHERS
                             ' feature is available.
-                            If ChkFeatureAvailable(Me, "OTHERS") Then
+                            If ChkFeatureAvailable(Me, "OTHERS", True, False) Then
                                 If UnRegister = True And Label1.Item(13).Text = "" Then 'If renewal msg is shown then we are not showing new features 
                                     If GST_Software = 1 Then
                                         Call CheckAndShellExecute(Me, "open", (curdir1 & "\Price\Majfeat_GST.pdf"), "", "", 1)
@@ -536,7 +536,7 @@ Partial Friend Class frmmain
 
         check_trainingicon_condition()   'to check or add training icon based on FY, if it is going to end
 
-        Setdemotempcounttolbl()
+        Setdemotempcounttolbl(False, False, "", Nothing)
 
         call_upgradeExcelMsg()
 

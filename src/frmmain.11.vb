@@ -101,13 +101,13 @@ errHandler:
                 ' Only setup option 2 requires the BLANKS feature check before the download helper
                 ' is started.
                 If InstalledSetupOption = 2 Then
-                    If Not ChkFeatureAvailable(Me, "BLANKS") Then Exit Sub
+                    If Not ChkFeatureAvailable(Me, "BLANKS", True, False) Then Exit Sub
                 End If
                 FileSearch = curdir1 & "\WebDownload.exe"
                 Call CheckAndShell(FileSearch, "#Identity$Hiddendownload15CB|#RunAs$DIRECTPLAY|#GetDownloadDetailsFromGrid$YES|", False)
             Case "DEPT_FORM15CA"
                 If InstalledSetupOption = 2 Then
-                    If Not ChkFeatureAvailable(Me, "BLANKS") Then Exit Sub
+                    If Not ChkFeatureAvailable(Me, "BLANKS", True, False) Then Exit Sub
                 End If
                 FileSearch = curdir1 & "\WebDownload.exe"
                 Call CheckAndShell(FileSearch, "#Identity$Hiddendownload15CA|#RunAs$DIRECTPLAY|#GetDownloadDetailsFromGrid$YES|", False)
@@ -347,7 +347,7 @@ errHandler:
                     End If
                 End If
                 proc_stack &= ">b2"
-                openselect()
+                openselect(False, False, "", 0, "", 0)
             Case "FILESAVE"
                 ' In the GST build, saving while FRMFBT is active goes to that form's own save.
                 ' All other cases use the main save.

@@ -151,7 +151,7 @@ ErrHandler:
                 CommonObj.mnuunregister_Click_fromDll()
             Case "FORMATWIZ"
                 If InstalledSetupOption = 2 Then
-                    If ChkFeatureAvailable(Me, "OTHERS") = False Then Exit Sub
+                    If ChkFeatureAvailable(Me, "OTHERS", True, False) = False Then Exit Sub
                 End If
                 ' The wizard is not started while it is already running.
                 If IsExeRunning("FormatWiz.exe", curdir1) Then MsgWelrezo("488") : Exit Sub
@@ -203,7 +203,7 @@ ErrHandler:
                 End If
             Case "BANK_IFSC"
                 If InstalledSetupOption = 2 Then
-                    If ChkFeatureAvailable(Me, "OTHERS") = False Then Exit Sub
+                    If ChkFeatureAvailable(Me, "OTHERS", True, False) = False Then Exit Sub
                 End If
                 ' A result of 0 means no suitable .NET Framework was found, so the download is
                 ' offered and BankCode.exe is not started.

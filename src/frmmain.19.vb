@@ -116,7 +116,7 @@ Partial Friend Class frmmain
                     fs = Nothing
                     Exit Sub
                 End If
-                Call common_click("Form_Bill")
+                Call common_click("Form_Bill", "DOC")
             Case "MIS_REPORT"
                 If CanEditInserverCopy("MIS_REPORT") = False Then Exit Sub
                 If GST_Software = 1 Then
@@ -257,7 +257,7 @@ Partial Friend Class frmmain
 
                 Else
                     If InstalledSetupOption = 2 Then 'GSTONLY Option
-                        If ChkFeatureAvailable(Me, "OTHERS") = False Then Exit Sub
+                        If ChkFeatureAvailable(Me, "OTHERS", True, False) = False Then Exit Sub
                     End If
                     Call GenerateReportinXl_GST()
                 End If

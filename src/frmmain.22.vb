@@ -159,7 +159,7 @@ ErrHandler:
         filetoopen = ""
 
         My.Forms.frmopengrid.ShowDialog()
-        modFunction.remove_ncform("frmopengrid")
+        If IsFormLoaded("frmopengrid", "") = False Then Disposeforms(My.Forms.frmopengrid)
         If filetoopen <> "" Then
             ' Each open path appends its own marker to proc_stack before calling openselect: h
             ' for grid, i for template, j for sample data.
@@ -189,7 +189,7 @@ ErrHandler:
     Private Sub mnupayment_Click()
         On Error GoTo ErrHandler
         My.Forms.frmpayment.ShowDialog()
-        modFunction.remove_ncform("frmpayment")
+        If IsFormLoaded("frmpayment", "") = False Then Disposeforms(My.Forms.frmpayment)
         Exit Sub
 ErrHandler:
         modFunction.msglog(Err.Description + Space(10) + "mnupayment_Click", False, True)

@@ -145,7 +145,7 @@ Partial Friend Class frmmain
 								' string. Focus is returned to the input and the handler exits
 								' either way.
 								If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then
-									MsgWelrezo(ReadMsg(142), "year1", wrongdate, "")
+									MsgWelrezo("142", "year1", wrongdate, "")
 								End If
 								txtinput.Focus()
 								txtinput.SelectionStart = 0
@@ -162,7 +162,7 @@ Partial Friend Class frmmain
 									' a notice, without returning focus or exiting.
 									If CDate(Formatteddate) < DateSerial(wrongdate - 1, 4, 1) Or CDate(Formatteddate) > DateSerial(CInt(wrongdate), 4, 2) Then
 										If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then
-											MsgWelrezo(ReadMsg(177), "y-1 | y", wrongdate - 1 & "|" & wrongdate, "")
+											MsgWelrezo("177", "y-1 | y", wrongdate - 1 & "|" & wrongdate, "")
 										End If
 										txtinput.Focus()
 										txtinput.SelectionStart = 0
@@ -170,7 +170,7 @@ Partial Friend Class frmmain
 										Exit Sub
 									Else
 										If changeflag = True Then
-											If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo(ReadMsg(507), "y-1 | y", wrongdate - 1 & "|" & wrongdate, "")
+											If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("507", "y-1 | y", wrongdate - 1 & "|" & wrongdate, "")
 										End If
 									End If
 								End If
@@ -179,7 +179,7 @@ Partial Friend Class frmmain
 								'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 								If Mid(Trim(Format), 1, 2) = "DV" Then
 									If CDate(Formatteddate) < DateSerial(wrongdate - 1, 4, 1) Or CDate(Formatteddate) > DateSerial(CInt(wrongdate), 4, 30) Then
-										If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo(ReadMsg(144), "", "", "")
+										If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("144", "", "", "")
 										txtinput.Focus()
 										txtinput.SelectionStart = 0
 										txtinput.SelectionLength = Len(txtinput.Text)
@@ -190,7 +190,7 @@ Partial Friend Class frmmain
 									'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 									If Mid(Trim(Format), 1, 2) = "DX" Then
 										If CDate(Formatteddate) < DateSerial(CInt(wrongdate), 4, 1) Or CDate(Formatteddate) > DateSerial(CInt(wrongdate), 5, 31) Then
-											If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo(ReadMsg(145), "y", wrongdate, "")
+											If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("145", "y", wrongdate, "")
 											txtinput.Focus()
 											txtinput.SelectionStart = 0
 											txtinput.SelectionLength = Len(txtinput.Text)
@@ -201,7 +201,7 @@ Partial Friend Class frmmain
 										'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										If Mid(Trim(Format), 1, 2) = "DY" Then
 											If CDate(Formatteddate) < DateSerial(CInt(wrongdate), 6, 1) Then
-												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo(ReadMsg(146), "year1", wrongdate, "")
+												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("146", "year1", wrongdate, "")
 												txtinput.Focus()
 												txtinput.SelectionStart = 0
 												txtinput.SelectionLength = Len(txtinput.Text)
@@ -215,7 +215,7 @@ Partial Friend Class frmmain
 											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										ElseIf Mid(Trim(Format), 1, 2) = "DC" Then 
 											If CDate(Formatteddate) < DateSerial(wrongdate - 1, 4, 1) Or CDate(Formatteddate) > DateSerial(CInt(wrongdate), 3, 31) Then
-												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo(ReadMsg(149), "y-1 | y+1", wrongdate - 1 & "|" & wrongdate, "")
+												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("149", "y-1 | y+1", wrongdate - 1 & "|" & wrongdate, "")
 												txtinput.Focus()
 												txtinput.SelectionStart = 0
 												txtinput.SelectionLength = Len(txtinput.Text)
@@ -227,7 +227,7 @@ Partial Friend Class frmmain
 											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
 											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 											If Year(CDate(Formatteddate)) <= 1900 Then
-												MsgWelrezo(ReadMsg(148), "", "", "")
+												MsgWelrezo("148", "", "", "")
 												txtinput.Focus()
 												txtinput.SelectionStart = 0
 												txtinput.SelectionLength = Len(txtinput.Text)
@@ -247,7 +247,7 @@ Partial Friend Class frmmain
 											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
 											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 											If Year(CDate(Formatteddate)) <= 1000 Then
-												MsgWelrezo(ReadMsg(1088), "", "", "")
+												MsgWelrezo("1088", "", "", "")
 												txtinput.Focus()
 												txtinput.SelectionStart = 0
 												txtinput.SelectionLength = Len(txtinput.Text)
@@ -265,7 +265,7 @@ Partial Friend Class frmmain
 											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										ElseIf Mid(Trim(Format), 1, 2) = "DZ" Then 
 											If CDate(Formatteddate) < DateSerial(wrongdate - 1, 4, 1) Or CDate(Formatteddate) > DateSerial(wrongdate + 1, 3, 31) Then
-												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo(ReadMsg(149), "y-1 | y+1", wrongdate - 1 & "|" & wrongdate + 1, "")
+												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("149", "y-1 | y+1", wrongdate - 1 & "|" & wrongdate + 1, "")
 												txtinput.Focus()
 												txtinput.SelectionStart = 0
 												txtinput.SelectionLength = Len(txtinput.Text)
@@ -282,7 +282,7 @@ Partial Friend Class frmmain
 											DateSplitstring = Val(Mid(txtname(2).Text, 1, InStr(1, txtname(2).Text, "-", CompareMethod.Binary) - 1)) - 1
 											If CDate(Formatteddate) < CDate("1-Apr-" & DateSplitstring) Then
 												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then
-													MsgWelrezo(ReadMsg(1509), "year1", DateSplitstring, "")
+													MsgWelrezo("1509", "year1", DateSplitstring, "")
 												End If
 												txtinput.Focus()
 												txtinput.SelectionStart = 0

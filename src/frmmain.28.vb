@@ -89,7 +89,7 @@ Partial Friend Class frmmain
                     ' Drops every "FORM" in any letter case and trims, so "Form ITR-1" becomes
                     ' "ITR-1".
                     returnvar = Trim(Replace(itr_alreadyentered, "FORM", "", 1, , CompareMethod.Text))
-                    Selectedstr = itr_form_validation_new()
+                    Selectedstr = itr_form_validation_new("", "", "")
                     If DirectOrPopup(2, returnvar, Selectedstr, False) = False Then
                         '"Now change the name of the menu if it has been cpatured
                         mnuheadingtoolbarbutton.Text = "e-Returns"
@@ -120,7 +120,7 @@ Partial Friend Class frmmain
 
                 Else
                     returnvar = Trim(Replace(itr_alreadyentered, "FORM", "", 1, , CompareMethod.Text))
-                    Selectedstr = itr_form_validation_new()
+                    Selectedstr = itr_form_validation_new("", "", "")
                     If DirectOrPopup(3, returnvar, Selectedstr, False) = False Then
 
                         '"Now change the name of the menu if it has been cpatured

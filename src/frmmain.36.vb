@@ -380,7 +380,7 @@ Partial Friend Class frmmain
                     End If
                 End If
             End If
-            filemodule.MIS_SQLDbName = Trim(ModProcessFormula.GetCurSetting(MsfgInter(0), modFunction4.GST_saral_Variables("SQL_DBNAME"), 0, False, "", False))
+            filemodule.MIS_SQLDbName = Trim(ModProcessFormula.GetCurSetting(MsfgInter(0), GST_saral_Variables("SQL_DBNAME"), 0, False, "", False))
             ' The temporary database names add a "Temp" prefix, so "X" becomes "TempX".
             filemodule.TempMIS_SQLDbName = "Temp" & filemodule.MIS_SQLDbName
             filemodule.StaticMIS_SQLDbName = ModFilter.return_staticmis_database_name(filemodule.MIS_SQLDbName)

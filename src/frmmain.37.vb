@@ -7,7 +7,7 @@ Imports System.IO
 Imports Microsoft.Win32
 Imports AxwingridCAERPV1.AxwingridEvents_Event
 Imports ADODB
-Imports Interop.MSXML2
+Imports MSXML2
 Imports TelvaNix.frmmain
 Imports System.ServiceModel
 Imports System.Security.Cryptography

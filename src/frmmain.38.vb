@@ -35,7 +35,7 @@ Partial Friend Class frmmain
             End If
 
 
-            backup_path = GetBackUpPath(mypath)
+            backup_path = GetBackUpPath(mypath, False, False, False, Nothing)
             Call SaveCompInfoToGrid(MDIItax.Msfg_ServerSetting, "PeriodicBackupPath", backup_path)
         End If
 

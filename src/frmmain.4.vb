@@ -145,7 +145,7 @@ Partial Friend Class frmmain
 				End If
 			Next 
 			If errIGNdone = False Then
-				FormName = FormName_ForWarningDeletion(CStr(FrmXML.Tag))
+				FormName = get_FormName_ForWarningDeletion(CStr(FrmXML.Tag))
 				' The ignore list is the part of msfg1 cell (5, 17) between "%S%<form>%M%" and
 				' "%E%". Commas are added around it so a code only matches a whole entry.
 				CheckIgn_Err = ModProcessFormula.GetOrSetArgValue(UCase(msfg1.TextMatrix(5, 17)), "%S%" & UCase(FormName) & "%M%", "%E%", "", False, "")
@@ -372,7 +372,7 @@ Partial Friend Class frmmain
 				frmReport.Close()
 			End If
 		Else
-			FormName = FormName_ForWarningDeletion(CStr(FrmXML.Tag))
+			FormName = get_FormName_ForWarningDeletion(CStr(FrmXML.Tag))
 			CheckIgn_Err = ModProcessFormula.GetOrSetArgValue(UCase(msfg1.TextMatrix(5, 17)), "%S%" & UCase(FormName) & "%M%", "%E%", "", False, "")
 			If CheckIgn_Err <> "" Then
 				CheckIgn_Err = "," & CheckIgn_Err & ","

@@ -381,7 +381,7 @@ ErrHand:
         End If
 
         If fullmode Then
-            nextinputbox(msfg1, txtinput)
+            nextinputbox(msfg1, txtinput, 20, 1)
         End If
         PANimageshow("MAIN", txtname(6).Text)
         proc_stack = proc_stack & ">p2"

@@ -45,12 +45,12 @@ Dim validationtype As String
             Dim convertedText As String = Trim(txtinput.Text)
             TextConvert(convertedText)
             txtinput.Text = convertedText
-            msfg1.set_TextMatrix(rowsel, colsel, UCase(Left(Trim(msfg1.get_TextMatrix(rowsel, colsel)), 1)) & Mid(Trim(msfg1.get_TextMatrix(rowsel, colsel)), 2))
+            msfg1.set_TextMatrix(rowsel, colsel, UCase(Strings.Left(Trim(msfg1.get_TextMatrix(rowsel, colsel)), 1)) & Mid(Trim(msfg1.get_TextMatrix(rowsel, colsel)), 2))
         ElseIf (Mid(Trim(validationtype), 1, 1) = "A" AndAlso Mid(validationtype, 1, 2) <> "AE") OrElse Mid(Trim(validationtype), 1, 1) = "N" OrElse Mid(Trim(validationtype), 1, 1) = "M" OrElse Mid(Trim(validationtype), 1, 1) = "B" Then
             If Mid(Trim(validationtype), 1, 2) = "AU" Then
                 msfg1.set_TextMatrix(rowsel, colsel, UCase(Trim(msfg1.get_TextMatrix(rowsel, colsel))))
             Else
-                msfg1.set_TextMatrix(rowsel, colsel, UCase(Left(Trim(msfg1.get_TextMatrix(rowsel, colsel)), 1)) & Mid(Trim(msfg1.get_TextMatrix(rowsel, colsel)), 2))
+                msfg1.set_TextMatrix(rowsel, colsel, UCase(Strings.Left(Trim(msfg1.get_TextMatrix(rowsel, colsel)), 1)) & Mid(Trim(msfg1.get_TextMatrix(rowsel, colsel)), 2))
             End If
         ElseIf Mid(Trim(validationtype), 1, 1) = "X" Then
             If Mid(Trim(validationtype), 1, 2) = "XR" Then

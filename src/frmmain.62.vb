@@ -316,7 +316,7 @@ ERR_HANDLER:
 		' error jumps past the re-enable, which leaves the item disabled. The other ITR menu
 		' handlers below follow the same pattern.
 		mnuItrdata(index).Enabled = False
-		EnterITRForms("Form" & mnuItrdata(index).Tag)
+		EnterITRForms("Form" & mnuItrdata(index).Tag, True)
 		mnuItrdata(index).Enabled = True
 		Exit Sub
 		
@@ -373,7 +373,7 @@ merror:
     Public Sub mnuItrFilled_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuItrFilled.Click
         On Error GoTo merror
         mnuItrFilled.Enabled = False
-        EnterITRForms("Form" & mnuItrFilled.Tag)
+        EnterITRForms("Form" & mnuItrFilled.Tag, True)
         mnuItrFilled.Enabled = True
         Exit Sub
 merror:
@@ -395,7 +395,7 @@ merror:
 
         On Error GoTo merror
         mnusubotherItrdata(index).Enabled = False
-        EnterITRForms("Form" & mnusubotherItrdata(index).Tag)
+        EnterITRForms("Form" & mnusubotherItrdata(index).Tag, True)
         mnusubotherItrdata(index).Enabled = True
         Exit Sub
 merror:

@@ -242,7 +242,7 @@ ErrorHandler:
 					' An empty last-download date skips the check. Otherwise a gap of 90 days or
 					' more asks for confirmation.
 					If Trim(ProcessingStatuslastUpdateDate) <> "" Then
-						If DateDiff(DateInterval.Day, ProcessingStatuslastUpdateDate, VB6.Format(Today, "dd-MMM-yyyy")) >= 90 Then
+						If DateDiff(DateInterval.Day, CDate(ProcessingStatuslastUpdateDate), CDate(VB6.Format(Today, "dd-MMM-yyyy"))) >= 90 Then
 							rtn = MsgWelrezo("3148", "", "", "")
 							If rtn = MsgBoxResult.No Then
 								msx = Nothing

@@ -157,7 +157,7 @@ Partial Friend Class frmmain
                         ' Rounding looks only at the first digit after the decimal point. For
                         ' example, 2.7 gives Math.Round = 3 lines, and 2.3 gives Math.Round(2.8) +
                         ' 1 = 4 lines. Math.Round rounds halves to even, so 2.5 gives 2.
-                        If CDbl(Mid(ltooltip_multiplier, InStr(1, ltooltip_multiplier, ".") + 1, 1)) >= 5 Then
+                        If CDbl(Mid(ltooltip_multiplier, InStr(1, CStr(ltooltip_multiplier), ".") + 1, 1)) >= 5 Then
                             ltooltip_multiplier = Math.Round(ltooltip_multiplier)
                         Else
                             ltooltip_multiplier = Math.Round(ltooltip_multiplier + 0.5) + 1

@@ -132,7 +132,7 @@ Partial Friend Class frmmain
                         End If
                         ' A code mismatch is handled before the unreadable-character branch, with
                         ' repair option 65 instead of 40.
-                        saral_repair(65, Me, "Regional Settings error:- Untick Beta")
+                        saral_repair(65, Me, "Regional Settings error:- Untick Beta", "SHOW")
                         endProg("ChkForSpecialCharacters_Error2")
                         Exit Sub
                     End If
@@ -140,7 +140,7 @@ Partial Friend Class frmmain
 					If tmpmsg <> "" Then
                         If AdvanceTab_SettingsError = 1 Then
                             msglog("Following special characters could not be read '" & tmpmsg & "'. And also regional setting not proper" & Space(10) & "ChkForSpecialCharacters_Error")
-                            saral_repair(40, Me, "Regional Settings error (Language-" & tmpstr & ")")
+                            saral_repair(40, Me, "Regional Settings error (Language-" & tmpstr & ")", "SHOW")
                         Else
                             msglog("Following special characters could not be read '" & tmpmsg & "'" & Space(10) & "ChkForSpecialCharacters_Error")
                             If ExeRunningInHiddenMode = 0 And RecreateMISAutoContinue = False Then
@@ -375,7 +375,7 @@ ERR_Renamed:
 		
 		OthersMain = New ADODB.Connection
         ChkAndReplace_SKTSANfile(curdir1 & "\miscdb\OthersMain.mdb")
-		If OpenCon_ReadonlyMdb(OthersMain, curdir1 & "\miscdb\OthersMain.mdb") = False Then Exit Sub
+		If OpenCon_ReadonlyMdb(OthersMain, curdir1 & "\miscdb\OthersMain.mdb", False, False) = False Then Exit Sub
         mDbMsgsToGrid(OthersMain, "ReloadFilesForMinorUpdate")
 		
         FileReadWrite(curdir1 & "\Miscdb\GlobalConstant.txt", True, 25, "", "RA", hline, "", MDIItax.msfgGlobalConstants, "", "", False, False, "ReloadFilesForMinorUpdate", True, globconst_Dicnry)

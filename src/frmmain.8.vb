@@ -192,7 +192,7 @@ Err_Renamed:
         ''''''''''BLOCK FEATURE IF THIS BUTTON IS NOT HIDDEN IN USER DEFIINE
 
         If InstalledSetupOption = 2 Then
-            If ChkFeatureAvailable(Me, "ST_HELP") = False Then Exit Sub
+            If ChkFeatureAvailable(Me, "ST_HELP", True, False) = False Then Exit Sub
         End If
 
         Dim ChkNetWork As String
@@ -435,7 +435,7 @@ Err_Renamed:
                 frmEreturnSubmit.FormNametoUpload = "FORM29B"
                 Avoidformloadforvarref = 0
                 Me.FrmXML.Tag = "FORM29B"
-                Ereturn_Formname_Save(4)
+                Ereturn_Formname_Save(4, xml_file_path)
             Else
                 OtherFormEReturnGeneration("FORM29B")
             End If
@@ -471,7 +471,7 @@ Err_Renamed:
                 frmEreturnSubmit.FormNametoUpload = "FORM29C"
                 Avoidformloadforvarref = 0
                 Me.FrmXML.Tag = "FORM29C"
-                Ereturn_Formname_Save(4)
+                Ereturn_Formname_Save(4, xml_file_path)
                 frmEreturnSubmit.Show()
 
             Else

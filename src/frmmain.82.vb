@@ -27,7 +27,7 @@ Partial Friend Class frmmain
             Case "IMAGETOPDF"
                 ' The feature check applies only to setup option 2.
                 If InstalledSetupOption = 2 Then
-                    If Not ChkFeatureAvailable(Me, "OTHERS") Then
+                    If Not ChkFeatureAvailable(Me, "OTHERS", True, False) Then
                         Exit Sub
                     End If
                 End If
@@ -306,7 +306,7 @@ Err_:
             Exit Function
         End If
 
-        Pass = GetlatestLoginPW(Assname, PanNo, DateOfBirth:=DateOfBirth, getonly_pan_only:=for_exportanddelete)
+        Pass = GetlatestLoginPW(Assname, PanNo, AsDOB:=DateOfBirth, for_exportanddelete:=for_exportanddelete)
 
         ' When PanNo is still empty after the lookup, the text from txtname(0) is used instead.
         If PanNo = "" Then PanNo = Me.txtname(0).Text

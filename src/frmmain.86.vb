@@ -47,11 +47,11 @@ Partial Friend Class frmmain
 
         Dim CurDate As String
         '**Function Created for sharing purpose
-        MDIItax.Msfg_ServerSetting.GetCompInfoFromGrid("PeriodicBackupPath", PeriodicBackupPath)
+        GetCompInfoFromGrid(MDIItax.Msfg_ServerSetting, "PeriodicBackupPath", PeriodicBackupPath, "", Nothing)
         PeriodicBackupPath = modFunction4.retutnbackUpPath(PeriodicBackupPath, PeriodicBackupPathExists, SharedPcName, SharedFolderPath)
 
         PeriodicBackupDate = ""
-        MDIItax.Msfg_AppInfo.GetCompInfoFromGrid("PeriodicBackupDate", PeriodicBackupDate)
+        GetCompInfoFromGrid(MDIItax.Msfg_AppInfo, "PeriodicBackupDate", PeriodicBackupDate, "", Nothing)
         ' A missing or non-date stored value falls back to today, so the difference is 0 and only
         ' the row count below can start a backup.
         If (PeriodicBackupDate <> "") And (CommonObj.is_date_fromDLL(PeriodicBackupDate) = True) Then
@@ -62,7 +62,7 @@ Partial Friend Class frmmain
 
 
         PeriodicBackupFreq = ""
-        MDIItax.Msfg_ServerSetting.GetCompInfoFromGrid("PeriodicBackupFreq", PeriodicBackupFreq)
+        GetCompInfoFromGrid(MDIItax.Msfg_ServerSetting, "PeriodicBackupFreq", PeriodicBackupFreq, "", Nothing)
         If PeriodicBackupFreq <> "" Then
             ' Only the field before the first comma is the schedule: "1" daily, "2" weekly, "3"
             ' monthly. Example: "3,x" gives "3". An empty setting defaults to weekly.
@@ -93,7 +93,7 @@ Partial Friend Class frmmain
         End If
         If FirstOpen = True Then
 
-            MDIItax.MSFG_DPList.GetCompInfoFromGrid("DP", DPPath, , DPCol)
+            GetCompInfoFromGrid(MDIItax.MSFG_DPList, "DP", DPPath, "", DPCol)
 
             ' A backup is attempted only from the first listed data path, or from the matching DP
             ' path when it is a network folder or belongs to this PC.
@@ -183,7 +183,7 @@ Partial Friend Class frmmain
             MDIItax.bkup_grid_to_bkup_file(PeriodicBackupPath, backupfileCurFolPath)
 
             MDIItax.msfg_bkup.Rows = 1
-            MDIItax.Msfg_AppInfo.SaveCompInfoToGrid("PeriodicBackupDate", VB6.Format(Today, "dd-mmm-yyyy"))
+            SaveCompInfoToGrid(MDIItax.Msfg_AppInfo, "PeriodicBackupDate", VB6.Format(Today, "dd-mmm-yyyy"), "", Nothing, False, False, False)
 
             ' The argument joins the flags, "%UP%", the user path with curdir1 removed
             ' case-insensitively, and the "`$NOPB$`" marker. Example: curdir1 "C:\App", user path

@@ -58,7 +58,7 @@ Err_Renamed:
         coladd()
         ' If Employee.mdb cannot be opened, the routine returns without adding columns and logs
         ' nothing here.
-        If OpenDBConnection_Common(localEmployeeMDB, Miscdb_Folder_Path & "\Employee.mdb", , , , True, , , , "EmployeeMdbRelatedOTP") = False Then
+        If OpenDBConnection_Common(localEmployeeMDB, Miscdb_Folder_Path & "\Employee.mdb", False, False, , True, , , , "EmployeeMdbRelatedOTP") = False Then
             Exit Sub
         End If
         coladdtoemployeeMDB(localEmployeeMDB, False)
@@ -97,7 +97,7 @@ Err_Renamed:
                     ' UBound. An entry may read "col!table". Only the part before "!" is compared
                     ' with the columns.
                     mcol = VB.Split(StrNewCols & ",", ",")
-                    If OpenDBConnection_Common(OthersCn, crptdbpath, , , , True, , , , "CheckAndCreateExtraFieldsToDBOthers") = True Then
+                    If OpenDBConnection_Common(OthersCn, crptdbpath, False, False, , True, , , , "CheckAndCreateExtraFieldsToDBOthers") = True Then
                         rs.CursorLocation = 3
                         rs.Open("listitemsfrm1", OthersCn, 3, 1, 2)
                         For I = 0 To UBound(mcol) - 1
@@ -143,7 +143,7 @@ Err_Renamed:
                     mcol = VB.Split(StrNewCols & ",", ",")
                     If objfso.FileExists(crptdbpath) = True Then
                         If OthersLocalAppdataCn.State = 1 Then OthersLocalAppdataCn.Close()
-                        If OpenDBConnection_Common(OthersLocalAppdataCn, crptdbpath, , , , True, , , , "CheckAndCreateExtraFieldsToDBOthers") = True Then
+                        If OpenDBConnection_Common(OthersLocalAppdataCn, crptdbpath, False, False, , True, , , , "CheckAndCreateExtraFieldsToDBOthers") = True Then
                             CreateFieldToGivenTable("listitemsfrm1", StrNewCols, OthersLocalAppdataCn, False, 0, agency_other_flg)
                             If Val(VB.Mid(J, 3, 2)) >= 7 Then CreateFieldToGivenTable("listitemsfrm3cd", StrNewCols, OthersLocalAppdataCn, False, 0, agency_other_flg)
                             If Val(VB.Mid(J, 3, 2)) = 6 Then CreateFieldToGivenTable("listitemsfrm3A", StrNewCols, OthersLocalAppdataCn, False, 0, agency_other_flg)

@@ -134,9 +134,9 @@ ERR_Renamed:
                 ' When GST_Software = 1, telvanix.exe is started with the GST type in its arguments.
                 ' Otherwise this assembly's own exe is started with the bare "SELF*#" argument.
                 If GST_Software = 1 Then
-                    ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\telvanix.exe", "SELF*##Type$GST|")
+                    ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\telvanix.exe", "SELF*##Type$GST|", "", SW_SHOWNORMAL)
                 Else
-                    ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\" & My.Application.Info.AssemblyName & ".exe", "SELF*#")
+                    ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\" & My.Application.Info.AssemblyName & ".exe", "SELF*#", "", SW_SHOWNORMAL)
                 End If
             Case "LASTAY_FILE"
                 write_featurecount_inuserdata("LASTAY_FILE")
@@ -194,7 +194,7 @@ ERR_Renamed:
 
                 If flag = 1 Then
                     ' The resolved path is added after "SELF*#" in the new process's arguments.
-                    ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\" & My.Application.Info.AssemblyName & ".exe", "SELF*#" & val)
+                    ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\" & My.Application.Info.AssemblyName & ".exe", "SELF*#" & val, "", SW_SHOWNORMAL)
                 Else
                     MsgWelrezo("1225") 'Last Accessed File Not Exist
                 End If

@@ -266,7 +266,7 @@ err_:
         End If
 
         If cur_task = "ITR_XML_PDF_DOWNLOAD" AndAlso DownloadType = "XML" Then
-            If Not GetMethodForAutomation(automationMainMethodName) Then Exit Function
+            If Not GetMethodForAutomation(automationMainMethodName, "DEFAULT_AUTOMATION_METHOD_GENERAL") Then Exit Function
         Else
 
             ' The year is the first four characters of the DOWNLOADAY value. A non-numeric value

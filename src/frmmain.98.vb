@@ -106,14 +106,14 @@ Partial Friend Class frmmain
         ElseIf KeyCode = 79 And Shift = 2 Then 'Ctrl + O
             KeyCode = 0
             proc_stack = proc_stack & ">aq"
-            openselect()
+            openselect(False, False, "", 0, "", 0)
         ElseIf KeyCode = 118 And Shift = 0 Then  'F7
             If valid_formula_proces() = 0 Then Exit Sub
             KeyCode = 0
             mnusubtools_Click_event("OPTIONS")
         ElseIf KeyCode = 83 And Shift = 2 Then 'Ctrl + S
             KeyCode = 0
-            saveselect()
+            saveselect(False, "", "", False)
         ElseIf KeyCode = 70 And Shift = 2 Then 'Ctrl + F
             If msfgxml.Visible = False Then
                 KeyCode = 0
