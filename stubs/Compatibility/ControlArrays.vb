@@ -233,6 +233,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         Inherits ControlArray(Of TextBox)
         Public Event Click As EventHandler
         Public Event TextChanged As EventHandler
+        Public Event Enter As EventHandler
         Public Event Leave As EventHandler
         Public Event KeyDown As KeyEventHandler
         Public Event KeyUp As KeyEventHandler
@@ -250,6 +251,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             Dim c As TextBox = DirectCast(o, TextBox)
             AddHandler c.Click, Sub(s, e) RaiseEvent Click(s, e)
             AddHandler c.TextChanged, Sub(s, e) RaiseEvent TextChanged(s, e)
+            AddHandler c.Enter, Sub(s, e) RaiseEvent Enter(s, e)
             AddHandler c.Leave, Sub(s, e) RaiseEvent Leave(s, e)
             AddHandler c.KeyDown, Sub(s, e) RaiseEvent KeyDown(s, e)
             AddHandler c.KeyUp, Sub(s, e) RaiseEvent KeyUp(s, e)
