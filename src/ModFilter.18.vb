@@ -44,8 +44,8 @@ Partial Module ModFilter
         End If
 
 
-        frmmain.Controls("msfgOthersDownload").Clear()
-        frmmain.Controls("msfgImport").Clear()
+        CObj(frmmain.Controls("msfgOthersDownload")).Clear()
+        CObj(frmmain.Controls("msfgImport")).Clear()
 
         'For Other mail download
         FileReadWrite(
@@ -53,23 +53,23 @@ Partial Module ModFilter
             "", frmmain.Controls("msfgImport"), "", "", False, False, "CreateFieldsInIntimationsTable", False, Nothing)
 
         rsdest = frmmain.Controls("msfgOthersDownload")
-        rsdest.Cols = frmmain.Controls("msfgImport").cols
+        rsdest.Cols = CObj(frmmain.Controls("msfgImport")).cols
         ' The loop runs from the last row upward so that RemoveItem(k) only shifts rows that have
         ' already been visited. A row is copied before it can be removed, so msfgImport ends up
         ' holding only IMPORT rows.
-        k = frmmain.Controls("msfgImport").rows - 1
+        k = CObj(frmmain.Controls("msfgImport")).rows - 1
         While k >= 0
-            If UCase(Trim(frmmain.Controls("msfgImport").get_TextMatrix(k, 0))) = "OTHERMAILDOWNLOADS" Then
+            If UCase(Trim(CObj(frmmain.Controls("msfgImport")).get_TextMatrix(k, 0))) = "OTHERMAILDOWNLOADS" Then
                 ' AddItem appends at the end, so the copy goes to Rows - 1.
-                Call frmmain.Controls("msfgOthersDownload").AddItem("")
+                Call CObj(frmmain.Controls("msfgOthersDownload")).AddItem("")
 
-                For i = 0 To frmmain.Controls("msfgImport").cols - 1
-                    rsdest.set_TextMatrix(rsdest.Rows - 1, i, frmmain.Controls("msfgImport").get_TextMatrix(k, i))
+                For i = 0 To CObj(frmmain.Controls("msfgImport")).cols - 1
+                    rsdest.set_TextMatrix(rsdest.Rows - 1, i, CObj(frmmain.Controls("msfgImport")).get_TextMatrix(k, i))
                 Next
             End If
 
-            If UCase(Trim(frmmain.Controls("msfgImport").get_TextMatrix(k, 0))) <> "IMPORT" Then
-                Call frmmain.Controls("msfgImport").RemoveItem(k)
+            If UCase(Trim(CObj(frmmain.Controls("msfgImport")).get_TextMatrix(k, 0))) <> "IMPORT" Then
+                Call CObj(frmmain.Controls("msfgImport")).RemoveItem(k)
             End If
 
             k = k - 1
@@ -105,13 +105,13 @@ Partial Module ModFilter
                 End If
                 rstmain.Open("select * from " & TblName, conn, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
 
-                For k = 0 To frmmain.Controls("msfgImport").rows - 1
+                For k = 0 To CObj(frmmain.Controls("msfgImport")).rows - 1
                     For i = 0 To rstmain.Fields.Count - 1
                         colname = Trim(rstmain.Fields(i).Name)
                         ' Names are compared exactly. The stored name is trimmed and the grid text
                         ' is not, so any difference in spacing or case means the column is added
                         ' again.
-                        If colname = frmmain.Controls("msfgImport").get_TextMatrix(k, 1) Then
+                        If colname = CObj(frmmain.Controls("msfgImport")).get_TextMatrix(k, 1) Then
                             lngRecCount = 1
                             Exit For
                         End If
@@ -142,8 +142,8 @@ Partial Module ModFilter
                 ' the OtherMailDownloads column list.
                 fieldsinserted = ""
 
-                For k = 0 To frmmain.Controls("msfgImport").rows - 1
-                    If Trim(frmmain.Controls("msfgImport").get_TextMatrix(k, 10)) <> "" Then
+                For k = 0 To CObj(frmmain.Controls("msfgImport")).rows - 1
+                    If Trim(CObj(frmmain.Controls("msfgImport")).get_TextMatrix(k, 10)) <> "" Then
                         rsrc = frmmain.Controls("msfgImport")
                         If rstmain.State = ObjectStateEnum.adStateOpen Then
                             rstmain.Close()
@@ -225,10 +225,10 @@ Partial Module ModFilter
                 rstmain.Close()
             End If
             rstmain.Open("select * from " & TblName, conn, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
-            For k = 0 To frmmain.Controls("msfgOthersDownload").rows - 2
+            For k = 0 To CObj(frmmain.Controls("msfgOthersDownload")).rows - 2
                 For i = 0 To rstmain.Fields.Count - 1
                     colname = Trim(rstmain.Fields(i).Name)
-                    If colname = frmmain.Controls("msfgOthersDownload").get_TextMatrix(k, 1) Then
+                    If colname = CObj(frmmain.Controls("msfgOthersDownload")).get_TextMatrix(k, 1) Then
                         ' 203 is adLongVarWChar. Memo columns that the grid also names are
                         ' collected and later handed to ReplaceMemoFieldsInDB.
                         If rstmain.Fields(i).Type = 203 Then 'adLongVarWChar

@@ -35,10 +35,10 @@ Partial Module ModFilter
     AllAmtCol = getcolnum("tableIdentity", frmmain.Controls("MsfgEfilingDetails"), 0, "", False)
     ' Rows are removed bottom-up so the indices still to visit do not shift. The last grid row is
     ' never examined.
-    For i As Integer = frmmain.Controls("MsfgEfilingDetails").rows - 2 To 1 Step -1
+    For i As Integer = CObj(frmmain.Controls("MsfgEfilingDetails")).rows - 2 To 1 Step -1
 
-      If UCase(Trim(frmmain.Controls("MsfgEfilingDetails").get_TextMatrix(i, AllAmtCol))) <> UCase(Trim(TblIdentity)) Then
-        frmmain.Controls("MsfgEfilingDetails").RemoveItem(i)
+      If UCase(Trim(CObj(frmmain.Controls("MsfgEfilingDetails")).get_TextMatrix(i, AllAmtCol))) <> UCase(Trim(TblIdentity)) Then
+        CObj(frmmain.Controls("MsfgEfilingDetails")).RemoveItem(i)
       End If
     Next
     For k1 As Integer = LBound(AdditionalFields) To (AddFieldsCount)
@@ -58,17 +58,17 @@ Partial Module ModFilter
         ' YearRange.
         FieldCount = Mid(AdditionalFields(k1), 1, 4)
         rs.Open("select * from [" & Replace(TableName, "]", "]]") & "]", TempCon, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
-        For i As Integer = 1 To frmmain.Controls("MsfgEfilingDetails").rows - 2
+        For i As Integer = 1 To CObj(frmmain.Controls("MsfgEfilingDetails")).rows - 2
           ltids = 1
           ' A row with an empty YearRange applies to every year.
-          If frmmain.Controls("MsfgEfilingDetails").get_TextMatrix(i, SrCol) <> "" Then
-            If Not YearRangeValied(CShort(Val(FieldCount)), Trim(frmmain.Controls("MsfgEfilingDetails").get_TextMatrix(i, SrCol))) Then
+          If CObj(frmmain.Controls("MsfgEfilingDetails")).get_TextMatrix(i, SrCol) <> "" Then
+            If Not YearRangeValied(CShort(Val(FieldCount)), Trim(CObj(frmmain.Controls("MsfgEfilingDetails")).get_TextMatrix(i, SrCol))) Then
               ltids = 0
             End If
           End If
           If ltids = 1 Then
             For idx = 0 To rs.Fields.Count - 1
-              If Trim(rs.Fields(idx).Name) = frmmain.Controls("MsfgEfilingDetails").get_TextMatrix(i, 0) Then
+              If Trim(rs.Fields(idx).Name) = CObj(frmmain.Controls("MsfgEfilingDetails")).get_TextMatrix(i, 0) Then
                 If IsMemoFields = True Then
                   If rs.Fields(idx).Type = DataTypeEnum.adLongVarWChar Then
                     AddMemoFields = AddMemoFields & rs.Fields(idx).Name & ","

@@ -102,42 +102,42 @@ ErrOccured:
         CorrColno = getcolnum("ApplicableConditn", frmmain.Controls("MsfgDummy"), 0, "", False)
         'Retrieves the correct combination of prefix and its corresponding suffix
         'apart from filtercondition
-        For i = 0 To frmmain.Controls("MsfgDummy").rows - 1
+        For i = 0 To CObj(frmmain.Controls("MsfgDummy")).rows - 1
             retvalue = True
 			If CorrColno <> -1 And i <> 0 Then
-				If frmmain.Controls("MsfgDummy").TextMatrix(i, CorrColno) <> "" Then
+				If CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, CorrColno) <> "" Then
                     ' A row is dropped only when its ApplicableConditn formula gives "NO",
                     ' compared trimmed and case-insensitively. The header row (i = 0) and rows
                     ' with an empty condition are always kept.
-                    If UCase(Trim(get_result_from_formula(msfg1, frmmain.Controls("MsfgDummy").TextMatrix(i, CorrColno)))) = "NO" Then
+                    If UCase(Trim(get_result_from_formula(msfg1, CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, CorrColno)))) = "NO" Then
                         retvalue = False
                     End If
                 End If
             End If
 
             If retvalue Then
-                If UCase(Trim(frmmain.Controls("MsfgDummy").TextMatrix(i, 0))) = "FILTERCASE" Then
+                If UCase(Trim(CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, 0))) = "FILTERCASE" Then
                     ' The column count comes from column 1 of the first FILTERCASE row only, and
                     ' values start at column 2 (type, count, values), so later rows' counts are
                     ' ignored.
                     If MSFGFilter.Cols = 0 Then
                         'add the column header to the msfg.
-                        MSFGFilter.Cols = frmmain.Controls("MsfgDummy").TextMatrix(i, 1)
+                        MSFGFilter.Cols = CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, 1)
                     End If
                     'add the data for each header to the msfg.
                     MSFGFilter.AddItem("")
                     For j = 0 To MSFGFilter.Cols - 1
-                        MSFGFilter.TextMatrix(MSFGFilter.Rows - 1, j) = frmmain.Controls("MsfgDummy").TextMatrix(i, j + 2)
+                        MSFGFilter.TextMatrix(MSFGFilter.Rows - 1, j) = CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, j + 2)
                     Next
-                ElseIf UCase(Trim(frmmain.Controls("MsfgDummy").TextMatrix(i, 0))) = "CONDITION" Then
+                ElseIf UCase(Trim(CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, 0))) = "CONDITION" Then
                     If MsfgLstCond.Cols = 0 Then
                         'add the column header to the msfg.
-                        MsfgLstCond.Cols = frmmain.Controls("MsfgDummy").TextMatrix(i, 1)
+                        MsfgLstCond.Cols = CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, 1)
                     End If
                     'add the data for each header to the msfg.
                     MsfgLstCond.AddItem("")
                     For j = 0 To MsfgLstCond.Cols - 1
-                        MsfgLstCond.TextMatrix(MsfgLstCond.Rows - 1, j) = frmmain.Controls("MsfgDummy").TextMatrix(i, j + 2)
+                        MsfgLstCond.TextMatrix(MsfgLstCond.Rows - 1, j) = CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, j + 2)
                     Next
 
                     '---------Message Condition---------
@@ -162,18 +162,18 @@ ErrOccured:
 
                     '-----------------------------------
 
-                ElseIf UCase(Trim(frmmain.Controls("MsfgDummy").TextMatrix(i, 0))) = "MSGCONDTN" Then 'Message Condition
+                ElseIf UCase(Trim(CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, 0))) = "MSGCONDTN" Then 'Message Condition
 
                     'Record  to  the Message  Condition Grid..when Called From FBT. Forms
                     If Not MsfgLstMsg Is Nothing Then
                         If MsfgLstMsg.Cols = 0 Then
                             'add the column header to the msfg.
-                            MsfgLstMsg.Cols = frmmain.Controls("MsfgDummy").TextMatrix(i, 1)
+                            MsfgLstMsg.Cols = CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, 1)
                         End If
                         'add the data for each header to the msfg.
                         MsfgLstMsg.AddItem("")
                         For j = 0 To MsfgLstMsg.Cols - 1
-                            MsfgLstMsg.TextMatrix(MsfgLstMsg.Rows - 1, j) = frmmain.Controls("MsfgDummy").TextMatrix(i, j + 2)
+                            MsfgLstMsg.TextMatrix(MsfgLstMsg.Rows - 1, j) = CObj(frmmain.Controls("MsfgDummy")).TextMatrix(i, j + 2)
                         Next
 
                         '---------Message Condition---------

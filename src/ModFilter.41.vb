@@ -306,7 +306,7 @@ ErrHandler:
         ReDim arrSpecialCols(ubArrGridCols)
 
         If catstr <> "" Then
-            strcat = searchforcategory(msfg1, catstr)
+            strcat = searchforcategory(msfg1, catstr, 0, 0)
             ' Moves up from the category row to the nearest row marked "±X±" in column 20; that
             ' row's column 27 supplies the skip list.
             Do While True

@@ -71,7 +71,7 @@ error_Renamed:
         msglog(Err.Description & Space(10) & "ApplyFilter_VisibleRws", False, True)
     End Function
 
-    Public Function Encrypt(ByVal str_Renamed As String, ByRef ed As Integer) As String
+    Public Function Encrypt(ByVal str_Renamed As String, Optional ByRef ed As Integer = 0) As String
         Dim p As Char()
         Dim i As Integer
         Dim c As Char

@@ -216,7 +216,7 @@ Partial Module ModFilter
 						GoTo label_exit1A
 					End If
 					
-					If IsDBNull(rssalitems.Fields("Input").Value) = True OrElse InStr(1, rssalitems.Fields("Input").Value, col) <= 0 Then
+					If IsDBNull(rssalitems.Fields("Input").Value) = True OrElse InStr(1, rssalitems.Fields("Input").Value, CStr(col)) <= 0 Then
 						GoTo label_exit1A
 					End If
 					

@@ -91,7 +91,7 @@ Partial Module ModFilter
     Private Const OPEN_EXISTING As Integer = 3
     Private Const CREATE_NEW As Integer = 1
     Private Const INVALID_HANDLE_VALUE As Integer = -1
-    Private Const VER_PLATFORM_WIN32_NT As Integer = 2
+    Friend Const VER_PLATFORM_WIN32_NT As Integer = 2
 
     Private Const IDENTIFY_BUFFER_SIZE As Integer = 512
     Private Const OUTPUT_DATA_SIZE As Integer = 528

@@ -435,7 +435,7 @@ errpart:
         ' If successful, the value returned in the sData buffer.
         ' Lop off the terminating NULL.
         ival = InStr(sData, vbNullChar)
-        getSystemDateFormat = Left(sData, ival - 1)
+        getSystemDateFormat = Strings.Left(sData, ival - 1)
 
         Exit Function
 

@@ -106,7 +106,7 @@ Partial Module ModProcessFormula
             ' The interval "Y" maps to whole years. Any other interval is passed in lower case to
             ' the string form of DateDiff.
             If UCase(datevar1) = "Y" Then 'suppose "DateDiff(""yyyy"",#1/1/97#,#26 May 2009 11:15:05#)
-                date_difference = DateDiff(DateInterval.Year, formuladate1, formuladate2)
+                date_difference = DateDiff(DateInterval.Year, CDate(formuladate1), CDate(formuladate2))
             Else
                 date_difference = DateDiff(LCase(datevar1), CDate(formuladate1), CDate(formuladate2))
             End If
@@ -204,7 +204,7 @@ L0:
         ' Small values in exponent form are rounded to two decimals. For example, 1.5E-05 becomes
         ' 0.0015, then Int(0.5015) = 0, so the result is "0".
         If InStr(1, srcval, "E-", CompareMethod.Text) > 0 Then
-            tempval = Convert.ToDouble(CDec(srcval)) * 100
+            tempval = System.Convert.ToDouble(CDec(srcval)) * 100
             tempval = Int(tempval + 0.5)
             removeExponent = tempval / 100
         ElseIf InStr(1, srcval, "E+", CompareMethod.Text) > 0 Then

@@ -87,7 +87,7 @@ Partial Module ModProcessFormula
 
             Dim lStrDatePart_date As Integer
 
-            lStrDatePart_date = Day(last_date)
+            lStrDatePart_date = VB.Day(last_date)
             lStrDatePart_mon = Month(last_date)
             lStrDatePart_YearPart_Renamed = Year(last_date)
 
@@ -96,18 +96,18 @@ Partial Module ModProcessFormula
             Else
 
                 ' The "~" and "!" markers turn off the round-up for a later day of month.
-                If Day(start_date) - Day(last_date) > 0 And sw_useto = False And sw_add_less = False Then
+                If VB.Day(start_date) - VB.Day(last_date) > 0 And sw_useto = False And sw_add_less = False Then
                     lindex = lindex + 1
                 End If
             End If
             If sw_upto_date_flag = True Then
-                If Day(start_date) > Day(templast_date) And Day(templast_date) < Day(last_date) And Day(last_date) < Day(start_date) Then
+                If VB.Day(start_date) > VB.Day(templast_date) And VB.Day(templast_date) < VB.Day(last_date) And VB.Day(last_date) < VB.Day(start_date) Then
 
                     lindex = lindex - 1
 
-                ElseIf Day(start_date) < Day(templast_date) And (Day(templast_date) < Day(last_date) Or Day(last_date) < Day(start_date)) Then
+                ElseIf VB.Day(start_date) < VB.Day(templast_date) And (VB.Day(templast_date) < VB.Day(last_date) Or VB.Day(last_date) < VB.Day(start_date)) Then
                     lindex = lindex - 1
-                ElseIf Day(start_date) = Day(templast_date) And Day(start_date) <> Day(last_date) Then
+                ElseIf VB.Day(start_date) = VB.Day(templast_date) And VB.Day(start_date) <> VB.Day(last_date) Then
                     lindex = lindex - 1
                 End If
             End If

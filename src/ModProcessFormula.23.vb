@@ -285,7 +285,7 @@ errhandler:
                     ' type*12, or, from 2015 on, a birth on 1 April is one month short. Example:
                     ' type 60, year 2020, born 01-Apr-1960 gives 719 months and still qualifies.
                     If Math.Abs(DateDiff(DateInterval.Month, ldatfamilyrebateto, ldatfirstyeardate)) >= (family_rebate_year_type * 12) Or _
-                    rebate_first_yy >= 2015 And (Math.Abs(DateDiff(DateInterval.Month, ldatfamilyrebateto, ldatfirstyeardate)) = (family_rebate_year_type * 12 - 1)) And Day(ldatfirstyeardate) = 1 And Month(ldatfirstyeardate) = 4 Then
+                    rebate_first_yy >= 2015 And (Math.Abs(DateDiff(DateInterval.Month, ldatfamilyrebateto, ldatfirstyeardate)) = (family_rebate_year_type * 12 - 1)) And DateAndTime.Day(ldatfirstyeardate) = 1 And Month(ldatfirstyeardate) = 4 Then
                         ltaxrebateonlyfullyear = 1
                     End If
 

@@ -242,9 +242,9 @@ L0:
                 ' Fires only for a 1 April birth date exactly on a limit. Example: year 2024 gives
                 ' 31-Mar-2024, and limit 60 needs 719 months; 1-Apr-1964 gives (2024-1964)*12 +
                 ' (3-4) = 719. Super-senior is tested first.
-                If Math.Abs(DateDiff(DateInterval.Month, CDate(oldDate_Str), CDate(NewDate_Str))) = (Val(GetGlobalConstantValue("SUPERSENIOR_AGELIMIT", "")) * 12) - 1 And Day(CDate(NewDate_Str)) = 1 And Month(CDate(NewDate_Str)) = 4 Then
+                If Math.Abs(DateDiff(DateInterval.Month, CDate(oldDate_Str), CDate(NewDate_Str))) = (Val(GetGlobalConstantValue("SUPERSENIOR_AGELIMIT", "")) * 12) - 1 And DateAndTime.Day(CDate(NewDate_Str)) = 1 And Month(CDate(NewDate_Str)) = 4 Then
                     AutoClick_Function = 1
-                ElseIf Math.Abs(DateDiff(DateInterval.Month, CDate(oldDate_Str), CDate(NewDate_Str))) = (Val(GetGlobalConstantValue("SENIOR_AGELIMIT", "")) * 12) - 1 And Day(CDate(NewDate_Str)) = 1 And Month(CDate(NewDate_Str)) = 4 Then
+                ElseIf Math.Abs(DateDiff(DateInterval.Month, CDate(oldDate_Str), CDate(NewDate_Str))) = (Val(GetGlobalConstantValue("SENIOR_AGELIMIT", "")) * 12) - 1 And DateAndTime.Day(CDate(NewDate_Str)) = 1 And Month(CDate(NewDate_Str)) = 4 Then
                     AutoClick_Function = 2
                 End If
                 If AutoClick_Function > 0 Then

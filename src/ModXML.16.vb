@@ -22,8 +22,8 @@ Partial Module ModXML
             Exit Function
         End If
         row_skip = Val(msfgError_warning.TextMatrix(msfgError_warning.row, colNum))
-        If InStr(1, row_skip, "#") > 0 Then
-            row_skip = Val(Mid$(row_skip, 1, InStr(1, row_skip, "#") - 1))
+        If InStr(1, CStr(row_skip), "#") > 0 Then
+            row_skip = Val(Mid$(row_skip, 1, InStr(1, CStr(row_skip), "#") - 1))
         End If
         source_formula = msfgError_warning.TextMatrix(msfgError_warning.row, 3)
         source_row = Val(Trim(Mid(Errwindowname, source_row + 2)))
@@ -103,8 +103,8 @@ ErrHandler:
         EvaluateRepeatErrLinkFormula = ""
         source_formula = msfgError_warning.TextMatrix(Rownum, 3)
         Rowpos = Val(msfgError_warning.TextMatrix(Rownum, colNum))
-        If InStr(1, Rowpos, "#") > 0 Then
-            Rowpos = Mid$(Rowpos, InStr(1, Rowpos, "#") - 1)
+        If InStr(1, CStr(Rowpos), "#") > 0 Then
+            Rowpos = Mid$(Rowpos, InStr(1, CStr(Rowpos), "#") - 1)
         End If
         sp_function = get_empchange_position(source_formula)
         source_index = 0

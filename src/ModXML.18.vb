@@ -358,7 +358,7 @@ ErrorHandler:
 
         Next i
 
-        Base64_HMACSHA256 = Convert.ToBase64String(b)
+        Base64_HMACSHA256 = System.Convert.ToBase64String(b)
 
         sha = Nothing
         Exit Function

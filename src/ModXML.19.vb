@@ -29,7 +29,7 @@ Partial Module ModXML
         FilecopyPath = fs1.GetSpecialFolder(Scripting.SpecialFolderConst.TemporaryFolder).Path
         ' Timer adds the seconds since midnight to the name, so each call gets its own temporary
         ' copy of the template.
-        FilecopyPath = FilecopyPath & "\Digest" & Timer & ".htm"
+        FilecopyPath = FilecopyPath & "\Digest" & DateAndTime.Timer & ".htm"
         If fs1.FileExists(FilecopyPath) Then ModFilter.DeleteFileNew((FilecopyPath), "generate_digest3")
 
 

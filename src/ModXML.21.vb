@@ -221,7 +221,7 @@ Errorhandle:
         Dim curpos As Integer
         Dim txt_webreceived_file As winhidegrid
         Dim SHIFT_arr(25) As String
-        APP_path = CurUserAPPpath()
+        APP_path = CurUserAPPpath
         ' Drops everything from the last "_#" on, so the cache file sits in the base app folder.
         If InStrRev(APP_path, "_#") > 0 Then
             APP_path = Mid(APP_path, 1, InStrRev(APP_path, "_#") - 1)
@@ -273,7 +273,7 @@ Errorhandle:
         Dim curpos As Integer
         Dim txt_webreceived_file As winhidegrid
         Dim SHIFT_arr(25) As String
-        APP_path = CurUserAPPpath()
+        APP_path = CurUserAPPpath
         If InStrRev(APP_path, "_#") > 0 Then
             APP_path = Mid(APP_path, 1, InStrRev(APP_path, "_#") - 1)
         End If

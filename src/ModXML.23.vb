@@ -172,7 +172,7 @@ ErrHandler:
                 If ErrOcc Then Return decryptedText
                 Dim salt() As Byte = HexStringToByteArray(encryptedText.Substring(32, 32), ErrOcc, err_str)
                 If ErrOcc Then Return decryptedText
-                Dim cipherText() As Byte = Convert.FromBase64String(encryptedText.Substring(64))
+                Dim cipherText() As Byte = System.Convert.FromBase64String(encryptedText.Substring(64))
 
                 ' A 32-byte key from PBKDF2-HMAC-SHA256 with 1000 iterations selects AES-256.
                 ' Salt, iteration count and password must match the encrypting side, or the PKCS7

@@ -132,7 +132,7 @@ Partial Module ModXML
                                     ' csv_text is not empty: Substring with a negative length
                                     ' throws, and the Catch handles it.
                                     csv_text = ce_value & vbCrLf & csv_text.Substring(0, csv_text.Length - 2)
-                                    csv_text = Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(csv_text))
+                                    csv_text = System.Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(csv_text))
                                     csv_text = "data:text/csv;base64," & csv_text
                                     .set_TextMatrix(cur_row, 24, """" & .get_TextMatrix(cur_row, 2) & """:""" & csv_text & """" & If(Right(.get_TextMatrix(cur_row, 24).TrimEnd(), 1) = ",", ",", ""))
                                 ElseIf .get_TextMatrix(cur_row, 2).Trim.ToUpper = "TOTALRECORDS" Then

@@ -8,7 +8,7 @@ Partial Module ModXML
 	''' This cleans value in place from the grid columns of row. Only value, and error_desc on
 	''' failure, are changed.
 	''' </summary>
-	Public Sub XMLReplace(ByRef msfgxml As AxwingridCAERPV1.Axwingrid, ByRef value As String, ByRef row As Integer, ByRef FormsRow As Integer, Optional ByRef Specialxmlflag As Byte = 0, Optional ByRef SetNillable As Boolean = False, Optional ByVal json As Byte = 0, Optional ByRef error_desc As String = "", Optional ByVal conformla As String = "")
+	Public Sub XMLReplace(ByRef msfgxml As AxwingridCAERPV1.Axwingrid, ByRef value As String, ByRef row As Integer, Optional ByRef FormsRow As Integer = 0, Optional ByRef Specialxmlflag As Byte = 0, Optional ByRef SetNillable As Boolean = False, Optional ByVal json As Byte = 0, Optional ByRef error_desc As String = "", Optional ByVal conformla As String = "")
 		' Any runtime error jumps to the handler. Changes already made to value stay in place.
 		On Error GoTo err_Renamed
 

@@ -286,7 +286,7 @@ ErrPart:
                 ' A column in 22-34 takes the scratch value from column cath_no+14 only when that
                 ' number appears in column 11 or 12. The test is a substring match, so 36 is also
                 ' found inside 136.
-                If InStr(1, MSFGdummy.TextMatrix(i, 11), cath_no_str) > 0 Or InStr(1, MSFGdummy.TextMatrix(i, 12), cath_no_str) > 0 Then
+                If InStr(1, MSFGdummy.TextMatrix(i, 11), CStr(cath_no_str)) > 0 Or InStr(1, MSFGdummy.TextMatrix(i, 12), CStr(cath_no_str)) > 0 Then
                     msfgMain.TextMatrix(mainrw, cath_no) = MSFGdummy.TextMatrix(i, cath_no + 14)
                 Else
                     msfgMain.TextMatrix(mainrw, cath_no) = ""

@@ -678,7 +678,7 @@ closefile:
 
         ' Index and status are stored in encoded form, so the prefixes 7, 8 and 9 and the current
         ' status character go through Encrypt before comparing. This recordset uses con, not con1.
-        rs.Open("select * from mainwindow where (index like '" & Encrypt("7") & "%' or index like '" & Encrypt("8") & "%' or index like '" & Encrypt("9") & "%') and instr(1,status,'" & Encrypt(CurStatus_Char) & "')>0", con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic, ADODB.CommandTypeEnum.adCmdText)
+        rs.Open("select * from mainwindow where (index like '" & Encrypt("7", 0) & "%' or index like '" & Encrypt("8", 0) & "%' or index like '" & Encrypt("9", 0) & "%') and instr(1,status,'" & Encrypt(CurStatus_Char, 0) & "')>0", con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic, ADODB.CommandTypeEnum.adCmdText)
         Call showhead(msfg1, msfg1.Rows, rs, "")
 
 
@@ -741,7 +741,7 @@ closefile:
             Call GST_E_retrnnPaprRetrnVisblty(False)
             Call toolbarvisible()
         End If
-        getinputsfromfileyrch(con1, msfg1, filename, 20, "MAIN")
+        getinputsfromfileyrch(con1, msfg1, filename, 20, "MAIN", fldRead_for_imp_indx3)
 
         getformula_processed_yrch(con1, MDIItax.MSFGYRCH, fldRead_for_imp_indx3)
 

@@ -197,7 +197,7 @@ Partial Module ModYrch
 
                                     ' The cell is marked as imported input only when the
                                     ' prior-year cell was an input.
-                                    If ChkPrevYearInput(MDIItax.MSFGYRCH, 1, tempyearwindarray) Then
+                                    If ChkPrevYearInput(MDIItax.MSFGYRCH, 1, tempyearwindarray, windowname, bwname, windowname, bwname, 1) Then
 
                                         ImportedCellMakeInputFinal(msfg1, 1, yycc)
                                     End If

@@ -37,7 +37,7 @@ errHandler:
         Dim hwnd As Integer
         ' XLMAIN is the Excel main window class. Zero means no running instance, so a new
         ' application is created.
-        hwnd = FindWindow("XLMAIN", vbNullString)
+        hwnd = modFunction.FindWindow("XLMAIN", vbNullString)
 
         If hwnd = 0 Then
             CreateExcelappObject(xlapp)

@@ -157,7 +157,7 @@ Partial Module ModProcessFormula
                 retval = get_last_Flexrw_Ind(msfg1, original_code)
 
             Case "CREATEHEAD"
-                original_code = Mid(code, 10, InStr(1, code, ")") - 10)
+                original_code = Mid(code, 12, InStr(1, code, ")") - 12)
                 retval = createhead(original_code)
 
             Case "GETFILEKEY"

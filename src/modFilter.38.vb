@@ -292,7 +292,7 @@ ErrHandler:
 			'Blank Values CR12008
 140:			If Mid(Trim(datatype), 1, 1) = "N" OrElse Mid(Trim(datatype), 1, 1) = "M" OrElse Mid(Trim(datatype), 1, 1) = "J" OrElse Mid(Trim(datatype), 1, 1) = "B" Then
 150:				If InStr(1, myValue, ".") > 0 And Val(myValue) <> 0 Then
-160:					myValue = Val(myValue) / Abs(Val(myValue)) * Int(Abs(Val(myValue)) + 0.5)
+160:					myValue = Val(myValue) / Math.Abs(Val(myValue)) * Int(Math.Abs(Val(myValue)) + 0.5)
 170:				End If
 180:			End If
 190:		End If

@@ -55,7 +55,7 @@ Partial Module ModFilter
     ''' This overload takes the extended structure and is the one SendKeysNew calls.
     ''' </summary>
 
-    Private Structure OSVERSIONINFOEX
+    Friend Structure OSVERSIONINFOEX
         Dim dwOSVersionInfoSize As Integer
 
         Dim dwMajorVersion As Integer
@@ -230,7 +230,7 @@ Partial Module ModFilter
             If .State = 1 Then
                 olddbase = New Connection
                 Call OpenDBConnection_Common(olddbase, datapath, True, False, -1, True, , , , "SQLTOACCESSConversion")
-                If MISDataUpdate_FromDifferentDB(SQl_DBMS, ACCESS_DBMS, conmm, olddbase, , datapath) = False Then
+                If MISDataUpdate_FromDifferentDB(SQl_DBMS, ACCESS_DBMS, conmm, olddbase, "", datapath) = False Then
                     olddbase.Close()
                     olddbase = Nothing
                     ' On a failed merge the previous database type is restored, errinSettings is
@@ -447,7 +447,7 @@ ErrHandler:
             dmexepath = ""
             ' Only the marker in the command line leads to the current-proceeding view. Without it
             ' the general E_PROCEEDINGS view opens.
-            If InStr(1, Command(), "#PROCESS$CURRENT_EPROCEEDING|", vbTextCompare) > 0 Then
+            If InStr(1, Interaction.Command(), "#PROCESS$CURRENT_EPROCEEDING|", vbTextCompare) > 0 Then
                 ' The current view opens only when no e-proceeding is already running and the
                 ' feature is not blocked; in every other case the method exits.
                 If CheckEproceedingGoingOn() = False Then

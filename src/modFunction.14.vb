@@ -41,7 +41,7 @@ Partial Module modFunction
             ElseIf Shift = 0 And KeyCode = Keys.F2 Then
                 ' Column 11 lists the row's input columns. InStr matches curCol as text, so the
                 ' exact column is confirmed by the index = curCol check below.
-                If InStr(1, Trim(msfg1.TextMatrix(curRow, 11)), curCol) > 0 Then
+                If InStr(1, Trim(msfg1.TextMatrix(curRow, 11)), CStr(curCol)) > 0 Then
                     index = checkwhetherinputposition(msfg1, curRow, curCol)
                     If index = curCol Then
                         placetxtinput(msfg1, txtinput, curRow, curCol)
@@ -62,7 +62,7 @@ Partial Module modFunction
                 End If
             ElseIf Shift = 0 And KeyCode = Keys.Delete Then
                 'function added on 29-mar-2006 for copying a text into ctrl column using delete key
-                If InStr(1, Trim(msfg1.TextMatrix(curRow, 11)), curCol) > 0 Then
+                If InStr(1, Trim(msfg1.TextMatrix(curRow, 11)), CStr(curCol)) > 0 Then
                     index = checkwhetherinputexists(msfg1, curRow, curCol)
                     ' X starts True so an empty cell needs no unlock prompt; the prompt is shown
                     ' only when the cell holds text.
@@ -256,7 +256,7 @@ gridkeydown_err: 'error trap added on 26 jun 08
             Exit Sub
         Else
             If (KeyAscii <> 13 And KeyAscii <> 27) Then
-                If InStr(1, Trim(msfg1.TextMatrix(curRow, 11)), curCol) > 0 Then
+                If InStr(1, Trim(msfg1.TextMatrix(curRow, 11)), CStr(curCol)) > 0 Then
                     inputindex = checkwhetherinputposition(msfg1, curRow, curCol)
                     If inputindex = curCol Then
                         If UnlockWithMsg(frm, 1, False, False) = False Then

@@ -758,7 +758,7 @@ Partial Module modFunction
                     If SwitchToClmCell = False Then Exit Sub
                 End If
             End If
-            If InStr(1, msfg1.get_TextMatrix(int1, 11), temp_i) > 0 Then
+            If InStr(1, msfg1.get_TextMatrix(int1, 11), CStr(temp_i)) > 0 Then
                 t = checkwhetherinputposition(msfg1, int1, temp_i)
                 If t = temp_i Then
                     dontgolostfocus = True

@@ -135,7 +135,7 @@ Partial Module modFunction
                 ' The row is kept at zero height while formatgrid runs and only then given its
                 ' real height.
                 msfg1.RowHeight(rowcount) = 0
-                formatgrid(msfg1, rowcount)
+                formatgrid(msfg1, rowcount, "MAIN")
                 msfg1.RowHeight(rowcount) = rowheight
                 rowcount = rowcount + 1
             End If

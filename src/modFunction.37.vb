@@ -381,7 +381,7 @@ errhand:
     ''' Same row search as searchforindex, but it matches column 14 against categ. It returns 0 when
     ''' nothing matches.
     ''' </summary>
-    Public Function searchforcategory(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal categ As String, ByVal row As Integer, ByVal Head As Integer, Optional ByVal Subwindow_Zerocol As String = "") As Integer
+    Public Function searchforcategory(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal categ As String, Optional ByVal row As Integer = 0, Optional ByVal Head As Integer = 0, Optional ByVal Subwindow_Zerocol As String = "") As Integer
         On Error GoTo errhand
         Dim i, columnn, rno As Integer
         Dim headon_2 As Boolean

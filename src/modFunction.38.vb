@@ -72,7 +72,7 @@ Partial Module modFunction
                 If UnRegister = True Then
                     If GST_Software <> 1 Then
                         If CommonObj.get_DemoExtentSavingLimit_fromDll > 0 Then
-                            If demoExtentCheck("SAVE") = False Then
+                            If demoExtentCheck("SAVE", False) = False Then
                                 Exit Function
                             End If
                         Else
@@ -93,7 +93,7 @@ Partial Module modFunction
                 ' GST registration option is set.
                 If GST_Software = 1 And CommonObj.get_GST_reg_option_fromDll = 0 And CommonObj.get_PrevYearGST_reg_option_fromDll = 0 Then
                     Dim labelData As String = Replace(frmmain.txtname(11).Text, " ", "")
-                    If ValidateGSTFileCount(labelData) = False Then
+                    If ValidateGSTFileCount(labelData, "") = False Then
                         Call MsgWelrezo("1842", "", "", "")
                         fso = Nothing
                         Exit Function
@@ -180,7 +180,7 @@ Partial Module modFunction
         If UnRegister = True Then
             If GST_Software <> 1 Then
                 If CommonObj.get_DemoExtentSavingLimit_fromDll > 0 Then
-                    If demoExtentCheck("SAVE") = False Then
+                    If demoExtentCheck("SAVE", False) = False Then
                         Exit Function
                     End If
                 Else
@@ -195,7 +195,7 @@ Partial Module modFunction
 
         If GST_Software = 1 And CommonObj.get_GST_reg_option_fromDll = 0 And CommonObj.get_PrevYearGST_reg_option_fromDll = 0 Then
             Dim labelData As String = Replace(frmmain.txtname(11).Text, " ", "")
-            If ValidateGSTFileCount(labelData) = False Then
+            If ValidateGSTFileCount(labelData, "") = False Then
                 Call MsgWelrezo("1842", "", "", "")
                 fso = Nothing
                 Exit Function

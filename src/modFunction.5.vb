@@ -30,7 +30,7 @@ Partial Module modFunction
         If rsemp1.EOF And rsemp1.BOF = True Then
             SpecialErrorMsgLog("Recordset is empty", "addemployer_1", "Row=" & RowVal & ",empno=" & empno & ",eno=" & eno & ",VC=" & forVC & ",Active=" & main_already_activated, msfg1, True, True)
             If forVC = False Then
-                If close_and_open_con_again("addemployer_2", "Disk or network error") Then
+                If close_and_open_con_again("addemployer_2", "Disk or network error", 0) Then
                 End If
             Else
                 forVC = False

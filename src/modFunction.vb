@@ -29,6 +29,8 @@ Partial Module modFunction
 
     Public Const GWL_STYLE = (-16)
     Public Const WS_DISABLED = &H8000000
+    Public Const WS_VSCROLL = &H200000
+    Public Const EM_LINEFROMCHAR = &HC9
 
     ' ***** DLL function call declaration
     Public Declare Function LockWindowUpdate Lib "user32" Alias "LockWindowUpdate" (ByVal hwnd As Integer) As Integer ' Lock / Unlock screen update
@@ -155,7 +157,7 @@ L0:
         On Error GoTo L0
         Dim intZeroPos As Integer
 
-        intZeroPos = InStr(strstring, Chr$(0))
+        intZeroPos = InStr(strstring, Chr(0))
         If intZeroPos > 0 Then
             StripTerminator = Left$(strstring, intZeroPos - 1)
         Else

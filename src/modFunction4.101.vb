@@ -63,19 +63,19 @@ Partial Module modFunction4
             oSheet4.Cells(1, 7).value = "1"
         End If
 
-        For I = 0 To My.Forms.frmmain.Controls(msfGridNamecopy4).rows - 1
+        For I = 0 To CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).rows - 1
 
             m = -1
 
             ' A PAN change writes out the previous taxpayer's collected columns and starts an
             ' empty set.
-            If UCase(Trim(StrPan)) <> UCase(Trim(My.Forms.frmmain.Controls(msfGridNamecopy4).TextMatrix(I, 4))) Then
+            If UCase(Trim(StrPan)) <> UCase(Trim(CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).TextMatrix(I, 4))) Then
 
                 If msfgb2bcopy.Rows > 0 Then find_and_replace_GStr4a_xl(msfgb2bcopy, curdir1 & "\docs\GSTR 4A_B2B.xlt", StrPan, XlApp4, Xlbook4, oSheet4, newfilefound)
                 msfgb2bcopy.Rows = 0
                 msfgb2bcopy.Cols = 0
                 Flg_FileCreated = False
-                StrPan = My.Forms.frmmain.Controls(msfGridNamecopy4).TextMatrix(I, 4)
+                StrPan = CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).TextMatrix(I, 4)
 
             End If
 
@@ -83,11 +83,11 @@ Partial Module modFunction4
 
             ' The source sheet is reloaded only when the sheet name changes, so consecutive
             ' mapping rows for the same sheet reuse the loaded grid.
-            If UCase(Trim(StrSheet)) <> UCase(Trim(My.Forms.frmmain.Controls(msfGridNamecopy4).TextMatrix(I, 0))) Then
+            If UCase(Trim(StrSheet)) <> UCase(Trim(CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).TextMatrix(I, 0))) Then
 
 
-                StrSheet = My.Forms.frmmain.Controls(msfGridNamecopy4).TextMatrix(I, 0)
-                InvStartrow = My.Forms.frmmain.Controls(msfGridNamecopy4).TextMatrix(I, 3)
+                StrSheet = CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).TextMatrix(I, 0)
+                InvStartrow = CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).TextMatrix(I, 3)
 
                 If MsfGrid1.Rows > 0 Then
                     MsfGrid1.Rows = 0
@@ -97,11 +97,11 @@ Partial Module modFunction4
 
             End If
 
-            InvoiceNumberUniqueKey = My.Forms.frmmain.Controls(msfGridNamecopy4).TextMatrix(I, 1)
-            InvNO = My.Forms.frmmain.Controls(msfGridNamecopy4).TextMatrix(I, 5)
+            InvoiceNumberUniqueKey = CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).TextMatrix(I, 1)
+            InvNO = CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).TextMatrix(I, 5)
             ' Column 2 gives the header row searched for the key. m stays -1 when no column
             ' matches, and then only the header cell is added.
-            StartRow = CInt(Val(My.Forms.frmmain.Controls(msfGridNamecopy4).TextMatrix(I, 2)))
+            StartRow = CInt(Val(CObj(My.Forms.frmmain.Controls(msfGridNamecopy4)).TextMatrix(I, 2)))
 
             For J = 0 To MsfGrid1.Cols - 1
                 If UCase(Trim(InvoiceNumberUniqueKey)) = UCase(Trim(MsfGrid1.TextMatrix(StartRow, J))) Then

@@ -210,7 +210,7 @@ L1:
         File = Nothing
         ActOBj = Nothing
         downloadmailObj = Nothing
-        dd = msglog(Err.Description & Space(10) & "MultiXML_Import", False, True)
+        msglog(Err.Description & Space(10) & "MultiXML_Import", False, True)
 
     End Sub
 

@@ -105,7 +105,7 @@ ErrHandler_Renamed:
     Private Sub find_intergrid_and_update_filing_status(ByRef index_str As String, ByVal upload_method As String, ByVal FormName As String)
         On Error GoTo ERR1
         If Trim(index_str) <> "" Then
-            Dim t As Integer = searchforindex(frmMain.msfg1, index_str)
+            Dim t As Integer = searchforindex(frmMain.msfg1, index_str, 0, 0)
             If t > -1 Then
                 If InStr(1, frmMain.msfg1.TextMatrix(t, 17), "+") > 0 Then
                     ' The text after the first "+" in column 17 is the index into MSFGsw, for
@@ -161,7 +161,7 @@ ERR1:
                             ' For quarter "06" this builds "9.80.06.00.00.00", the grid index of
                             ' that quarter's monthly return.
                             index_str = Replace("9.80.$M$.00.00.00", "$M$", quatermonth)
-                            Dim t As Integer = searchforindex(frmMain.msfg1, index_str)
+                            Dim t As Integer = searchforindex(frmMain.msfg1, index_str, 0, 0)
                             If t > -1 Then
                                 If InStr(1, frmMain.msfg1.TextMatrix(t, 17), "+") > 0 Then
                                     ' Same "+" convention as above: the number after the "+" in

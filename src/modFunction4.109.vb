@@ -304,7 +304,7 @@ err_Renamed:
             timediff = Val(MDIItax.msfgblockcheck.TextMatrix(0, 1))
             If timediff = 0 Then timediff = 60
             ' Inside the interval the cached rows are used as they are and nothing is downloaded.
-            If DateDiff(DateInterval.Minute, MDIItax.msfgblockcheck.TextMatrix(0, 0), Format(VB.Now, "dd-MMM-yyyy hh:mm:ss tt"), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < timediff Then
+            If DateDiff(DateInterval.Minute, CDate(MDIItax.msfgblockcheck.TextMatrix(0, 0)), CDate(Format(VB.Now, "dd-MMM-yyyy hh:mm:ss tt")), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < timediff Then
                 'nothing to download
                 Exit Sub
             Else

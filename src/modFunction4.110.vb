@@ -313,7 +313,7 @@ ErrHandl:
         msglog(tmpstr, False, True)
     End Sub
 
-    Sub show_response_GSP(msg_str As String, show_intextbox As Boolean)
+    Sub show_response_GSP(msg_str As String, Optional show_intextbox As Boolean = False)
         On Error GoTo ErrHandl
         If show_intextbox = True Then
             frmblankforms.lblGSTuploadStatus.Visible = False
@@ -369,15 +369,15 @@ ErrHandl:
                 If addGridControl(frmmain, "msfg_compinfo") = False Then Exit Sub
                 ' Rows are cleared before loading and columns are matched to Msfg_UserInfo, so no
                 ' rows from an earlier use remain.
-                frmmain.Controls("msfg_compinfo").rows = 0
-                frmmain.Controls("msfg_compinfo").cols = MDIItax.Msfg_UserInfo.Cols
+                CObj(frmmain.Controls("msfg_compinfo")).rows = 0
+                CObj(frmmain.Controls("msfg_compinfo")).cols = MDIItax.Msfg_UserInfo.Cols
                 StringToGrid(frmmain.Controls("msfg_compinfo"), tmpstr, ">", "#", "/", True)
                 rw = getrownum("GSP_UPLOAD_METHOD", 0, frmmain.Controls("msfg_compinfo"), 1)
                 If rw <> -1 Then
                     ' If GSP_UPLOAD_METHOD is the only row, TBOpt is saved empty instead of
                     ' removing that row.
-                    If frmmain.Controls("msfg_compinfo").rows > 1 Then
-                        frmmain.Controls("msfg_compinfo").RemoveItem(rw)
+                    If CObj(frmmain.Controls("msfg_compinfo")).rows > 1 Then
+                        CObj(frmmain.Controls("msfg_compinfo")).RemoveItem(rw)
                         tmpstr = gridToString(frmmain.Controls("msfg_compinfo"), ">", "#", "/", 0, 0)
                     Else
                         tmpstr = ""

@@ -107,28 +107,28 @@ Partial Module modFunction4
         ais_json_download_date = ""
         ' For self-assessment tax, the search continues past downloadDate to the "Financial Year"
         ' label and takes the FY from the next row.
-        For cnt = 0 To frmmain.Controls.Item("form26ASgrid").rows - 1
-            If UCase(Trim(frmmain.Controls.Item("form26ASgrid").get_TextMatrix(cnt, 0))) = UCase(Trim("downloadDate")) Then
-                ais_json_download_date = Trim(frmmain.Controls.Item("form26ASgrid").get_TextMatrix(cnt, 2))
+        For cnt = 0 To CObj(frmmain.Controls.Item("form26ASgrid")).rows - 1
+            If UCase(Trim(CObj(frmmain.Controls.Item("form26ASgrid")).get_TextMatrix(cnt, 0))) = UCase(Trim("downloadDate")) Then
+                ais_json_download_date = Trim(CObj(frmmain.Controls.Item("form26ASgrid")).get_TextMatrix(cnt, 2))
                 If UCase(Trim(cur_task)) <> "AIS_SELFASSESMNT_TAX" Then Exit For
-            ElseIf UCase(Trim(cur_task)) = "AIS_SELFASSESMNT_TAX" AndAlso UCase(Trim(frmmain.Controls.Item("form26ASgrid").get_TextMatrix(cnt, 2))) = UCase(Trim("Financial Year")) Then
-                i = Trim(frmmain.Controls.Item("form26ASgrid").get_TextMatrix(cnt + 1, 2)) : Exit For
+            ElseIf UCase(Trim(cur_task)) = "AIS_SELFASSESMNT_TAX" AndAlso UCase(Trim(CObj(frmmain.Controls.Item("form26ASgrid")).get_TextMatrix(cnt, 2))) = UCase(Trim("Financial Year")) Then
+                i = Trim(CObj(frmmain.Controls.Item("form26ASgrid")).get_TextMatrix(cnt + 1, 2)) : Exit For
             End If
         Next
 
         Call append_data_to_grd_ais(frmmain.Controls.Item("form26ASgrid"), frmmain.MsfgInter(e))
-        frmmain.Controls.Item("rulesGrid").cols = 10
+        CObj(frmmain.Controls.Item("rulesGrid")).cols = 10
 
         For cnt = 0 To frmmain.MsfgInter(e).Rows - 1
-            For cnt2 = 0 To frmmain.Controls.Item("rulesGrid").rows - 1
+            For cnt2 = 0 To CObj(frmmain.Controls.Item("rulesGrid")).rows - 1
                 ' A rule key containing ":" matches by substring and appends values with ":", so
                 ' several data rows build a list. Without ":", an exact match overwrites the
                 ' value.
-                If InStr(1, frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 6), ":") > 0 Then
-                    If InStr(1, UCase(Trim(frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 6))), UCase(Trim(frmmain.MsfgInter(e).get_TextMatrix(cnt, 0)))) <> 0 Then
-                        If frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 8) = "" Then
-                            frmmain.Controls.Item("rulesGrid").set_TextMatrix(cnt2, 8, frmmain.MsfgInter(e).get_TextMatrix(cnt, 5))
-                            frmmain.Controls.Item("rulesGrid").set_TextMatrix(cnt2, 9, frmmain.MsfgInter(e).get_TextMatrix(cnt, 6))
+                If InStr(1, CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 6), ":") > 0 Then
+                    If InStr(1, UCase(Trim(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 6))), UCase(Trim(frmmain.MsfgInter(e).get_TextMatrix(cnt, 0)))) <> 0 Then
+                        If CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 8) = "" Then
+                            CObj(frmmain.Controls.Item("rulesGrid")).set_TextMatrix(cnt2, 8, frmmain.MsfgInter(e).get_TextMatrix(cnt, 5))
+                            CObj(frmmain.Controls.Item("rulesGrid")).set_TextMatrix(cnt2, 9, frmmain.MsfgInter(e).get_TextMatrix(cnt, 6))
                         Else
                             With CType(frmmain.Controls.Item("rulesGrid"), AxwingridCAERPV1.Axwingrid)
                                 .set_TextMatrix(cnt2, 8, .get_TextMatrix(cnt2, 8) & ":" & frmmain.MsfgInter(e).get_TextMatrix(cnt, 5))
@@ -137,9 +137,9 @@ Partial Module modFunction4
                         End If
                     End If
                 Else
-                    If UCase(Trim(frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 6))) = UCase(Trim(frmmain.MsfgInter(e).get_TextMatrix(cnt, 0))) Then
-                        frmmain.Controls.Item("rulesGrid").set_TextMatrix(cnt2, 8, frmmain.MsfgInter(e).get_TextMatrix(cnt, 5))
-                        frmmain.Controls.Item("rulesGrid").set_TextMatrix(cnt2, 9, frmmain.MsfgInter(e).get_TextMatrix(cnt, 6))
+                    If UCase(Trim(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 6))) = UCase(Trim(frmmain.MsfgInter(e).get_TextMatrix(cnt, 0))) Then
+                        CObj(frmmain.Controls.Item("rulesGrid")).set_TextMatrix(cnt2, 8, frmmain.MsfgInter(e).get_TextMatrix(cnt, 5))
+                        CObj(frmmain.Controls.Item("rulesGrid")).set_TextMatrix(cnt2, 9, frmmain.MsfgInter(e).get_TextMatrix(cnt, 6))
                     End If
                 End If
             Next
@@ -160,23 +160,23 @@ Partial Module modFunction4
             xlapp.EnableEvents = False : xlapp.ScreenUpdating = False
         End If
         form26as = frmmain.Controls.Item("form26ASgrid")
-        For cnt2 = 0 To frmmain.Controls.Item("rulesGrid").rows - 1
-            If Trim(frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 4)) <> "" Then
+        For cnt2 = 0 To CObj(frmmain.Controls.Item("rulesGrid")).rows - 1
+            If Trim(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 4)) <> "" Then
                 ' categ is set only when a category imports, so later rule rows with the same
                 ' column 0 value are skipped; rules must be grouped by category.
-                If categ <> UCase(Trim(frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 0))) Then
+                If categ <> UCase(Trim(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 0))) Then
 
                     rarray = Nothing : farray = Nothing
-                    rarray = Split(frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 8), ":")
+                    rarray = Split(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 8), ":")
                     ' Split of an empty string still returns one element, so -1 is forced here to
                     ' skip the loop.
-                    If frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 8) = "" Then
+                    If CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 8) = "" Then
                         rhigharray = -1
                     Else
                         rhigharray = UBound(rarray)
                     End If
-                    farray = Split(frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 9), ":")
-                    If frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 9) = "" Then
+                    farray = Split(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 9), ":")
+                    If CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 9) = "" Then
                         higharray = -1
                     Else
                         higharray = UBound(farray)
@@ -187,14 +187,14 @@ Partial Module modFunction4
                     Next
 
                     If found_curcol = True Then
-                        categ = UCase(Trim(frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 0)))
+                        categ = UCase(Trim(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 0)))
                         currentform26asrow = ModProcessFormula.GetSwRowNum(categ, False, 0)
                         created_subtbl_while_mass_bld = 0
                         If currentform26asrow = -1 Then
                             currntrow = -1
-                            currntrow = searchforcategory(frmmain.msfg1, ModProcessFormula.getArgColVal("MWCATEGORY", frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 5)), 0, 0, "")
+                            currntrow = searchforcategory(frmmain.msfg1, ModProcessFormula.getArgColVal("MWCATEGORY", CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 5)), 0, 0, "")
                             If currntrow <> -1 Then
-                                currentSubCategory = ModProcessFormula.getArgColVal("LISTNAME", frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 5))
+                                currentSubCategory = ModProcessFormula.getArgColVal("LISTNAME", CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 5))
                                 For cnt5 = currntrow + 1 To frmmain.msfg1.Rows - 1
                                     If frmmain.msfg1.get_TextMatrix(cnt5, 14) <> frmmain.msfg1.get_TextMatrix(currntrow, 14) Then
                                         currntrow = cnt5 - 1 : Exit For
@@ -216,12 +216,12 @@ Partial Module modFunction4
 
                             If ExportSWtoExcel = 0 Then
                                 FoundInStack_ = False
-                                If Trim(frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 2)) <> "" Then
+                                If Trim(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 2)) <> "" Then
                                     For cnt5 = LBound(rarray) To rhigharray
                                         ' The lower bound is exclusive: rows run from rarray+1 up
                                         ' to farray.
                                         For rangeVal = Val(rarray(cnt5)) + 1 To Val(farray(cnt5))
-                                            If CheckConditionForm26As(form26as, frmmain.Controls.Item("rulesGrid").get_TextMatrix(cnt2, 2), rangeVal, -1) Then
+                                            If CheckConditionForm26As(form26as, CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(cnt2, 2), rangeVal, -1) Then
                                                 FoundInStack_ = True : Exit For
                                             End If
                                         Next
@@ -246,10 +246,10 @@ Partial Module modFunction4
                                     Processformula_calledproc = "Ais_proc"
                                     ' Stops at the first rule of another category; rules marked
                                     ' "#ForOnlyDateImport$YES|" are passed over without stopping.
-                                    For currntrow = cnt2 To frmmain.Controls.Item("rulesGrid").rows - 1
-                                        If InStr(1, frmmain.Controls.Item("rulesGrid").get_TextMatrix(currntrow, 5), "#ForOnlyDateImport$YES|", CompareMethod.Text) = 0 Then
-                                            If UCase(Trim(frmmain.Controls.Item("rulesGrid").get_TextMatrix(currntrow, 0))) = categ Then
-                                                Call DeleteFlexRowsForExcelImport(frmmain.MSFGsw(CInt(stac_)), frmmain.Controls.Item("rulesGrid").get_TextMatrix(currntrow, 1), True, False, "")
+                                    For currntrow = cnt2 To CObj(frmmain.Controls.Item("rulesGrid")).rows - 1
+                                        If InStr(1, CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(currntrow, 5), "#ForOnlyDateImport$YES|", CompareMethod.Text) = 0 Then
+                                            If UCase(Trim(CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(currntrow, 0))) = categ Then
+                                                Call DeleteFlexRowsForExcelImport(frmmain.MSFGsw(CInt(stac_)), CObj(frmmain.Controls.Item("rulesGrid")).get_TextMatrix(currntrow, 1), True, False, "")
                                                 rowsel = currentform26asrow
                                                 processformula(frmmain.msfg1, currentform26asrow, False, False, False, False, False, False, "", 0)
                                             Else : Exit For

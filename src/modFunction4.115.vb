@@ -46,11 +46,11 @@ Partial Module modFunction4
             If flgBack = True Then
                 ' Any other value in strGrid is the statement grid index from read26AS.
                 If strGrid = "rulesGrid" Then
-                    If frmmain.Controls(strGrid).cols = 0 Then
+                    If CObj(frmmain.Controls(strGrid)).cols = 0 Then
                         ' The column count comes from column 1 of the staging row. It is set only
                         ' while the target has no columns, so the first matching row fixes the
                         ' width.
-                        frmmain.Controls(strGrid).cols = Trim(frmmain.MsfgInter(dummyGrid).get_TextMatrix(i, 1))
+                        CObj(frmmain.Controls(strGrid)).cols = Trim(frmmain.MsfgInter(dummyGrid).get_TextMatrix(i, 1))
 
                     End If
                     strtran = UCase(Trim(frmmain.MsfgInter(dummyGrid).get_TextMatrix(i, 11)))
@@ -93,8 +93,8 @@ Partial Module modFunction4
                         End If
 
                         If bValidtran = True Then
-                            frmmain.Controls(strGrid).AddItem("")
-                            For Tempcnt = 0 To CInt(frmmain.Controls(strGrid).cols - 1)
+                            CObj(frmmain.Controls(strGrid)).AddItem("")
+                            For Tempcnt = 0 To CInt(CObj(frmmain.Controls(strGrid)).cols - 1)
                                 Iltemp = CType(frmmain.Controls(strGrid), AxwingridCAERPV1.Axwingrid)
                                 ' Staging columns 0 and 1 hold the row tag and column count, so
                                 ' data starts two columns right.

@@ -23,7 +23,7 @@ Partial Module modFunction4
         If YearList <> "" Then
             ' The constant lists the blocked years. If ay_First_part appears anywhere in it, the
             ' import is refused with message 2583 before any usage is counted.
-            If InStr(1, YearList, ay_First_part) > 0 Then
+            If InStr(1, YearList, CStr(ay_First_part)) > 0 Then
                 MsgWelrezo("2583", "", "", "")
                 Exit Sub
             End If

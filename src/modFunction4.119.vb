@@ -265,14 +265,14 @@ ErrTrap:
 330:                                    For k = 0 To UBound(arrnumb)
 340:                                        gridform26AS.TextMatrix(j, arrnumb(k)) = Val(gridform26AS.TextMatrix(j, arrnumb(k))) + Val(gridform26AS.TextMatrix(v, arrnumb(k)))
 350:                                    Next k
-360:                                    frmmain.Controls("form26ASgrid").RemoveItem(v)
+360:                                    CObj(frmmain.Controls("form26ASgrid")).RemoveItem(v)
 370:                                    decrementStartEndRows(v, frmmain.MsfgInter(read26AS), 5, 6)
 380:                                    v = v - 1
 390:                                Else
 400:                                    For k = 0 To UBound(arrnumb)
 410:                                        gridform26AS.TextMatrix(v, arrnumb(k)) = Val(gridform26AS.TextMatrix(v, arrnumb(k))) + Val(gridform26AS.TextMatrix(j, arrnumb(k)))
 420:                                    Next k
-430:                                    frmmain.Controls("form26ASgrid").RemoveItem(j)
+430:                                    CObj(frmmain.Controls("form26ASgrid")).RemoveItem(j)
 440:                                    decrementStartEndRows(j, frmmain.MsfgInter(read26AS), 5, 6)
 450:                                End If
 460:                                Exit For

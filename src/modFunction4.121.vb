@@ -234,7 +234,7 @@ ErrHandler:
             tempstring = Mid(rc_mispan_nonefiling_datetime, 1, InStr(rc_mispan_nonefiling_datetime, " ") - 1)
             ' The test is strictly after: 01-Jun-2021 itself gives 0 days and returns False, while
             ' 02-Jun-2021 returns True.
-            If DateDiff(DateInterval.Day, dt1, VB6.Format(CDate(tempstring), "dd-mmm-yyyy")) > 0 Then
+            If DateDiff(DateInterval.Day, dt1, CDate(VB6.Format(CDate(tempstring), "dd-mmm-yyyy"))) > 0 Then
                 mass_nonefiling_year_cndtn_check = True
             Else
                 mass_nonefiling_year_cndtn_check = False

@@ -290,9 +290,9 @@ err_Renamed:
         ' A StartRow of -1 means the search starts from row 0. StartRow is passed ByRef but is not
         ' changed here.
         If StartRow <> -1 Then
-            postionrow = searchforcategory(msfg, categorystr, StartRow)
+            postionrow = searchforcategory(msfg, categorystr, StartRow, 0)
         Else
-            postionrow = searchforcategory(msfg, categorystr, 0)
+            postionrow = searchforcategory(msfg, categorystr, 0, 0)
         End If
         ' The value comes from the row just above the matched category row, not the matched row
         ' itself. Any error leaves the result empty.

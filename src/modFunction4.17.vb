@@ -18,7 +18,7 @@ Partial Module modFunction4
                 GSTRtag = UCase(Trim(GSTRtag))
 
                 ' check whether the return month is stopped or not
-                If checkForBlockMonthYearvalidity(GSTRtag) Then Exit Sub
+                If checkForBlockMonthYearvalidity(GSTRtag, False, False) Then Exit Sub
 
                 ' An upload counts as pending when it is in progress with a reference id, or when
                 ' it has a request key and id but no reference id or status.

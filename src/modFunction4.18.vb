@@ -499,8 +499,8 @@ Partial Module modFunction4
                 frmfbt.msfg1.Row = row_number
                 ' Completed returns skip the lock check. A locked subwindow stops the import
                 ' unless the confirm below sets autofill_const.
-                If Not is_gst_return_completed(GSTRtag) Then
-                    If frmfbt.IsAnySWLockedInGSTR(, , row_number, islock) Then
+                If Not is_gst_return_completed(GSTRtag, True) Then
+                    If frmfbt.IsAnySWLockedInGSTR(GSTRtag, , row_number, islock) Then
                         If special_sw_name = "GSTANNUAL" And UCase(Trim(GSTRtag)) = "GSTR4" Then
                             MsgWelrezo(1746)
                         Else
@@ -546,11 +546,11 @@ Partial Module modFunction4
                     If UCase(Trim(GSTRtag)) = "GSTR2B" Then
                         gst_mass_download_and_import_without_request(Trim(GSTRtag))
                     Else
-                        gst_mass_download_and_import("GSTR2A")
+                        gst_mass_download_and_import("GSTR2A", "MENU")
                     End If
                 Else
                     If special_sw_name = "GSTANNUAL" And UCase(Trim(GSTRtag)) = "GSTR4" Then
-                        gst_mass_download_and_import("GSTR4A")
+                        gst_mass_download_and_import("GSTR4A", "MENU")
                     Else
                         ' GSTR2B is imported monthly or, with the extra flag, quarterly. The
                         ' quarterly import has its own feature block.
@@ -625,7 +625,7 @@ Partial Module modFunction4
                 frmfbt.msfg1.Row = row_number
                 ' Unlike GETDATAGSTN, a locked subwindow here always stops the import. There is no
                 ' completed-month override.
-                If frmfbt.IsAnySWLockedInGSTR(, , row_number, islock) Then
+                If frmfbt.IsAnySWLockedInGSTR(GSTRtag, , row_number, islock) Then
                     If Not islock Then
                         MsgWelrezo(1746)
                     Else
@@ -725,7 +725,7 @@ Partial Module modFunction4
                 MsgWelrezo(1905)
                 Exit Sub
             End If
-            gst_mass_download_and_import("GSTR4")
+            gst_mass_download_and_import("GSTR4", "MENU")
             '-------------------------------------------------------------------------------------------------------------
         ElseIf UCase(Trim(MenuTag)) = "GETPOPDATA" Then
             '-------------------------------------------------------------------------------------------------------------
@@ -775,7 +775,7 @@ Partial Module modFunction4
                 MsgWelrezo(1905)
                 Exit Sub
             End If
-            gst_mass_download_and_import("GSTR1")
+            gst_mass_download_and_import("GSTR1", "MENU")
             '------------------------------------------------------------------------------------------------------------------
         ElseIf UCase(Trim(MenuTag)) = "GETDATA2A_ANNUAL" Then
             ' From 2020 the user confirms before GSTR2A overwrites entered GSTR2 subwindows, with
@@ -809,7 +809,7 @@ Partial Module modFunction4
                     End If
                 End If
             End If
-            gst_mass_download_and_import("GSTR2A")
+            gst_mass_download_and_import("GSTR2A", "MENU")
         ElseIf UCase(Trim(MenuTag)) = "GETDATA2B_ANNUAL" Then
             row_number = GETRowNum_Group("GSTR2")
             gst_mass_download_and_import_without_request("GSTR2B")

@@ -304,7 +304,7 @@ err_:
                     alignstr = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, ""), "SHOWINPAPERRETURN", modvalue))
                     If Trim(Past_Time) <> "" Then
                         ' The limit is strict: exactly 20 minutes does not retry.
-                        If DateDiff(DateInterval.Minute, Format(CDate(Past_Time), "dd-MMM-yyyy hh:mm:ss"), Format(Now, "dd-MMM-yyyy hh:mm:ss")) > 20 Then
+                        If DateDiff(DateInterval.Minute, CDate(Format(CDate(Past_Time), "dd-MMM-yyyy hh:mm:ss")), CDate(Format(Now, "dd-MMM-yyyy hh:mm:ss"))) > 20 Then
                             If UCase(Trim(alignstr)) = "YES" Then
                                 If UCase(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, ""), "GET2APR", modvalue))) = "YES" Then
                                     Call GSTR_Invoice_Dwnlod_Web("TAXFILEOPEN", FormName, shwrgnum, True, "", True, False, False, False)
@@ -355,7 +355,7 @@ lbl1:
                 Past_Time = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, "GSTR2"), "WEB_REQ_DT", 0))
                 alignstr = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, "GSTR2"), "SHOWINPAPERRETURN", 0))
                 If Trim(Past_Time) <> "" Then
-                    If DateDiff(DateInterval.Minute, Format(CDate(Past_Time), "dd-MMM-yyyy hh:mm:ss"), Format(Now, "dd-MMM-yyyy hh:mm:ss")) > 20 Then
+                    If DateDiff(DateInterval.Minute, CDate(Format(CDate(Past_Time), "dd-MMM-yyyy hh:mm:ss")), CDate(Format(Now, "dd-MMM-yyyy hh:mm:ss"))) > 20 Then
                         If UCase(Trim(alignstr)) = "YES" Then
                             If UCase(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, ""), "GET2APR", 0))) = "YES" Then
                                 Call GSTR_Invoice_Dwnlod_Web("TAXFILEOPEN", FormName, shwrgnum, True, "", True, False, False, False)

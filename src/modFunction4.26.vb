@@ -94,7 +94,7 @@ ErrHandle:
     ''' the category branch only "W" writes and anything else reads. Every write keeps the old value
     ''' of key in key &amp; "_HISTORY".
     ''' </summary>
-    Function SetAndGetGST_EreturnStatus(ByVal RWType As String, ByVal GSTR_Group_ID As String, Optional ByVal key As String = "", Optional ByVal keyval As String = "", Optional ByVal iRow As Integer = -1, Optional ByVal EreturnStage As String = "", Optional ByVal fbtgrid As AxwingridCAERPV1.Axwingrid = Nothing, Optional ByVal returnpart As Byte = 0, Optional ByVal fromVC As Boolean = False) As String
+    Function SetAndGetGST_EreturnStatus(ByVal RWType As String, ByVal GSTR_Group_ID As String, Optional ByVal key As String = "", Optional ByVal keyval As String = "", Optional ByVal iRow As Integer = -1, Optional ByVal CallFrom As String = "", Optional ByVal fbtgrid As AxwingridCAERPV1.Axwingrid = Nothing, Optional ByVal returnpart As Byte = 0, Optional ByVal fromVC As Boolean = False) As String
         Dim RptSW As String
         Dim tmprow As Object
         Dim CrntRow As Integer
@@ -262,7 +262,7 @@ ErrHandle:
         Else
             ' Work is done only when the ID in row 2, column 43 equals the group ID ignoring case,
             ' or when that cell is empty during AFTER_SAVE. Otherwise "" is returned.
-            If UCase(Trim(fbtgrid.get_TextMatrix(2, 43))) = UCase(Trim(GSTR_Group_ID)) Or (Trim(fbtgrid.get_TextMatrix(2, 43)) = "" And UCase(Trim(EreturnStage)) = "AFTER_SAVE") Then
+            If UCase(Trim(fbtgrid.get_TextMatrix(2, 43))) = UCase(Trim(GSTR_Group_ID)) Or (Trim(fbtgrid.get_TextMatrix(2, 43)) = "" And UCase(Trim(CallFrom)) = "AFTER_SAVE") Then
 
 
                 Dim SusEreturnStatus As String
@@ -296,7 +296,7 @@ ErrHandle:
                         End If
                     End If
                 Next
-                Select Case UCase(Trim(EreturnStage))
+                Select Case UCase(Trim(CallFrom))
                     Case "AFTER_SAVE"
                         ' AFTER_SAVE uses the row where the scan stopped, which is either the
                         ' matching DATFILE row or the "+" row.
@@ -323,7 +323,7 @@ ErrHandle:
                             ' Starting from the category's first row, only the consecutive rows of
                             ' that category are visited, and the first row of another category
                             ' ends the walk.
-                            n = searchforcategory(fbtgrid, sCategory, n)
+                            n = searchforcategory(fbtgrid, sCategory, n, 0)
                             For n = n To fbtgrid.Rows - 1
                                 If Trim(fbtgrid.get_TextMatrix(n, 14)) = Trim(sCategory) Then
                                     If Trim(SusEreturnStatus) = "" Then Exit For

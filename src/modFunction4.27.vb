@@ -320,7 +320,7 @@ Errpart:
         PcNameValue = "PcName:" & pcname()
         UserName = "User Name:" & Get_PC_UserName()
         ' Uses a 12-hour clock with an AM/PM marker.
-        save_time_lclDate = "LocalDateTime:" & Format(Now, "dd-MMM-yyyy hh:mm:ss tt")
+        save_time_lclDate = "LocalDateTime:" & Strings.Format(Now, "dd-MMM-yyyy hh:mm:ss tt")
         ' The MAC address is looked up only when it is not already known.
         If MACaddress = "" Then
             Call getcurpcmacaddress(False)

@@ -13,7 +13,7 @@ Partial Module modFunction4
     ''' already put in stays in front. otherform selects the 10B/10BB/3CEB/29B/29C path; otherwise
     ''' the 3CD path is used.
     ''' </summary>
-    Public Sub prepare_commandline_3cd(ByRef ComndLinStr As String, otherform As Boolean)
+    Public Sub prepare_commandline_3cd(ByRef ComndLinStr As String, Optional otherform As Boolean = False)
         On Error GoTo L0
 
         Dim Form_Val As String

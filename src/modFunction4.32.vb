@@ -35,7 +35,7 @@ Partial Module modFunction4
             Exit Function
         End If
 
-        frmblankforms.showGST_Upload_StatusWindow(TypeOfShow:=0)
+        frmblankforms.showGST_Upload_StatusWindow(0)
         Call GST_Enable_API_Access(False)
 
         If ChromeBrowserExe_ProcesseID <> 0 Then
@@ -92,8 +92,8 @@ error2:
         Else
             ' Other save types read the key and ID from columns 35 and 27 of the given row, split
             ' by returnpart.
-            ReqUnqkey = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row, 35, "", ""), "GETUNQKEY", returnPart:=returnpart))
-            ReqID = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row, 27, "", ""), "JSONREQID", returnPart:=returnpart))
+            ReqUnqkey = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row, 35, "", ""), "GETUNQKEY", return_part:=returnpart))
+            ReqID = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row, 27, "", ""), "JSONREQID", return_part:=returnpart))
         End If
         Exit Sub
 error2:
@@ -270,7 +270,7 @@ error2:
                                 UpdateAndRemoveFileLockIdentity(frmfbt.msfg1, FormName, , True)
                                 UpdateAndRemove_eReturnIdentification(frmfbt.msfg1, Nothing, True _
                                                                     , FormName)
-                                ValidateGSTFileCount(Replace(frmmain.txtname(11).Text, " ", ""), get_result_from_formula(frmmain.msfg1, _
+                                ValidateGSTFileCount(VB.Replace(frmmain.txtname(11).Text, " ", ""), get_result_from_formula(frmmain.msfg1, _
                                                  GetGlobalConstantValue("GetGSTCurMonth")))
                                 Setdemotempcounttolbl()
                                 If UCase(Trim(FormName)) <> UCase("GSTR3B") Then
@@ -311,7 +311,7 @@ error2:
             ' example, "FORMGSTR1" becomes "GSTR1". The FormName argument is used only for the
             ' status writes.
             If GST_Getrequest(jsonfilepath, 0, 1 _
-                            , Replace(frmmain.FrmXML.Tag, "FORM", "", 1, , CompareMethod.Text), "" _
+                            , VB.Replace(frmmain.FrmXML.Tag, "FORM", "", 1, , CompareMethod.Text), "" _
                             , frmblankforms.lblGSTuploadStatus.Tag) = True Then
                 SetAndGetGST_EreturnStatus("W", FormName, "JSONREFID")
                 SetAndGetGST_EreturnStatus("W", FormName, "JSONSTATUS")
@@ -347,7 +347,7 @@ error2:
         web_save_status_recived(FormName, jsonfilepath, refid, "", 0, "", "GSP")
         If frmblankforms.cmdGSTnext.Tag <> "request done" Then
             If GST_Getrequest("", 0, 2 _
-                            , Replace(frmmain.FrmXML.Tag, "FORM", "", 1, , CompareMethod.Text), refid _
+                            , VB.Replace(frmmain.FrmXML.Tag, "FORM", "", 1, , CompareMethod.Text), refid _
                             , frmblankforms.lblGSTuploadStatus.Tag) = True Then
                 ' The response file is moved only after the status request succeeds. On failure it
                 ' stays in place to be read again.

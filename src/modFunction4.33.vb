@@ -101,7 +101,7 @@ Partial Module modFunction4
                 UpdateAndRemoveFileLockIdentity(frmmain.MSFGsw(intnextcount), FormName, getemptyStr,,, True)
                 UpdateAndRemove_eReturnIdentification(frmmain.MSFGsw(intnextcount), , True, FormName)
             End If
-            PaprRTN_ChngsMnuVisble(FormName)
+            PaprRTN_ChngsMnuVisble(FormName, "Paper Return - All data", True)
             GSTSave()
             setflags_forfile_edit(True)
             ' These messages appear only when the caller passes "YES". The message id is picked
@@ -133,7 +133,7 @@ Partial Module modFunction4
             End If
         Else
             If SimplfyJsonstatus(web_status) = "PE" Then
-                PaprRTN_ChngsMnuVisble(FormName)
+                PaprRTN_ChngsMnuVisble(FormName, "Paper Return - All data", True)
             End If
             If IsFormLoaded("frmfbt") = True Then
                 UpdateAndRemoveFileLockIdentity(frmfbt.msfg1, FormName, getemptyStr)

@@ -146,7 +146,7 @@ ErrHandler:
     ''' are cleared and hidden, unless forMsg is True. When forhelp is True, frm must be a form with
     ''' lbldemo.
     ''' </summary>
-    Public Function Setdemotempcounttolbl(ByVal forMsg As Boolean, Optional ByVal forhelp As Boolean = False, Optional ByRef msgStr As String = "", Optional ByRef frm As Object = Nothing) As Boolean
+    Public Function Setdemotempcounttolbl(Optional ByVal forMsg As Boolean = False, Optional ByVal forhelp As Boolean = False, Optional ByRef msgStr As String = "", Optional ByRef frm As Object = Nothing) As Boolean
 
         Dim returnstr As String
 

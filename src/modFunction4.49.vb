@@ -11,7 +11,7 @@ Partial Module modFunction4
     Public Function GeneratePaperRetrunForJSON(ByVal FormName As String, _
                                                ByVal JsonData_file As String, _
                                                ByVal DatFileName As String, _
-                                               ByVal paperRetrunfile As String, _
+                                               Optional ByVal paperRetrunfile As String = "", _
                                                Optional ByVal cmdLine As String = "", _
                                                Optional ByVal GetPR As Boolean = False, _
                                                Optional ByVal gstr4a_annual_xl_report As Boolean = False, _

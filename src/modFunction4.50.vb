@@ -320,7 +320,7 @@ line1:
         Dim converror As Boolean
         vberrstring1 = Err.Description & Space(10) & "RenameUploadedJsonfile"
         testerror = False
-        converror = msglog(vberrstring1, testerror, True)
+        msglog(vberrstring1, testerror, True)
 
     End Sub
 

@@ -362,7 +362,7 @@ Partial Module modFunction4
 
         ' The global recordset is closed before screens are populated from the grids.
         useoRsGlob = 0
-        If oRsGlob.State = adStateOpen Then
+        If oRsGlob.State = ADODB.ObjectStateEnum.adStateOpen Then
             oRsGlob.Close()
         End If
         If tg1 IsNot Nothing Then

@@ -4,7 +4,7 @@ Option Explicit On
 Imports ADODB
 Imports TelvaNix.modTB
 Imports TelvaNix.modGF
-Imports Interop.SARALsupport
+Imports SARALsupport
 Imports Microsoft.Win32.Registry
 Imports TelvaNix.ModDocumentclass
 Partial Module modFunction4

@@ -76,9 +76,9 @@ Partial Module modFunction4
             addressstring = get_result_from_formula(frmmain.msfg1, "[GETVALF(!@0.01.00.00.00.00IN5)]")
             If ay_First_part >= "2024" Then
                 ' Only the older splitter fills FlatNo, so for 2024 onward FlatNo is set below.
-                Call Newusr_AddressSplit(addressstring, splitAdd0, splitAdd1, splitAdd2, Direction_No:=0)
+                Call Newusr_AddressSplit(addressstring, splitAdd0, splitAdd1, splitAdd2, bForSeparateWindow:=0)
             Else
-                Call Newusr_AddressSplit_Upto2324(addressstring, splitAdd0, splitAdd1, splitAdd2, FlatNo, Direction_No:=0)
+                Call Newusr_AddressSplit_Upto2324(addressstring, splitAdd0, splitAdd1, splitAdd2, FlatNo, bForSeparateWindow:=0)
             End If
 
 
@@ -232,7 +232,7 @@ Err_Renamed:
         Dim fs As New Scripting.FileSystemObject
         Dim new_path, file_name As String
 
-        new_path = fGetSpecialFolder(, frmmain)
+        new_path = fGetSpecialFolder(0, frmmain)
         ' With a trailing backslash, CopyFile treats the destination as a folder and keeps the
         ' source file name. True overwrites an existing file of that name.
         new_path &= "\"

@@ -359,7 +359,7 @@ ErrorHandler:
 
                             ' The dates are compared by whole days, so different times on the same
                             ' day still match.
-                            If DateDiff(DateInterval.Day, _strSrcValue1, _strMatchValue1) <> 0 Then
+                            If DateDiff(DateInterval.Day, CDate(_strSrcValue1), CDate(_strMatchValue1)) <> 0 Then
                                 Return False
                             End If
                         End If

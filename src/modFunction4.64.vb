@@ -31,7 +31,7 @@ Partial Module modFunction4
 		
 		If RecreateMISAutoContinue = True Then
 			' Strip the launcher markers before reading keyed values from the remaining arguments.
-			Arg = Replace(Command(), "LAUNCHER*#", "", 1, -1, CompareMethod.Text)
+			Arg = Replace(Interaction.Command(), "LAUNCHER*#", "", 1, -1, CompareMethod.Text)
 			Arg = Replace(Arg, "SELF*#", "", 1, -1, CompareMethod.Text)
 			pan_no = getArgColVal("AsmntYr", Arg)
 			i = 1

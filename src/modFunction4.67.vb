@@ -274,7 +274,7 @@ ErrHandler:
             ' Hidden rows (height 0) are skipped.
             If (msfg1.get_RowHeight(RowIdx) > 0) Then
                 ' Only rows whose column-11 text contains the column number accept the paste.
-                If InStr(1, Trim(msfg1.get_TextMatrix(RowIdx, 11)), msfg1.Col) > 0 Then
+                If InStr(1, Trim(msfg1.get_TextMatrix(RowIdx, 11)), CStr(msfg1.Col)) > 0 Then
                     BoolSaveCellData = True
                     If GST_Software = 1 And (ActionColIdx <> -1) And (OriginColIdx <> -1) Then
                         If (colsel = ActionColIdx) Then

@@ -46,7 +46,7 @@ errhandler:
             If CommonObj.is_date_fromDLL(AntiVirusCheckeddate) = True Then
                 ' A cached antivirus name is reused only if it was checked fewer than 7 days ago.
                 ' For example, a check 6 days ago is reused and one 7 days ago is redone.
-                If DateDiff(DateInterval.Day, datevalidity(AntiVirusCheckeddate, 0, 0), VB6.Format(Today, "dd-mmm-yyyy")) < 7 Then
+                If DateDiff(DateInterval.Day, CDate(datevalidity(AntiVirusCheckeddate, 0, 0)), CDate(VB6.Format(Today, "dd-mmm-yyyy"))) < 7 Then
                     GetCompInfoFromGrid(MDIItax.Msfg_UserInfo, "ANTIVIRUS_NAME", antivirus_installed_name, "", Nothing)
                 End If
             End If
@@ -315,7 +315,7 @@ ErrorHandler:
         ' end whichever branch runs.
         strval = Encrypt(strval, 1)
         ' The command-line value is upper-cased, so the match ignores case.
-        strCmd = UCase((getArgColVal("strProcessIndexes", Command())))
+        strCmd = UCase((getArgColVal("strProcessIndexes", Interaction.Command())))
         Select Case strCmd
             Case "DBTYPECHNG"
                 SettingVal = UCase(Trim(GetCurSetting(frmmain.MsfgInter(0), "DATABASE_OPT", 0, False, "", False)))

@@ -454,7 +454,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         Dim objWMI As Object
-        Dim isrunning As File_UpdationipHelper.HelperClass
+        Dim isrunning As Object
         Dim objProc As Object
 
         ' A non-numeric id returns before WMI is queried. Only the first matching process is

@@ -17,7 +17,7 @@ Partial Module modFunction4
             ' The stored date is rewritten only on the first day of a month, or when more than 32
             ' days have passed since it was last written. This keeps the property from being
             ' updated on every call.
-            If Day(CDate(VB6.Format(Today, "DD-MMM-YYYY"))) = 1 Or DateDiff(Microsoft.VisualBasic.DateInterval.Day, CDate(VB6.Format(LastAccessdate, "DD-MMM-YYYY")), CDate(VB6.Format(Today, "DD-MMM-YYYY"))) > 32 Then
+            If DateAndTime.Day(CDate(VB6.Format(Today, "DD-MMM-YYYY"))) = 1 Or DateDiff(Microsoft.VisualBasic.DateInterval.Day, CDate(VB6.Format(LastAccessdate, "DD-MMM-YYYY")), CDate(VB6.Format(Today, "DD-MMM-YYYY"))) > 32 Then
                 sqlstr = "EXEC sp_updateextendedproperty 'LastAccesseddate','" & Format(Now, "dd-MM-yy hh.mm.ss") & "'"
                 sqlcon.Execute(sqlstr)
             End If

@@ -270,7 +270,7 @@ ErrPart:
                     frmmain.ChkandCallProcessIndexes("FINALIZEFILE")
                     If AvoidUploadProcessIndex = 0 Then frmmain.ChkandCallProcessIndexes("ERETUPLOAD")
                     setflags_forfile_edit(False)
-                    If curfile <> "" Then frmmain.saveselect()
+                    If curfile <> "" Then frmmain.saveselect(False)
                     ereturnupload_curfile = ""
                 End If
             ElseIf islocked = True AndAlso FinalizeIdentity = 1 AndAlso frmmain.msfg1.TextMatrix(2, 3) = "Revised" Then
@@ -280,7 +280,7 @@ ErrPart:
                     If CDbl(frmmain.msfg1.TextMatrix(5, 19)) > 1 Then
                         frmmain.msfg1.TextMatrix(5, 19) = CStr(1)
                         setflags_forfile_edit(False)
-                        If curfile <> "" Then frmmain.saveselect()
+                        If curfile <> "" Then frmmain.saveselect(False)
                         ereturnupload_curfile = ""
                     End If
                 End If
@@ -290,7 +290,7 @@ ErrPart:
             ' is 2020 or later.
             If ay_First_part >= 2020 Then
                 setflags_forfile_edit(False)
-                If curfile <> "" Then frmmain.saveselect()
+                If curfile <> "" Then frmmain.saveselect(False)
                 ereturnupload_curfile = ""
             End If
         End If

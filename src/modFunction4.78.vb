@@ -197,7 +197,7 @@ Err_Renamed:
             'returns true if able to change ay
             'The function does necessary validations, warning messages and closes file if opened
             If Not ThisFeatureApplicable("NEW", False, AYstr) Then Exit Function
-            If can_change_asstyear(Trim(AYstr)) Then
+            If can_change_asstyear(Trim(AYstr), 1) Then
                 frmmain.txtname(2).Text = Trim(AYstr)
             Else
                 Exit Function
@@ -272,7 +272,7 @@ Err_Renamed:
                 CommonMIS_CanBe_Updated = 1
             Else
                 rsMisUpdateLog.Close()
-                strRestTime = Format(Now(), "dd-MMM-yyyy hh:mm:ss")
+                strRestTime = Strings.Format(Now(), "dd-MMM-yyyy hh:mm:ss")
                 ' An aggregate without GROUP BY returns one row even on an empty table. So this
                 ' usually sets rows_exists_updationlog, and a Null minimum falls to 2 below.
                 rsMisUpdateLog.Open("Select min(cdate([Date_Time])) as [DateTime] from [MISUpdationLog] where [Date_Time] is not null", ConDatapathMIs, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)

@@ -40,7 +40,7 @@ Partial Module modFunction4
             If only_grd_return = True Then Exit Sub
             If MsfgSup.Rows > 0 Then
                 If customerlist = False Then
-                    start_row = searchforcategory(MsfgSup, "6.56.02.*.00.00")
+                    start_row = searchforcategory(MsfgSup, "6.56.02.*.00.00", 0, 0)
                     GSTINCol = GetGSTColnum(MsfgSup, "6.56.02.*.00.00", "GSTIN", start_row)
                     namecol = GetGSTColnum(MsfgSup, "6.56.02.*.00.00", "Name", start_row)
                     category = "6.56.02.*.00.00"

@@ -296,7 +296,7 @@ es:
             End If
             ' Any fractional result is cut to two decimals and then rounded half up to a whole
             ' number. For example, 12.5 becomes 13 and 12.49 becomes 12.
-            If InStr(1, dResult, ".") > 0 Then
+            If InStr(1, CStr(dResult), ".") > 0 Then
                 dResult = twoDigit_decimalNumber(dResult)
                 dResult = Int(dResult + 0.5)
             End If

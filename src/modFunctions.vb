@@ -442,10 +442,10 @@ jump10:
                     If dataentered = True Then
                         'UPDATE 2.0 - 'aw'
                         If InStr(1, msfg1.TextMatrix(rowsel, 17), "+") > 0 Then
-                            msglog("Old Value = " & msfg1.TextMatrix(rowsel, 17) & "  New Value = " & msfg1.TextMatrix(rowsel, 17) & "+" & Str$(frmArrayIndex) & "  rowsel = " & rowsel & Chr$(9) & frmmain.MSFGsw(frmArrayIndex).TextMatrix(1, 1) & "  gotosubwindow", False, True)
+                            msglog("Old Value = " & msfg1.TextMatrix(rowsel, 17) & "  New Value = " & msfg1.TextMatrix(rowsel, 17) & "+" & Str$(frmArrayIndex) & "  rowsel = " & rowsel & Chr(9) & frmmain.MSFGsw(frmArrayIndex).TextMatrix(1, 1) & "  gotosubwindow", False, True)
                             Dim RecordNotFound As String
                             RecordNotFound = "frmArrayIndex Already Present"
-                            SpecialErrorMsgLog(RecordNotFound, "gotosubwindow4", "Old Value = " & msfg1.TextMatrix(rowsel, 17) & "  New Value = " & msfg1.TextMatrix(rowsel, 17) & "+" & Str$(frmArrayIndex) & "  rowsel = " & rowsel & Chr$(9) & frmmain.MSFGsw(frmArrayIndex).TextMatrix(1, 1) & ", Ais_export= " & Ais_export & ", ExportSWtoExcel= " & ExportSWtoExcel & ", frm26_import_clk_avoid= " & frm26_import_clk_avoid & ", proc_stack= " & prev_proc_stack & "  gotosubwindow", msfg1, True, False, False, False, -1)
+                            SpecialErrorMsgLog(RecordNotFound, "gotosubwindow4", "Old Value = " & msfg1.TextMatrix(rowsel, 17) & "  New Value = " & msfg1.TextMatrix(rowsel, 17) & "+" & Str$(frmArrayIndex) & "  rowsel = " & rowsel & Chr(9) & frmmain.MSFGsw(frmArrayIndex).TextMatrix(1, 1) & ", Ais_export= " & Ais_export & ", ExportSWtoExcel= " & ExportSWtoExcel & ", frm26_import_clk_avoid= " & frm26_import_clk_avoid & ", proc_stack= " & prev_proc_stack & "  gotosubwindow", msfg1, True, False, False, False, -1)
                         Else
                             ' The link is written only if data was entered in the window. Str$
                             ' puts a leading space before a positive number, so "NAME" with index
