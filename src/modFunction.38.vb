@@ -273,7 +273,7 @@ L0:
         End If
         On Error GoTo L1
         If importall = 0 Then
-            If ChkFileForOverwrite(CommonDialog1.filename) Then
+            If Not ChkFileForOverwrite(CommonDialog1.filename) Then
                 fso = Nothing
                 Exit Function
             End If

@@ -614,18 +614,18 @@ ErrPart:
     '-------------------Start-----------------------------------
     'Purpose       : Starts the price calculator of the Price folder for the task in PriceCalExe
     '------------------End------------------------------------
-    Public Sub RunPriceCalculator(ByVal ShowProprietorship As Boolean, ByVal SubuserLocationChange As Boolean)
+    Public Function RunPriceCalculator(ByVal ShowProprietorship As Boolean, ByVal SubuserLocationChange As Boolean) As Integer
         On Error GoTo ErrPart
         Dim cmdline As String
         cmdline = "#TASK$" & PriceCalExe & "|#PROPRIETORSHIP$" & IIf(ShowProprietorship, "YES", "NO") & "|#LOCATIONCHANGE$" & IIf(SubuserLocationChange, "YES", "NO") & _
                   "|#PRODUCT$" & IIf(GST_Software = 1, "GST", "SARAL") & "|#DATAPATH$" & data_folder_path & "|#MISCPATH$" & CurUserAPPpath & "|"
-        CheckAndShell(curdir1 & "\Price\PriceCalculator.exe", cmdline, False, AppWinStyle.NormalFocus, -1, "")
+        RunPriceCalculator = CInt(CheckAndShell(curdir1 & "\Price\PriceCalculator.exe", cmdline, False, AppWinStyle.NormalFocus, -1, ""))
         PriceCalExe = 0
-        Exit Sub
+        Exit Function
 ErrPart:
         PriceCalExe = 0
         msglog(Err.Description & Space(10) & "RunPriceCalculator", False, True)
-    End Sub
+    End Function
 
     '-------------------Start-----------------------------------
     'Purpose       : Opens the help: STHelpCmdln as it is, else the bookmark in the help file

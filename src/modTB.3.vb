@@ -619,15 +619,15 @@ ErrHandler:
     'Purpose       : Opens the sub-window of the main-grid row with index SWIndex (its last input
     '                column), as its menu item does
     '------------------End------------------------------------
-    Public Sub menu_sw_save(ByVal SWIndex As String, Optional ByRef frm As Object = Nothing, Optional ByVal b1 As Boolean = False, Optional ByVal b2 As Boolean = False)
+    Public Function menu_sw_save(ByVal SWIndex As String, Optional ByRef frm As Object = Nothing, Optional ByVal b1 As Boolean = False, Optional ByVal b2 As Boolean = False) As Boolean
         On Error GoTo ErrHandler
         Dim r As Integer
         Dim cols As List(Of Integer)
-        If Trim(SWIndex) = "" Then Exit Sub
+        If Trim(SWIndex) = "" Then Exit Function
         r = searchforindex(frmmain.msfg1, Trim(SWIndex), 0, 1)
         If r <= 0 Then
             msglog("Index " & SWIndex & " not found" & Space(10) & "menu_sw_save", False, True)
-            Exit Sub
+            Exit Function
         End If
         cols = InputCols(frmmain.msfg1, r)
         rowsel = r
@@ -637,10 +637,11 @@ ErrHandler:
         frmmain.msfg1.Row = rowsel
         frmmain.msfg1.Col = colsel
         gotosubwindow(frmmain.msfg1)
-        Exit Sub
+        menu_sw_save = True
+        Exit Function
 ErrHandler:
         msglog(Err.Description & Space(10) & "menu_sw_save", False, True)
-    End Sub
+    End Function
 
     '-------------------Start-----------------------------------
     'Purpose       : Moves a progress bar on by StepValue, back to the start once full, and shows
