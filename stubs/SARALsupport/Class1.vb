@@ -36,14 +36,26 @@ Namespace SARALsupport
 
         ''' <summary>
         ''' Recalculates the row's own formulas (column 13, output columns in column 12) with the
-        ''' program's formula engine. Going on along formulaflow (column 21) to the rows that
-        ''' depend on this one is not done: how the library walked that flow can't be read from
-        ''' the program.
+        ''' program's formula engine, then each row its formula flow (column 21, "@index" items)
+        ''' names, once each, stopping at Flowstopindex / Flowstoprow.
         ''' </summary>
         Public Sub processformula(ByVal msfg1 As Object, ByVal row As Integer, Optional ByVal only_cur_row_process As Boolean = False, Optional ByVal AvoidShowRowsProcess As Boolean = False, Optional ByVal ForInterITR3cd As Boolean = False, Optional ByVal ForHiderowPF As Boolean = False, Optional ByVal SecondHideReqd As Boolean = False, Optional ByVal seventhindexavoided As Boolean = False, Optional ByVal Flowstopindex As String = "", Optional ByVal Flowstoprow As Integer = 0)
-            If Trim(msfg1.TextMatrix(row, 13)) = "" OrElse Trim(msfg1.TextMatrix(row, 12)) = "" Then Exit Sub
-            host.set_frow_Insaral(row)
-            host.process_all_formula_Insaral(msfg1, "%G%", ForInterITR3cd)
+            FormulaFlow(msfg1, row, only_cur_row_process, ForInterITR3cd, Flowstopindex, Flowstoprow, New Collections.Generic.HashSet(Of Integer))
+        End Sub
+
+        Private Sub FormulaFlow(ByVal msfg1 As Object, ByVal row As Integer, ByVal onlyThisRow As Boolean, ByVal ForInterITR3cd As Boolean, ByVal Flowstopindex As String, ByVal Flowstoprow As Integer, ByVal done As Collections.Generic.HashSet(Of Integer))
+            If row <= 0 OrElse Not done.Add(row) Then Exit Sub
+            If Trim(msfg1.TextMatrix(row, 13)) <> "" AndAlso Trim(msfg1.TextMatrix(row, 12)) <> "" Then
+                host.set_frow_Insaral(row)
+                host.process_all_formula_Insaral(msfg1, "%G%", ForInterITR3cd)
+            End If
+            If onlyThisRow OrElse (Flowstoprow > 0 AndAlso row = Flowstoprow) Then Exit Sub
+            For Each item As String In Split(CStr(msfg1.TextMatrix(row, 21)), "@")
+                item = Trim(item)
+                If item = "" OrElse item = "-" Then Continue For
+                If Flowstopindex <> "" AndAlso item = Flowstopindex Then Exit Sub
+                FormulaFlow(msfg1, host.searchforindex_Insaral(msfg1, item, 0, 0), False, ForInterITR3cd, Flowstopindex, Flowstoprow, done)
+            Next
         End Sub
 
         ''' <summary>Sub-window recalculation: its layout can't be read from the program; nothing is done.</summary>
