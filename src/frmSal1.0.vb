@@ -272,7 +272,7 @@ errhandle:
     Public Sub mnuExportFormat_1011B_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuExportFormat_1011B.Click
         On Error GoTo errhandle
         '1011b 5.0.4
-        ModFunction2.ExportSubWindowFormatToExcel(Me, msfg1, txtinput, lstsalaryitems, CommonDialog1Save, Me.PBExportDesign, ModFilter.GetCurrentSubwindowName(frmmain.msfg1, frmmain.rowselmain))
+        ModFunction2.ExportSubWindowFormatToExcel(Me, msfg1, txtinput, lstsalaryitems, CommonDialog1Save, Me.PBExportDesign, ModFilter.GetCurrentSubwindowName(frmmain.msfg1, rowselmain), False)
         Exit Sub
 errhandle:
         Dim strName As String = Err.Description & Space(10) & "mnuExportFormat_1011B_Click"
@@ -283,7 +283,7 @@ errhandle:
 
         ' The trailing True exports the rows with the layout. The format-only handlers omit that
         ' argument.
-        ModFunction2.ExportSubWindowFormatToExcel(Me, msfg1, txtinput, lstsalaryitems, CommonDialog1Save, PBExportDesign, ModFilter.GetCurrentSubwindowName(frmmain.msfg1, frmmain.rowselmain), True)
+        ModFunction2.ExportSubWindowFormatToExcel(Me, msfg1, txtinput, lstsalaryitems, CommonDialog1Save, PBExportDesign, ModFilter.GetCurrentSubwindowName(frmmain.msfg1, rowselmain), True)
 
         Exit Sub
 errhandle:
@@ -294,7 +294,7 @@ errhandle:
     Public Sub mnuExportWithoutData_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuExportWithoutData.Click
         On Error GoTo errhandle
 
-        ModFunction2.ExportSubWindowFormatToExcel(Me, msfg1, txtinput, lstsalaryitems, CommonDialog1Save, Me.PBExportDesign, ModFilter.GetCurrentSubwindowName(frmmain.msfg1, frmmain.rowselmain))
+        ModFunction2.ExportSubWindowFormatToExcel(Me, msfg1, txtinput, lstsalaryitems, CommonDialog1Save, Me.PBExportDesign, ModFilter.GetCurrentSubwindowName(frmmain.msfg1, rowselmain), False)
 
 
         Exit Sub

@@ -259,7 +259,7 @@ Partial Friend Class frmSal1
         ' Nothing is recorded while an undo is being replayed, or while the input box is still
         ' showing.
         If UndoEventInProgress = 0 And txtinput.Visible = False Then
-            AddToUndoGrid(msfg1.FindForm, msfg1, UndoEvent_RowSel, UndoEvent_ColSel, OldValue_forUndoSave, NewValue_forUndoSave, "TEXTCHANGE")
+            AddToUndoGrid(msfg1.FindForm, msfg1, UndoEvent_RowSel, UndoEvent_ColSel, OldValue_forUndoSave, NewValue_forUndoSave, "TEXTCHANGE", True)
         End If
         'hack to add and remove blank row in case control is in column 1
         If colsel = 1 And Trim(msfg1.TextMatrix(rowsel, 11)) <> "1" Then

@@ -40,7 +40,7 @@ err_Renamed:
         is_print_ok_back = True
         sPicMinimizeVariables = ""
         sPicMaximizeVariables = ""
-        Match_SubTableName_FrmArrayIndex((msfg1))
+        Match_SubTableName_FrmArrayIndex((msfg1), False)
 		
 		' Exiting a Tally import closes the window without validating or saving, and returns True.
 		If (IsTallyImport = 1 Or IsTallyImport = 2 Or IsTallyImport = 3) And FromExit = 1 Then

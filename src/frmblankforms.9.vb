@@ -204,7 +204,7 @@ L0:
                 ' overwritten.
                 If UCase(Trim(txtDOB.Text)) = UCase(Trim(txtDOB.Tag)) Then
                     MIs_DATA_CA_ERP_INI = "AY"
-                    If Trim(getArgColVal(MIs_DATA_CA_ERP_INI, argumentStr_ITRv)) <> "" Then txtDOB.Text = get_set_MIS_Data(txt_PAN.Text, getArgColVal("AY", argumentStr_ITRv))
+                    If Trim(getArgColVal(MIs_DATA_CA_ERP_INI, argumentStr_ITRv)) <> "" Then txtDOB.Text = get_set_MIS_Data(txt_PAN.Text, getArgColVal("AY", argumentStr_ITRv), False)
                 End If
                 txtPAN_LostFocus_event = True
             Else

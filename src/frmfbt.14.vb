@@ -147,7 +147,7 @@ L0:
 		If UnRegister = True Then
             If GST_Software <> 1 Then
                 If CommonObj.DemoExtentSavingLimit_fromDll > 0 Then
-                    If demoExtentCheck("PRINT") = False Then
+                    If demoExtentCheck("PRINT", False) = False Then
                         Exit Sub
                     End If
                 Else

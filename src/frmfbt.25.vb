@@ -180,7 +180,7 @@ err_Renamed:
             ElseIf GST_Software = Software.Excel And InStr(1, remove_imported_sw_identity(msfg.TextMatrix(0, 20)), "±E±", CompareMethod.Text) > 0 Then
                 caption = Trim(midstr("MIDSTR(" & remove_imported_sw_identity(msfg.TextMatrix(0, 20)) & ",,±E±,,±E±,,0"))
             End If
-            caption = findall_and_replace(caption, "/\:?*""<>|")  'these characters cause problems in naming a sheet
+            caption = findall_and_replace(caption, "/\:?*""<>|", "")  'these characters cause problems in naming a sheet
             xlsheet.Name = caption
 
             ExpandAllShrinkedRowsCols(msfg)

@@ -26,7 +26,7 @@ Partial Friend Class frmfbt
             Call SalGrid_to_ArrayGrid(msfg1, frmmain.MSFGsw(frmArrayIndex))
             msfg1.Redraw = a4
         End With
-        Call process_save(frmmain.CommonDialog1Save, frmmain.msfg1)
+        Call process_save(frmmain.CommonDialog1Save, frmmain.msfg1, False)
         If Trim(curfile) <> "" Then
             ' special_sw_name is tested before GST_Software, so it decides the title even when GST
             ' mode is on.
@@ -184,7 +184,7 @@ err_Renamed:
     End Sub
     Private Sub msfg1_MouseUpEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseUpEvent) Handles msfg1.MouseUpEvent
         On Error GoTo err_Renamed
-        Call grid_mouseup_event(msfg1, eventArgs.button, eventArgs.Shift, eventArgs.x, eventArgs.y)
+        Call grid_mouseup_event(msfg1, eventArgs.button, eventArgs.Shift, eventArgs.x, eventArgs.y, 4)
 
         Exit Sub
 err_Renamed:
@@ -192,7 +192,7 @@ err_Renamed:
     End Sub
     Private Sub msfg_fbt_MouseUpEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseUpEvent) Handles msfg_fbt.MouseUpEvent
         On Error GoTo err_Renamed
-        Call grid_mouseup_event(msfg_fbt, eventArgs.button, eventArgs.Shift, eventArgs.x, eventArgs.y)
+        Call grid_mouseup_event(msfg_fbt, eventArgs.button, eventArgs.Shift, eventArgs.x, eventArgs.y, 4)
 
         Exit Sub
 err_Renamed:

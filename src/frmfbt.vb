@@ -1,11 +1,11 @@
 Option Strict Off
 Option Explicit On
 
-Imports Interop.SARALsupport
+Imports SARALsupport
 Imports Microsoft.Win32
 Imports VB = Microsoft.VisualBasic
 Imports ErpEncDec = CAERP.ERPENCDEC
-Imports Interop.wingridCAERPV1
+Imports wingridCAERPV1
 Imports System.Runtime.InteropServices
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _

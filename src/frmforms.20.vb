@@ -144,6 +144,7 @@ ERR_Renamed:
         On Error GoTo ERR_Renamed
         Dim c As String
         Dim tempfile As String
+        Dim ChildufnEN As String
         tempfile = ""
         Call show_createnewfilemsg(filetype, tempfile)
         ' An empty name means no target file was chosen.

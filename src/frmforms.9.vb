@@ -376,7 +376,7 @@ sumheight_EH:
                         ' ask again.
                         ForRectifiedReturn = 0
                     End If
-                    Call process_save(frmmain.CommonDialog1Save, frmmain.msfg1)
+                    Call process_save(frmmain.CommonDialog1Save, frmmain.msfg1, False)
                     ' Once saved, the return no longer counts as loaded from an original, so the
                     ' separate-copy branch above runs only once.
                     If (frmmain.msfg1.get_TextMatrix(2, 3) = "Revised" Or frmmain.msfg1.get_TextMatrix(2, 3) = "Updated Return") And Old_Is_Original Then

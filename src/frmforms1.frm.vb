@@ -9,7 +9,7 @@ Partial Friend Class frmforms
 
     Private Sub msfgxmlerr_KeyPressEvent(ByVal eventSender As Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyPressEvent) Handles msfgxmlerr.KeyPressEvent
         On Error GoTo ErrHandler
-        frmforms.FormKeyPressEvent(eventArgs.keyAscii)
+        Me.FormKeyPressEvent(eventArgs.keyAscii)
         Exit Sub
 ErrHandler:
         Dim errmsg As String = Err.Description & Space(10) + "msfgxmlerr_KeyPressEvent"
@@ -22,7 +22,7 @@ ErrHandler:
     ''' </summary>
     Private Sub msfgxmlerr_KeyUpEvent(ByVal eventSender As Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyUpEvent) Handles msfgxmlerr.KeyUpEvent
         On Error GoTo ErrHandler
-        frmforms.FormKeyUpEvent(eventArgs.keyCode, eventArgs.shift)
+        Me.FormKeyUpEvent(eventArgs.keyCode, eventArgs.shift)
 
         If eventArgs.keyCode = 0 Then Exit Sub
         Exit Sub
