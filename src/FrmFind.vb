@@ -168,6 +168,15 @@ frmfind_form_load_manual_eh:
         msglog(Err.Description & Space(10) & "frmfind_form_load_manual", False, True)
     End Sub
 
+    ' The search options as last left (saved by frmfindqueryunload): direction, match case and
+    ' entire cell.
+    Private Sub InitFrmfind(ByVal chkMatch As CheckBox, ByVal chkCell As CheckBox, ByVal cmbSearch As ComboBox)
+        Dim i As Integer = CInt(Val(GetSetting("TelvaNix", "Find", "cmbSearch", "0")))
+        If i >= 0 And i < cmbSearch.Items.Count Then cmbSearch.SelectedIndex = i
+        chkMatch.CheckState = CInt(Val(GetSetting("TelvaNix", "Find", "MatchCase", "0")))
+        chkCell.CheckState = CInt(Val(GetSetting("TelvaNix", "Find", "EntireCell", "0")))
+    End Sub
+
     Private Sub cmbSearch_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cmbSearch.MouseWheel
 
         Try

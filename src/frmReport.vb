@@ -143,8 +143,8 @@ EventExitSub:
                     End If
                 End With
 
-                Call generate_forms(filename, pbar_frm1(0), PrintFormat:=0,
-                                    VerifyConnectivity:=1, LoadPartAForDTaasUpload:=False, Specialxmlflag:=0, ServicesSelected:=-1, xmlforAny26QBSchedule:=False)
+                Call generate_forms(filename, pbar_frm1(0), dosprn:=0,
+                                    form1flag:=1, bol_clr:=False, Specialxmlflag:=0, ServicesSelected:=-1)
             Else
                 Call generate_forms(filename, pbar_frm1(0), 2, 1, False, 0, -1, advrecreate, AssNamPAN)
             End If
@@ -163,16 +163,16 @@ EventExitSub:
                 ' Non-XML output uses only half of the panel's height.
                 Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(fraform1.Height) / 2)
                 If forms_medium = "XLS" Then
-                    Call generate_forms(filename, pbar_frm1(0), PrintFormat:=3, VerifyConnectivity:=0, LoadPartAForDTaasUpload:=False, Specialxmlflag:=0, ServicesSelected:=-1, xmlforAny26QBSchedule:=False)
+                    Call generate_forms(filename, pbar_frm1(0), dosprn:=3, form1flag:=0, bol_clr:=False, Specialxmlflag:=0, ServicesSelected:=-1)
                 Else
-                    Call generate_forms(filename, pbar_frm1(0), PrintFormat:=0, VerifyConnectivity:=0, LoadPartAForDTaasUpload:=False, Specialxmlflag:=0, ServicesSelected:=-1, xmlforAny26QBSchedule:=False)
+                    Call generate_forms(filename, pbar_frm1(0), dosprn:=0, form1flag:=0, bol_clr:=False, Specialxmlflag:=0, ServicesSelected:=-1)
                 End If
             Else
                 ' The previous Redraw state is saved so it can be put back after the grid is
                 ' filled.
                 scrnvw = frmmain.msfgxml.Redraw
                 frmmain.msfgxml.Redraw = False
-                Call generate_forms(filename, pbar_frm1(0), 2, 0, False, Specialxmlflag, ServicesSelected, xmlforAny26QBSchedule:=False, ImprtMultShtArryMthd:=ImprtMultShtArryMthd, json:=json) ' xmlforAny26QBSchedule set False for xml population
+                Call generate_forms(filename, pbar_frm1(0), 2, 0, False, Specialxmlflag, ServicesSelected, ImprtMultShtArryMthd:=ImprtMultShtArryMthd, json:=json)
                 frmmain.msfgxml.Redraw = scrnvw
             End If
 

@@ -476,11 +476,29 @@ err1:
     Public Function FormComponents() As System.ComponentModel.ComponentCollection
         FormComponents = components.Components
     End Function
+    ' 1 when the program runs with administrator rights, otherwise 0 (the shell's IsUserAnAdmin).
+    Private Function IsUserAnAdmin() As Integer
+        Try
+            Return IIf(New System.Security.Principal.WindowsPrincipal(System.Security.Principal.WindowsIdentity.GetCurrent()).IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator), 1, 0)
+        Catch ex As Exception
+            Return 0
+        End Try
+    End Function
+
+    ' The user's regional format (its language name) must be one the program reads dates and
+    ' amounts in (GC_RegionalSettingsAllowList). Any other starts the regional-settings repair,
+    ' which ends the program; one of GC_RegionalSettingsChangeList only shows how to change it.
+    ' A format that cannot be read is left alone.
+    Private Sub RegionalSettings_check(ByRef frm As Form)
+        Dim lang As String = Trim(getRegionalSettingsString(False))
+        If lang = "" Then Exit Sub
+        If InStr(1, "," & GC_RegionalSettingsAllowList & ",", "," & lang & ",", CompareMethod.Text) > 0 Then Exit Sub
+        saral_repair(Regional_set_repair, frm, "Regional Settings error (Language-" & lang & ")", "SHOW", False, False, InStr(1, "," & GC_RegionalSettingsChangeList & ",", "," & lang & ",", CompareMethod.Text) > 0)
+    End Sub
+
     Private Sub frmsplash_Part2_load()
         Dim cnt As Byte
         Dim ssTmpName(25) As String
-        Dim g As System.Drawing.Graphics
-        Dim dc As IntPtr
         On Error GoTo err2
         ' This overrides the line above, so up to the next "On Error GoTo err2" failures are
         ' skipped and Err.Number is tested by hand.
@@ -601,17 +619,9 @@ err1:
             Me.Close()
             Exit Sub
         End If
-        g = System.Drawing.Graphics.FromHwnd(IntPtr.Zero)
-        Try
-            dc = g.GetHdc()
-            ' Index 12 is BITSPIXEL. More than 8 bits per pixel selects the fuller palette, and 8
-            ' or fewer selects flatter colours.
-            currentcolorbit = GetDeviceCaps(dc, 12)
-        Finally
-            If g IsNot Nothing Then
-                CType(g, IDisposable).Dispose()
-            End If
-        End Try
+        ' The screen's bits per pixel. More than 8 selects the fuller palette, and 8 or fewer
+        ' selects flatter colours.
+        currentcolorbit = Screen.PrimaryScreen.BitsPerPixel
         If currentcolorbit > 8 Then
             subwindowcreatdedindication = 15466495
             If GST_Software = 1 Then subwindowcreatdedindication = 15794175

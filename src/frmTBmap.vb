@@ -1034,6 +1034,49 @@ ErrHand:
 		msglog(strRefTable, False, True)
 	End Sub
 	
+    ''' <summary>
+    ''' Loads the map tree from the form's model table (ref_table_name, in the year's Others database):
+    ''' one row a record in the table's order, one column a field, each value read back through
+    ''' Encrypt as subformdetails reads the tree columns. Its first two records are the heading row and
+    ''' the layout row, the column numbers the map reads from row 1. The table is read into MsfgTemp,
+    ''' then goes whole to MsfgMain and, with PnL, the income and expense heads (nature in column
+    ''' (1,15) I or E) below the same two rows to MsfgPL.
+    ''' </summary>
+    Private Sub loadList(ByRef MsfgMain As AxwingridCAERPV1.Axwingrid, ByRef MsfgPL As AxwingridCAERPV1.Axwingrid, ByRef MsfgTemp As AxwingridCAERPV1.Axwingrid, ByVal PnL As Boolean)
+        On Error GoTo ErrHand
+        Dim rs As New ADODB.Recordset
+        Dim r, c, natureCol As Integer
+        rs.Open("select * from [" & ref_table_name & "]", ConOtherAY, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
+        MsfgTemp.Rows = 0
+        MsfgTemp.Cols = rs.Fields.Count
+        Do While Not rs.EOF
+            MsfgTemp.Rows = MsfgTemp.Rows + 1
+            For c = 0 To rs.Fields.Count - 1
+                If Not IsDBNull(rs.Fields(c).Value) Then MsfgTemp.set_TextMatrix(MsfgTemp.Rows - 1, c, Encrypt(rs.Fields(c).Value))
+            Next
+            rs.MoveNext()
+        Loop
+        rs.Close()
+        GridToGrid(MsfgTemp, MsfgMain, 0, False)
+        If PnL And MsfgTemp.Rows > 2 Then
+            natureCol = CInt(Val(MsfgTemp.get_TextMatrix(1, 15)))
+            MsfgPL.Rows = 0
+            MsfgPL.Cols = MsfgTemp.Cols
+            For r = 0 To MsfgTemp.Rows - 1
+                If r < 2 Or InStr(1, ",I,E,", "," & UCase(Trim(MsfgTemp.get_TextMatrix(r, natureCol))) & ",") > 0 Then
+                    MsfgPL.Rows = MsfgPL.Rows + 1
+                    For c = 0 To MsfgTemp.Cols - 1
+                        MsfgPL.set_TextMatrix(MsfgPL.Rows - 1, c, MsfgTemp.get_TextMatrix(r, c))
+                    Next
+                End If
+            Next
+        End If
+        Exit Sub
+ErrHand:
+        msglog(Err.Description & Space(10) & "loadList_frmTBMap", False, True)
+        close_recordsetcommon(rs, 0, 0, False)
+    End Sub
+
 	Public Sub FormKeyDownEvent(ByRef KeyCode As Integer, ByRef Shift As Integer)
 		On Error GoTo ErrHand
 		' Ctrl+Tab and Ctrl+Shift+Tab (key 9) are swallowed.

@@ -297,6 +297,13 @@ proc_err:
             msglog(Err.Description & Space(10) & "get_GridInit_Insaral")
         End Try
     End Function
+    ' A formula result the support library reports is put in the log (file 254): the index and
+    ' column it is for, the formula, its evaluated and replaced forms, the result and the
+    ' procedure, with the test row when there is one.
+    Private Sub WriteResultToGrid(ByRef ReportResult As Boolean, ByRef SetResultGrid As Boolean, ByVal IndexStr As String, ByVal colnum As String, ByVal FormulaStr As String, ByVal EvalStr As String, ByVal RplcStr As String, ByVal resultstr As String, ByRef ProcedureStr As String, ByRef TestGrdRowNum As Integer)
+        If Not ReportResult And Not SetResultGrid Then Exit Sub
+        msglog("Formula result: index=" & IndexStr & ", col=" & colnum & ", formula=" & FormulaStr & ", eval=" & EvalStr & ", replaced=" & RplcStr & ", result=" & resultstr & ", proc=" & ProcedureStr & IIf(TestGrdRowNum >= 0, ", testrow=" & TestGrdRowNum, ""), False, False)
+    End Sub
     Public Sub WriteResultToGrid_Insaral(Optional ByRef ReportResult As Boolean = False, Optional ByRef SetResultGrid As Boolean = False, Optional ByVal IndexStr As String = "", Optional ByVal colnum As String = "", Optional ByVal FormulaStr As String = "", Optional ByVal EvalStr As String = "", Optional ByVal RplcStr As String = "", Optional ByVal resultstr As String = "", Optional ByRef ProcedureStr As String = "", Optional ByRef TestGrdRowNum As Integer = -1)
         On Error GoTo proc_err
         Call WriteResultToGrid(ReportResult, SetResultGrid, IndexStr, colnum, FormulaStr, EvalStr, RplcStr, resultstr, ProcedureStr, TestGrdRowNum)
@@ -1721,6 +1728,11 @@ proc_err:
             msglog(Err.Description & Space(10) & "get_MSFGFRM1")
         End Try
     End Function
+    ' The indexes an edit in the support library's edit window has changed ("%%F%%ED%%" marks
+    ' them) are recalculated, as CALL_processIndexes does for the program's own edits.
+    Private Sub CALL_ED_processIndexes(ByVal strProcessIndexes As String, ByRef msfg As AxwingridCAERPV1.Axwingrid)
+        CALL_processIndexes(Replace(strProcessIndexes, "ED%%", "", , , CompareMethod.Text), msfg, False)
+    End Sub
     Public Sub CALL_ED_processIndexes_Insaral(ByVal strProcessIndexes As String, ByRef msfg As AxwingridCAERPV1.Axwingrid)
         Try
             Call CALL_ED_processIndexes(strProcessIndexes, msfg)

@@ -939,7 +939,7 @@ Err_Renamed:
         For i = 0 To msfg1.Rows - 1
             ' Rows whose column-1 path ends in the data file extension count as files. Every other
             ' row counts as a folder.
-            If UCase(Right(msfg1.get_TextMatrix(i, 1), Len(File_Extnsn) + 1)) = "." & UCase(File_Extnsn) Then
+            If UCase(VB.Right(msfg1.get_TextMatrix(i, 1), Len(File_Extnsn) + 1)) = "." & UCase(File_Extnsn) Then
                 filecount = filecount + 1
             Else
                 foldercount = foldercount + 1

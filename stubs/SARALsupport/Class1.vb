@@ -323,6 +323,10 @@ Namespace SARALsupport
         Public Function GetCurCopyChar_fromDll() As String
             Return ""
         End Function
+        Public Function return_CompKey_fromDll(ByVal p1 As Object, ByVal p2 As Object, ByVal p3 As Object, ByVal n1 As Integer, ByVal p4 As Object, ByVal SerialNo As Object, ByVal n2 As Integer, ByRef RegType As String) As String
+            RegType = ""
+            Return ""
+        End Function
         Public Function GetInvDwnld_Compkey_fromDll(ByVal folderPath As String, ByVal ayBegin As String, ByRef onlineind As String, ByRef ay As String) As String
             Return ""
         End Function
