@@ -255,7 +255,7 @@ Partial Module modFunction2
 		
 		' The bytegrid columns are: 0 the object number, 1 the content stream text, 2 the font,
 		' and 3 the size.
-		frmmain.Controls("bytegrid").cols = 4
+		CObj(frmmain.Controls("bytegrid")).cols = 4
 		
 		
 		For i = 0 To MDIItax.MSFGforms.Rows - 1
@@ -430,7 +430,7 @@ Partial Module modFunction2
                         ' The bytegrid holds one row per object number. Fields sharing an object
                         ' append to its stream, and the Tf line is repeated only when the font or
                         ' size differs from the one last recorded for that row.
-                        If frmmain.Controls("bytegrid").rows = 0 Then
+                        If CObj(frmmain.Controls("bytegrid")).rows = 0 Then
                             temp_pdf_grid.Rows = temp_pdf_grid.Rows + 1
                             
                             temp_pdf_grid.set_TextMatrix(temp_pdf_grid.Rows - 1, 0, obj_array(m_val))
@@ -440,13 +440,13 @@ Partial Module modFunction2
                             
                         Else
                             
-                            For pdfrowcount = 0 To frmmain.Controls("bytegrid").rows - 1
+                            For pdfrowcount = 0 To CObj(frmmain.Controls("bytegrid")).rows - 1
                                 
-                                If Trim(frmmain.Controls("bytegrid").get_TextMatrix(pdfrowcount, 0)) = Trim(obj_array(m_val)) Then
+                                If Trim(CObj(frmmain.Controls("bytegrid")).get_TextMatrix(pdfrowcount, 0)) = Trim(obj_array(m_val)) Then
                                     If (temp_pdf_grid.get_TextMatrix(pdfrowcount, 2) <> str_font) Or (temp_pdf_grid.get_TextMatrix(pdfrowcount, 3) <> str_fsize) Then
                                         temp_pdf_grid.set_TextMatrix(pdfrowcount, 1, temp_pdf_grid.get_TextMatrix(pdfrowcount, 1) & strone_temp_4 & strone_temp_3)
-                                        frmmain.Controls("bytegrid").set_TextMatrix(pdfrowcount, 2, str_font)
-                                        frmmain.Controls("bytegrid").set_TextMatrix(pdfrowcount, 3, str_fsize)
+                                        CObj(frmmain.Controls("bytegrid")).set_TextMatrix(pdfrowcount, 2, str_font)
+                                        CObj(frmmain.Controls("bytegrid")).set_TextMatrix(pdfrowcount, 3, str_fsize)
                                         
                                     Else
                                         temp_pdf_grid.set_TextMatrix(pdfrowcount, 1, temp_pdf_grid.get_TextMatrix(pdfrowcount, 1) & strone_temp_3)
@@ -456,7 +456,7 @@ Partial Module modFunction2
                                 Else
                                     ' A new row is added only after every existing row has been
                                     ' checked without a match.
-                                    If pdfrowcount = frmmain.Controls("bytegrid").rows - 1 Then
+                                    If pdfrowcount = CObj(frmmain.Controls("bytegrid")).rows - 1 Then
                                         temp_pdf_grid.Rows = temp_pdf_grid.Rows + 1
                                         
                                         temp_pdf_grid.set_TextMatrix(temp_pdf_grid.Rows - 1, 0, obj_array(m_val))
@@ -514,7 +514,7 @@ Partial Module modFunction2
 					temp_crosspage = UBound(temp_1)
 					del_pdfrow = del_pdfrow & VB6.Format(temp_crosspage + 1, "0000000000") & " 00000 n" & vbLf
 					
-					Onetimetext = frmmain.Controls("bytegrid").get_TextMatrix(myrow, 1)
+					Onetimetext = CObj(frmmain.Controls("bytegrid")).get_TextMatrix(myrow, 1)
 					' This drops the final character, which is the vbLf that ends the last Tj
 					' line.
 					Onetimetext = Mid(Onetimetext, 1, Len(Onetimetext) - 1)

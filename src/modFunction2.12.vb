@@ -363,10 +363,10 @@ Partial Module modFunction2
                     If InStr(1, tmp_res, "4") > 0 Then Msfg_reportmorcols.TextMatrix(row_Reportgrid, 3) = ""
                     If InStr(1, tmp_res, "5") > 0 Then Msfg_reportmorcols.TextMatrix(row_Reportgrid, 4) = ""
                     If ncols > 5 Then
-                        If InStr(1, tmp_res, pos_col_no(6)) > 0 Then Msfg_reportmorcols.TextMatrix(row_Reportgrid, 5) = ""
+                        If InStr(1, tmp_res, CStr(pos_col_no(6))) > 0 Then Msfg_reportmorcols.TextMatrix(row_Reportgrid, 5) = ""
                     End If
                     If ncols > 6 Then
-                        If InStr(1, tmp_res, pos_col_no(7)) > 0 Then Msfg_reportmorcols.TextMatrix(row_Reportgrid, 6) = ""
+                        If InStr(1, tmp_res, CStr(pos_col_no(7))) > 0 Then Msfg_reportmorcols.TextMatrix(row_Reportgrid, 6) = ""
                     End If
                     Msfg_reportmorcols.TextMatrix(row_Reportgrid, 11) = mstr_col4
                     Msfg_reportmorcols.TextMatrix(row_Reportgrid, 30) = Trim(msfg1.TextMatrix(tmp_code, 19))

@@ -190,11 +190,11 @@ Partial Module modFunction2
                         If IsNumeric(nums(col)) And IsNumeric(nums(col + 1)) Then
                             If Math.Abs(val_clear_coma(nums(col))) = Math.Abs(val_clear_coma(nums(col + 1))) Then
                                 nums(col) = ""
-                                If InStr(1, s_no, col) > 0 Then
-                                    If InStr(InStr(1, s_no, col), s_no, ",") > 0 Then
-                                        s_no = Mid(s_no, 1, InStr(1, s_no, col) - Len(CStr(col))) & Mid(s_no, InStr(InStr(1, s_no, col), s_no, ","))
+                                If InStr(1, s_no, CStr(col)) > 0 Then
+                                    If InStr(InStr(1, s_no, CStr(col)), s_no, ",") > 0 Then
+                                        s_no = Mid(s_no, 1, InStr(1, s_no, CStr(col)) - Len(CStr(col))) & Mid(s_no, InStr(InStr(1, s_no, CStr(col)), s_no, ","))
                                     Else
-                                        s_no = Mid(s_no, 1, InStr(1, s_no, col) - Len(CStr(col)))
+                                        s_no = Mid(s_no, 1, InStr(1, s_no, CStr(col)) - Len(CStr(col)))
                                     End If
                                 End If
                             End If
@@ -250,7 +250,7 @@ Partial Module modFunction2
 
                     str = msfg1.TextMatrix(ic, 32)
                     For col = 2 To col_display
-                        If InStr(1, str, col) > 0 Then nums(col) = "" 'hide field for report
+                        If InStr(1, str, CStr(col)) > 0 Then nums(col) = "" 'hide field for report
                     Next
 
                     If InStr(1, msfg1.TextMatrix(ic, 20), "±D±") > 0 Then

@@ -326,12 +326,12 @@ Partial Module modFunction2
                             Msfg_reportmorcols.set_TextMatrix(rpt_morecol_grd_rw, 4, "")
                         End If
                         If error101 > 5 Then
-                            If InStr(1, ay_str, printdata(6)) > 0 Then
+                            If InStr(1, ay_str, CStr(printdata(6))) > 0 Then
                                 Msfg_reportmorcols.set_TextMatrix(rpt_morecol_grd_rw, 5, "")
                             End If
                         End If 'If error101 > 5 Then
                         If error101 > 6 Then
-                            If InStr(1, ay_str, printdata(7)) > 0 Then
+                            If InStr(1, ay_str, CStr(printdata(7))) > 0 Then
                                 Msfg_reportmorcols.set_TextMatrix(rpt_morecol_grd_rw, 6, "")
 
                             End If

@@ -160,7 +160,7 @@ Partial Module modFunction2
                 End If
             End If
             
-            ExportCurrRowToExcel(msfgMain, myrow, mysheet, row_Ctr1, col_No, "", "", pb, lstitem, grncolor, redcolor, WithValues, "", forGST, "", for_3ceb, gstr2a_inv_case)
+            ExportCurrRowToExcel(msfgMain, myrow, mysheet, row_Ctr1, col_No, pb, lstitem, grncolor, redcolor, WithValues, forGST, for_3ceb, gstr2a_inv_case)
             
             If pb.Value < pb.Maximum Then pb.Value = pb.Value + 1
         Next

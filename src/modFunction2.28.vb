@@ -128,7 +128,7 @@ Partial Module modFunction2
                         .TextMatrix(0, k) = Maingrid.TextMatrix(j, k)
                     Next k
 
-                    formatgrid(gridobj, , "SUB")
+                    formatgrid(gridobj, 0, "SUB")
                 Else
                     If .Rows > 0 Then Exit For
                 End If
@@ -160,7 +160,7 @@ Partial Module modFunction2
                 shtNM = tr_colname
             End If
             ' Strips characters that Excel rejects in sheet names.
-            shtNM = findall_and_replace(shtNM, "/\:?*""<>|")
+            shtNM = findall_and_replace(shtNM, "/\:?*""<>|", "")
             Call CheckForSheetNameConflict(xlsht, xlsht.Parent, shtNM)
             xlsht.Name = shtNM
             ExportDataEntryValuesToExcel(gridobj, xlsht, True, , False, "", -1, "", "")
@@ -179,7 +179,7 @@ Partial Module modFunction2
             If amendmentsexport Then
                 getamendmentcolnum(tr_colname, "", amendmentcategory)
                 If amendmentcategory <> "" Then
-                    If searchforcategory(gridobj, amendmentcategory) > 0 Then
+                    If searchforcategory(gridobj, amendmentcategory, 0, 0) > 0 Then
                         amendmentcategorylist = amendmentcategory
                     End If
                 End If
@@ -216,7 +216,7 @@ Partial Module modFunction2
                     ' Walks upward from the row above the category to the nearest ±X± header.
                     ' Every row index visited is appended to gstfilterstr, and the string keeps
                     ' growing across categories.
-                    For L = searchforcategory(gridobj, shtNamesplit(AddRows)) - 1 To 0 Step -1
+                    For L = searchforcategory(gridobj, shtNamesplit(AddRows), 0, 0) - 1 To 0 Step -1
                         gstfilterstr = gstfilterstr & "," & L
                         If InStr(1, gridobj.TextMatrix(L, 20), "±X±", CompareMethod.Text) > 0 Then
                             shtNM = Trim(gridobj.TextMatrix(L, 20))

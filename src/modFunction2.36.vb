@@ -272,7 +272,7 @@ Err_Renamed:
             selectfromlist(msfg1, "", CType(frm, Object).lstsalaryitems, rssublist, rowsel, colsel)
             listvar = CType(frm, Object).lstsalaryitems
         Else
-            selectfromlist(msfg1, "", frmmain.lstsalaryitems, rssalaryitems.Item(mindex), rowsel, colsel)
+            selectfromlist(msfg1, "", frmmain.lstsalaryitems, rssalaryitems(mindex), rowsel, colsel)
             listvar = frmmain.lstsalaryitems
         End If
         ' The default gap between the code and packStr is 2 spaces, used when the cell text has no
@@ -308,17 +308,17 @@ Err_Renamed:
                             Sbstr = 1
                         End If
 
-                        subformname(msfg1, rssalaryitems.Item(7), Trim(listvar.Text), txtinput, listvar, True, Sbstr, rssublist)
+                        subformname(msfg1, rssalaryitems(7), Trim(listvar.Text), txtinput, listvar, True, Sbstr, rssublist)
 
                     ElseIf WindowType = "3CD_SW" Or WindowType = "ITR_SW" Or WindowType = "FBT_SW" Or WindowType = "GST_SW" Then
                         If msfg1.CellPicture = "" Then
                             Sbstr = 1
                         End If
 
-                        subformname(msfg1, rssalaryitems.Item(7), Trim(listvar.Text), txtinput, listvar, True, Sbstr, rssublist)
+                        subformname(msfg1, rssalaryitems(7), Trim(listvar.Text), txtinput, listvar, True, Sbstr, rssublist)
 
                     Else
-                        subformname(msfg1, rssalaryitems.Item(mindex), Trim(listvar.Text), txtinput, listvar, True)
+                        subformname(msfg1, rssalaryitems(mindex), Trim(listvar.Text), txtinput, listvar, True)
                     End If
                     ' The cell is re-read after subformname has written the chosen item. The code
                     ' and its colon are kept, with the original spaces after the colon. For

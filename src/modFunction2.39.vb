@@ -150,7 +150,7 @@ errHandler:
 		res1 = ""
 		Dim rowcnt As Integer
 		If IsNewFile = 1 Then
-			modFunction.formtogrid(frmmain, frmmain.msfg1, -1, -1)
+			formtogrid(frmmain, frmmain.msfg1, -1, -1)
 			frmmain.msfg1.set_TextMatrix(5, 22, "/N " & filemodule.batchno)
 		End If
 		Avoidformloadforvarref = 1

@@ -377,7 +377,7 @@ L0:
                         VersionCon_FileSave = 1
                         f2 = 0
                         msfgitrGrd.Row = f3
-                        CutAndPaste_TaxAuditSubtable(msfg3cdgrd, msfgitrGrd, msfgitrGrd.get_TextMatrix(f3, 17), f2)
+                        CutAndPaste_TaxAuditSubtable(msfg3cdgrd, msfgitrGrd, msfgitrGrd.get_TextMatrix(f3, 17), f2, -1)
                     End If
                 End If
             ElseIf UCase(strTempHead) = UCase("Traded Goods") Or UCase(strTempHead) = UCase("Raw Materials") Or UCase(strTempHead) = UCase("finishedproducts") Then

@@ -261,7 +261,7 @@ Partial Module modFunction2
             If InStr(1, msfg1.get_TextMatrix(0, 27), "$%XLFXD$%", vbTextCompare) > 0 Then
                 ExportGridDesign_Fxd(msfg1, subwindowname, objxlApp, wb, ExportExistingData, lstsalaryitems, fromDataEntryMain, False, Nothing, -1, "", False)
             Else
-                ExportGridDesign_new(msfg1, subwindowname, objxlApp, wb, ExportExistingData, lstsalaryitems, pBar, "", fromDataEntryMain, False, Nothing, False, "", -1, True, False, False, 0, False, "")
+                ExportGridDesign_new(msfg1, subwindowname, objxlApp, wb, ExportExistingData, lstsalaryitems, pBar, "", fromDataEntryMain)
 
             End If 'EndIf for fixed format
         End If

@@ -108,7 +108,7 @@ ErrHandler:
 
                     ' The row is found again by its column 8 key, not a stored row index, so rows
                     ' added or removed between the two passes don't redirect the restore.
-                    checkboxrow = searchforindex(msfg1, strarr(0))
+                    checkboxrow = searchforindex(msfg1, strarr(0), 0, 0)
 
                     ChkBoxseq = Val(strarr(1))
                     If ChkBoxseq < 0 Then

@@ -44,7 +44,7 @@ Partial Module modFunction2
             categry_main = "±X±"
             sht_name = GetXlShName_GivenCat(msfgtem, lNG_, categry_main)
 
-            test1 = ModFilter.excel_version
+            test1 = ModFilter.get_excel_version()
 
             If (test1 <> "") Then
 

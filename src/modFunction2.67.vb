@@ -39,7 +39,7 @@ Partial Module modFunction2
             If FromTxtBox Then
                 TextBoxPaste(frm, msfg1, txtinput, frm.pictooltip, frm.lbltooltip, False, False)
             Else
-                If InStr(1, Trim(msfg1.TextMatrix(trow, 11)), tCol) > 0 Then 'Get actual column number
+                If InStr(1, Trim(msfg1.TextMatrix(trow, 11)), CStr(tCol)) > 0 Then 'Get actual column number
                     ' The paste goes ahead only when the input position found for this cell is the
                     ' cell itself.
                     i = checkwhetherinputposition(msfg1, trow, tCol)

@@ -131,11 +131,11 @@ Partial Module modFunction2
 
                     End If
 
-                    frmmain.Controls(filldtFrmName).rows = 1
-                    frmmain.Controls(filldtFrmName).cols = 1
+                    CObj(frmmain.Controls(filldtFrmName)).rows = 1
+                    CObj(frmmain.Controls(filldtFrmName)).cols = 1
 
-                    Call frmmain.Controls(filldtFrmName).Clear()
-                    frmmain.Controls(filldtFrmName).set_TextMatrix(0, 0, "Rowid")
+                    Call CObj(frmmain.Controls(filldtFrmName)).Clear()
+                    CObj(frmmain.Controls(filldtFrmName)).set_TextMatrix(0, 0, "Rowid")
 
                     ' The inner scan moves RowLoopcnt to the last row of the run, so the outer
                     ' loop skips the rows already handled here.

@@ -78,6 +78,8 @@ Partial Module modFunction3
 
     Public Const Product_Name = "Welrezo CA ERP"
     Private Const ERROR_INSUFFICIENT_BUFFER As Integer = &H7A&
+    Private Const HKEY_LOCAL_MACHINE As Integer = &H80000002
+    Private Const ERROR_SUCCESS As Integer = 0
     Public txtExists As Boolean
     Public txtIndexArray(,) As String
 

@@ -359,7 +359,7 @@ ErrHandler:
         Dim datfile_str As String = getArgColVal("Category", getSpaceColSpecialStringValues(Trim(msfg1.get_TextMatrix(sRow, 27)), "DATFILE"))
         If Trim(datfile_str) = "" Then Exit Sub
         Dim cat_row As Integer = -1
-        cat_row = searchforcategory(msfg1, datfile_str, sRow)
+        cat_row = searchforcategory(msfg1, datfile_str, sRow, 0)
         If cat_row < 0 Then Exit Sub
         Dim rowno As Integer
         Dim save_row As Integer = frmfbt.msfg1.Row
@@ -420,7 +420,7 @@ ErrHandler:
                 msfg1.Visible = False
             Else
                 If Trim(msfg1.get_TextMatrix(rowno, TokenRestrictedSids)) <> "" And Trim(msfg1.get_TextMatrix(rowno, TokenRestrictedSids)) <> "-" Then
-                    inputcells_color_set_or_remove(msfg1, rowno, "REMOVE")
+                    inputcells_color_set_or_remove(msfg1, rowno, "REMOVE", True)
                 End If
             End If
 

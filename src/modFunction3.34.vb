@@ -141,7 +141,7 @@ Partial Module modFunction3
                 frmfbt.fragetimport.Visible = False
             End If
 
-            If UCase(form_name) = "GSTR2B" And UCase(Trim(special_sw_name)) = "GSTANNUAL" And InStr(formfile_path, "NORECORD", 1) > 0 Then
+            If UCase(form_name) = "GSTR2B" And UCase(Trim(special_sw_name)) = "GSTANNUAL" And InStr(formfile_path, "NORECORD", CompareMethod.Text) > 0 Then
                 DoneFiles = GetMonthBasedOnstage(form_name, "NORECORD")
                 If Trim(DoneFiles) <> "" Then
                     MsgWelrezo("3073", "NoRecondMonth", DoneFiles, "")
@@ -154,7 +154,7 @@ Partial Module modFunction3
 
         ' Every listed GSTR2B month is already imported, so there is nothing new to merge.
         If UCase(form_name) = "GSTR2B" And UCase(Trim(special_sw_name)) = "GSTANNUAL" And ab_special_case = False Then
-            If InStr(formfile_path, "NORECORD", 1) > 0 Then
+            If InStr(formfile_path, "NORECORD", CompareMethod.Text) > 0 Then
                 DoneFiles = GetMonthBasedOnstage(form_name, "NORECORD")
                 If Trim(DoneFiles) <> "" Then
                     MsgWelrezo("3073", "NoRecondMonth", DoneFiles, "")

@@ -120,7 +120,7 @@ Partial Module modFunction3
             tally_category = "5.82.05.*.00.00"
         End If
 
-        rowscnt = searchforcategory(msfg1, tally_category)
+        rowscnt = searchforcategory(msfg1, tally_category, 0, 0)
 
         tmprowcnt = rowscnt - 1
         sop_collen = Val(getcolnum("Column in Tally excel", msfg1, (tmprowcnt), "", False))

@@ -443,7 +443,7 @@ Errorhandler:
 		
 	End Sub
 	
-	Public Sub setflags_forfile_edit(ByVal value_to_set As Boolean)
+	Public Sub setflags_forfile_edit(Optional ByVal value_to_set As Boolean = False)
 		On Error GoTo Errorhandler
 		
         changes_saved = value_to_set

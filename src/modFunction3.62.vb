@@ -442,7 +442,7 @@ chkerror:
             If (InStr(1, URL, "incometaxindiaefiling.gov", vbTextCompare) > 0) Then
                 ' Both dates are formatted as dd-mmm-yyyy text and parsed again by DateDiff, so
                 ' only whole days count.
-                If DateDiff(DateInterval.Day, VB6.Format("01-06-2021", "dd-mmm-yyyy"), VB6.Format(Today, "dd-mmm-yyyy")) >= 0 Then
+                If DateDiff(DateInterval.Day, CDate(VB6.Format("01-06-2021", "dd-mmm-yyyy")), CDate(VB6.Format(Today, "dd-mmm-yyyy"))) >= 0 Then
                     If Not CheckWebfeatureBlocked("incometaxindiaefiling.gov", "") Then
                         MsgWelrezo("2195", "", "", "")
                     End If

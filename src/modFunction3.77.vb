@@ -49,7 +49,7 @@ err_Renamed:
 		Dim ischeckroot As Boolean
 		tmppath = ""
 		ROOT = ""
-		tmppath = Trim(fGetSpecialFolder(CSIDL_APPDATA, frmmain))
+		tmppath = Trim(fGetSpecialFolder(CSIDL_USERAPPDATA, frmmain))
 		' A path ending in \AppData\Roaming is cut back to \AppData, so the next line gives
 		' \AppData\Local.
 		If InStrRev(tmppath, "\AppData\", , CompareMethod.Text) > 0 Then

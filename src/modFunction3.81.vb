@@ -17,7 +17,7 @@ Partial Module modFunction3
             Dim k As Integer
             Dim line_arr(25) As String
             blocked_str = "" : stempblockmsg = "" : strline = "" : strarr = "" : blocked_filename = ""
-            stempblockmsg = curusrappPath
+            stempblockmsg = CurUserAPPpath
             ' Drop everything from the last "_#" on. Example: "C:\Tax\User_#2" gives
             ' "C:\Tax\User".
             If InStrRev(stempblockmsg, "_#") > 0 Then stempblockmsg = Mid(stempblockmsg, 1, InStrRev(stempblockmsg, "_#") - 1)
@@ -337,6 +337,14 @@ Retry:
         Dim DM_Grid As New winhidegrid
         Dim line_arr(10), app_path_str, cur_path As String
         Try
+            ' DMPath.txt in the data folder: row 0 lists the Data Manager's app paths ("\\pc\path"
+            ' or "pc?path", each ended by "|"), row 1 its data path, row 2 the app paths whose
+            ' server name is set.
+            Dim dm_path_file As String = data_folder_path & "\DMPath.txt", dmpcname As String = pcname()
+            If Not File.Exists(dm_path_file) Then Exit Try
+            FileReadWrite(dm_path_file, False, 10, "", "RA", line_arr, "", DM_Grid, "", "", False, False, "CheckIf_DM_Installed", False, Nothing)
+            AppPath = DM_Grid.get_TextMatrix(0, 1)
+            line_arr = Split(AppPath, "|")
 
             For k As Integer = 0 To UBound(line_arr)
                 ' An entry counts when it holds "\\pc\" or "|pc?" anywhere, or starts with "pc?".

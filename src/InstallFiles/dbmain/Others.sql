@@ -33,3 +33,5 @@ CREATE TABLE Form3CEB (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzer
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_F3CEB TEXT);
 CREATE TABLE FormBB (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_BB TEXT);
+-- Per-form settings that frmforms_table_get reads (modFunction2); the rows are the maker's.
+CREATE TABLE frmforms (form_name TEXT COLLATE NOCASE, DATA TEXT, LIST TEXT, LBLTABLE TEXT, DOTFILE TEXT, PDFFILE TEXT, PROCEDURE_NUM TEXT, XMLTEMPLATE TEXT, REF_TABLE TEXT);
