@@ -121,14 +121,14 @@ Partial Friend Class frmEreturnSubmit
                     roundoffcol(j) = i
                     'add a  dummy grid control for calculation purpose if it doesn't exist
                     If addGridControl(frmmain, MsfgRoundoffcols_Adjust & j) Then
-                        frmmain.Controls(MsfgRoundoffcols_Adjust & j).Rows = 1
-                        frmmain.Controls(MsfgRoundoffcols_Adjust & j).Cols = k * 3 + 4
+                        CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & j)).Rows = 1
+                        CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & j)).Cols = k * 3 + 4
                         ' Header row of the helper grid: column 0 labels the row, and column 1
                         ' keeps the source grid column index.
-                        frmmain.Controls(MsfgRoundoffcols_Adjust & j).set_TextMatrix(0, 0, "row")
-                        frmmain.Controls(MsfgRoundoffcols_Adjust & j).set_TextMatrix(0, 1, i)
+                        CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & j)).set_TextMatrix(0, 0, "row")
+                        CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & j)).set_TextMatrix(0, 1, i)
                         If filemodule.ay_First_part >= 2022 Then
-                            frmmain.Controls(MsfgRoundoffcols_Adjust & j).islimited = False
+                            CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & j)).islimited = False
                         End If
                     Else
                         ' If the helper grid cannot be added, the method returns here before any
@@ -169,30 +169,30 @@ ErrHand:
         Dim k As Integer, l As Integer, RowValue As Integer
         ' Every helper grid is read with the row count of MsfgRoundoffcols_0, so all must hold the
         ' same number of rows.
-        k = frmmain.Controls("MsfgRoundoffcols_0").rows - 1
+        k = CObj(frmmain.Controls("MsfgRoundoffcols_0")).rows - 1
         For i = 1 To k
             ' RowValue is the first helper row whose column 0 equals the first data row.
-            If From26asStartRow = frmmain.Controls("MsfgRoundoffcols_0").get_TextMatrix(i, 0) Then
+            If From26asStartRow = CObj(frmmain.Controls("MsfgRoundoffcols_0")).get_TextMatrix(i, 0) Then
                 RowValue = i
                 Exit For
             End If
         Next
-        j = frmmain.Controls("MsfgRoundoffcols_0").rows - 1
+        j = CObj(frmmain.Controls("MsfgRoundoffcols_0")).rows - 1
         For i = LBound(roundoffcol) To UBound(roundoffcol)
             variance = 0
             variance1 = 0
             For l = RowValue To j
-                variance = variance + Val(frmmain.Controls(MsfgRoundoffcols_Adjust & i).get_TextMatrix(l, 1))
-                variance1 = variance1 + Val(frmmain.Controls(MsfgRoundoffcols_Adjust & i).get_TextMatrix(l, 2))
+                variance = variance + Val(CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & i)).get_TextMatrix(l, 1))
+                variance1 = variance1 + Val(CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & i)).get_TextMatrix(l, 2))
             Next
             ' Totals are cut to two decimals so float residue does not reach the comparison below.
             variance = twoDigit_decimalNumber(variance)
             variance1 = twoDigit_decimalNumber(variance1)
             If GrandTotal Then
                 ' The total row is appended after summing, so it is not counted in its own total.
-                frmmain.Controls(MsfgRoundoffcols_Adjust & i).AddItem("")
-                frmmain.Controls(MsfgRoundoffcols_Adjust & i).set_TextMatrix((j + 1), TotalColNo, variance)
-                frmmain.Controls(MsfgRoundoffcols_Adjust & i).set_TextMatrix((j + 1), TotalColNo + 1, variance1)
+                CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & i)).AddItem("")
+                CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & i)).set_TextMatrix((j + 1), TotalColNo, variance)
+                CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & i)).set_TextMatrix((j + 1), TotalColNo + 1, variance1)
                 ' Int rounds half up toward minus infinity, for example 1000.60 to 1001 and -2.5
                 ' to -2. With a rounded-row sum of 999, variance2 = 2 and 2 is added back through
                 ' the rows.
@@ -208,10 +208,10 @@ ErrHand:
             Else
                 ' Without a grand total, the sums overwrite the last existing row, and the
                 ' difference goes one column further right.
-                frmmain.Controls(MsfgRoundoffcols_Adjust & i).set_TextMatrix(j, TotalColNo, variance)
-                frmmain.Controls(MsfgRoundoffcols_Adjust & i).set_TextMatrix(j, TotalColNo + 1, variance1)
+                CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & i)).set_TextMatrix(j, TotalColNo, variance)
+                CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & i)).set_TextMatrix(j, TotalColNo + 1, variance1)
                 variance2 = subtract_twoDigitDecimal_double(variance, variance1)
-                frmmain.Controls(MsfgRoundoffcols_Adjust & i).set_TextMatrix(j, TotalColNo + 2, variance2)
+                CObj(frmmain.Controls(MsfgRoundoffcols_Adjust & i)).set_TextMatrix(j, TotalColNo + 2, variance2)
             End If
         Next
         Exit Sub

@@ -132,9 +132,9 @@ err_:
                 ' Storing a date 30 days back means the next call without Dpmerge finds DateDiff
                 ' >= 30 and returns 1. For example, a date stored 30 days before today gives 30,
                 ' which already qualifies.
-                compact_db_path = VB6.Format(DateAdd(DateInterval.Day, -30, VB6.Format(Today, "dd-mmm-yyyy")), "dd-mmm-yyyy")
+                compact_db_path = VB6.Format(DateAdd(DateInterval.Day, -30, CDate(VB6.Format(Today, "dd-mmm-yyyy"))), "dd-mmm-yyyy")
             Else
-                If DateDiff(DateInterval.Day, CDate(datevalidity((compact_db_path), 0, 0)), VB6.Format(Today, "dd-mmm-yyyy")) >= 30 Then
+                If DateDiff(DateInterval.Day, CDate(datevalidity((compact_db_path), 0, 0)), CDate(VB6.Format(Today, "dd-mmm-yyyy"))) >= 30 Then
                     compact_db = 1
                     compact_db_path = VB6.Format(Today, "dd-mmm-yyyy")
                 Else
@@ -143,7 +143,7 @@ err_:
             End If
         Else
             If Dpmerge Then
-                compact_db_path = VB6.Format(DateAdd(DateInterval.Day, -30, VB6.Format(Today, "dd-mmm-yyyy")), "dd-mmm-yyyy")
+                compact_db_path = VB6.Format(DateAdd(DateInterval.Day, -30, CDate(VB6.Format(Today, "dd-mmm-yyyy"))), "dd-mmm-yyyy")
             Else
                 ' On the first run there is no stored date, so today is recorded and 0 is
                 ' returned.

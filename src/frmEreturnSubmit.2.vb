@@ -273,9 +273,9 @@ err_Renamed:
             End If
         End If
         If Trim(EfilingAckNo) <> "" Then
-            NewFilePath = NewFilePath & "\" & findall_and_replace(assesse_name) & "_" & acknoValidity & "_" & ackno_fileName & ext ''Acknowledgmentreceipt ''Ack_valid_to
+            NewFilePath = NewFilePath & "\" & findall_and_replace(assesse_name, "/\:?*""<>|", "") & "_" & acknoValidity & "_" & ackno_fileName & ext ''Acknowledgmentreceipt ''Ack_valid_to
         Else
-            NewFilePath = NewFilePath & "\" & findall_and_replace(assesse_name) & "_" & objFso.GetBaseName(filename) & ext
+            NewFilePath = NewFilePath & "\" & findall_and_replace(assesse_name, "/\:?*""<>|", "") & "_" & objFso.GetBaseName(filename) & ext
         End If
 
         ' Invalid PDFs are neither copied nor recorded. Their path is cleared further down.

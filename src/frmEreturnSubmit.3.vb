@@ -132,7 +132,7 @@ Partial Friend Class frmEreturnSubmit
             If filemodule.ay_First_part >= 2022 Then
                 ' From assessment year 2022, the explicit row and cell limits further down are
                 ' used instead.
-                frmmain.Controls("form26ASgrid").islimited = False
+                CObj(frmmain.Controls("form26ASgrid")).islimited = False
             End If
         End If
 
@@ -146,7 +146,7 @@ Partial Friend Class frmEreturnSubmit
                 Exit Sub
             End If
             If filemodule.ay_First_part >= 2022 Then
-                frmmain.Controls("Msfg26ASTempDetailed").islimited = False
+                CObj(frmmain.Controls("Msfg26ASTempDetailed")).islimited = False
             End If
         End If
 
@@ -165,15 +165,15 @@ Partial Friend Class frmEreturnSubmit
 
 282:    frmmain.MsfgInter.Unload(TempGridIndx)
 285:    frmmain.MsfgInter(InterGridIndx).RemoveItem(0)
-286:    frmmain.Controls("rulesGrid").RemoveItem(0)
-289:    frmmain.Controls("rulesGrid").cols = 10
+286:    CObj(frmmain.Controls("rulesGrid")).RemoveItem(0)
+289:    CObj(frmmain.Controls("rulesGrid")).cols = 10
 
         'remove the last row of the rules grid when it is blank
 293:    bLastRowHasData = False
 295:    grdRules = frmmain.Controls("rulesGrid")
         ' rowIdx walks the 10 columns of the last row here. The row is dropped only when every
         ' column is blank.
-        For rowIdx = 0 To frmmain.Controls("rulesGrid").cols - 1
+        For rowIdx = 0 To CObj(frmmain.Controls("rulesGrid")).cols - 1
 296:        If Trim(grdRules.get_TextMatrix(grdRules.Rows - 1, rowIdx)) <> "" Then
 297:            bLastRowHasData = True
 298:            Exit For
@@ -183,16 +183,16 @@ Partial Friend Class frmEreturnSubmit
 303:        grdRules.RemoveItem(grdRules.Rows - 1)
         End If
 
-307:    frmmain.Controls("rulesGrid").col = 0
-308:    frmmain.Controls("rulesGrid").Sort = 1
-309:    For rowIdx = 0 To frmmain.Controls("rulesGrid").rows - 1
+307:    CObj(frmmain.Controls("rulesGrid")).col = 0
+308:    CObj(frmmain.Controls("rulesGrid")).Sort = 1
+309:    For rowIdx = 0 To CObj(frmmain.Controls("rulesGrid")).rows - 1
             ' The rules are sorted on column 0 so rows for the same name sit together. The first
             ' rule flagged "#ForOnlyDateImport$YES|" is moved to the last row of its group, and
             ' only that first flagged row is handled. Example: if rows 3 to 6 share a name and row
             ' 3 is flagged, row 7 differs, so rowIdx2 becomes 6 and row 3 moves to 6.
-            If frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 5) <> "" Then
-                If InStr(1, frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 5), "#ForOnlyDateImport$YES|", CompareMethod.Text) > 0 Then
-                    For rowIdx2 = rowIdx + 1 To frmmain.Controls("rulesGrid").rows - 1
+            If CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 5) <> "" Then
+                If InStr(1, CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 5), "#ForOnlyDateImport$YES|", CompareMethod.Text) > 0 Then
+                    For rowIdx2 = rowIdx + 1 To CObj(frmmain.Controls("rulesGrid")).rows - 1
                         If grdRules.get_TextMatrix(rowIdx, 0) <> grdRules.get_TextMatrix(rowIdx2, 0) Then
                             rowIdx2 = rowIdx2 - 1
                             Exit For
@@ -206,7 +206,7 @@ Partial Friend Class frmEreturnSubmit
                         rowIdx2 = grdRules.Rows - 1
                     End If
                     If rowIdx <> rowIdx2 Then
-                        frmmain.Controls("rulesGrid").set_RowPosition(rowIdx, rowIdx2)
+                        CObj(frmmain.Controls("rulesGrid")).set_RowPosition(rowIdx, rowIdx2)
                     End If
                     Exit For
                 End If
@@ -261,12 +261,12 @@ Partial Friend Class frmEreturnSubmit
 344:                EndRow = CInt(Val(frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 6)))
 347:                bKeyColsMatch = False
 348:                bColsMatch = False
-350:                If InStr(1, frmmain.Controls("form26ASgrid").get_TextMatrix(rowIdx2, StartCol), "-") > 0 Then
+350:                If InStr(1, CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(rowIdx2, StartCol), "-") > 0 Then
 353:                    RemarksCol = ModProcessFormula.getcolnum(UCase("Remarks"), frmmain.Controls("form26ASgrid"), StartRow, "", True)
                         ' When there is no Remarks column, "NA" is used so the dash test never
                         ' matches. bRemarksDash is set even when the row finds a partner.
                         If RemarksCol <> -1 Then
-                            RemarksValue = Trim(frmmain.Controls("form26ASgrid").get_TextMatrix(rowIdx2, RemarksCol))
+                            RemarksValue = Trim(CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(rowIdx2, RemarksCol))
                         Else
                             RemarksValue = "NA"
                         End If
@@ -297,8 +297,8 @@ Partial Friend Class frmEreturnSubmit
                                         ' pass. When the partner lies above the current row,
                                         ' rowIdx2 is lowered one extra step because removing the
                                         ' partner shifted the rows up.
-                                        CurrValue = Replace(frmmain.Controls("form26ASgrid").get_TextMatrix(rowIdx2, arrDashColIndxs(dashIdx)), "-", "")
-381:                                    If UCase(Trim(frmmain.Controls("form26ASgrid").get_TextMatrix(cmpRow, arrDashColIndxs(dashIdx)))) = UCase(Trim(CurrValue)) Then
+                                        CurrValue = Replace(CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(rowIdx2, arrDashColIndxs(dashIdx)), "-", "")
+381:                                    If UCase(Trim(CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(cmpRow, arrDashColIndxs(dashIdx)))) = UCase(Trim(CurrValue)) Then
 382:                                        bColsMatch = True
                                         Else
 384:                                        bColsMatch = False
@@ -308,15 +308,15 @@ Partial Friend Class frmEreturnSubmit
                                 End If
 390:                            If bKeyColsMatch And bColsMatch Then
 391:                                If rowIdx2 > cmpRow Then
-392:                                    frmmain.Controls("form26ASgrid").RemoveItem(rowIdx2)
+392:                                    CObj(frmmain.Controls("form26ASgrid")).RemoveItem(rowIdx2)
 393:                                    modFunction4.decrementStartEndRows(rowIdx2, frmmain.MsfgInter(InterGridIndx), 5, 6)
-394:                                    frmmain.Controls("form26ASgrid").RemoveItem(cmpRow)
+394:                                    CObj(frmmain.Controls("form26ASgrid")).RemoveItem(cmpRow)
 395:                                    modFunction4.decrementStartEndRows(cmpRow, frmmain.MsfgInter(InterGridIndx), 5, 6)
 396:                                    rowIdx2 = rowIdx2 - 1
                                     Else
-398:                                    frmmain.Controls("form26ASgrid").RemoveItem(cmpRow)
+398:                                    CObj(frmmain.Controls("form26ASgrid")).RemoveItem(cmpRow)
 399:                                    modFunction4.decrementStartEndRows(cmpRow, frmmain.MsfgInter(InterGridIndx), 5, 6)
-400:                                    frmmain.Controls("form26ASgrid").RemoveItem(rowIdx2)
+400:                                    CObj(frmmain.Controls("form26ASgrid")).RemoveItem(rowIdx2)
 401:                                    modFunction4.decrementStartEndRows(rowIdx2, frmmain.MsfgInter(InterGridIndx), 5, 6)
                                     End If
 403:                                Exit For
@@ -344,17 +344,17 @@ Partial Friend Class frmEreturnSubmit
         ' 3,000,000 cells, so for example 20,000 rows × 150 columns is refused. Once
         ' bGridLimitExceeded is set, everything down to the cleanup is skipped.
         If filemodule.ay_First_part >= 2022 Then
-            For rowA = 0 To frmmain.Controls("form26ASgrid").Rows - 1
-                If UCase(Trim(frmmain.Controls("form26ASgrid").get_TextMatrix(rowA, 0))) = "ID=PARTA" Then
+            For rowA = 0 To CObj(frmmain.Controls("form26ASgrid")).Rows - 1
+                If UCase(Trim(CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(rowA, 0))) = "ID=PARTA" Then
                     PartACount = PartACount + 1
                 End If
             Next
-            If Val(frmmain.Controls("form26ASgrid").Rows - PartACount) >= 32767 Then
+            If Val(CObj(frmmain.Controls("form26ASgrid")).Rows - PartACount) >= 32767 Then
                 bGridLimitExceeded = True
                 modTB.MsgWelrezo("3153", "", "", "")
             Else
                 If filemodule.ExportSWtoExcel > 0 Then
-                    If frmmain.Controls("form26ASgrid").rows >= 32767 OrElse Val(frmmain.Controls("form26ASgrid").rows * frmmain.Controls("form26ASgrid").cols) >= 3000000 Then
+                    If CObj(frmmain.Controls("form26ASgrid")).rows >= 32767 OrElse Val(CObj(frmmain.Controls("form26ASgrid")).rows * CObj(frmmain.Controls("form26ASgrid")).cols) >= 3000000 Then
                         bGridLimitExceeded = True
                         modTB.MsgWelrezo("3154", "", "", "")
                     End If
@@ -365,7 +365,7 @@ Partial Friend Class frmEreturnSubmit
         If Not (filemodule.ay_First_part >= 2022 AndAlso bGridLimitExceeded = True) Then
             'store start and end rows of each section in the rules grid
 430:        For rowIdx = 0 To frmmain.MsfgInter(InterGridIndx).Rows - 1
-431:            For rowIdx2 = 0 To frmmain.Controls("rulesGrid").rows - 1
+431:            For rowIdx2 = 0 To CObj(frmmain.Controls("rulesGrid")).rows - 1
                     ' Each section's start and end rows are copied into rulesGrid columns 8 and 9.
                     ' A rule whose column 6 contains ":" covers several sections. It is matched by
                     ' substring, and every matching section is appended with ":", giving for
@@ -373,20 +373,20 @@ Partial Friend Class frmEreturnSubmit
                     ' match one section id exactly and is overwritten by it. Columns 8 and 9 are
                     ' always written together, so both lists have the same number of entries,
                     ' which the import loop relies on.
-                    If InStr(1, frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx2, 6), ":") > 0 Then
-                        If InStr(1, UCase(Trim(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx2, 6))), UCase(Trim(frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 0)))) <> 0 Then
-                            If frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx2, 8) = "" Then
-                                frmmain.Controls("rulesGrid").set_TextMatrix(rowIdx2, 8, frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 5))
-                                frmmain.Controls("rulesGrid").set_TextMatrix(rowIdx2, 9, frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 6))
+                    If InStr(1, CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx2, 6), ":") > 0 Then
+                        If InStr(1, UCase(Trim(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx2, 6))), UCase(Trim(frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 0)))) <> 0 Then
+                            If CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx2, 8) = "" Then
+                                CObj(frmmain.Controls("rulesGrid")).set_TextMatrix(rowIdx2, 8, frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 5))
+                                CObj(frmmain.Controls("rulesGrid")).set_TextMatrix(rowIdx2, 9, frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 6))
                             Else
                                 grdRules.set_TextMatrix(rowIdx2, 8, grdRules.get_TextMatrix(rowIdx2, 8) & ":" & frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 5))
                                 grdRules.set_TextMatrix(rowIdx2, 9, grdRules.get_TextMatrix(rowIdx2, 9) & ":" & frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 6))
                             End If
                         End If
                     Else
-432:                    If UCase(Trim(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx2, 6))) = UCase(Trim(frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 0))) Then
-433:                        frmmain.Controls("rulesGrid").set_TextMatrix(rowIdx2, 8, frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 5))
-434:                        frmmain.Controls("rulesGrid").set_TextMatrix(rowIdx2, 9, frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 6))
+432:                    If UCase(Trim(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx2, 6))) = UCase(Trim(frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 0))) Then
+433:                        CObj(frmmain.Controls("rulesGrid")).set_TextMatrix(rowIdx2, 8, frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 5))
+434:                        CObj(frmmain.Controls("rulesGrid")).set_TextMatrix(rowIdx2, 9, frmmain.MsfgInter(InterGridIndx).get_TextMatrix(rowIdx, 6))
                         End If
                     End If
                 Next
@@ -398,8 +398,8 @@ Partial Friend Class frmEreturnSubmit
                 ' bPartASectionValueNull, which later stops an import (message 1182) but not an
                 ' export.
                 If frmVbBrowserPopUp.chkTDS.CheckState = CheckState.Checked Then
-                    For rulesRow = 0 To frmmain.Controls("rulesGrid").rows - 1
-                        If UCase(frmmain.Controls("rulesGrid").get_TextMatrix(rulesRow, 6)) = UCase("id=parta") Then
+                    For rulesRow = 0 To CObj(frmmain.Controls("rulesGrid")).rows - 1
+                        If UCase(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rulesRow, 6)) = UCase("id=parta") Then
                             SectionCol = ModProcessFormula.getcolnum(ModProcessFormula.getArgColVal("SectionColName", grdRules.get_TextMatrix(rulesRow, 5)), grdForm26AS, grdRules.get_TextMatrix(rulesRow, 8), "", False)
                             If SectionCol >= 0 Then
                                 For partARow = grdRules.get_TextMatrix(rulesRow, 8) + 1 To grdRules.get_TextMatrix(rulesRow, 9)
@@ -423,9 +423,9 @@ Partial Friend Class frmEreturnSubmit
             ' blanked again afterwards. A section with a single data row is left unsorted. The
             ' heading text "Date of  Deposit" is matched as written, including the double space.
             PartCEndRow = -1
-            For rowC = 0 To frmmain.Controls("form26ASgrid").rows - 1
-                If UCase(Trim(frmmain.Controls("form26ASgrid").get_TextMatrix(rowC, 0))) = UCase("id=partc") Then
-                    If Trim(frmmain.Controls("form26ASgrid").get_TextMatrix(rowC, 1)) <> "" Then
+            For rowC = 0 To CObj(frmmain.Controls("form26ASgrid")).rows - 1
+                If UCase(Trim(CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(rowC, 0))) = UCase("id=partc") Then
+                    If Trim(CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(rowC, 1)) <> "" Then
                         PartCStartRow = rowC + 1
                         DateOfDepositCol = ModProcessFormula.getcolnum("Date of  Deposit", frmmain.Controls("form26ASgrid"), rowC, "", False)
                         Exit For
@@ -433,8 +433,8 @@ Partial Friend Class frmEreturnSubmit
                 End If
             Next
             If PartCStartRow <> -1 Then
-                For rowC = PartCStartRow To frmmain.Controls("form26ASgrid").rows - 1
-                    If UCase(Trim(frmmain.Controls("form26ASgrid").get_TextMatrix(rowC, 0))) = UCase("id=partc") Then
+                For rowC = PartCStartRow To CObj(frmmain.Controls("form26ASgrid")).rows - 1
+                    If UCase(Trim(CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(rowC, 0))) = UCase("id=partc") Then
                         PartCEndRow = rowC
                     Else
                         Exit For
@@ -445,16 +445,16 @@ Partial Friend Class frmEreturnSubmit
                 For rowC = PartCStartRow To PartCEndRow
                     grdForm26AS.set_TextMatrix(rowC, 1, ModFilter.DateToNumber(grdForm26AS.get_TextMatrix(rowC, DateOfDepositCol), 0, 0))
                 Next
-                frmmain.Controls("form26ASgrid").col = 1
-                frmmain.Controls("form26ASgrid").row = PartCStartRow
-                frmmain.Controls("form26ASgrid").rowsel = PartCEndRow
-                frmmain.Controls("form26ASgrid").Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
+                CObj(frmmain.Controls("form26ASgrid")).col = 1
+                CObj(frmmain.Controls("form26ASgrid")).row = PartCStartRow
+                CObj(frmmain.Controls("form26ASgrid")).rowsel = PartCEndRow
+                CObj(frmmain.Controls("form26ASgrid")).Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
                 For rowC = PartCStartRow To PartCEndRow
-                    frmmain.Controls("form26ASgrid").set_TextMatrix(rowC, 1, "")
+                    CObj(frmmain.Controls("form26ASgrid")).set_TextMatrix(rowC, 1, "")
                 Next
             End If
 
-442:        If frmmain.Controls("form26ASgrid").rows = 0 Then
+442:        If CObj(frmmain.Controls("form26ASgrid")).rows = 0 Then
                 If Not modFunction2.URLchangeCheck(Me, "FORM26AS ERROR3", False, TmrURLchange, "No rows in Form 26AS grid", "cmdForm26ASimport_Click") Then
 444:                If filemodule.ExportSWtoExcel > 0 Then
                         If filemodule.ay_First_part >= 2023 Then
@@ -471,16 +471,16 @@ Partial Friend Class frmEreturnSubmit
                     End If
                 End If
             ElseIf frmVbBrowserPopUp.chkTDS.CheckState = CheckState.Checked Or frmVbBrowserPopUp.chkAdvSelfASSMNT.CheckState = CheckState.Checked Then
-455:            PanRow = ModProcessFormula.getArgColVal("row", frmmain.Controls("rulesGrid").get_TextMatrix(0, 5))
-456:            pancol = CShort(ModProcessFormula.getArgColVal("pancol", frmmain.Controls("rulesGrid").get_TextMatrix(0, 5)))
-457:            aycol = CShort(ModProcessFormula.getArgColVal("aycol", frmmain.Controls("rulesGrid").get_TextMatrix(0, 5)))
+455:            PanRow = ModProcessFormula.getArgColVal("row", CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(0, 5))
+456:            pancol = CShort(ModProcessFormula.getArgColVal("pancol", CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(0, 5)))
+457:            aycol = CShort(ModProcessFormula.getArgColVal("aycol", CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(0, 5)))
                 ' The PAN and assessment year come from the cells named by the "row", "pancol" and
                 ' "aycol" arguments of rules row 0. The year is compared on its first four
                 ' characters, so "2024-25" gives 2024. The PAN comparison ignores spaces and case.
                 ' A PAN mismatch blocks import and export alike, while a year mismatch blocks
                 ' import only.
-                PanInForm26 = frmmain.Controls("form26ASgrid").get_TextMatrix(PanRow, pancol)
-                aycoldata = frmmain.Controls("form26ASgrid").get_TextMatrix(PanRow, aycol)
+                PanInForm26 = CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(PanRow, pancol)
+                aycoldata = CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(PanRow, aycol)
                 ' The workbook is opened before the PAN and year checks. On a year mismatch it is
                 ' a plain one-sheet workbook. Otherwise it comes from importsw_1112A.xlt, named
                 ' "Form 26AS_" plus the file creation date as dd-MMM-yyyy. CDate fails on an
@@ -523,11 +523,11 @@ Partial Friend Class frmEreturnSubmit
                             ' This copy is taken before the sorting, TAN spacing and proper-casing
                             ' below, so it keeps the merged rows in their unformatted state.
                             Msfg26ASTempDetailed = frmmain.Controls("Msfg26ASTempDetailed")
-                            Msfg26ASTempDetailed.Rows = frmmain.Controls("form26ASgrid").rows
-                            Msfg26ASTempDetailed.Cols = frmmain.Controls("form26ASgrid").cols
-                            For rowIdx = 0 To frmmain.Controls("form26ASgrid").rows - 1
-                                For rowIdx2 = 0 To frmmain.Controls("form26ASgrid").cols - 1
-                                    Msfg26ASTempDetailed.set_TextMatrix(rowIdx, rowIdx2, frmmain.Controls("form26ASgrid").get_TextMatrix(rowIdx, rowIdx2))
+                            Msfg26ASTempDetailed.Rows = CObj(frmmain.Controls("form26ASgrid")).rows
+                            Msfg26ASTempDetailed.Cols = CObj(frmmain.Controls("form26ASgrid")).cols
+                            For rowIdx = 0 To CObj(frmmain.Controls("form26ASgrid")).rows - 1
+                                For rowIdx2 = 0 To CObj(frmmain.Controls("form26ASgrid")).cols - 1
+                                    Msfg26ASTempDetailed.set_TextMatrix(rowIdx, rowIdx2, CObj(frmmain.Controls("form26ASgrid")).get_TextMatrix(rowIdx, rowIdx2))
                                 Next
                             Next
                             ' The value 2 marks an export whose assessment year differs. Later
@@ -581,11 +581,11 @@ Partial Friend Class frmEreturnSubmit
 525:                    Erase arrSortCols
 
                         'import the data of each selected table
-527:                    For rowIdx = 1 To frmmain.Controls("rulesGrid").rows - 1
+527:                    For rowIdx = 1 To CObj(frmmain.Controls("rulesGrid")).rows - 1
 528:                        bProceed = True
-529:                        If Trim(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 4)) <> "" Then
+529:                        If Trim(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 4)) <> "" Then
 530:                            If frmVbBrowserPopUp.chkTDS.CheckState = CheckState.Checked And UCase(Trim(grdRules.get_TextMatrix(rowIdx, 4))) = Trim(frmVbBrowserPopUp.chkTDS.Tag) Or frmVbBrowserPopUp.chkAdvSelfASSMNT.CheckState = CheckState.Checked And Trim(grdRules.get_TextMatrix(rowIdx, 4)) = Trim(frmVbBrowserPopUp.chkAdvSelfASSMNT.Tag) Then
-531:                                If sSwName <> UCase(Trim(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 0))) Then
+531:                                If sSwName <> UCase(Trim(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 0))) Then
 533:                                    Erase arrStartRows, arrEndRows
                                         ' A range counts as having data only when its end row is
                                         ' greater than its start row, meaning at least one data
@@ -593,10 +593,10 @@ Partial Friend Class frmEreturnSubmit
                                         ' "12:58" give an empty first range and data rows 51 to 58
                                         ' in the second. The arrEndRows entries are indexed with
                                         ' the count of arrStartRows.
-                                        arrStartRows = Split(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 8), ":")
-                                        If frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 8) = "" Then StartRowsCount = -1 Else StartRowsCount = UBound(arrStartRows)
-                                        arrEndRows = Split(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 9), ":")
-                                        If frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 9) = "" Then EndRowsCount = -1 Else EndRowsCount = UBound(arrEndRows)
+                                        arrStartRows = Split(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 8), ":")
+                                        If CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 8) = "" Then StartRowsCount = -1 Else StartRowsCount = UBound(arrStartRows)
+                                        arrEndRows = Split(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 9), ":")
+                                        If CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 9) = "" Then EndRowsCount = -1 Else EndRowsCount = UBound(arrEndRows)
                                         bHasRows = False
                                         For rangeIdx = LBound(arrStartRows) To StartRowsCount
                                             If Val(arrEndRows(rangeIdx)) > Val(arrStartRows(rangeIdx)) Then
@@ -605,18 +605,18 @@ Partial Friend Class frmEreturnSubmit
                                             End If
                                         Next
                                         If bHasRows Then
-534:                                        sSwName = UCase(Trim(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 0)))
+534:                                        sSwName = UCase(Trim(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 0)))
 535:                                        SwRowNumLocal = ModProcessFormula.GetSwRowNum(sSwName, False, 0)
 536:                                        frmmain.msfg1.Row = SwRowNumLocal
 537:                                        filemodule.rowsel = SwRowNumLocal
 538:                                        filemodule.SwRowNumLoopIndx = rowIdx
 539:                                        If filemodule.ExportSWtoExcel = 0 Then
 541:                                            bDataFound = False
-542:                                            If UCase(Trim(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 4))) <> UCase(Trim(frmVbBrowserPopUp.chkTDS.Tag)) Then
-543:                                                If Trim(frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 2)) <> "" Then
+542:                                            If UCase(Trim(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 4))) <> UCase(Trim(frmVbBrowserPopUp.chkTDS.Tag)) Then
+543:                                                If Trim(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 2)) <> "" Then
 544:                                                    For StartIdx = LBound(arrStartRows) To StartRowsCount
 545:                                                        For rangeIdx = CInt(Val(arrStartRows(StartIdx)) + 1) To CInt(Val(arrEndRows(StartIdx)))
-546:                                                            If modTB.CheckConditionForm26As(grdForm26AS, frmmain.Controls("rulesGrid").get_TextMatrix(rowIdx, 2), rangeIdx, -1) Then
+546:                                                            If modTB.CheckConditionForm26As(grdForm26AS, CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(rowIdx, 2), rangeIdx, -1) Then
 547:                                                                bDataFound = True
 548:                                                                Exit For
                                                                 End If
@@ -687,10 +687,10 @@ Partial Friend Class frmEreturnSubmit
                                                         SwIndex = frmmain.msfg1.get_TextMatrix(SwRowNumLocal, 17)
                                                         SwIndex = Val(Trim(Mid(SwIndex, InStr(1, SwIndex, "+") + 1)))
                                                         modFunction3.Processformula_calledproc = "cmdForm26ASimport_Click"
-                                                        For ruleRow2 = rowIdx To frmmain.Controls("rulesGrid").rows - 1
-                                                            If InStr(1, frmmain.Controls("rulesGrid").get_TextMatrix(ruleRow2, 5), "#ForOnlyDateImport$YES|", CompareMethod.Text) = 0 Then
-                                                                If UCase(Trim(frmmain.Controls("rulesGrid").get_TextMatrix(ruleRow2, 0))) = sSwName Then
-                                                                    modFunction2.DeleteFlexRowsForExcelImport(frmmain.MSFGsw(SwIndex), frmmain.Controls("rulesGrid").get_TextMatrix(ruleRow2, 1), True, False, "")
+                                                        For ruleRow2 = rowIdx To CObj(frmmain.Controls("rulesGrid")).rows - 1
+                                                            If InStr(1, CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(ruleRow2, 5), "#ForOnlyDateImport$YES|", CompareMethod.Text) = 0 Then
+                                                                If UCase(Trim(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(ruleRow2, 0))) = sSwName Then
+                                                                    modFunction2.DeleteFlexRowsForExcelImport(frmmain.MSFGsw(SwIndex), CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(ruleRow2, 1), True, False, "")
                                                                     filemodule.rowsel = SwRowNumLocal
                                                                     modFunction.processformula(frmmain.msfg1, SwRowNumLocal, False, False, False, False, False, False, "", 0)
                                                                 Else

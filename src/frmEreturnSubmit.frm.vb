@@ -589,8 +589,8 @@ Partial Friend Class frmEreturnSubmit
 
 
         Dim slnocol As Integer, AYcolno As Integer
-        AYcolno = CInt(getArgColVal("row", CStr(frmmain.Controls("rulesGrid").get_TextMatrix(0, 5))))
-        slnocol = CShort(getArgColVal("aycol", CStr(frmmain.Controls("rulesGrid").get_TextMatrix(0, 5))))
+        AYcolno = CInt(getArgColVal("row", CStr(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(0, 5))))
+        slnocol = CShort(getArgColVal("aycol", CStr(CObj(frmmain.Controls("rulesGrid")).get_TextMatrix(0, 5))))
 
         ' The cell at the configured row and aycol column decides this step. Only when its trimmed
         ' text is exactly 7 characters is the first "Date of Deposit" heading in an id=partc row

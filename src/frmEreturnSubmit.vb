@@ -10,7 +10,6 @@ Imports System.ServiceModel
 Imports System.ComponentModel
 Imports System.Threading
 Imports System.IO
-Imports Interop
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Friend Class frmEreturnSubmit

@@ -191,7 +191,7 @@ err_Handler:
 				If VB.Trim(colText(ucounter)) <> "" Then lstOpts.Items.Add(VB.Trim(colText(ucounter)))
 			Next ucounter
 			tmpValidateData = False
-			If InputValidationdata(Trim(msfGrid.get_TextMatrix(msfGrid.Row, msf_PrevColNum)), tmpValidateData) = "D" Then
+			If get_InputValidationdata(Trim(msfGrid.get_TextMatrix(msfGrid.Row, msf_PrevColNum)), tmpValidateData) = "D" Then
 				Call UpdateSettingsList(grpTypeDisplayed, lstOpts, Trim(msfGrid.get_TextMatrix(msfGrid.Row, msf_RefColNum)))
 			End If
 			OptOldRow = msfGrid.Row
@@ -213,7 +213,7 @@ err_Handler:
 			tmpValidateData = False
 			' Protected rows edit the hidden value behind a password mask. Chr(0) turns the mask
 			' off for other rows.
-			If UCase(InputValidationdata(Trim(msfGrid.get_TextMatrix(msfGrid.Row, msf_PrevColNum)), tmpValidateData)) = "S" Then
+			If UCase(get_InputValidationdata(Trim(msfGrid.get_TextMatrix(msfGrid.Row, msf_PrevColNum)), tmpValidateData)) = "S" Then
 				txtoptInput.PasswordChar = "*"c
 				txtoptInput.Text = getOrSet_EncryptRowVal(msfGrid.Row, msfGrid.Col, 1, msfGrid)
 			Else

@@ -170,7 +170,7 @@ ErrorHandler:
         iSEl_Value_Col = 1
         iHelp = 2
         If InStr(1, MsfgOptionsGrid.get_TextMatrix(iRow, PrgLvlCol), "P") > 0 Then
-            If InStr(1, InputValidationdata(MsfgOptionsGrid.get_TextMatrix(iRow, iDispPosition_Col)), "L") > 0 Or InStr(1, InputValidationdata(MsfgOptionsGrid.get_TextMatrix(iRow, iDispPosition_Col)), "D") > 0 Then
+            If InStr(1, get_InputValidationdata(MsfgOptionsGrid.get_TextMatrix(iRow, iDispPosition_Col)), "L") > 0 Or InStr(1, get_InputValidationdata(MsfgOptionsGrid.get_TextMatrix(iRow, iDispPosition_Col)), "D") > 0 Then
 
                 MsfgOptionsGrid.Row = iRow
                 If VB.UCase(VB.Trim(MsfgOptionsGrid.get_TextMatrix(iRow, module_level_col))) = "P" Then
