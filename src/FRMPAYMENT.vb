@@ -82,7 +82,7 @@ ErrorHandler:
 
         ' 3255 twips is 217 pixels at 96 DPI (15 twips per pixel).
         txtlic.Height = VB6.TwipsToPixelsY(3255)
-        Image1.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\ico7ico.ico")
+        Image1.Image = ImageFromFile(curdir1 & "\Icons\ico7ico.ico")
 
         Dim accessfilehandle As Integer
         Dim accessFileIn As Integer

@@ -69,7 +69,7 @@ Errhand:
 			PDFBrowser.Navigate(New Uri(MessageToShow))
 			txtmsg.Visible = False
 		ElseIf InStr(1, MessageToShow, ".jpg", CompareMethod.Text) > 0 Then
-			PicRenewal.Image = Image.FromFile(MessageToShow)
+			PicRenewal.Image = ImageFromFile(MessageToShow)
 			PDFBrowser.Visible = False
 			txtmsg.Visible = False
 			pnlrenewal.Visible = True

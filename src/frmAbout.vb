@@ -1095,11 +1095,11 @@ Err_Renamed:
 
         ' The icons are loaded from curdir1\Icons. A missing file raises into ErrH and skips the
         ' rest of the setup.
-        imgicon.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\ico7ico.ico")
+        imgicon.Image = ImageFromFile(curdir1 & "\Icons\ico7ico.ico")
         If GST_Software = 1 Then
             Me.Icon = New System.Drawing.Icon(curdir1 & "\Icons\GST_win.ico")
             Me.Text = "About Welrezo GST"
-            imgicon.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\GST_About.bmp")
+            imgicon.Image = ImageFromFile(curdir1 & "\Icons\GST_About.bmp")
         Else
             Me.Icon = New System.Drawing.Icon(curdir1 & "\Icons\ico7ico.ico")
             Me.Text = "About Welrezo CA-ERP"

@@ -167,11 +167,11 @@ err_compulsory:
             islocked = False
             ' Image.FromFile raises an error if the icon is missing. The handler then logs it and
             ' skips the menu update and lockform.
-            Me.Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "LOCK")).Image = System.Drawing.Image.FromFile((curdir1 & "\Icons\" & "unlock.ico"))
+            Me.Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "LOCK")).Image = ImageFromFile((curdir1 & "\Icons\" & "unlock.ico"))
             Me.Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "LOCK")).ToolTipText = "Lock and 'finalise' the current file"
         Else
             islocked = True
-            Me.Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "LOCK")).Image = System.Drawing.Image.FromFile((curdir1 & "\Icons\" & "lock.ico"))
+            Me.Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "LOCK")).Image = ImageFromFile((curdir1 & "\Icons\" & "lock.ico"))
             Me.Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "LOCK")).ToolTipText = "Unlock the 'finalised' file"
         End If
         If LockedFile = False Then

@@ -41,13 +41,13 @@ Partial Friend Class frmmain
 
         ' The error handler puts this value back into caniE.
         cango = caniE
-        _cmdErrorWindow_1.BackgroundImage = Image.FromFile(curdir1 & "\icons\x.ico")
-        _cmdErrorWindow_0.BackgroundImage = Image.FromFile(curdir1 & "\icons\minimize.ico")
-        picSplBusinessHelp(0).Image = Image.FromFile(curdir1 & "\Icons\cellHelp.ico")
-        picSplBusinessHelp(1).Image = Image.FromFile(curdir1 & "\Icons\cellHelp.ico")
-        picSplBusinessHelp(2).Image = Image.FromFile(curdir1 & "\Icons\cellHelp.ico")
-        pbdemohelp.Image = Image.FromFile(curdir1 & "\Icons\cellHelp.ico")
-        cmdErrorWindow(2).Image = Image.FromFile(curdir1 & "\Icons\assinfo2.bmp")
+        _cmdErrorWindow_1.BackgroundImage = ImageFromFile(curdir1 & "\icons\x.ico")
+        _cmdErrorWindow_0.BackgroundImage = ImageFromFile(curdir1 & "\icons\minimize.ico")
+        picSplBusinessHelp(0).Image = ImageFromFile(curdir1 & "\Icons\cellHelp.ico")
+        picSplBusinessHelp(1).Image = ImageFromFile(curdir1 & "\Icons\cellHelp.ico")
+        picSplBusinessHelp(2).Image = ImageFromFile(curdir1 & "\Icons\cellHelp.ico")
+        pbdemohelp.Image = ImageFromFile(curdir1 & "\Icons\cellHelp.ico")
+        cmdErrorWindow(2).Image = ImageFromFile(curdir1 & "\Icons\assinfo2.bmp")
 
         If GST_Software = 0 Then
             Icon = New System.Drawing.Icon(curdir1 & "\Icons\Tax.ico")

@@ -19,7 +19,7 @@ Partial Friend Class frmOptions
         TempDP_Arr = New Collection
         Dim tempdp, Location As String
         Location = ""
-        picDataPathMergeHelp.Image = Image.FromFile(curdir1 & "\Icons\cellHelp.ico")
+        picDataPathMergeHelp.Image = ImageFromFile(curdir1 & "\Icons\cellHelp.ico")
 
 
         lblServerLicence.Text = "Note: Changes done in options will be applicable for all other copies of the software using the same Data-path. Therefore, the other copies need to be closed and re-opened for these changes to take effect in those copies."

@@ -138,7 +138,7 @@ EventExitSub:
                     ' the tooltip wording changes, the warning stops showing.
                     If UCase(.Item(toolbar_index(frmmain.Toolbar(1), "PAPERRETURN")).ToolTipText) = UCase("Paper return [F8]. e-Return is mandatory(Rule 12)") Then
                         lblecomp.Visible = True
-                        PicEcomp.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\PaperComp.ico")
+                        PicEcomp.Image = ImageFromFile(curdir1 & "\icons\PaperComp.ico")
                         PicEcomp.Visible = True
                     End If
                 End With

@@ -85,7 +85,7 @@ Err_Renamed:
 		' The enabled state is saved first because it is restored only in the text-box branch.
 		ImgUndoEnabled = ImgUndo.Enabled
 		ImgUndo.Enabled = False
-		ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+		ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
 		UndoEventInProgress = 1
 		If txtinput.Visible = True Then
 			' Assigning the same text to a TextBox does not raise TextChanged. When both values
@@ -103,9 +103,9 @@ Err_Renamed:
             ' ImgUndo
             ImgUndo.Enabled = ImgUndoEnabled
             If ImgUndoEnabled = False Then
-                ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+                ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
             Else
-                ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_enabled.ico")
+                ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_enabled.ico")
             End If
 		Else
 			' When the text box is hidden, the grid cell is committed and refocused only if
@@ -139,7 +139,7 @@ Err_Renamed:
 		
 		ImgRedoEnabled = ImgRedo.Enabled
 		ImgRedo.Enabled = False
-        ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+        ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
 		UndoEventInProgress = 1
 		If txtinput.Visible = True Then
 			If txtinput.Text = "" And OldValue_forUndoSave = "" Then
@@ -152,9 +152,9 @@ Err_Renamed:
 			previousinputbox(msfg1, txtinput, msfg1.Row, msfg1.Col)
 			ImgRedo.Enabled = ImgRedoEnabled
 			If ImgRedoEnabled = False Then
-                ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+                ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
 			Else
-                ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_enabled.ico")
+                ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_enabled.ico")
 			End If
 		Else
 			If RedoEvent(Me, msfg1, txtinput) Then

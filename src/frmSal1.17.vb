@@ -37,16 +37,16 @@ Partial Friend Class frmSal1
 
         ' Image.FromFile throws if a file is missing. That jumps straight to the error handler and
         ' skips the rest of the setup, including the column layout.
-        cmdcls.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\x.ico")
-        cmdminimize.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\minimize.ico")
+        cmdcls.BackgroundImage = ImageFromFile(curdir1 & "\icons\x.ico")
+        cmdminimize.BackgroundImage = ImageFromFile(curdir1 & "\icons\minimize.ico")
 
-        Pic_QM.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Callback_subtable.ico")
-        ImgPrint.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\PRINT_SubTable.bmp")
-        Cmdbck2XML.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\assinfo2.bmp")
-        Pic_Note.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\vbInformation_Note.ico")
-        ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
-        ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
-        ImgHelp.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\cellHelp.ico")
+        Pic_QM.Image = ImageFromFile(curdir1 & "\Icons\Callback_subtable.ico")
+        ImgPrint.Image = ImageFromFile(curdir1 & "\Icons\PRINT_SubTable.bmp")
+        Cmdbck2XML.Image = ImageFromFile(curdir1 & "\Icons\assinfo2.bmp")
+        Pic_Note.Image = ImageFromFile(curdir1 & "\Icons\vbInformation_Note.ico")
+        ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+        ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+        ImgHelp.Image = ImageFromFile(curdir1 & "\icons\cellHelp.ico")
 
         Me.Icon = New System.Drawing.Icon(curdir1 & "\icons\frmSal1.ico")
 
@@ -157,14 +157,14 @@ Err_Renamed:
 
         Me.BackColor = System.Drawing.ColorTranslator.FromOle(form2dcolorin)
         picok.BackgroundImageLayout = ImageLayout.None
-        picok.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\ok.ico")
-        picdelete.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\DelSubWin.ico")
+        picok.BackgroundImage = ImageFromFile(curdir1 & "\icons\ok.ico")
+        picdelete.Image = ImageFromFile(curdir1 & "\icons\DelSubWin.ico")
 
-        picFormedgeleft.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\leftedge.bmp")
-        picFormedgeright.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\rightedge.bmp")
+        picFormedgeleft.Image = ImageFromFile(curdir1 & "\icons\leftedge.bmp")
+        picFormedgeright.Image = ImageFromFile(curdir1 & "\icons\rightedge.bmp")
 
-        PicMinimize.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\Minimize.ico")
-        PicClose.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\x.ico")
+        PicMinimize.Image = ImageFromFile(curdir1 & "\icons\Minimize.ico")
+        PicClose.Image = ImageFromFile(curdir1 & "\icons\x.ico")
 
         If GST_Software = 0 Then
             If ay_First_part >= 2019 Then
@@ -173,18 +173,18 @@ Err_Renamed:
             End If
         End If
 
-        ImgHelp.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\Help.ico")
+        ImgHelp.Image = ImageFromFile(curdir1 & "\icons\Help.ico")
 
         If GST_Software = 1 Then
-            PicSWIcon.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\GST_win.ico")
+            PicSWIcon.Image = ImageFromFile(curdir1 & "\Icons\GST_win.ico")
             mnuIT_Act.Visible = False
             mnuIT_Rules.Visible = False
         Else
-            PicSWIcon.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\tax.ico")
+            PicSWIcon.Image = ImageFromFile(curdir1 & "\icons\tax.ico")
             mnuIT_Act.Visible = True
             mnuIT_Rules.Visible = True
         End If
-        picExcelImport.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Excel.ico")
+        picExcelImport.Image = ImageFromFile(curdir1 & "\Icons\Excel.ico")
 
         Exit Sub
 Err_Renamed:

@@ -199,10 +199,10 @@ On Error GoTo err1
                 Me.BackgroundImageLayout = ImageLayout.None
                 ' A missing bitmap raises an error that goes to err1. Error 53 shows a reinstall
                 ' message and then resumes.
-                Me.BackgroundImage = Image.FromFile(curdir1 & "\icons\splashGST.bmp")
+                Me.BackgroundImage = ImageFromFile(curdir1 & "\icons\splashGST.bmp")
             Else
                 Me.BackgroundImageLayout = ImageLayout.None
-                Me.BackgroundImage = Image.FromFile(curdir1 & "\icons\splash.bmp")
+                Me.BackgroundImage = ImageFromFile(curdir1 & "\icons\splash.bmp")
             End If
             ' frmSplash_Activated1 does its work only while this flag is 1, and it resets the flag
             ' itself.

@@ -225,16 +225,16 @@ lastsub:
         IsSettingsTemp = True
         ' Image.FromFile throws if an icon file is missing. The handler then logs it and every
         ' later setup step is skipped.
-        imgclose(0).Image = Image.FromFile(curdir1 & "\Icons\X.bmp")
-        imgclose(1).Image = Image.FromFile(curdir1 & "\Icons\X.bmp")
-        imgclose(2).Image = Image.FromFile(curdir1 & "\Icons\X.bmp")
-        imgclose(3).Image = Image.FromFile(curdir1 & "\Icons\X.bmp")
-        imgclose(4).Image = Image.FromFile(curdir1 & "\Icons\X.bmp")
-        imgclose(5).Image = Image.FromFile(curdir1 & "\Icons\X.bmp")
-        picTallyHelp(0).Image = Image.FromFile(curdir1 & "\Icons\cellHelp.ico")
-        picTallyHelp(1).Image = Image.FromFile(curdir1 & "\Icons\cellHelp.ico")
-        cbPic.Image = Image.FromFile(curdir1 & "\Icons\cmb3.ico")
-        PicBack.Image = Image.FromFile(curdir1 & "\Icons\assinfo.bmp")
+        imgclose(0).Image = ImageFromFile(curdir1 & "\Icons\X.bmp")
+        imgclose(1).Image = ImageFromFile(curdir1 & "\Icons\X.bmp")
+        imgclose(2).Image = ImageFromFile(curdir1 & "\Icons\X.bmp")
+        imgclose(3).Image = ImageFromFile(curdir1 & "\Icons\X.bmp")
+        imgclose(4).Image = ImageFromFile(curdir1 & "\Icons\X.bmp")
+        imgclose(5).Image = ImageFromFile(curdir1 & "\Icons\X.bmp")
+        picTallyHelp(0).Image = ImageFromFile(curdir1 & "\Icons\cellHelp.ico")
+        picTallyHelp(1).Image = ImageFromFile(curdir1 & "\Icons\cellHelp.ico")
+        cbPic.Image = ImageFromFile(curdir1 & "\Icons\cmb3.ico")
+        PicBack.Image = ImageFromFile(curdir1 & "\Icons\assinfo.bmp")
         frmTbloaded = True
         timeruserbtns.Enabled = True
         Dim picImage As Image
@@ -277,34 +277,34 @@ lastsub:
         load_msfgDefaultTbt()
         SetTallyManualTBCaption()
         ExitRowColChange = True
-        Toolbar1.Items(toolbar_index(Toolbar1, "SAVE")).Image = Image.FromFile(curdir1 & "\Icons\SAVE.ico")
-        Toolbar1.Items(toolbar_index(Toolbar1, "PRINTPREV")).Image = Image.FromFile(curdir1 & "\Icons\PRINT.ico")
-        Toolbar1.Items(toolbar_index(Toolbar1, "EXPORTEXCEL")).Image = Image.FromFile(curdir1 & "\Icons\Excel.ico")
-        Toolbar1.Items(toolbar_index(Toolbar1, "TALLYRE")).Image = Image.FromFile(curdir1 & "\Icons\tally.ico")
-        Toolbar1.Items(toolbar_index(Toolbar1, "EXPORTITR")).Image = Image.FromFile(curdir1 & "\Icons\Edetail.ICO")
-        Toolbar1.Items(toolbar_index(Toolbar1, "NORMAL")).Image = Image.FromFile(curdir1 & "\Icons\Refresh.ico")
-        Toolbar1.Items(toolbar_index(Toolbar1, "HOME")).Image = Image.FromFile(curdir1 & "\Icons\Home.ico")
-        Toolbar1.Items(toolbar_index(Toolbar1, "CALLMANAGER")).Image = Image.FromFile(curdir1 & "\Icons\callback.ico")
-        Toolbar1.Items(toolbar_index(Toolbar1, "HELPFAQ")).Image = Image.FromFile(curdir1 & "\Icons\Help_New.ico")
-        Toolbar2.Items(0).Image = Image.FromFile(curdir1 & "\Icons\File.ico")
-        Toolbar2.Items(1).Image = Image.FromFile(curdir1 & "\Icons\edit.ico")
-        Toolbar2.Items(2).Image = Image.FromFile(curdir1 & "\Icons\View.ico")
-        Toolbar2.Items(3).Image = Image.FromFile(curdir1 & "\Icons\Tools.ico")
-        Toolbar2.Items(4).Image = Image.FromFile(curdir1 & "\Icons\Helpnew.ico")
-        Toolbar3.Items(toolbar_index(Toolbar3, "IT")).Image = Image.FromFile(curdir1 & "\Icons\It.ico")
-        Toolbar3.Items(toolbar_index(Toolbar3, "ITR")).Image = Image.FromFile(curdir1 & "\Icons\itr.ico")
+        Toolbar1.Items(toolbar_index(Toolbar1, "SAVE")).Image = ImageFromFile(curdir1 & "\Icons\SAVE.ico")
+        Toolbar1.Items(toolbar_index(Toolbar1, "PRINTPREV")).Image = ImageFromFile(curdir1 & "\Icons\PRINT.ico")
+        Toolbar1.Items(toolbar_index(Toolbar1, "EXPORTEXCEL")).Image = ImageFromFile(curdir1 & "\Icons\Excel.ico")
+        Toolbar1.Items(toolbar_index(Toolbar1, "TALLYRE")).Image = ImageFromFile(curdir1 & "\Icons\tally.ico")
+        Toolbar1.Items(toolbar_index(Toolbar1, "EXPORTITR")).Image = ImageFromFile(curdir1 & "\Icons\Edetail.ICO")
+        Toolbar1.Items(toolbar_index(Toolbar1, "NORMAL")).Image = ImageFromFile(curdir1 & "\Icons\Refresh.ico")
+        Toolbar1.Items(toolbar_index(Toolbar1, "HOME")).Image = ImageFromFile(curdir1 & "\Icons\Home.ico")
+        Toolbar1.Items(toolbar_index(Toolbar1, "CALLMANAGER")).Image = ImageFromFile(curdir1 & "\Icons\callback.ico")
+        Toolbar1.Items(toolbar_index(Toolbar1, "HELPFAQ")).Image = ImageFromFile(curdir1 & "\Icons\Help_New.ico")
+        Toolbar2.Items(0).Image = ImageFromFile(curdir1 & "\Icons\File.ico")
+        Toolbar2.Items(1).Image = ImageFromFile(curdir1 & "\Icons\edit.ico")
+        Toolbar2.Items(2).Image = ImageFromFile(curdir1 & "\Icons\View.ico")
+        Toolbar2.Items(3).Image = ImageFromFile(curdir1 & "\Icons\Tools.ico")
+        Toolbar2.Items(4).Image = ImageFromFile(curdir1 & "\Icons\Helpnew.ico")
+        Toolbar3.Items(toolbar_index(Toolbar3, "IT")).Image = ImageFromFile(curdir1 & "\Icons\It.ico")
+        Toolbar3.Items(toolbar_index(Toolbar3, "ITR")).Image = ImageFromFile(curdir1 & "\Icons\itr.ico")
         ' The 3CD button shows the OI icon when the ITRwithout3CD setting is YES.
         If UCase(Trim(GetCurSetting(frmmain.MsfgInter(0), "ITRwithout3CD", 0, False, "", False))) = "YES" Then
-            Toolbar3.Items(toolbar_index(Toolbar3, "3CD")).Image = Image.FromFile(curdir1 & "\Icons\OI.ico")
+            Toolbar3.Items(toolbar_index(Toolbar3, "3CD")).Image = ImageFromFile(curdir1 & "\Icons\OI.ico")
         Else
-            Toolbar3.Items(toolbar_index(Toolbar3, "3CD")).Image = Image.FromFile(curdir1 & "\Icons\3cd.ico")
+            Toolbar3.Items(toolbar_index(Toolbar3, "3CD")).Image = ImageFromFile(curdir1 & "\Icons\3cd.ico")
         End If
-        Toolbar3.Items(toolbar_index(Toolbar3, "TB")).Image = Image.FromFile(curdir1 & "\Icons\TB.ico")
-        Toolbar3.Items(toolbar_index(Toolbar3, "PL")).Image = Image.FromFile(curdir1 & "\Icons\PL.ico")
-        Toolbar3.Items(toolbar_index(Toolbar3, "BS")).Image = Image.FromFile(curdir1 & "\Icons\BS.ico")
+        Toolbar3.Items(toolbar_index(Toolbar3, "TB")).Image = ImageFromFile(curdir1 & "\Icons\TB.ico")
+        Toolbar3.Items(toolbar_index(Toolbar3, "PL")).Image = ImageFromFile(curdir1 & "\Icons\PL.ico")
+        Toolbar3.Items(toolbar_index(Toolbar3, "BS")).Image = ImageFromFile(curdir1 & "\Icons\BS.ico")
         ' The TB button is disabled because this screen already is the trial balance.
         Toolbar3.Items(toolbar_index(Toolbar3, "TB")).Enabled = False
-        PicBSvideo.Image = Image.FromFile(curdir1 & "\icons\BSTooltip.ico")
+        PicBSvideo.Image = ImageFromFile(curdir1 & "\icons\BSTooltip.ico")
         Toolbar1.BringToFront()
         picImage = Nothing
         MSFgTrialBal.BackColorBkg = System.Drawing.ColorTranslator.FromOle(RGB(166, 166, 166))

@@ -712,10 +712,10 @@ Continue_Sub:
         ' 390 twips is 26 pixels at 96 DPI. AutoSize is turned off so this height sticks.
         txtedit.Height = VB6.TwipsToPixelsY(390)
         conuser = New ADODB.Connection
-        cmdclose.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\x.ico")
+        cmdclose.BackgroundImage = ImageFromFile(curdir1 & "\icons\x.ico")
         Me.Icon = New System.Drawing.Icon(curdir1 & "\icons\Tax.ico")
-        imgsave.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\savelist.ico")
-        imgcancel.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\cancellist.ico")
+        imgsave.Image = ImageFromFile(curdir1 & "\Icons\savelist.ico")
+        imgcancel.Image = ImageFromFile(curdir1 & "\Icons\cancellist.ico")
         ' If UserList.mdb cannot be opened, column setup is skipped and the grid keeps its
         ' designer layout.
         If OpenDBConnection_Common(conuser, Miscdb_Folder_Path & "\UserList.mdb", False, False, -1, True, 0, False, False, "frmuserlist-Form_Load") Then
@@ -737,8 +737,8 @@ Continue_Sub:
         cmddelete.BackColor = ColorTranslator.FromOle(form2dcolorin)
         cmdedit.BackColor = ColorTranslator.FromOle(form2dcolorin)
         cmdok.BackColor = ColorTranslator.FromOle(form2dcolorin)
-        imgsave.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\savelist.ico")
-        imgcancel.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\cancellist.ico")
+        imgsave.Image = ImageFromFile(curdir1 & "\icons\savelist.ico")
+        imgcancel.Image = ImageFromFile(curdir1 & "\icons\cancellist.ico")
         msfglist.ColAlignment(1) = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
 
         Exit Sub

@@ -390,7 +390,7 @@ Form_Activate_Err:
 
             ' If this file cannot be loaded, the error handler is reached and the rest of this
             ' block and the form icon are skipped.
-            PicArray(0).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\F6new.ico")
+            PicArray(0).Image = ImageFromFile(curdir1 & "\Icons\F6new.ico")
 
             PicArray(0).BackColor = Me.BackColor
             PicArray(0).Visible = True

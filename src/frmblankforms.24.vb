@@ -296,7 +296,7 @@ Partial Friend Class frmblankforms
             Me.Width = FraImportPdf.Width
             Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(FraImportPdf.Height) + 300)
             If impcon = 41 Then
-                picImpHelp.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\cellHelpNew.ico")
+                picImpHelp.Image = ImageFromFile(curdir1 & "\Icons\cellHelpNew.ico")
                 ' This width is in pixels, not twips. The help icon is then placed 1 pixel past
                 ' the label's right edge.
                 lblImportPdfPath.Width = 430
@@ -366,7 +366,7 @@ Partial Friend Class frmblankforms
             Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(FraImportFromXml.Height) + 300)
             FraImportFromXml.Visible = True
             FraImportPdf.BringToFront()
-            PicImportHelp.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\cellHelpNew.ico")
+            PicImportHelp.Image = ImageFromFile(curdir1 & "\Icons\cellHelpNew.ico")
             ToolTip1.SetToolTip(cmdxmlimportBrowse, "Browse for folder containing 'xml' files from which data has to be imported to Welrezo CA-ERP.")
             lblxmlImportNote.Text = "Note: The computation details of each 'xml' file in the given folder will be imported to a new CA-ERP file. However, if CA-ERP file with same PAN exist, then existing salary data in the CA-ERP file will be overwritten."
         ElseIf impcon = 17 Or impcon = 18 Or impcon = 19 Or impcon = 24 Or impcon = 42 Or impcon = 46 Then
@@ -422,7 +422,7 @@ Partial Friend Class frmblankforms
             Me.Text = "Name"
             lblpanname.Item(0).Visible = False
             If ay_First_part >= 2018 Then Me.Text = "Additional Details"
-            frmmain.PicSeparateWindow.Item(0).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\NewMinus.ico")
+            frmmain.PicSeparateWindow.Item(0).Image = ImageFromFile(curdir1 & "\Icons\NewMinus.ico")
 
         ElseIf impcon = 23 Then
             FraMainName.Item(1).Visible = True
@@ -432,7 +432,7 @@ Partial Friend Class frmblankforms
             Me.Width = FraMainName.Item(1).Width
             Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(FraMainName.Item(1).Height) + 350)
             Me.Text = "Address"
-            frmmain.PicSeparateWindow.Item(1).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\NewMinus.ico")
+            frmmain.PicSeparateWindow.Item(1).Image = ImageFromFile(curdir1 & "\Icons\NewMinus.ico")
             ' Hides address field 6 for first-year values from 2024 through 2049.
             If ay_First_part >= "2024" And ay_First_part < "2050" Then
                 TxtMainName.Item(6).Visible = False

@@ -144,7 +144,7 @@ ERR_Renamed:
 		' twips.
 		Image1.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(lblvert.Left) + (VB6.PixelsToTwipsX(lblvert.Width) / 2 - 250))
 		Image1.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(lblvert.Top) + 250)
-		Image1.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\tips.bmp")
+		Image1.Image = ImageFromFile(curdir1 & "\Icons\tips.bmp")
 		Image1.BringToFront()
 		Image1.Visible = False
 		

@@ -32,7 +32,7 @@ Partial Friend Class frmblankforms
         If impcon = 10 Then
             argumentStr_ITRv = ""
         ElseIf impcon = 22 Then
-            frmmain.PicSeparateWindow(0).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\NewPlus.ico")
+            frmmain.PicSeparateWindow(0).Image = ImageFromFile(curdir1 & "\Icons\NewPlus.ico")
             ' Unsaved values go back to the grid only on a user close or after Esc. A close
             ' started by code skips this. IsEsc is reset so a flag left over from one close does
             ' not affect the next.
@@ -42,7 +42,7 @@ Partial Friend Class frmblankforms
             End If
 
         ElseIf impcon = 23 Then
-            frmmain.PicSeparateWindow(1).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\NewPlus.ico")
+            frmmain.PicSeparateWindow(1).Image = ImageFromFile(curdir1 & "\Icons\NewPlus.ico")
             If (CloseReason = CloseReason.UserClosing And Not isformclosive_int) Or IsEsc = 1 Then
                 IsEsc = 0
                 SaveVal_ToGrid(0, 0, Cancel)

@@ -114,7 +114,7 @@ errhandler:
         txtArea.AutoSize = False
 
         Dim helpimagepath As String = curdir1 & "\Icons\cellHelp.ico"
-        Me.picselfasttaxhelp.Image = System.Drawing.Image.FromFile(helpimagepath)
+        Me.picselfasttaxhelp.Image = ImageFromFile(helpimagepath)
         ' This is the screen width in pixels. The form is resized only when it is not 640.
         If VB6.PixelsToTwipsX(Screen.PrimaryScreen.Bounds.Width) \ VB6.TwipsPerPixelX <> 640 Then
             SetResForform("FormChallan", Me)

@@ -431,7 +431,7 @@ cmbplace_error:
                         .Redraw = False
                         help_pic.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(.Left) + .CellLeft + .CellWidth - VB6.PixelsToTwipsX(help_pic.Width))
                         help_pic.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(.Top) + .RowPos(RecordStartRow - 1) + .RowHeight(RecordStartRow - 1) / 2 - VB6.PixelsToTwipsY(help_pic.Height) / 2)
-                        help_pic.Image = Image.FromFile(curdir1 & "\icons\cellHelp.ico")
+                        help_pic.Image = ImageFromFile(curdir1 & "\icons\cellHelp.ico")
                         help_pic.Visible = True
                         If .Col <> colPos And colPos <> -1 Then .Col = colPos
                         .Redraw = saveRedraw

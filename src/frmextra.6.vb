@@ -327,8 +327,8 @@ msglog:
 		AvoidPicSet = 1
 		menuType = 1
 		Me.Text = "Advance Tax Planner"
-        PicAdvTaxHelp.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\cellHelpNew.ico")
-        PicAdvTaxPlanExport.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Excel.ico")
+        PicAdvTaxHelp.Image = ImageFromFile(curdir1 & "\Icons\cellHelpNew.ico")
+        PicAdvTaxPlanExport.Image = ImageFromFile(curdir1 & "\Icons\Excel.ico")
         PicAdvTaxPlanExport.Visible = True
         PicAdvTaxHelp.Visible = True
         PicAdvTaxPlanExport.BackColor = Me.BackColor

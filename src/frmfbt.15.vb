@@ -59,7 +59,7 @@ ErrHandler:
         ImgUndo.Enabled = False
         ' Image.FromFile throws if the icon file is missing; that lands in ErrHandler, which still
         ' lowers UndoEventInProgress.
-        ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+        ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
         ' Raised for the whole undo and lowered on both the normal exit and the error path, so a
         ' failure cannot leave it set.
         UndoEventInProgress = 1
@@ -81,9 +81,9 @@ ErrHandler:
             previousinputbox(msfg, txtinput, msfg.Row, msfg.Col)
             ImgUndo.Enabled = curenabled
             If curenabled = False Then
-                ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+                ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
             Else
-                ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_enabled.ico")
+                ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_enabled.ico")
             End If
         Else
             ' The value is committed and the box moved only when UndoEvent reports True.
@@ -106,7 +106,7 @@ ErrHandler:
         Dim curenabled As Boolean
         curenabled = ImgRedo.Enabled
         ImgRedo.Enabled = False
-        ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+        ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
         UndoEventInProgress = 1
 
         If txtinput.Visible = True Then
@@ -120,9 +120,9 @@ ErrHandler:
             previousinputbox(msfg, txtinput, msfg.Row, msfg.Col)
             ImgRedo.Enabled = curenabled
             If curenabled = False Then
-                ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+                ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
             Else
-                ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_enabled.ico")
+                ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_enabled.ico")
             End If
         Else
             If RedoEvent(Me, msfg, txtinput) = True Then

@@ -36,61 +36,61 @@ Partial Class frmfbt
 		strFormTag = Me.Tag
 		MainCaption = MDIItax.Text
 		
-		cmdcls.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\x.ico")
-		cmdcloseframe.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\x.ico")
-		cmdminimize.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\minimize.ico")
-		Pic_QM.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Callback_subtable.ico")
-		ImgPrint.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\PRINT_SubTable.bmp")
-		Cmdbck2XML.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\assinfo2.bmp")
-		Pic_Note.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\vbInformation_Note.ico")
-		ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
-		ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+		cmdcls.BackgroundImage = ImageFromFile(curdir1 & "\icons\x.ico")
+		cmdcloseframe.BackgroundImage = ImageFromFile(curdir1 & "\icons\x.ico")
+		cmdminimize.BackgroundImage = ImageFromFile(curdir1 & "\icons\minimize.ico")
+		Pic_QM.Image = ImageFromFile(curdir1 & "\Icons\Callback_subtable.ico")
+		ImgPrint.Image = ImageFromFile(curdir1 & "\Icons\PRINT_SubTable.bmp")
+		Cmdbck2XML.Image = ImageFromFile(curdir1 & "\Icons\assinfo2.bmp")
+		Pic_Note.Image = ImageFromFile(curdir1 & "\Icons\vbInformation_Note.ico")
+		ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+		ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
 		
 		CHKListbox = New Dictionary(Of String, String)
 		CHKListbox.Clear()
 		
-		Toolbar1.Items(toolbar_index(Toolbar1, "SAVE")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\SAVE.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "SAVE")).Image = ImageFromFile(curdir1 & "\Icons\SAVE.ico")
 		' The GSTANNUAL variant uses the GST summary icon on the export button. Every other
 		' variant uses the Excel icon.
-		If special_sw_name = "GSTANNUAL" Then Toolbar1.Items(toolbar_index(Toolbar1, "EXPORT")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\GST_SUM.ico") Else Toolbar1.Items(toolbar_index(Toolbar1, "EXPORT")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Excel.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "PRINT")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\PRINT.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "HOME")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Home.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "PAPER")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\paper.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "UNDO")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\UNDO.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "REDO")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\REDO.ico")
+		If special_sw_name = "GSTANNUAL" Then Toolbar1.Items(toolbar_index(Toolbar1, "EXPORT")).Image = ImageFromFile(curdir1 & "\Icons\GST_SUM.ico") Else Toolbar1.Items(toolbar_index(Toolbar1, "EXPORT")).Image = ImageFromFile(curdir1 & "\Icons\Excel.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "PRINT")).Image = ImageFromFile(curdir1 & "\Icons\PRINT.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "HOME")).Image = ImageFromFile(curdir1 & "\Icons\Home.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "PAPER")).Image = ImageFromFile(curdir1 & "\Icons\paper.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "UNDO")).Image = ImageFromFile(curdir1 & "\Icons\UNDO.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "REDO")).Image = ImageFromFile(curdir1 & "\Icons\REDO.ico")
 		
-		Toolbar1.Items(toolbar_index(Toolbar1, "CALLMANAGER")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\callback.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "ERETURN")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\xml.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "CALLMANAGER")).Image = ImageFromFile(curdir1 & "\Icons\callback.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "ERETURN")).Image = ImageFromFile(curdir1 & "\Icons\xml.ico")
 		
-		Toolbar1.Items(toolbar_index(Toolbar1, "NEW")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\NEW.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "OPEN")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\OPEN.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "HELPFAQ")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Help_New.ico")
-		Toolbar1.Items(toolbar_index(Toolbar1, "TALLYIMPORT")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\tally.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "NEW")).Image = ImageFromFile(curdir1 & "\Icons\NEW.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "OPEN")).Image = ImageFromFile(curdir1 & "\Icons\OPEN.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "HELPFAQ")).Image = ImageFromFile(curdir1 & "\Icons\Help_New.ico")
+		Toolbar1.Items(toolbar_index(Toolbar1, "TALLYIMPORT")).Image = ImageFromFile(curdir1 & "\Icons\tally.ico")
 		
-		Toolbar2.Items(0).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\File.ico")
-		Toolbar2.Items(1).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\View.ico")
-		Toolbar2.Items(2).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Tools.ico")
-		Toolbar2.Items(3).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Forms.ico")
-		Toolbar2.Items(4).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Online.ico")
-		Toolbar2.Items(5).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Helpnew.ico")
-		Toolbar2.Items(6).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\law.ico")
-		Toolbar4.Items(toolbar_index(Toolbar4, "IT")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\it.ico")
-		Toolbar4.Items(toolbar_index(Toolbar4, "ITR")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\itr.ico")
+		Toolbar2.Items(0).Image = ImageFromFile(curdir1 & "\Icons\File.ico")
+		Toolbar2.Items(1).Image = ImageFromFile(curdir1 & "\Icons\View.ico")
+		Toolbar2.Items(2).Image = ImageFromFile(curdir1 & "\Icons\Tools.ico")
+		Toolbar2.Items(3).Image = ImageFromFile(curdir1 & "\Icons\Forms.ico")
+		Toolbar2.Items(4).Image = ImageFromFile(curdir1 & "\Icons\Online.ico")
+		Toolbar2.Items(5).Image = ImageFromFile(curdir1 & "\Icons\Helpnew.ico")
+		Toolbar2.Items(6).Image = ImageFromFile(curdir1 & "\Icons\law.ico")
+		Toolbar4.Items(toolbar_index(Toolbar4, "IT")).Image = ImageFromFile(curdir1 & "\Icons\it.ico")
+		Toolbar4.Items(toolbar_index(Toolbar4, "ITR")).Image = ImageFromFile(curdir1 & "\Icons\itr.ico")
 		
 		If UCase(Trim(GetCurSetting(frmmain.MsfgInter(0), "ITRwithout3CD", 0, False, "", False))) = "YES" Then
-			Toolbar4.Items(toolbar_index(Toolbar4, "3CD")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\OI.ico")
+			Toolbar4.Items(toolbar_index(Toolbar4, "3CD")).Image = ImageFromFile(curdir1 & "\Icons\OI.ico")
 		Else
-			Toolbar4.Items(toolbar_index(Toolbar4, "3CD")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\3cd.ico")
+			Toolbar4.Items(toolbar_index(Toolbar4, "3CD")).Image = ImageFromFile(curdir1 & "\Icons\3cd.ico")
 		End If
-		Toolbar4.Items(toolbar_index(Toolbar4, "TB")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\TB.ico")
-		Toolbar4.Items(toolbar_index(Toolbar4, "PL")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\PL.ico")
-		Toolbar4.Items(toolbar_index(Toolbar4, "BS")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\BS.ico")
+		Toolbar4.Items(toolbar_index(Toolbar4, "TB")).Image = ImageFromFile(curdir1 & "\Icons\TB.ico")
+		Toolbar4.Items(toolbar_index(Toolbar4, "PL")).Image = ImageFromFile(curdir1 & "\Icons\PL.ico")
+		Toolbar4.Items(toolbar_index(Toolbar4, "BS")).Image = ImageFromFile(curdir1 & "\Icons\BS.ico")
 		
 		toolbarvisible_fbt(Me)
 		Icon_Visible(Me)
 		
 		img = Nothing
-		Toolbar3.Items(0).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\assinfo.ico")
+		Toolbar3.Items(0).Image = ImageFromFile(curdir1 & "\Icons\assinfo.ico")
 		
 		ClearUndoGrid(Me, False, Nothing)
 		optindustry.ForeColor = ColorTranslator.FromOle(colorsubHeading)
@@ -98,20 +98,20 @@ Partial Class frmfbt
 		Me.cmdTooltip.BackColor = ColorTranslator.FromOle(form2dcolorin)
 		
 		picok.BackgroundImageLayout = ImageLayout.None
-		picok.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\ok.ico")
-		picdelete.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\DelSubWin.ico")
-		picLeftedge.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\leftedge.bmp")
-		picRightedge.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\rightedge.bmp")
-		Picexit.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\x.ico")
-		picEreturn.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\xml.ico")
-		PicJson.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\json.bmp")
-		picExcelImport.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Excel.ico")
+		picok.BackgroundImage = ImageFromFile(curdir1 & "\icons\ok.ico")
+		picdelete.Image = ImageFromFile(curdir1 & "\icons\DelSubWin.ico")
+		picLeftedge.Image = ImageFromFile(curdir1 & "\icons\leftedge.bmp")
+		picRightedge.Image = ImageFromFile(curdir1 & "\icons\rightedge.bmp")
+		Picexit.Image = ImageFromFile(curdir1 & "\icons\x.ico")
+		picEreturn.Image = ImageFromFile(curdir1 & "\Icons\xml.ico")
+		PicJson.Image = ImageFromFile(curdir1 & "\Icons\json.bmp")
+		picExcelImport.Image = ImageFromFile(curdir1 & "\Icons\Excel.ico")
 		
-		Pic_Name.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\SupName.ico")
-		picfilter.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\filter.bmp")
-		cmdTooltip.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Help.ico")
-		piccomnHelp_Reconcile.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Help.ico")
-		picRecosileHelp.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Help.ico")
+		Pic_Name.Image = ImageFromFile(curdir1 & "\Icons\SupName.ico")
+		picfilter.Image = ImageFromFile(curdir1 & "\Icons\filter.bmp")
+		cmdTooltip.Image = ImageFromFile(curdir1 & "\Icons\Help.ico")
+		piccomnHelp_Reconcile.Image = ImageFromFile(curdir1 & "\Icons\Help.ico")
+		picRecosileHelp.Image = ImageFromFile(curdir1 & "\Icons\Help.ico")
 		
 		subwindowcreatedflag = False
 		dataentered = False

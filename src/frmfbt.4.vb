@@ -116,7 +116,7 @@ Partial Friend Class frmfbt
                         Else
                             lbl_month.Text = get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GetGSTCurMonth", ""))
                         End If
-                        picCmb.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\cmb3.ico")
+                        picCmb.Image = ImageFromFile(curdir1 & "\icons\cmb3.ico")
                     End If
                 End If
             End If

@@ -37,7 +37,7 @@ Partial Friend Class frmforms
         For i = indx + 1 To MSFGform1.Count() - 1
             MSFGform1(i).Top = CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(MSFGform1(i).Top) - h))
         Next i
-        picFoldUnfold(indx).Image = System.Drawing.Image.FromFile(curdir1 & "\icons\Plus.bmp")
+        picFoldUnfold(indx).Image = ImageFromFile(curdir1 & "\icons\Plus.bmp")
 
         ' Scroll steps to remove, e.g. h = 3600, rowheight = 300 gives 12 / 3 = 4. CShort raises
         ' on overflow, which goes to the handler.
@@ -97,7 +97,7 @@ ErrHandler:
 
         ShowUndiddenRows(MSFGform1(indx), 1, MSFGform1(indx).Rows - 2)
         showrowswhilefromulaprocess(MSFGform1(indx), 1, MSFGform1(indx).Rows - 2, False, False, False)
-        picFoldUnfold(indx).Image = System.Drawing.Image.FromFile(curdir1 & "\icons\Minus.bmp")
+        picFoldUnfold(indx).Image = ImageFromFile(curdir1 & "\icons\Minus.bmp")
         Exit Sub
 
 ErrHandler:

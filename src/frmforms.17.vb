@@ -252,7 +252,7 @@ errhandler:
         Dim a As Boolean
         a = ImgUndo.Enabled
         ImgUndo.Enabled = False
-        ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+        ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
         UndoEventInProgress = 1
 
 
@@ -279,9 +279,9 @@ errhandler:
             End If
             ImgUndo.Enabled = a
             If a = False Then
-                ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+                ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
             Else
-                ImgUndo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Undo_enabled.ico")
+                ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_enabled.ico")
             End If
         Else
             If inchildwindow And msfg_fbt.Visible = True Then
@@ -314,7 +314,7 @@ errhandlerx:
         Dim a As Boolean
         a = ImgRedo.Enabled
         ImgRedo.Enabled = False ' disable on click for redo more than one time
-        ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+        ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
         AddToLast100EventsGrid("FrmR")
         UndoEventInProgress = 1
 
@@ -337,9 +337,9 @@ errhandlerx:
             End If
             ImgRedo.Enabled = a
             If a = False Then
-                ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+                ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
             Else
-                ImgRedo.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\Redo_enabled.ico")
+                ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_enabled.ico")
             End If
         Else
             If inchildwindow And msfg_fbt.Visible = True Then

@@ -41,18 +41,18 @@ Partial Friend Class frmforms
         colsel = 0
         rowsel = 0
 
-        cmdcloseframe.BackgroundImage = Image.FromFile(curdir1 & "\icons\x.ico")
-        cmdcls.BackgroundImage = Image.FromFile(curdir1 & "\icons\x.ico")
-        cmdminimize.BackgroundImage = Image.FromFile(curdir1 & "\icons\minimize.ico")
+        cmdcloseframe.BackgroundImage = ImageFromFile(curdir1 & "\icons\x.ico")
+        cmdcls.BackgroundImage = ImageFromFile(curdir1 & "\icons\x.ico")
+        cmdminimize.BackgroundImage = ImageFromFile(curdir1 & "\icons\minimize.ico")
         'for 1314 OI Powerusers
         CHKListbox = New Dictionary(Of String, String)
         CHKListbox.Clear()
-        Pic_QM.Image = Image.FromFile(curdir1 & "\Icons\Callback_subtable.ico")
-        Cmdbck2XML.Image = Image.FromFile(curdir1 & "\Icons\assinfo2.bmp")
-        Pic_Note.Image = Image.FromFile(curdir1 & "\Icons\vbInformation_Note.ico")
-        ImgRedo.Image = Image.FromFile(curdir1 & "\Icons\Redo_Disabled.ico")
-        ImgUndo.Image = Image.FromFile(curdir1 & "\Icons\Undo_Disabled.ico")
-        picExcelImport.Image = Image.FromFile(curdir1 & "\Icons\ExcelNew.bmp")
+        Pic_QM.Image = ImageFromFile(curdir1 & "\Icons\Callback_subtable.ico")
+        Cmdbck2XML.Image = ImageFromFile(curdir1 & "\Icons\assinfo2.bmp")
+        Pic_Note.Image = ImageFromFile(curdir1 & "\Icons\vbInformation_Note.ico")
+        ImgRedo.Image = ImageFromFile(curdir1 & "\Icons\Redo_Disabled.ico")
+        ImgUndo.Image = ImageFromFile(curdir1 & "\Icons\Undo_Disabled.ico")
+        picExcelImport.Image = ImageFromFile(curdir1 & "\Icons\ExcelNew.bmp")
 
         ' The mass import panel is shown only while an import runs.
         If importall = 0 Then
@@ -149,19 +149,19 @@ Partial Friend Class frmforms
             If (importall <> 8) Then
                 'Show image at design time for GUI disc
                 Me.picok.BackgroundImageLayout = ImageLayout.None
-                Me.picok.BackgroundImage = Image.FromFile(curdir1 & "\icons\ok.ico")
-                Me.picdelete.Image = Image.FromFile(curdir1 & "\icons\DelSubWin.ico")
-                Me.picLeftedge.Image = Image.FromFile(curdir1 & "\icons\leftedge.bmp")
-                Me.picRightedge.Image = Image.FromFile(curdir1 & "\icons\rightedge.bmp")
-                Me.cmdTooltip.Image = Image.FromFile(curdir1 & "\Icons\Help.ico")
+                Me.picok.BackgroundImage = ImageFromFile(curdir1 & "\icons\ok.ico")
+                Me.picdelete.Image = ImageFromFile(curdir1 & "\icons\DelSubWin.ico")
+                Me.picLeftedge.Image = ImageFromFile(curdir1 & "\icons\leftedge.bmp")
+                Me.picRightedge.Image = ImageFromFile(curdir1 & "\icons\rightedge.bmp")
+                Me.cmdTooltip.Image = ImageFromFile(curdir1 & "\Icons\Help.ico")
             End If
             dataenteredinchildgrid = False
 
             'For GUI disc
             Me.picNext.BackgroundImageLayout = ImageLayout.None
-            Me.picNext.BackgroundImage = Image.FromFile(curdir1 & "\icons\NextSubtbl.bmp")
+            Me.picNext.BackgroundImage = ImageFromFile(curdir1 & "\icons\NextSubtbl.bmp")
             Me.picPrev.BackgroundImageLayout = ImageLayout.None
-            Me.picPrev.BackgroundImage = Image.FromFile(curdir1 & "\icons\PrevSubtbl.bmp")
+            Me.picPrev.BackgroundImage = ImageFromFile(curdir1 & "\icons\PrevSubtbl.bmp")
             'code to enable the toolbar button of callmanager , home , FAQ and paper
             Toolbar1.Items.Item(0).Visible = False
             Toolbar1.Items.Item(0).Visible = True
@@ -185,29 +185,29 @@ Partial Friend Class frmforms
                 mnuimport.Visible = False
             End If
             'Toolbar code
-            Toolbar1.Items(toolbar_index(Toolbar1, "EXPORT")).Image = Image.FromFile(curdir1 & "\Icons\Excel.ico")
-            Toolbar1.Items(toolbar_index(Toolbar1, "SAVE")).Image = Image.FromFile(curdir1 & "\Icons\SAVE.ico")
-            Toolbar1.Items(toolbar_index(Toolbar1, "HOME")).Image = Image.FromFile(curdir1 & "\Icons\Home.ico")
-            Toolbar1.Items(toolbar_index(Toolbar1, "PAPER")).Image = Image.FromFile(curdir1 & "\Icons\paper.ico")
-            Toolbar1.Items(toolbar_index(Toolbar1, "ERET")).Image = Image.FromFile(curdir1 & "\Icons\xml.ico")
-            Toolbar1.Items(toolbar_index(Toolbar1, "UNDO")).Image = Image.FromFile(curdir1 & "\Icons\UNDO.ico")
-            Toolbar1.Items(toolbar_index(Toolbar1, "REDO")).Image = Image.FromFile(curdir1 & "\Icons\REDO.ico")
-            Toolbar1.Items(toolbar_index(Toolbar1, "CALLMANAGER")).Image = Image.FromFile(curdir1 & "\Icons\callback.ico")
-            Toolbar1.Items(toolbar_index(Toolbar1, "HELPFAQ")).Image = Image.FromFile(curdir1 & "\Icons\Help_New.ico")
-            Toolbar3.Items(0).Image = Image.FromFile(curdir1 & "\Icons\assinfo.ico")
-            Toolbar3.Items(1).Image = Image.FromFile(curdir1 & "\Icons\x.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "EXPORT")).Image = ImageFromFile(curdir1 & "\Icons\Excel.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "SAVE")).Image = ImageFromFile(curdir1 & "\Icons\SAVE.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "HOME")).Image = ImageFromFile(curdir1 & "\Icons\Home.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "PAPER")).Image = ImageFromFile(curdir1 & "\Icons\paper.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "ERET")).Image = ImageFromFile(curdir1 & "\Icons\xml.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "UNDO")).Image = ImageFromFile(curdir1 & "\Icons\UNDO.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "REDO")).Image = ImageFromFile(curdir1 & "\Icons\REDO.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "CALLMANAGER")).Image = ImageFromFile(curdir1 & "\Icons\callback.ico")
+            Toolbar1.Items(toolbar_index(Toolbar1, "HELPFAQ")).Image = ImageFromFile(curdir1 & "\Icons\Help_New.ico")
+            Toolbar3.Items(0).Image = ImageFromFile(curdir1 & "\Icons\assinfo.ico")
+            Toolbar3.Items(1).Image = ImageFromFile(curdir1 & "\Icons\x.ico")
 
             Toolbar1.BringToFront()
-            Toolbar2.Items(toolbar_index(Toolbar2, "IT")).Image = Image.FromFile(curdir1 & "\Icons\it.ico")
-            Toolbar2.Items(toolbar_index(Toolbar2, "ITR")).Image = Image.FromFile(curdir1 & "\Icons\itr.ico")
+            Toolbar2.Items(toolbar_index(Toolbar2, "IT")).Image = ImageFromFile(curdir1 & "\Icons\it.ico")
+            Toolbar2.Items(toolbar_index(Toolbar2, "ITR")).Image = ImageFromFile(curdir1 & "\Icons\itr.ico")
             If UCase(Trim(GetCurSetting(frmmain.MsfgInter(0), "ITRwithout3CD", 0, False, "", False))) = "YES" Then
-                Toolbar2.Items(toolbar_index(Toolbar2, "3CD")).Image = Image.FromFile(curdir1 & "\Icons\OI.ico")
+                Toolbar2.Items(toolbar_index(Toolbar2, "3CD")).Image = ImageFromFile(curdir1 & "\Icons\OI.ico")
             Else
-                Toolbar2.Items(toolbar_index(Toolbar2, "3CD")).Image = Image.FromFile(curdir1 & "\Icons\3cd.ico")
+                Toolbar2.Items(toolbar_index(Toolbar2, "3CD")).Image = ImageFromFile(curdir1 & "\Icons\3cd.ico")
             End If
-            Toolbar2.Items(toolbar_index(Toolbar2, "TB")).Image = Image.FromFile(curdir1 & "\Icons\TB.ico")
-            Toolbar2.Items(toolbar_index(Toolbar2, "PL")).Image = Image.FromFile(curdir1 & "\Icons\PL.ico")
-            Toolbar2.Items(toolbar_index(Toolbar2, "BS")).Image = Image.FromFile(curdir1 & "\Icons\BS.ico")
+            Toolbar2.Items(toolbar_index(Toolbar2, "TB")).Image = ImageFromFile(curdir1 & "\Icons\TB.ico")
+            Toolbar2.Items(toolbar_index(Toolbar2, "PL")).Image = ImageFromFile(curdir1 & "\Icons\PL.ico")
+            Toolbar2.Items(toolbar_index(Toolbar2, "BS")).Image = ImageFromFile(curdir1 & "\Icons\BS.ico")
             Fraerr.Visible = False
             ' The checks run in order: version conversion suppresses the list, then 1 shows errors
             ' and 16 shows warnings.

@@ -425,11 +425,11 @@ Errhand:
         If mytag = "PIC_LEFT" Then
             ' The hovered arrow gets its "move" image and the other is reset. The images are
             ' loaded from disk on every mouse move.
-            picleft(0).Image = System.Drawing.Image.FromFile(curdir1 & "\icons\pleftmove.bmp")
-            picleft(1).Image = System.Drawing.Image.FromFile(curdir1 & "\icons\pright.bmp")
+            picleft(0).Image = ImageFromFile(curdir1 & "\icons\pleftmove.bmp")
+            picleft(1).Image = ImageFromFile(curdir1 & "\icons\pright.bmp")
         ElseIf mytag = "PIC_RIGHT" Then
-            picleft(1).Image = System.Drawing.Image.FromFile(curdir1 & "\icons\prightmove.bmp")
-            picleft(0).Image = System.Drawing.Image.FromFile(curdir1 & "\icons\pleft.bmp")
+            picleft(1).Image = ImageFromFile(curdir1 & "\icons\prightmove.bmp")
+            picleft(0).Image = ImageFromFile(curdir1 & "\icons\pleft.bmp")
         End If
 
         Exit Sub

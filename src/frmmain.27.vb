@@ -96,7 +96,7 @@ err_picNext:
         picNext.Item(Index).BackgroundImageLayout = ImageLayout.None
         ' If the icon file under curdir1 cannot be loaded, the error is logged and the old image
         ' stays.
-        picNext.Item(Index).BackgroundImage = Image.FromFile(curdir1 & "\Icons\change1.ico")
+        picNext.Item(Index).BackgroundImage = ImageFromFile(curdir1 & "\Icons\change1.ico")
 
 
         Exit Sub
@@ -127,7 +127,7 @@ err_picNext:
 
         picNext.Item(Index).BackgroundImageLayout = ImageLayout.None
         ' Puts the normal icon back after the press.
-        picNext.Item(Index).BackgroundImage = Image.FromFile(curdir1 & "\Icons\change.ico")
+        picNext.Item(Index).BackgroundImage = ImageFromFile(curdir1 & "\Icons\change.ico")
 
         Exit Sub
 err_picNext:

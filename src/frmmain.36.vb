@@ -60,11 +60,11 @@ Partial Friend Class frmmain
         filemodule.ieversion_global = "$T" & Now
         ' Image.FromFile keeps each file open for as long as its Image lives, so these icon files
         ' stay locked while the form shows them.
-        picleft(0).Image = Image.FromFile(filemodule.curdir1 & "\icons\pleft.bmp")
-        picleft(1).Image = Image.FromFile(filemodule.curdir1 & "\icons\pright.bmp")
-        PicfreeOffer.Image = Image.FromFile(filemodule.curdir1 & "\icons\gstOffertip.bmp")
-        picQuarterHelp.Image = Image.FromFile(filemodule.curdir1 & "\icons\cellHelpNew.ico")
-        PicTraining.Image = Image.FromFile(filemodule.curdir1 & "\icons\Trang_tltip.bmp")
+        picleft(0).Image = ImageFromFile(filemodule.curdir1 & "\icons\pleft.bmp")
+        picleft(1).Image = ImageFromFile(filemodule.curdir1 & "\icons\pright.bmp")
+        PicfreeOffer.Image = ImageFromFile(filemodule.curdir1 & "\icons\gstOffertip.bmp")
+        picQuarterHelp.Image = ImageFromFile(filemodule.curdir1 & "\icons\cellHelpNew.ico")
+        PicTraining.Image = ImageFromFile(filemodule.curdir1 & "\icons\Trang_tltip.bmp")
         framovepannel(1).Visible = True
         ' userDataMoved is set here and read later, where it decides whether CheckAndShiftUserMDB
         ' runs.
@@ -482,55 +482,55 @@ Partial Friend Class frmmain
         filemodule.subwindowindicationpicture = filemodule.curdir1 & "\Icons\ic1.ico"
         filemodule.subwindowindicationpicture1 = filemodule.curdir1 & "\Icons\ic2.ico"
         picNext(0).BackgroundImageLayout = ImageLayout.None
-        picNext(0).BackgroundImage = Image.FromFile(filemodule.curdir1 & "\icons\change.ico")
+        picNext(0).BackgroundImage = ImageFromFile(filemodule.curdir1 & "\icons\change.ico")
         If filemodule.GST_Software = 1 Then
             picNext(1).BackgroundImageLayout = ImageLayout.None
-            picNext(1).BackgroundImage = Image.FromFile(filemodule.curdir1 & "\icons\change.ico")
+            picNext(1).BackgroundImage = ImageFromFile(filemodule.curdir1 & "\icons\change.ico")
         End If
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "NEW")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\NEW.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "OPEN")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\OPEN.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "SAVE")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\SAVE.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "PRINTPREV")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\PRINT.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "HOME")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\home.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "EXCELEXPORT")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\Excel.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "LOCK")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\lock.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "ERETURN")).Image = Image.FromFile(filemodule.curdir1 & "\icons\xml.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "PAPERRETURN")).Image = Image.FromFile(filemodule.curdir1 & "\icons\paper.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "26AS")).Image = Image.FromFile(filemodule.curdir1 & "\icons\26AS.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "UNDO")).Image = Image.FromFile(filemodule.curdir1 & "\icons\UNDO.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "REDO")).Image = Image.FromFile(filemodule.curdir1 & "\icons\REDO.ico")
-        Toolbar(5).Items(ModFilter.toolbar_index(Toolbar(5), "CALLMANAGER")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\callback.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "ITRV")).Image = Image.FromFile(filemodule.curdir1 & "\icons\ITRV.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "COMPAREPY")).Image = Image.FromFile(filemodule.curdir1 & "\icons\Compare.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "HELPFAQ")).Image = Image.FromFile(filemodule.curdir1 & "\icons\Help_New.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "TRAININGVIDEO")).Image = Image.FromFile(filemodule.curdir1 & "\icons\Trang_video.ico")
-        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "NOTIFICATION")).Image = Image.FromFile(filemodule.curdir1 & "\icons\newfeature.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "NEW")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\NEW.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "OPEN")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\OPEN.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "SAVE")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\SAVE.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "PRINTPREV")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\PRINT.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "HOME")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\home.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "EXCELEXPORT")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\Excel.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "LOCK")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\lock.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "ERETURN")).Image = ImageFromFile(filemodule.curdir1 & "\icons\xml.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "PAPERRETURN")).Image = ImageFromFile(filemodule.curdir1 & "\icons\paper.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "26AS")).Image = ImageFromFile(filemodule.curdir1 & "\icons\26AS.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "UNDO")).Image = ImageFromFile(filemodule.curdir1 & "\icons\UNDO.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "REDO")).Image = ImageFromFile(filemodule.curdir1 & "\icons\REDO.ico")
+        Toolbar(5).Items(ModFilter.toolbar_index(Toolbar(5), "CALLMANAGER")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\callback.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "ITRV")).Image = ImageFromFile(filemodule.curdir1 & "\icons\ITRV.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "COMPAREPY")).Image = ImageFromFile(filemodule.curdir1 & "\icons\Compare.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "HELPFAQ")).Image = ImageFromFile(filemodule.curdir1 & "\icons\Help_New.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "TRAININGVIDEO")).Image = ImageFromFile(filemodule.curdir1 & "\icons\Trang_video.ico")
+        Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "NOTIFICATION")).Image = ImageFromFile(filemodule.curdir1 & "\icons\newfeature.ico")
         If filemodule.GST_Software = 1 Then
             Toolbar(1).Items(ModFilter.toolbar_index(Toolbar(1), "NOTIFICATION")).Visible = False
         End If
-        Toolbar(0).Items(ModFilter.toolbar_index(Toolbar(0), "ERETUPLOAD")).Image = Image.FromFile(filemodule.curdir1 & "\icons\Eret.ico")
-        Toolbar(0).Items(ModFilter.toolbar_index(Toolbar(0), "RETURNRECHECK")).Image = Image.FromFile(filemodule.curdir1 & "\icons\Eret_Doubt.ico")
-        Toolbar(0).Items(ModFilter.toolbar_index(Toolbar(0), "ITRVERFPEND")).Image = Image.FromFile(filemodule.curdir1 & "\icons\Eret_verfypend.ico")
+        Toolbar(0).Items(ModFilter.toolbar_index(Toolbar(0), "ERETUPLOAD")).Image = ImageFromFile(filemodule.curdir1 & "\icons\Eret.ico")
+        Toolbar(0).Items(ModFilter.toolbar_index(Toolbar(0), "RETURNRECHECK")).Image = ImageFromFile(filemodule.curdir1 & "\icons\Eret_Doubt.ico")
+        Toolbar(0).Items(ModFilter.toolbar_index(Toolbar(0), "ITRVERFPEND")).Image = ImageFromFile(filemodule.curdir1 & "\icons\Eret_verfypend.ico")
         img = Nothing
-        Toolbar(2).Items(0).Image = Image.FromFile(filemodule.curdir1 & "\Icons\File.ico")
-        Toolbar(2).Items(1).Image = Image.FromFile(filemodule.curdir1 & "\Icons\View.ico")
-        Toolbar(2).Items(2).Image = Image.FromFile(filemodule.curdir1 & "\Icons\Tools.ico")
-        Toolbar(2).Items(3).Image = Image.FromFile(filemodule.curdir1 & "\Icons\Forms.ico")
-        Toolbar(2).Items(4).Image = Image.FromFile(filemodule.curdir1 & "\Icons\Online.ico")
-        Toolbar(2).Items(5).Image = Image.FromFile(filemodule.curdir1 & "\Icons\Helpnew.ico")
-        Toolbar(2).Items(6).Image = Image.FromFile(filemodule.curdir1 & "\Icons\law.ico")
-        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "IT")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\it.ico")
-        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "ITR")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\itr.ico")
-        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "3CD")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\3cd.ico")
-        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "TB")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\TB.ico")
-        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "PL")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\PL.ico")
-        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "BS")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\BS.ico")
-        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "MISC")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\more.ico")
-        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "GST")).Image = Image.FromFile(filemodule.curdir1 & "\Icons\GSTnew.ico")
+        Toolbar(2).Items(0).Image = ImageFromFile(filemodule.curdir1 & "\Icons\File.ico")
+        Toolbar(2).Items(1).Image = ImageFromFile(filemodule.curdir1 & "\Icons\View.ico")
+        Toolbar(2).Items(2).Image = ImageFromFile(filemodule.curdir1 & "\Icons\Tools.ico")
+        Toolbar(2).Items(3).Image = ImageFromFile(filemodule.curdir1 & "\Icons\Forms.ico")
+        Toolbar(2).Items(4).Image = ImageFromFile(filemodule.curdir1 & "\Icons\Online.ico")
+        Toolbar(2).Items(5).Image = ImageFromFile(filemodule.curdir1 & "\Icons\Helpnew.ico")
+        Toolbar(2).Items(6).Image = ImageFromFile(filemodule.curdir1 & "\Icons\law.ico")
+        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "IT")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\it.ico")
+        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "ITR")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\itr.ico")
+        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "3CD")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\3cd.ico")
+        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "TB")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\TB.ico")
+        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "PL")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\PL.ico")
+        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "BS")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\BS.ico")
+        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "MISC")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\more.ico")
+        Toolbar(4).Items(ModFilter.toolbar_index(Toolbar(4), "GST")).Image = ImageFromFile(filemodule.curdir1 & "\Icons\GSTnew.ico")
         img = Nothing
         img = Nothing
-        Toolbar(3).Items(0).Image = Image.FromFile(filemodule.curdir1 & "\Icons\compute.ico")
-        imgclosefile.Image = Image.FromFile(filemodule.curdir1 & "\Icons\x.ico")
+        Toolbar(3).Items(0).Image = ImageFromFile(filemodule.curdir1 & "\Icons\compute.ico")
+        imgclosefile.Image = ImageFromFile(filemodule.curdir1 & "\Icons\x.ico")
         For idx = 0 To lblalt.Count() - 1
             lblalt(idx).Cursor = New Cursor(filemodule.curdir1 & "\Icons\link.ico")
         Next
@@ -540,16 +540,16 @@ Partial Friend Class frmmain
         For idx = 0 To lblhot.Count() - 1
             lblhot(idx).Cursor = New Cursor(filemodule.curdir1 & "\Icons\link.ico")
         Next
-        Picasstyear1(0).Image = Image.FromFile(filemodule.curdir1 & "\icons\cmb3.ico")
-        Picasstyear1(1).Image = Image.FromFile(filemodule.curdir1 & "\icons\cmb3.ico")
-        Picasstyear1(2).Image = Image.FromFile(filemodule.curdir1 & "\icons\cmb3.ico")
+        Picasstyear1(0).Image = ImageFromFile(filemodule.curdir1 & "\icons\cmb3.ico")
+        Picasstyear1(1).Image = ImageFromFile(filemodule.curdir1 & "\icons\cmb3.ico")
+        Picasstyear1(2).Image = ImageFromFile(filemodule.curdir1 & "\icons\cmb3.ico")
         Picasstyear1(2).BorderStyle = System.Windows.Forms.BorderStyle.None
         If filemodule.GST_Software = 0 Then
-            PicState.Image = Image.FromFile(filemodule.curdir1 & "\icons\statecmb.bmp")
+            PicState.Image = ImageFromFile(filemodule.curdir1 & "\icons\statecmb.bmp")
         End If
         If filemodule.GST_Software = 0 Then
-            PicCmb(0).Image = Image.FromFile(filemodule.curdir1 & "\icons\statecmb.bmp")
-            PicCmb(1).Image = Image.FromFile(filemodule.curdir1 & "\icons\statecmb.bmp")
+            PicCmb(0).Image = ImageFromFile(filemodule.curdir1 & "\icons\statecmb.bmp")
+            PicCmb(1).Image = ImageFromFile(filemodule.curdir1 & "\icons\statecmb.bmp")
         End If
         If filemodule.GST_Software = 1 Then
             ToolbarButtons_Visibility_ForGST()
@@ -971,7 +971,7 @@ Partial Friend Class frmmain
         lbldemo.Font = VB6.FontChangeName(lbldemo.Font, lblchangestatus.Font.Name)
         lbldemo.Font = VB6.FontChangeSize(lbldemo.Font, lblchangestatus.Font.SizeInPoints - 3)
         lbldemo.Font = VB6.FontChangeBold(lbldemo.Font, lblchangestatus.Font.Bold)
-        PicSeparateWindow(0).Image = Image.FromFile(filemodule.curdir1 & "\Icons\NewPlus.ico")
+        PicSeparateWindow(0).Image = ImageFromFile(filemodule.curdir1 & "\Icons\NewPlus.ico")
         ' Both pictures share the same Image object, so disposing one affects the other.
         PicSeparateWindow(1).Image = PicSeparateWindow(0).Image
         ' This runs when either one-time flag is set, and only in the non-GST build.

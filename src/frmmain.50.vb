@@ -51,7 +51,7 @@ Partial Class frmmain
             MDIItax.mnusubviews(menu_index(MDIItax.mnusubviews, "ASSESSEE")).Enabled = False
 
             lblhot(6).Text = "Compute"
-            Toolbar(3).Items(0).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\compute.ico")
+            Toolbar(3).Items(0).Image = ImageFromFile(curdir1 & "\Icons\compute.ico")
             Toolbar(3).Items(0).ToolTipText = "Income Tax [F5]"
             MDIItax.mnuToolsOthers(menu_index(MDIItax.mnuToolsOthers, "COLORSET")).Enabled = False
             MDIItax.mnusubtools(menu_index(MDIItax.mnusubtools, "FIND_TEXT")).Enabled = False
@@ -91,10 +91,10 @@ Partial Class frmmain
             msfg1.Visible = True
 
             picNext(0).BackgroundImageLayout = ImageLayout.None
-            picNext(0).BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\Icons\change.ico")
+            picNext(0).BackgroundImage = ImageFromFile(curdir1 & "\Icons\change.ico")
             If GST_Software = 1 Then
                 picNext(1).BackgroundImageLayout = ImageLayout.None
-                picNext(1).BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\Icons\change.ico")
+                picNext(1).BackgroundImage = ImageFromFile(curdir1 & "\Icons\change.ico")
             End If
             Frame2.Visible = False
             Frame3.Visible = False
@@ -112,7 +112,7 @@ Partial Class frmmain
             MDIItax.mnusubviews(menu_index(MDIItax.mnusubviews, "COMP")).Enabled = False
             lblhot(6).Text = "Home"
 
-            Toolbar(3).Items(0).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\assinfo.ico")
+            Toolbar(3).Items(0).Image = ImageFromFile(curdir1 & "\Icons\assinfo.ico")
             Toolbar(3).Items(0).ToolTipText = "Back [F5] "
 
             ' Row 1, column 10 holds "#KEY$VALUE|" entries. ITSHEET is appended only when it is

@@ -144,7 +144,7 @@ Partial Friend Class frmmain
                     End If
                     ' Image.FromFile raises if the icon file is missing. The error goes to merror
                     ' after the annual-return window has already opened.
-                    Toolbar(1).Items(toolbar_index(Toolbar(1), "EXCELEXPORT")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\GST_SUM.ico")
+                    Toolbar(1).Items(toolbar_index(Toolbar(1), "EXCELEXPORT")).Image = ImageFromFile(curdir1 & "\Icons\GST_SUM.ico")
                 End If
 
         End Select

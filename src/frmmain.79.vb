@@ -344,7 +344,7 @@ ERR_Renamed:
 			
 			ToolTip1.SetToolTip(PicDownloadUpdate, Trim(chk))
 			PicDownloadUpdate.Tag = strStatus
-			PicDownloadUpdate.Image = System.Drawing.Image.FromFile(strText)
+			PicDownloadUpdate.Image = ImageFromFile(strText)
 			PicDownloadUpdate.Visible = True
 			
             ' Right-aligns the picture with the first combo inside Frame2, 30 twips in from its

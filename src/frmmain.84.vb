@@ -294,10 +294,10 @@ ErrHandler:
         Else
             ' The setting is compared trimmed and upper-cased, so " yes" also counts as YES.
             If UCase(Trim(GetCurSetting(MsfgInter(0), "ITRwithout3CD", 0, False, "", False))) = "YES" Then
-                Toolbar(4).Items(toolbar_index(Toolbar(4), "3CD")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\OI.ico")
+                Toolbar(4).Items(toolbar_index(Toolbar(4), "3CD")).Image = ImageFromFile(curdir1 & "\Icons\OI.ico")
                 mnuformlineITR(menu_index(mnuformlineITR, "TAXAUDITDATAENTRY")).Visible = True
             Else
-                Toolbar(4).Items(toolbar_index(Toolbar(4), "3CD")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\3cd.ico")
+                Toolbar(4).Items(toolbar_index(Toolbar(4), "3CD")).Image = ImageFromFile(curdir1 & "\Icons\3cd.ico")
                 mnuformlineITR(menu_index(mnuformlineITR, "TAXAUDITDATAENTRY")).Visible = False
             End If
         End If

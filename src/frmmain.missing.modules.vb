@@ -285,7 +285,7 @@ ErrHandler:
         With frmmain
             .PicPANvalidation.Visible = (Trim(pan) <> "" And GST_Software = 0)
             If UCase(Trim(getArgColVal("PANNAME", .msfg1.TextMatrix(5, 4)))) = "VALID PAN" Then
-                .PicPANvalidation.Image = System.Drawing.Image.FromFile(curdir1 & "\icons\Tick.bmp")
+                .PicPANvalidation.Image = ImageFromFile(curdir1 & "\icons\Tick.bmp")
             Else
                 .PicPANvalidation.Image = Nothing
             End If
@@ -404,34 +404,34 @@ ErrHandler:
     ''' TextBoxPaste_HomePage in the main window's boxes).
     ''' </summary>
     Public Sub ShowPopUpMnu_TxtBoxRytClk(ByVal frm As Object, ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal txtinput As System.Windows.Forms.TextBox, ByVal row As Integer, ByVal col As Integer, Optional ByVal FromMenuKey As Boolean = False, Optional ByVal HomePage As Boolean = False, Optional ByVal OtherForm As Boolean = False)
-        On Error GoTo ErrHandler
-        Dim mnu As New System.Windows.Forms.ContextMenuStrip
-        Dim editable As Boolean = Not txtinput.ReadOnly And txtinput.Enabled
-        Dim hasSel As Boolean = txtinput.SelectionLength > 0
-        mnu.Items.Add("&Undo", Nothing, Sub() txtinput.Undo()).Enabled = editable And txtinput.CanUndo
-        mnu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
-        mnu.Items.Add("Cu&t", Nothing, Sub() txtinput.Cut()).Enabled = editable And hasSel
-        mnu.Items.Add("&Copy", Nothing, Sub() txtinput.Copy()).Enabled = hasSel
-        mnu.Items.Add("&Paste", Nothing, Sub()
-                                              If HomePage Then
-                                                  TextBoxPaste_HomePage(frm, txtinput)
-                                              ElseIf Not msfg1 Is Nothing Then
-                                                  TextBoxPaste(frm, msfg1, txtinput, frm.pictooltip, frm.lbltooltip, False, False)
-                                              Else
-                                                  txtinput.Paste()
-                                              End If
-                                          End Sub).Enabled = editable And System.Windows.Forms.Clipboard.ContainsText()
-        mnu.Items.Add("&Delete", Nothing, Sub() txtinput.SelectedText = "").Enabled = editable And hasSel
-        mnu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
-        mnu.Items.Add("Select &All", Nothing, Sub() txtinput.SelectAll()).Enabled = txtinput.TextLength > 0
-        If FromMenuKey Then
-            mnu.Show(txtinput, New System.Drawing.Point(0, txtinput.Height))
-        Else
-            mnu.Show(System.Windows.Forms.Control.MousePosition)
-        End If
-        Exit Sub
-ErrHandler:
-        msglog(Err.Description & Space(10) & "ShowPopUpMnu_TxtBoxRytClk", False, True)
+        Try
+            Dim mnu As New System.Windows.Forms.ContextMenuStrip
+            Dim editable As Boolean = Not txtinput.ReadOnly And txtinput.Enabled
+            Dim hasSel As Boolean = txtinput.SelectionLength > 0
+            mnu.Items.Add("&Undo", Nothing, Sub() txtinput.Undo()).Enabled = editable And txtinput.CanUndo
+            mnu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
+            mnu.Items.Add("Cu&t", Nothing, Sub() txtinput.Cut()).Enabled = editable And hasSel
+            mnu.Items.Add("&Copy", Nothing, Sub() txtinput.Copy()).Enabled = hasSel
+            mnu.Items.Add("&Paste", Nothing, Sub()
+                                                  If HomePage Then
+                                                      TextBoxPaste_HomePage(frm, txtinput)
+                                                  ElseIf Not msfg1 Is Nothing Then
+                                                      TextBoxPaste(frm, msfg1, txtinput, frm.pictooltip, frm.lbltooltip, False, False)
+                                                  Else
+                                                      txtinput.Paste()
+                                                  End If
+                                              End Sub).Enabled = editable And System.Windows.Forms.Clipboard.ContainsText()
+            mnu.Items.Add("&Delete", Nothing, Sub() txtinput.SelectedText = "").Enabled = editable And hasSel
+            mnu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
+            mnu.Items.Add("Select &All", Nothing, Sub() txtinput.SelectAll()).Enabled = txtinput.TextLength > 0
+            If FromMenuKey Then
+                mnu.Show(txtinput, New System.Drawing.Point(0, txtinput.Height))
+            Else
+                mnu.Show(System.Windows.Forms.Control.MousePosition)
+            End If
+        Catch ex As Exception
+            msglog(ex.Message & Space(10) & "ShowPopUpMnu_TxtBoxRytClk", False, True)
+        End Try
     End Sub
 
     ''' <summary>

@@ -808,7 +808,7 @@ err_Renamed:
                                         ' The picture is loaded from the Icons folder under
                                         ' curdir1 and drawn at the cursor. Only x moves on, by the
                                         ' width plus 60 twips (4 px at 96 DPI).
-                                        g.DrawImage(Image.FromFile(curdir1 & "\icons\" & sharedpath(0)), tmpXpos, tmpYpos, CInt(VB6.TwipsToPixelsX(CDbl(sharedpath(1)))), CInt(VB6.TwipsToPixelsY(CDbl(sharedpath(2)))))
+                                        g.DrawImage(ImageFromFile(curdir1 & "\icons\" & sharedpath(0)), tmpXpos, tmpYpos, CInt(VB6.TwipsToPixelsX(CDbl(sharedpath(1)))), CInt(VB6.TwipsToPixelsY(CDbl(sharedpath(2)))))
                                         tmpXpos = tmpXpos + VB6.TwipsToPixelsX(CDbl(sharedpath(1))) + VB6.TwipsToPixelsX(60)
                                         sharedpath = Nothing
                                     Case Else

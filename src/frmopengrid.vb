@@ -1389,9 +1389,9 @@ errHandler:
         msfg1.Cols = 3
         LblFind.BackColor = System.Drawing.ColorTranslator.FromOle(15000804)
         FraSearch.BackColor = System.Drawing.ColorTranslator.FromOle(13883874)
-        ImgSearch.Image = Image.FromFile(curdir1 & "\Icons\search.ico")
-        cmdup.Image = Image.FromFile(curdir1 & "\Icons\Up_Folder.ico")
-        PicHelp.Image = Image.FromFile(curdir1 & "\Icons\CellhelpNew.ico")
+        ImgSearch.Image = ImageFromFile(curdir1 & "\Icons\search.ico")
+        cmdup.Image = ImageFromFile(curdir1 & "\Icons\Up_Folder.ico")
+        PicHelp.Image = ImageFromFile(curdir1 & "\Icons\CellhelpNew.ico")
         txtpath.BackColor = System.Drawing.ColorTranslator.FromOle(15000804)
         msfg1.RowHeightMin = 300
         If System.Drawing.ColorTranslator.ToOle(msfg1.BackColorSel) <> 16769505 Then msfg1.BackColorSel = System.Drawing.ColorTranslator.FromOle(16769505)

@@ -190,13 +190,13 @@ ERR1:
             If shppos < flset.Items.Count - 2 Then
                 shppos = shppos + 1
                 imgleft.Image = imgright.Image
-                imgright.Image = System.Drawing.Image.FromFile(flset.Path & "\" & flset.Items(shppos + 1))
+                imgright.Image = ImageFromFile(flset.Path & "\" & flset.Items(shppos + 1))
             End If
         Else
             If shppos > 0 Then
                 shppos = shppos - 1
                 imgright.Image = imgleft.Image
-                imgleft.Image = System.Drawing.Image.FromFile(flset.Path & "\" & flset.Items(shppos))
+                imgleft.Image = ImageFromFile(flset.Path & "\" & flset.Items(shppos))
             End If
         End If
 
@@ -268,18 +268,18 @@ ERR1:
         End If
 
         flset.Path = curdir1 & "\" & "Skins\"
-        imgarr(0).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\left.bmp")
-        imgarr(1).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\right.bmp")
-        picbook.BackgroundImage = System.Drawing.Image.FromFile(curdir1 & "\icons\BOOK.BMP")
+        imgarr(0).Image = ImageFromFile(curdir1 & "\Icons\left.bmp")
+        imgarr(1).Image = ImageFromFile(curdir1 & "\Icons\right.bmp")
+        picbook.BackgroundImage = ImageFromFile(curdir1 & "\icons\BOOK.BMP")
         ' When the saved skin is the last file, it goes on the right page with its predecessor on
         ' the left, so shppos + 1 is never read past the list.
         If shppos = flset.Items.Count - 1 Then
-            imgleft.Image = System.Drawing.Image.FromFile(flset.Path & "\" & flset.Items(shppos - 1))
-            imgright.Image = System.Drawing.Image.FromFile(flset.Path & "\" & flset.Items(shppos))
+            imgleft.Image = ImageFromFile(flset.Path & "\" & flset.Items(shppos - 1))
+            imgright.Image = ImageFromFile(flset.Path & "\" & flset.Items(shppos))
             Shape1.Left = imgright.Left
         Else
-            imgleft.Image = System.Drawing.Image.FromFile(flset.Path & "\" & flset.Items(shppos))
-            imgright.Image = System.Drawing.Image.FromFile(flset.Path & "\" & flset.Items(shppos + 1))
+            imgleft.Image = ImageFromFile(flset.Path & "\" & flset.Items(shppos))
+            imgright.Image = ImageFromFile(flset.Path & "\" & flset.Items(shppos + 1))
             Shape1.Left = imgleft.Left
         End If
 

@@ -152,13 +152,13 @@ L0:
         On Error Resume Next
 
         If MsgPicture = vbCritical Then
-            frmmsg.ImgMsgPic.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\vbCritical.ico")
+            frmmsg.ImgMsgPic.Image = ImageFromFile(curdir1 & "\Icons\vbCritical.ico")
         ElseIf MsgPicture = vbQuestion Then
-            frmmsg.ImgMsgPic.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\vbQuestion.ico")
+            frmmsg.ImgMsgPic.Image = ImageFromFile(curdir1 & "\Icons\vbQuestion.ico")
         ElseIf MsgPicture = vbExclamation Then
-            frmmsg.ImgMsgPic.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\vbExclamation.ico")
+            frmmsg.ImgMsgPic.Image = ImageFromFile(curdir1 & "\Icons\vbExclamation.ico")
         ElseIf MsgPicture = vbInformation Then
-            frmmsg.ImgMsgPic.Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\vbInformation.ico")
+            frmmsg.ImgMsgPic.Image = ImageFromFile(curdir1 & "\Icons\vbInformation.ico")
         Else
             frmmsg.ImgMsgPic.Visible = False
         End If

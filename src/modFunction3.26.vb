@@ -107,16 +107,16 @@ err_Renamed:
                     If ay_First_part <= Val(GetGlobalConstantValue("GSTR9C_HIGHEST_ENABLED_FY", "")) Then
                         ' A missing icon file raises an error. Control then jumps to the log, and
                         ' the visibility below is never set.
-                        frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\GSTR-9_9C.ico")
+                        frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).Image = ImageFromFile(curdir1 & "\Icons\GSTR-9_9C.ico")
                     Else
-                        frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\GSTR-9C.ico")
+                        frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).Image = ImageFromFile(curdir1 & "\Icons\GSTR-9C.ico")
                     End If
                     frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).ToolTipText = "[Alt+9]"
                 ElseIf get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GC_GSTR9_9A_CAPTION", "")) = "GSTR-9A" Then
-                    frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\GSTR-9A.ico")
+                    frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).Image = ImageFromFile(curdir1 & "\Icons\GSTR-9A.ico")
                     frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).ToolTipText = "[Alt+9]"
                 ElseIf get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GC_GSTR9_9A_CAPTION", "")) = "GSTR-4" Then
-                    frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\GSTR-4.ico")
+                    frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).Image = ImageFromFile(curdir1 & "\Icons\GSTR-4.ico")
                     frmmain.Toolbar(4).Items(toolbar_index(frmmain.Toolbar(4), "ANNUALRETURN")).ToolTipText = "[Alt+4]"
                 End If
 

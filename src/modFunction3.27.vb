@@ -47,16 +47,16 @@ Partial Module modFunction3
 					If ay_First_part <= Val(GetGlobalConstantValue("GSTR9C_HIGHEST_ENABLED_FY", "")) Then
 						' FromFile throws if the icon is missing, which jumps to the handler
 						' before the button is made visible.
-						frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).Image = System.Drawing.Image.FromFile((curdir1 & "\Icons\" & "GSTR-9_9C.ico"))
+						frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).Image = ImageFromFile((curdir1 & "\Icons\" & "GSTR-9_9C.ico"))
 					Else
-						frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).Image = System.Drawing.Image.FromFile((curdir1 & "\Icons\" & "GSTR-9C.ico"))
+						frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).Image = ImageFromFile((curdir1 & "\Icons\" & "GSTR-9C.ico"))
 					End If
 					frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).ToolTipText = "[Alt+9]"
 				ElseIf get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GC_GSTR9_9A_CAPTION", "")) = "GSTR-9A" Then 
-					frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).Image = System.Drawing.Image.FromFile((curdir1 & "\Icons\" & "GSTR-9A.ico"))
+					frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).Image = ImageFromFile((curdir1 & "\Icons\" & "GSTR-9A.ico"))
 					frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).ToolTipText = "[Alt+9]"
 				ElseIf get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GC_GSTR9_9A_CAPTION", "")) = "GSTR-4" Then 
-					frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).Image = System.Drawing.Image.FromFile((curdir1 & "\Icons\" & "GSTR-4.ico"))
+					frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).Image = ImageFromFile((curdir1 & "\Icons\" & "GSTR-4.ico"))
 					frm.Toolbar4.Items.Item(ModFilter.toolbar_index(frm.Toolbar4, "ANNUALRETURN")).ToolTipText = "[Alt+4]"
 				End If
 				' Shown even when the caption matches no branch, keeping its previous icon and

@@ -331,7 +331,7 @@ Err_:
 	Public Sub LoadPictureToPicturebox(ByRef Pic As System.Windows.Forms.PictureBox, ByRef picpath As String)
 		On Error GoTo Err_
 		
-		Pic.Image = System.Drawing.Image.FromFile(picpath)
+		Pic.Image = ImageFromFile(picpath)
 		
 		Exit Sub
 Err_: 

@@ -44,7 +44,7 @@ err_Renamed:
         save_frow = frow : frow = 0
         ' The default icon and tooltip are set first. A mandatory-icon state left from earlier
         ' data therefore does not persist when the formula is false or fails.
-        Toolbar.Items(toolbar_index(Toolbar, strtag)).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\" & default_pprReturn_image)
+        Toolbar.Items(toolbar_index(Toolbar, strtag)).Image = ImageFromFile(curdir1 & "\Icons\" & default_pprReturn_image)
         Toolbar.Items(toolbar_index(Toolbar, strtag)).ToolTipText = "Paper Return[F8]"
 
         If itr_alreadyentered <> "" Then
@@ -53,7 +53,7 @@ err_Renamed:
             pprItrFormula = "ITR_eRetCompulsoryFormula_" & Mid(AssYear, 3, 2) & Mid(AssYear, 8, 2)
             subprocname = "" : pprItrFormula = GetGlobalConstantValue(pprItrFormula, subprocname)
             If Trim(UCase(get_result_from_formula(frmmain.msfg1, pprItrFormula))) = "TRUE" Then
-                Toolbar.Items(toolbar_index(Toolbar, strtag)).Image = System.Drawing.Image.FromFile(curdir1 & "\Icons\" & new_pprReturn_image)
+                Toolbar.Items(toolbar_index(Toolbar, strtag)).Image = ImageFromFile(curdir1 & "\Icons\" & new_pprReturn_image)
                 Toolbar.Items(toolbar_index(Toolbar, strtag)).ToolTipText = "Paper return [F8]. e-Return is mandatory(Rule 12)"
             End If
         End If
