@@ -13,7 +13,7 @@ CREATE TABLE yearchange (oldindex TEXT, oldwindowname TEXT, oldcolumn TEXT, newi
 CREATE TABLE XML_converter (code TEXT, Description TEXT, List_items TEXT, Month TEXT);
 CREATE TABLE ver_mc (windowname TEXT, fileversion TEXT, status TEXT, exeversion TEXT,
   ordercol NUMERIC, row TEXT, [column] TEXT, NewWindow TEXT, NewRow TEXT, newcol TEXT, value TEXT,
-  Arguments TEXT, PFAfterVC TEXT);
+  Arguments TEXT, PFAfterVC TEXT, newvalue TEXT, listtext TEXT);
 
 -- The form list items, read in UNION ALL with listitemsfrm of UserList.mdb (frmforms.frm): the
 -- columns of the listitemsfrm that DoDataPathOTP_UserlistMdb creates, in its order.
