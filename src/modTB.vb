@@ -56,7 +56,6 @@ Module modTB
         If r = -1 AndAlso (MDIItax.MsfgMsg Is Nothing OrElse MDIItax.MsfgMsg.Rows = 0 OrElse MDIItax.MsfgMsg Is MsgDbGrid) Then r = MsgRowFromDb(msgId)
         If r = -1 Then
             SpecialErrorMsgLog("Message not found", "MsgWelrezo", "Id=" & msgId & ",Var=" & MsgVar & ",Val=" & MsgVal, Nothing, True, True, False, False, -1)
-            If UCase(Trim(MsgBox2)) = "YES" Then MsgBox2 = ""
             Exit Function
         End If
 

@@ -1,0 +1,65 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>The program's own database helpers on the install folder's databases.</summary>
+Public Class DataTests
+
+    <Fact>
+    Public Sub OpenMdbConnection_RunsJetSqlOnTheDatabaseFile()
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), "Clients.mdb")
+        File.WriteAllBytes(db, New Byte() {})
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+
+        con.Execute("create table Clients (Id counter, Name text(50), Amt currency)")
+        con.Execute("insert into Clients (Name, Amt) values ('Ravi' & ' Kumar', 10)")
+        Dim rs As New ADODB.Recordset
+        rs.Open("select * from Clients", con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        rs.AddNew()
+        rs.Fields("Name").Value = "Asha"
+        rs.Fields("Amt").Value = 5
+        rs.Update()
+        rs.Close()
+        con.Execute("update Clients set Amt = Amt * 4 where ucase(Name) = 'ASHA'")
+        con.Execute("delete * from Clients where Name = 'ravi kumar'")
+
+        rs.Open("select Name, Amt from Clients", con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Assert.False(rs.EOF)
+        Assert.Equal("Asha", CStr(rs.Fields("Name").Value))
+        Assert.Equal(20.0, CDbl(rs.Fields("Amt").Value))
+        rs.MoveNext()
+        Assert.True(rs.EOF)
+        rs.Close()
+        con.Close()
+    End Sub
+
+    <Fact>
+    Public Sub OpenMdbConnection_MissingDatabaseIsReportedCorrupted()
+        Dim con As New ADODB.Connection
+        Dim corrupted As Boolean
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), "Missing.mdb")
+        Assert.False(TelvaNix.ModFilter.OpenMdbConnection(con, db, False, False, corrupted))
+        Assert.True(corrupted)
+    End Sub
+
+    <Fact>
+    Public Sub OpenCon_ReadonlyMdb_ReadsTheBatchTheStartChecks()
+        Dim con As New ADODB.Connection
+        Dim db As String = InstallFolder.Prepare() & "\miscdb\others.mdb"
+        Assert.True(TelvaNix.ModFilter.OpenCon_ReadonlyMdb(con, db, True, False))
+        Dim rs As New ADODB.Recordset
+        rs.Open("select batchno from VersionDetails", con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Assert.Equal("1450", CStr(rs.Fields("batchno").Value))
+        rs.Close()
+        con.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CheckTableExist_TellsTablesOfTheDatabase()
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, InstallFolder.Prepare() & "\miscdb\OthersMain.mdb"))
+        Assert.True(TelvaNix.modTB.CheckTableExist(con, "Msg"))
+        Assert.False(TelvaNix.modTB.CheckTableExist(con, "NoSuchTable"))
+        con.Close()
+    End Sub
+End Class
