@@ -3,7 +3,7 @@ Imports System.IO
 ''' <summary>
 ''' A copy of the install folder that the build lays beside TelvaNix.exe (src/bin/&lt;config&gt;/net48),
 ''' made once for the test run; the program's paths (curdir1, the user-data folder) point at it,
-''' as frmSplash points them at the folder of the .exe.
+''' as frmSplash points them at the folder of the .exe, and the start's first steps are taken.
 ''' </summary>
 Friend Module InstallFolder
     Private ready As String
@@ -23,6 +23,9 @@ Friend Module InstallFolder
         Directory.CreateDirectory(Path.Combine(ready, "UserData"))
         TelvaNix.filemodule.curdir1 = ready
         TelvaNix.filemodule.CurUserAPPpath = Path.Combine(ready, "UserData")
+        ' As frmsplash_Part2_load does: the support library, then the text tables Encrypt uses.
+        TelvaNix.modFunction3.CommonObj = New SARALsupport.Class1()
+        TelvaNix.ModFilter.fillencdictionary()
         Return ready
     End Function
 

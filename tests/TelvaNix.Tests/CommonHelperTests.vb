@@ -1,0 +1,85 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>The common helpers the forms and modules call through modTB and the grid rules they rest on.</summary>
+Public Class CommonHelperTests
+
+    <Fact>
+    Public Sub FileReadWrite_WritesARecordAndReadsItBackByItsKey()
+        Dim file As String = Path.Combine(InstallFolder.NewFolder("rw"), "Features.txt")
+        Dim rec() As String = {"FEATURENAME", "STATUS"}
+        Assert.True(TelvaNix.modTB.FileReadWrite(file, False, 1, "", "W", rec))
+        rec = New String() {"GSTR9", "DOWNLOADED"}
+        Assert.True(TelvaNix.modTB.FileReadWrite(file, False, 1, "GSTR9", "W", rec, "", Nothing, "PRYKEY:FEATURENAME"))
+        rec = New String() {"GSTR9", "INSTALLED"}
+        Assert.True(TelvaNix.modTB.FileReadWrite(file, False, 1, "GSTR9", "W", rec, "", Nothing, "PRYKEY:FEATURENAME"))
+
+        Dim back() As String = Nothing
+        Assert.True(TelvaNix.modTB.FileReadWrite(file, False, 1, "GSTR9", "R", back, "", Nothing, "PRYKEY:FEATURENAME"))
+        Assert.Equal("INSTALLED", back(1))
+        Assert.False(TelvaNix.modTB.FileReadWrite(file, False, 1, "GSTR1", "R", back, "", Nothing, "PRYKEY:FEATURENAME"))
+    End Sub
+
+    <Fact>
+    Public Sub CopyFileNew_CopiesAndKeepsAnExistingFileUnlessToldToOverwrite()
+        Dim dir As String = InstallFolder.NewFolder("copy")
+        Dim src As String = Path.Combine(dir, "a.txt"), dst As String = Path.Combine(dir, "b.txt")
+        File.WriteAllText(src, "first")
+        Assert.True(TelvaNix.modTB.CopyFileNew(src, dst))
+        File.WriteAllText(src, "second")
+        Assert.False(TelvaNix.modTB.CopyFileNew(src, dst, False))
+        Assert.Equal("first", File.ReadAllText(dst))
+        Assert.True(TelvaNix.modTB.CopyFileNew(src, dst, True))
+        Assert.Equal("second", File.ReadAllText(dst))
+        Assert.False(TelvaNix.modTB.CopyFileNew(Path.Combine(dir, "none.txt"), dst))
+    End Sub
+
+    <Fact>
+    Public Sub MsgWelrezo_GivesTheMessageOfItsIdWithItsValues()
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, InstallFolder.Prepare() & "\miscdb\OthersMain.mdb"))
+        con.Execute("delete * from Msg where Id = 9901")
+        con.Execute("insert into Msg (Id, MsgText, MsgStyle, MsgTitle) values (9901, 'File FNAME exists', 4, 'Save')")
+        con.Close()
+        Dim text As String = "YES"
+        TelvaNix.modTB.MsgWelrezo("9901", "FNAME", "abc.tax", text)
+        Assert.Equal("File abc.tax exists", text)
+        ' A message that is not there leaves the caller's "YES", which validations read as failed.
+        text = "YES"
+        TelvaNix.modTB.MsgWelrezo("9902", "", "", text)
+        Assert.Equal("YES", text)
+    End Sub
+
+    <Fact>
+    Public Sub menu_index_FindsTheMenuItemOfATag()
+        InstallFolder.Prepare()
+        Dim mdi As New TelvaNix.MDIItax
+        Assert.Equal(2S, TelvaNix.modTB.menu_index(mdi.mnuintimations, "IMPORT"))
+        Assert.Equal(-1S, TelvaNix.modTB.menu_index(mdi.mnuintimations, "NOSUCHTAG"))
+        mdi.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub IsFormLoaded_FollowsAFormFromShownToClosed()
+        InstallFolder.Prepare()
+        Dim frm As New TelvaNix.FrmFind
+        frm.Show()
+        Assert.True(TelvaNix.modTB.IsFormLoaded("frmfind"))
+        frm.Close()
+        System.Windows.Forms.Application.DoEvents()
+        Assert.False(TelvaNix.modTB.IsFormLoaded("FrmFind"))
+    End Sub
+
+    <Fact>
+    Public Sub searchforindex_FindsTheRowOfAnIndex()
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        grid.Rows = 5
+        grid.Cols = 10
+        grid.set_TextMatrix(0, 0, "SUB")
+        grid.set_TextMatrix(2, 8, "3.2")
+        grid.set_TextMatrix(4, 8, "3.4")
+        Assert.Equal(4, TelvaNix.modFunction.searchforindex(grid, "3.4", 0, 1))
+        Assert.Equal(2, TelvaNix.modFunction.searchforindex(grid, " 3.2 ", 0, 1))
+        Assert.Equal(0, TelvaNix.modFunction.searchforindex(grid, "3.9", 0, 1))
+    End Sub
+End Class
