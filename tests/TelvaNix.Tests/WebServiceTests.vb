@@ -1,0 +1,51 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports Xunit
+
+''' <summary>The program's web-service clients, against a service on this machine.</summary>
+Public Class WebServiceTests
+
+    <Fact>
+    Public Sub CheckPaystatus_AsksTheConfiguredServiceAboutThePAN()
+        InstallFolder.Prepare()
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        Dim listener As New HttpListener
+        listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        listener.Start()
+        Dim request As String = Nothing, path As String = Nothing
+        Dim service = Threading.Tasks.Task.Run(
+            Sub()
+                Dim ctx As HttpListenerContext = listener.GetContext()
+                path = ctx.Request.Url.AbsolutePath
+                request = New StreamReader(ctx.Request.InputStream).ReadToEnd()
+                Dim reply As Byte() = Text.Encoding.UTF8.GetBytes(
+                    "<s:Envelope xmlns:s=""http://schemas.xmlsoap.org/soap/envelope/""><s:Body>" &
+                    "<CheckPayStatusResponse xmlns=""GeneralWebService.welrezo.example""><CheckPayStatusResult>PAID</CheckPayStatusResult></CheckPayStatusResponse>" &
+                    "</s:Body></s:Envelope>")
+                ctx.Response.ContentType = "text/xml; charset=utf-8"
+                ctx.Response.OutputStream.Write(reply, 0, reply.Length)
+                ctx.Response.Close()
+            End Sub)
+        Try
+            ' The service address is the program's own global constant, pointed at this machine.
+            Dim constants As New TelvaNix.winhidegrid
+            constants.Rows = 2
+            constants.Cols = 2
+            constants.set_TextMatrix(1, 0, "Online_Primary_Webname")
+            constants.set_TextMatrix(1, 1, "http://127.0.0.1:" & port)
+            TelvaNix.My.MyProject.Forms.MDIItax.msfgGlobalConstants = constants
+            TelvaNix.My.MyProject.Forms.frmmain.Label1(13).Text = "ABCDE1234F"
+
+            Assert.Equal("PAID", TelvaNix.modFunction3.CheckPaystatus())
+            Assert.True(service.Wait(10000))
+            Assert.Equal("/GeneralWebService.asmx", path)
+            Assert.Contains("<sl_no>ABCDE1234F</sl_no>", request)
+        Finally
+            listener.Close()
+        End Try
+    End Sub
+End Class
