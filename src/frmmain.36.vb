@@ -58,8 +58,6 @@ Partial Friend Class frmmain
         filemodule.auto_bool = False
         filemodule.avoid_change_list = False
         filemodule.ieversion_global = "$T" & Now
-        ' Image.FromFile keeps each file open for as long as its Image lives, so these icon files
-        ' stay locked while the form shows them.
         picleft(0).Image = ImageFromFile(filemodule.curdir1 & "\icons\pleft.bmp")
         picleft(1).Image = ImageFromFile(filemodule.curdir1 & "\icons\pright.bmp")
         PicfreeOffer.Image = ImageFromFile(filemodule.curdir1 & "\icons\gstOffertip.bmp")

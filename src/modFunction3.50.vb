@@ -325,7 +325,7 @@ Err_:
 	End Function
 
 	''' <summary>
-	''' Image.FromFile keeps the file open while the image is in use; a failure is only logged and
+	''' A failure to load the image is only logged and
 	''' the old image stays.
 	''' </summary>
 	Public Sub LoadPictureToPicturebox(ByRef Pic As System.Windows.Forms.PictureBox, ByRef picpath As String)
