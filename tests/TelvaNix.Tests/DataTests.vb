@@ -63,3 +63,23 @@ Public Class DataTests
         con.Close()
     End Sub
 End Class
+
+''' <summary>Changing the assessment year opens that year's databases (the start and Tools → Change AY).</summary>
+Public Class AssessmentYearTests
+
+    <Fact>
+    Public Sub asstyeardbchange_OpensTheDatabasesOfTheYear()
+        InstallFolder.Prepare()
+        TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("data")
+        TelvaNix.filemodule.AssYear = "2023-2024"
+        TelvaNix.modFunction.asstyeardbchange()
+
+        Dim rs As New ADODB.Recordset
+        rs.Open("select batchno from VersionDetails", TelvaNix.filemodule.con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Assert.Equal("1449", CStr(rs.Fields("batchno").Value))
+        rs.Close()
+        rs.Open("select batchno from VersionDetails", TelvaNix.filemodule.ConOtherAY, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Assert.Equal("1449", CStr(rs.Fields("batchno").Value))
+        rs.Close()
+    End Sub
+End Class
