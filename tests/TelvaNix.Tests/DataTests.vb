@@ -83,3 +83,20 @@ Public Class AssessmentYearTests
         rs.Close()
     End Sub
 End Class
+
+''' <summary>The PIN-code list: a PIN's table in miscdb\Pincodes.mdb.</summary>
+Public Class PincodeTests
+
+    <Fact>
+    Public Sub Get_PincodeTbl_NamesTheTableOfThePinsRange()
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenCon_ReadonlyMdb(con, InstallFolder.Prepare() & "\miscdb\Pincodes.mdb", True, False))
+        Assert.Equal("51-56", TelvaNix.modFunction3.Get_PincodeTbl("560 001", True))
+        Assert.Equal("22", TelvaNix.modFunction3.Get_PincodeTbl("220001", True))
+        Assert.True(TelvaNix.modTB.CheckTableExist(con, TelvaNix.modFunction3.Get_PincodeTbl("560001", True)))
+        ' Too short, or outside every range: no table.
+        Assert.Equal("", TelvaNix.modFunction3.Get_PincodeTbl("5600", True))
+        Assert.Equal("", TelvaNix.modFunction3.Get_PincodeTbl("990001", True))
+        con.Close()
+    End Sub
+End Class
