@@ -25,6 +25,7 @@ Partial Friend Class MDIItax
         End If
 
         Call set_Recordset()
+        frmmain.MdiParent = Me
         frmmain.Show()
         Me.CenterToScreen()
 
