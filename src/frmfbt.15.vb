@@ -20,9 +20,9 @@ Partial Friend Class frmfbt
 
 
         If GST_Software = 1 Then
-            ' Integer division then multiply rounds down to a multiple of 15, e.g. 37 \ 15 * 15 =
+            ' Integer division then multiply rounds down to a multiple of 15, e.g. (37 \ 15) * 15 =
             ' 30; values already a multiple of 15 are unchanged.
-            xml_err_view = xml_err_view \ 15 * 15
+            xml_err_view = (xml_err_view \ 15) * 15
         End If
         gstrannualsave = False
         ClearUndoGrid(Me, False, frmmain)

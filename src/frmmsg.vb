@@ -603,7 +603,7 @@ err_Renamed:
 			frmmsg_Resize(Me, New System.EventArgs())
 		Else
 			'if it is a normal msg without Chef form, then these methods are used.
-			lblmsg.Width = lblmsg.Width \ 15 * 15
+			lblmsg.Width = (lblmsg.Width \ 15) * 15
 			'UPGRADE_WARNING: Couldn't resolve default property of object lblmsg.Width. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msgFormwidth = VB6.PixelsToTwipsX(lblmsg.Width)
             'UPGRADE_WARNING: Couldn't resolve default property of object CommonObj.lbl_height_InDll. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'

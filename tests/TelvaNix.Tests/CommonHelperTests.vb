@@ -51,6 +51,20 @@ Public Class CommonHelperTests
     End Sub
 
     <Fact>
+    Public Sub MessageBox_WrapsItsTextToTheWidthOfTheForm()
+        ' As ShowMsgBox lays out an OK-only message before it shows the form.
+        InstallFolder.Prepare()
+        Dim box As TelvaNix.frmmsg = TelvaNix.My.MyProject.Forms.frmmsg
+        box.ImgMsgPic.Visible = False
+        box.lblmsg.Text = New String("x"c, 40) & " " & New String("y"c, 300) & vbCrLf & vbCrLf & "last line"
+        box.Tag = 0
+        box.Set_FormWidth(0, 0)
+        Assert.InRange(box.lblmsg.Width, box.Width * 3 \ 4, box.Width)
+        Assert.InRange(box.Height, box.lblmsg.Height, Windows.Forms.Screen.PrimaryScreen.Bounds.Height)
+        box.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub menu_index_FindsTheMenuItemOfATag()
         InstallFolder.Prepare()
         Dim mdi As New TelvaNix.MDIItax
