@@ -171,6 +171,10 @@ Namespace ADODB
             Next
             Dim fr As Integer = TopLevel(t, s, "FROM")
             If fr < 0 Then Return Nothing
+            ' An aggregate's one row is no row of the table (Jet can't update aggregate queries either).
+            For k As Integer = s + 1 To fr - 1
+                If IsP(t, NextSig(t, k), "(") AndAlso {"MIN", "MAX", "COUNT", "SUM", "AVG", "FIRST", "LAST"}.Any(Function(f) IsWord(t, k, f)) Then Return Nothing
+            Next
             Dim tb As Integer = NextSig(t, fr), te As Integer = tb + 1
             If tb >= t.Count OrElse Not (t(tb).Kind = "w"c OrElse t(tb).Kind = "b"c) Then Return Nothing
             If IsP(t, NextSig(t, tb), ".") Then te = NextSig(t, NextSig(t, tb)) + 1

@@ -159,10 +159,7 @@ Namespace ADODB
                 Dim r As New Row With {.V = New Object(Cols.Count - 1) {}}
                 Dim c As Integer = 0
                 For i As Integer = 0 To rd.FieldCount - 1
-                    If i = ridAt Then
-                        If Not rd.IsDBNull(i) Then r.Id = rd.GetInt64(i)   ' none for an aggregate over no rows
-                        Continue For
-                    End If
+                    If i = ridAt Then r.Id = rd.GetInt64(i) : Continue For
                     r.V(c) = FromDb(Connection.Raw(rd, i), Cols(c).Kind)
                     c += 1
                 Next
