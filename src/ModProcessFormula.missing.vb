@@ -2,8 +2,9 @@ Option Strict Off
 Option Explicit On
 
 ' Members of ModProcessFormula that its pieces call and no piece held: the Windows functions it
-' declares, the marker scan of str_cut and GetFirstSepPos, the matching-row search of getGridVal,
-' the quarter dates of FRM16TDS, the Form 26AS "AllCols" copy and the form details lookups.
+' calls (done with .NET), the marker scan of str_cut and GetFirstSepPos, the matching-row search
+' of getGridVal, the quarter dates of FRM16TDS, the Form 26AS "AllCols" copy and the form
+' details lookups.
 Partial Module ModProcessFormula
 
     ' Platform id of Windows 95/98/Me in GetVersionEx, and the GetSystemMetrics index that is
@@ -11,12 +12,80 @@ Partial Module ModProcessFormula
     Private Const VER_PLATFORM_WIN32_WINDOWS As Integer = 1
     Private Const SM_SERVERR2 As Integer = 89
 
-    Private Declare Function GetLocaleInfo Lib "kernel32" Alias "GetLocaleInfoA" (ByVal Locale As Integer, ByVal LCType As Integer, ByVal lpLCData As String, ByVal cchData As Integer) As Integer
-    Private Declare Function GetUserDefaultLCID Lib "kernel32" () As Integer
-    Private Declare Function GetSystemDefaultLCID Lib "kernel32" () As Integer
-    Private Declare Function GetLongPathName Lib "kernel32" Alias "GetLongPathNameA" (ByVal lpszShortPath As String, ByVal lpszLongPath As String, ByVal cchBuffer As Integer) As Integer
-    Private Declare Function GetVersionExOS Lib "kernel32" Alias "GetVersionExA" (ByRef lpVersionInformation As OSVERSIONINFOEX) As Integer
-    Private Declare Function SendMessageAsLong Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    ' The Windows functions the pieces call, done with .NET: the culture of this machine stands
+    ' for its locale. As in Windows, a buffer too small (cchData 0 asks the size) gets nothing and
+    ' the size needed, null included, is returned; a filled buffer ends in a null.
+    Private Function GetLocaleInfo(ByVal Locale As Integer, ByVal LCType As Integer, ByRef lpLCData As String, ByVal cchData As Integer) As Integer
+        Dim culture As New System.Globalization.CultureInfo(Locale)
+        Dim value As String
+        Select Case LCType
+            Case 2 ' LOCALE_SLANGUAGE
+                value = culture.DisplayName
+            Case &H1F ' LOCALE_SSHORTDATE
+                value = culture.DateTimeFormat.ShortDatePattern
+            Case Else
+                Return 0
+        End Select
+        If cchData < Len(value) + 1 Then Return Len(value) + 1
+        lpLCData = value & vbNullChar & Mid(lpLCData, Len(value) + 2)
+        Return Len(value) + 1
+    End Function
+
+    Private Function GetUserDefaultLCID() As Integer
+        Return System.Globalization.CultureInfo.CurrentCulture.LCID
+    End Function
+
+    Private Function GetSystemDefaultLCID() As Integer
+        Return System.Globalization.CultureInfo.InstalledUICulture.LCID
+    End Function
+
+    ' The path with each part named as it stands on disk; 0, and the buffer left, for a path
+    ' that does not exist.
+    Private Function GetLongPathName(ByVal lpszShortPath As String, ByRef lpszLongPath As String, ByVal cchBuffer As Integer) As Integer
+        Dim part As System.IO.FileSystemInfo = New System.IO.FileInfo(lpszShortPath)
+        Dim parent As System.IO.DirectoryInfo, found() As System.IO.FileSystemInfo
+        Dim longPath As String = ""
+        If Not part.Exists Then part = New System.IO.DirectoryInfo(lpszShortPath)
+        If Not part.Exists Then Return 0
+        Do
+            parent = If(TypeOf part Is System.IO.FileInfo, CType(part, System.IO.FileInfo).Directory, CType(part, System.IO.DirectoryInfo).Parent)
+            If parent Is Nothing Then Exit Do
+            found = parent.GetFileSystemInfos(part.Name)
+            longPath = System.IO.Path.DirectorySeparatorChar & If(found.Length > 0, found(0).Name, part.Name) & longPath
+            part = parent
+        Loop
+        longPath = If(longPath = "", part.FullName, part.FullName.TrimEnd(System.IO.Path.DirectorySeparatorChar) & longPath)
+        If cchBuffer < Len(longPath) + 1 Then Return Len(longPath) + 1
+        lpszLongPath = longPath & vbNullChar & Mid(lpszLongPath, Len(longPath) + 2)
+        Return Len(longPath)
+    End Function
+
+    ' Platform, version and service pack of this machine; the product type (1 workstation, 2
+    ' domain controller, 3 server) as Windows keeps it in its registry.
+    Private Function GetVersionExOS(ByRef lpVersionInformation As OSVERSIONINFOEX) As Integer
+        Dim os As OperatingSystem = Environment.OSVersion
+        With lpVersionInformation
+            .dwPlatformId = os.Platform
+            .dwMajorVersion = os.Version.Major
+            .dwMinorVersion = os.Version.Minor
+            .dwBuildNumber = os.Version.Build
+            .szCSDVersion = (os.ServicePack & vbNullChar).ToCharArray()
+            Select Case CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Control\ProductOptions", "ProductType", ""))
+                Case "WinNT" : .wProductType = 1
+                Case "LanmanNT" : .wProductType = 2
+                Case "ServerNT" : .wProductType = 3
+            End Select
+        End With
+        Return 1
+    End Function
+
+    ' EM_GETLINECOUNT (&HBA): the lines of the text box, wrapped ones counted, 1 when empty;
+    ' counted from the first line's number, which is 0 on Windows and 1 under Mono.
+    Private Function SendMessageAsLong(ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        Dim box As System.Windows.Forms.TextBoxBase = TryCast(System.Windows.Forms.Control.FromHandle(New IntPtr(hwnd)), System.Windows.Forms.TextBoxBase)
+        If box Is Nothing OrElse wMsg <> &HBA Then Return 0
+        Return box.GetLineFromCharIndex(box.TextLength) - box.GetLineFromCharIndex(0) + 1
+    End Function
 
     ''' <summary>
     ''' Position of the last character of the IgEndVar that closes the first IgStrtVar found from
