@@ -1,0 +1,70 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>
+''' The jobs that start the maker's helper programs, each of which the build lays in the install
+''' folder as a copy of the stand-in stubs/HelperProgram (it logs its name and command line to
+''' HelperProgram.log beside itself).
+''' </summary>
+Public Class HelperProgramTests
+
+    ''' <summary>The install folder the build laid beside TelvaNix.exe (src/bin/&lt;config&gt;/net48).</summary>
+    Private Shared Function Built() As String
+        Dim here As String = Path.GetDirectoryName(GetType(HelperProgramTests).Assembly.Location)
+        Dim config As String = New DirectoryInfo(Path.GetDirectoryName(here)).Name
+        Return Path.GetFullPath(Path.Combine(here, "..", "..", "..", "..", "..", "src", "bin", config, "net48"))
+    End Function
+
+    ''' <summary>The text of the file once it is there, waiting up to a minute for it.</summary>
+    Private Shared Function WaitForText(ByVal file As String) As String
+        For i As Integer = 1 To 600
+            If System.IO.File.Exists(file) Then Return System.IO.File.ReadAllText(file)
+            Threading.Thread.Sleep(100)
+        Next
+        Return ""
+    End Function
+
+    <Fact>
+    Public Sub RunMassPANValidator_HandsTheYearAndDataPathToItsHelper()
+        Dim ready As String = InstallFolder.Prepare()
+        Dim helper As String = Path.Combine(ready, "SupportPrg", "MassPANValidator")
+        Directory.CreateDirectory(helper)
+        File.Copy(Path.Combine(Built(), "SupportPrg", "MassPANValidator", "PANValidation.exe"), Path.Combine(helper, "PANValidation.exe"), True)
+        File.Delete(Path.Combine(helper, "HelperProgram.log"))
+        Dim data As String = InstallFolder.NewFolder("pan")
+        Directory.CreateDirectory(Path.Combine(data, "OtherData"))
+        TelvaNix.filemodule.data_folder_path = data
+        TelvaNix.filemodule.ay_First_part = 2024
+
+        TelvaNix.modFunction4.RunMassPANValidator()
+
+        Assert.StartsWith("PANValidation.exe 2024-2025|" & data & "|", WaitForText(Path.Combine(helper, "HelperProgram.log")))
+        ' The program holds the data folder for the validation while its helper runs.
+        Assert.True(File.Exists(Path.Combine(data, "OtherData", "MassPan.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub StartWithoutMarker_ReachesTheProgramAgainThroughTheLauncher()
+        Dim dir As String = InstallFolder.NewFolder("launcher")
+        For Each f As String In Directory.GetFiles(Built())
+            File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
+        Next
+        Dim first As Process = Process.Start(Path.Combine(dir, "TelvaNix.exe"), "")
+        Assert.True(first.WaitForExit(60000))
+        Assert.Equal("Welrezo_Launcher.exe FROMSARALOPEN*#", WaitForText(Path.Combine(dir, "HelperProgram.log")).Trim())
+        ' Started again with LAUNCHER*#, the program passes its start gate and writes its mark.
+        Dim reached As Boolean = False
+        For i As Integer = 1 To 600
+            reached = Directory.GetFiles(dir, "Execresult-*.txt").Length > 0
+            If reached Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        For Each p As Process In Process.GetProcesses()
+            Try
+                If File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains(dir) Then p.Kill()
+            Catch ex As Exception
+            End Try
+        Next
+        Assert.True(reached)
+    End Sub
+End Class
