@@ -130,7 +130,10 @@ Namespace AxwingridCAERPV1
 
         '---- designer --------------------------------------------------------------------------
 
-        ' The saved ActiveX state of the designers can't be read here; it is kept and not applied.
+        ' The saved state of the designers: a GridState (from the form's .resx) gives the grid its
+        ' designed rows, columns and fixed rows and columns (no more fixed than there are), with
+        ' the current cell at the first cell that is not fixed. Any other state is kept and not
+        ' applied.
         <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
         Public Property OcxState() As AxHost.State
             Get
@@ -138,6 +141,14 @@ Namespace AxwingridCAERPV1
             End Get
             Set(ByVal value As AxHost.State)
                 mOcxState = value
+                Dim layout As GridState = TryCast(value, GridState)
+                If layout Is Nothing Then Return
+                SetSize(layout.Rows, layout.Cols)
+                FixedRows = Math.Min(layout.FixedRows, layout.Rows)
+                FixedCols = Math.Min(layout.FixedCols, layout.Cols)
+                mRow = Math.Min(mFixedRows, mRows.Count - 1) : mRowSel = mRow : mTopRow = mFixedRows
+                mCol = Math.Min(mFixedCols, mCols.Count - 1) : mColSel = mCol : mLeftCol = mFixedCols
+                ClampCursor()
             End Set
         End Property
 
