@@ -50,6 +50,7 @@ Namespace AxwingridCAERPV1
         Private mMouseX As Integer = -1
         Private mMouseY As Integer = -1
         Private mDragging As Boolean
+        Private mInMoveEvents As Boolean
         Private mRedraw As Boolean = True
         Private mPaintPending As Boolean
         Private mLayoutDirty As Boolean = True
@@ -404,18 +405,31 @@ Namespace AxwingridCAERPV1
             Dim cellChange As Boolean = r <> mRow OrElse c <> mCol
             Dim selChange As Boolean = cellChange OrElse rs <> mRowSel OrElse cs <> mColSel
             If Not selChange Then Return
-            If cellChange Then
-                RaiseEvent BeforeRowColChange(Me, New __wingrid_BeforeRowColChangeEvent)
-                RaiseEvent LeaveCell(Me, EventArgs.Empty)
+            ' A move made by the handlers of these events raises none of its own: the forms move
+            ' the current cell inside them (the user list's SelChange) and would call themselves
+            ' without end.
+            If mInMoveEvents Then
+                mRow = r : mCol = c : mRowSel = rs : mColSel = cs
+                Changed()
+                Return
             End If
-            RaiseEvent BeforeSelChange(Me, New __wingrid_BeforeSelChangeEvent)
-            mRow = r : mCol = c : mRowSel = rs : mColSel = cs
-            Changed()
-            If cellChange Then
-                RaiseEvent EnterCell(Me, EventArgs.Empty)
-                RaiseEvent RowColChange(Me, EventArgs.Empty)
-            End If
-            RaiseEvent SelChange(Me, EventArgs.Empty)
+            mInMoveEvents = True
+            Try
+                If cellChange Then
+                    RaiseEvent BeforeRowColChange(Me, New __wingrid_BeforeRowColChangeEvent)
+                    RaiseEvent LeaveCell(Me, EventArgs.Empty)
+                End If
+                RaiseEvent BeforeSelChange(Me, New __wingrid_BeforeSelChangeEvent)
+                mRow = r : mCol = c : mRowSel = rs : mColSel = cs
+                Changed()
+                If cellChange Then
+                    RaiseEvent EnterCell(Me, EventArgs.Empty)
+                    RaiseEvent RowColChange(Me, EventArgs.Empty)
+                End If
+                RaiseEvent SelChange(Me, EventArgs.Empty)
+            Finally
+                mInMoveEvents = False
+            End Try
         End Sub
 
         Private Sub SelRange(ByRef r1 As Integer, ByRef c1 As Integer, ByRef r2 As Integer, ByRef c2 As Integer)
