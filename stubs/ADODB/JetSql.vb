@@ -130,13 +130,13 @@ Namespace ADODB
 
         Friend Function NextSig(t As List(Of Tok), i As Integer) As Integer
             Dim k As Integer = i + 1
-            While k < t.Count AndAlso (t(k).Kind = " "c OrElse t(k).Text = "") : k += 1 : End While
+            While k < t.Count AndAlso (t(k).Kind = " "c OrElse (t(k).Text = "" AndAlso t(k).Kind <> "s"c)) : k += 1 : End While
             Return k
         End Function
 
         Friend Function PrevSig(t As List(Of Tok), i As Integer) As Integer
             Dim k As Integer = i - 1
-            While k >= 0 AndAlso (t(k).Kind = " "c OrElse t(k).Text = "") : k -= 1 : End While
+            While k >= 0 AndAlso (t(k).Kind = " "c OrElse (t(k).Text = "" AndAlso t(k).Kind <> "s"c)) : k -= 1 : End While
             Return k
         End Function
 
