@@ -1,0 +1,192 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Jobs whose grids need the rows and columns their form designed for them (the grid state the
+''' designers hand in from the form's .resx).
+''' </summary>
+Public Class GridLayoutTests
+
+    ' What the user or the window manager does to a control: a click, a key, an activation.
+    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal args As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {args})
+    End Sub
+
+    ' The user's list database (the install's UserList.mdb) in the user-data folder and in the data
+    ' folder's OtherData, opened as the start opens it. Its city, PIN and ward tables are made
+    ' with the program's own statement.
+    Private Shared Function OpenUserLists() As String()
+        Dim install As String = InstallFolder.Prepare()
+        ' The icons the list windows load are named under the folder's other spelling, which the
+        ' build links to it.
+        If Path.DirectorySeparatorChar = "/"c AndAlso Not Directory.Exists(Path.Combine(install, "icons")) Then
+            Process.Start("ln", "-s Icons """ & Path.Combine(install, "icons") & """").WaitForExit()
+        End If
+        TelvaNix.filemodule.Miscdb_Folder_Path = InstallFolder.NewFolder("user")
+        TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("data")
+        Directory.CreateDirectory(Path.Combine(TelvaNix.filemodule.data_folder_path, "Otherdata"))
+        Dim dbs As String() = {Path.Combine(TelvaNix.filemodule.Miscdb_Folder_Path, "UserList.mdb"), Path.Combine(TelvaNix.filemodule.data_folder_path, "Otherdata", "UserList.mdb")}
+        For Each db As String In dbs
+            File.Copy(Path.Combine(install, "miscdb", "UserList.mdb"), db)
+            Dim con As New ADODB.Connection
+            Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+            For Each table As String In {"citylist", "pinlist", "wardlist"}
+                con.Execute("CREATE TABLE " & table & "(list text(60));")
+            Next
+            con.Close()
+        Next
+        TelvaNix.filemodule.condue = New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenDBConnection_Common(TelvaNix.filemodule.condue, dbs(0), False, True, -1, False, 0, False, False, "test"))
+        Return dbs
+    End Function
+
+    Private Shared Function ListOf(ByVal db As String, ByVal sql As String) As String
+        Dim con As New ADODB.Connection, rs As New ADODB.Recordset, found As String = ""
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        rs.Open(sql, con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Do While Not rs.EOF
+            found = found & CStr(rs.Fields(0).Value) & ";"
+            rs.MoveNext()
+        Loop
+        rs.Close()
+        con.Close()
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub PinList_ListsThePinsTypedIntoIt()
+        Dim dbs As String() = OpenUserLists()
+        TelvaNix.filemodule.ay_First_part = 2024
+        Dim frm As TelvaNix.frmpinlist = TelvaNix.My.MyProject.Forms.frmpinlist
+        Try
+            frm.Show()
+            Application.DoEvents()
+            Dim grid As AxwingridCAERPV1.Axwingrid = frm.MSFlexGrid1
+            Assert.Equal("Pin Code", grid.get_TextMatrix(0, 2))
+            ' A click on the PIN cell of the blank last row opens the box; Enter saves what is
+            ' typed there and lists it again.
+            For Each pin As String In {"400001", "110001"}
+                grid.Row = grid.Rows - 1
+                grid.Col = 2
+                Raise(grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, grid.CellLeft \ 15 + 2, grid.CellTop \ 15 + 2, 0))
+                frm.txtmove.Text = pin
+                Raise(frm.txtmove, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+            Next
+            Assert.Equal("110 001", grid.get_TextMatrix(1, 2))
+            Assert.Equal("400 001", grid.get_TextMatrix(2, 2))
+            Assert.Equal(4, grid.Rows)
+            For Each db As String In dbs
+                Assert.Equal("110 001;400 001;", ListOf(db, "select list from pinlist order by list"))
+            Next
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UserList_ListsTheUsersOwnItems()
+        Dim dbs As String() = OpenUserLists()
+        TelvaNix.filemodule.ay_First_part = 2024
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, dbs(0)))
+        ' The table of items added in the forms, which the program makes at the data path's first
+        ' start (DoDataPathOTP_UserlistMdb), with its statement.
+        con.Execute("create table listitemsfrm ([mainfieldname] text(250),[index] text(250),[fieldname]  text(255),[input] text(250),[category] text(250),[inputvalidation] text(250),[formulaflow] text(250),[condition] text(250),[single] text(250),[status] text(250),[Forms] text(250), From_Year Number, To_Year Number)")
+        con.Execute("insert into ulistitem ([index], fieldname, category, From_Year, To_Year) values ('12', 'Acme Traders', 'EMPLOYER', 0, 0)")
+        con.Execute("insert into ulistitemsub ([index], fieldname, category, From_Year, To_Year) values ('30', 'Flat rent', 'HP', 0, 0)")
+        con.Close()
+        Dim frm As TelvaNix.frmUserlist = TelvaNix.My.MyProject.Forms.frmUserlist
+        Try
+            frm.Show()
+            Raise(frm, "OnActivated", EventArgs.Empty)
+            Dim grid As AxwingridCAERPV1.Axwingrid = frm.msfglist
+            ' The main list's item, a blank row between the tables, then the sub-list's item; the
+            ' hidden columns keep each item's index, category and table.
+            Assert.Equal("Acme Traders|12|EMPLOYER|M", grid.get_TextMatrix(1, 1) & "|" & grid.get_TextMatrix(1, 2) & "|" & grid.get_TextMatrix(1, 3) & "|" & grid.get_TextMatrix(1, 4))
+            Assert.Equal("", grid.get_TextMatrix(2, 1))
+            Assert.Equal("Flat rent|30|HP|S", grid.get_TextMatrix(3, 1) & "|" & grid.get_TextMatrix(3, 2) & "|" & grid.get_TextMatrix(3, 3) & "|" & grid.get_TextMatrix(3, 4))
+            Assert.Equal(0, grid.get_ColWidth(4))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DifferentCompany_ListsEveryCompanyTallyHasOpen()
+        InstallFolder.Prepare()
+        ' A Tally program folder whose Tally.ini names the port Tally answers on: a listener on this
+        ' machine that lists two companies.
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        Dim tally As String = InstallFolder.NewFolder("tally")
+        File.WriteAllText(Path.Combine(tally, "Tally.ini"), "Port=" & port & vbCrLf)
+        Dim listener As New HttpListener
+        listener.Prefixes.Add("http://localhost:" & port & "/")
+        listener.Start()
+        Dim request As String = Nothing
+        Dim service = Threading.Tasks.Task.Run(
+            Sub()
+                Dim ctx As HttpListenerContext = listener.GetContext()
+                request = New StreamReader(ctx.Request.InputStream).ReadToEnd()
+                Dim reply As Byte() = Text.Encoding.UTF8.GetBytes(
+                    "<ENVELOPE><BODY><DATA><COLLECTION><COMPANY><COMPANYNAME>Sharma Traders</COMPANYNAME></COMPANY>" &
+                    "<COMPANY><COMPANYNAME>Mehta Textiles Pvt Ltd</COMPANYNAME></COMPANY></COLLECTION></DATA></BODY></ENVELOPE>")
+                ctx.Response.OutputStream.Write(reply, 0, reply.Length)
+                ctx.Response.Close()
+            End Sub)
+        ' The trial balance window as a variable reference, without its load (which needs a
+        ' file's return forms).
+        TelvaNix.modFunction3.Avoidformloadforvarref = 1
+        Dim tb As TelvaNix.frmTB = TelvaNix.My.MyProject.Forms.frmTB
+        TelvaNix.modFunction3.Avoidformloadforvarref = 0
+        Try
+            tb.txtTlyPath.Text = tally
+            ' File → Tally → Different company.
+            tb.mnuTallyImportArray_Click(tb._mnuTallyImportArray_1, EventArgs.Empty)
+            Assert.True(service.Wait(10000))
+            Assert.Contains("List of Companies", request)
+            Dim grid As AxwingridCAERPV1.Axwingrid = tb.msfgCompany
+            Assert.Equal(3, grid.Rows)
+            Assert.Equal("Sharma Traders", grid.get_TextMatrix(1, 0))
+            Assert.Equal("Mehta Textiles Pvt Ltd", grid.get_TextMatrix(2, 0))
+            Assert.Equal(tally & "\tally.exe", grid.get_TextMatrix(2, 2))
+            Assert.Equal(CStr(port), grid.get_TextMatrix(2, 3))
+        Finally
+            listener.Close()
+            tb.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheProgram_WritesTheBackupList()
+        InstallFolder.Prepare()
+        TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("data")
+        Dim bkup As String = InstallFolder.NewFolder("backup")
+        Dim dat As String = Path.Combine(InstallFolder.NewFolder("user"), "backup.dat")
+        Dim grid As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.MDIItax.msfg_bkup
+        ' As the start leaves it (its heading row), with a file that an earlier backup.dat listed.
+        grid.Rows = 0
+        grid.AddItem("")
+        grid.AddItem("")
+        grid.set_TextMatrix(1, 0, TelvaNix.filemodule.data_folder_path & "\Ravi Kumar_24-25.wtx")
+        grid.set_TextMatrix(1, 1, "01-Jan-2025")
+
+        TelvaNix.My.MyProject.Forms.MDIItax.bkup_grid_to_bkup_file(bkup, dat)
+
+        Dim rec As New TelvaNix.filemodule.backup_file_info, found As String = ""
+        Dim fnum As Integer = FreeFile()
+        FileOpen(fnum, dat, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared, Len(rec))
+        Do While Not EOF(fnum)
+            FileGet(fnum, rec)
+            found = found & rec.bkup_filepath & "|" & rec.bkup_file_modidate & ";"
+        Loop
+        FileClose(fnum)
+        Assert.Equal(bkup & "|" & TelvaNix.filemodule.data_folder_path & ";" & TelvaNix.filemodule.data_folder_path & "\Ravi Kumar_24-25.wtx|01-Jan-2025;", found)
+    End Sub
+End Class
