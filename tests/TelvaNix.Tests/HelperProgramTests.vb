@@ -49,7 +49,11 @@ Public Class HelperProgramTests
         For Each f As String In Directory.GetFiles(Built())
             File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
         Next
-        Dim first As Process = Process.Start(Path.Combine(dir, "TelvaNix.exe"), "")
+        File.Delete(Path.Combine(dir, "HelperProgram.log"))
+        ' Started as the README starts it, with an English locale.
+        Dim start As New ProcessStartInfo(Path.Combine(dir, "TelvaNix.exe"), "") With {.UseShellExecute = False}
+        start.EnvironmentVariables("LANG") = "en_US.UTF-8"
+        Dim first As Process = Process.Start(start)
         Assert.True(first.WaitForExit(60000))
         Assert.Equal("Welrezo_Launcher.exe FROMSARALOPEN*#", WaitForText(Path.Combine(dir, "HelperProgram.log")).Trim())
         ' Started again with LAUNCHER*#, the program passes its start gate and writes its mark.
