@@ -35,3 +35,26 @@ CREATE TABLE FormBB (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero 
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_BB TEXT);
 -- Per-form settings that frmforms_table_get reads (modFunction2); the rows are the maker's.
 CREATE TABLE frmforms (form_name TEXT COLLATE NOCASE, DATA TEXT, LIST TEXT, LBLTABLE TEXT, DOTFILE TEXT, PDFFILE TEXT, PROCEDURE_NUM TEXT, XMLTEMPLATE TEXT, REF_TABLE TEXT);
+-- Further form layouts that the code names (empty, as above): Form 29C and 10BB (frmmain.81 reads
+-- the XML_ column of the e-return, modFunction4.76 the paper form), 10E (frmmain.21), 67
+-- (frmmain.11), and the GST returns (OtherForms_showClick_event, OtherFormEReturnGeneration;
+-- FORMGSTR3 is also made with the _LIA, _SETOFF and _REF columns, frmmain.9).
+CREATE TABLE Form29C (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_29C TEXT);
+CREATE TABLE FORM10BB (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_10BB TEXT);
+CREATE TABLE Form10E (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE Form67 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE FORMGSTR1 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR1 TEXT);
+CREATE TABLE FORMGSTR1A (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR1A TEXT);
+CREATE TABLE FORMGSTR1IFF (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE FORMGSTR2 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR2 TEXT);
+CREATE TABLE FORMGSTR3 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR3 TEXT, XML_GSTR3_LIA TEXT, XML_GSTR3_SETOFF TEXT, XML_GSTR3_REF TEXT);
+CREATE TABLE FORMGSTR3B (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR3B TEXT);
+CREATE TABLE FORMGSTR4 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR4 TEXT);
+CREATE TABLE FORMGSTR5 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR5 TEXT);
+CREATE TABLE FORMGSTR6 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR6 TEXT);
+CREATE TABLE FORMGSTR7 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR7 TEXT);
+CREATE TABLE FORMGSTR8 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR8 TEXT);
+CREATE TABLE FORMGSTR9 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR9 TEXT);
+CREATE TABLE FORMGSTR9A (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR9A TEXT);
+CREATE TABLE FORMGSTR9C (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTR9C TEXT);
+CREATE TABLE FORMGSTRCMP (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_GSTRCMP TEXT);

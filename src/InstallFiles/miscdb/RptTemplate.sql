@@ -1,8 +1,10 @@
 -- miscdb\RptTemplate.mdb: report scratch tables, copied to the user folder and filled by the
--- program (modFunction.42, modFunction2.30, frmSal1.4). yearChange is made there by SELECT INTO.
+-- program (modFunction.42, modFunction2.30, frmSal1.4; revised and BankName by modFunction2.31).
+-- yearChange is made there by SELECT INTO.
 CREATE TABLE assesseeinfo (Name TEXT, fname TEXT, address TEXT, gender TEXT, scitizen TEXT,
   aadhaar TEXT, opted_tax_section TEXT, Post TEXT, pincode TEXT, DOB TEXT, Status TEXT,
-  Asstyear TEXT, prevyear TEXT, filingreturn TEXT, PAN TEXT, ward TEXT, mobileno TEXT, Emailid TEXT);
+  Asstyear TEXT, prevyear TEXT, filingreturn TEXT, PAN TEXT, ward TEXT, mobileno TEXT, Emailid TEXT,
+  revised TEXT, BankName TEXT);
 CREATE TABLE report (RowNo INTEGER, fieldname TEXT, col2 TEXT, col3 TEXT, col4 TEXT, col5 TEXT,
   underline TEXT, condition TEXT, Font TEXT, Space TEXT, fieldtype TEXT, [Index] TEXT, Schedule_No TEXT);
 CREATE TABLE reportmorecolumns (RowNo INTEGER, fieldname TEXT, col2 TEXT, col3 TEXT, col4 TEXT,

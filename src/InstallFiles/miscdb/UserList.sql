@@ -12,3 +12,7 @@ CREATE TABLE ulistitemsub (mainfieldname TEXT, [index] TEXT, fieldname TEXT, inp
   textname TEXT, subwindow TEXT, value TEXT, aliasname TEXT, subinmain TEXT, From_Year NUMERIC,
   To_Year NUMERIC, VCDone TEXT, BatchNum REAL, Extra1 TEXT, Extra2 TEXT, Extra3 TEXT, Extra4 TEXT,
   Extra5 TEXT);
+-- The settings of an older install that CheckAndShiftUserMDB (modFunction4.91) moves to the
+-- settings files when the user data is moved: read "order by rownum", field 0 the setting's
+-- number and fields 1 to 3 its values.
+CREATE TABLE setting (rownum NUMERIC, value1 TEXT, value2 TEXT, value3 TEXT);

@@ -49,3 +49,25 @@ CREATE TABLE Form29B_1516 (slno NUMERIC, label2d TEXT, formula2d TEXT, replacefo
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_29B TEXT);
 CREATE TABLE Form3CEB_1516 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_F3CEB TEXT);
+-- Form 16 (FrmForm16.2) and its part B, one layout for a range of years (frmform16.4
+-- cmdform16partb_Click); Form 29C and 10BB of 2015-2016 (modFunction4.76, frmmain.81); the
+-- TDS export of each assessment year, WinTDS_<yy><yy> (frmMain.76).
+CREATE TABLE Form16 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE Form16AA (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE Form16_partB_1819 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE Form16_partB_1920 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE Form16_partB_2122 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE Form16_partB_2324 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE Form16_partB_2425 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE Form29C_1516 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_29C TEXT);
+CREATE TABLE FORM10BB_1516 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_10BB TEXT);
+CREATE TABLE WinTDS_1516 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_1617 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_1718 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_1819 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_1920 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_2021 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_2122 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_2223 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_2324 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
+CREATE TABLE WinTDS_2425 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
