@@ -1,0 +1,126 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The jobs reach the tables of the install folder's databases through the program's own code:
+''' the user list and the due dates in UserList.mdb (made by the start's one-time step), Form 16
+''' part B's layout in others.mdb, and the assessee's row that printing the computation writes
+''' to RptTemplate.mdb.
+''' </summary>
+Public Class ShippedTablesTests
+
+    ''' <summary>A copy of an install database in a new folder of its own.</summary>
+    Private Shared Function CopyOf(ByVal db As String, ByVal folder As String) As String
+        File.Copy(Path.Combine(InstallFolder.Prepare(), "miscdb", db), Path.Combine(folder, db))
+        Return Path.Combine(folder, db)
+    End Function
+
+    Private Shared Sub Execute(ByVal con As ADODB.Connection, ByVal sql As String, ParamArray values() As Object)
+        Dim cmd As New ADODB.Command
+        cmd.ActiveConnection = con
+        cmd.CommandText = sql
+        For Each v As Object In values
+            cmd.Parameters.Append(cmd.CreateParameter("", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 255, v))
+        Next
+        cmd.Execute()
+    End Sub
+
+    ''' <summary>
+    ''' The user folder with its UserList.mdb open as condue, as the start leaves it, after the
+    ''' start's one-time step that makes the list and due-date tables in it.
+    ''' </summary>
+    Private Shared Function UserFolder(ByVal name As String) As String
+        Dim folder As String = InstallFolder.NewFolder(name)
+        TelvaNix.filemodule.Miscdb_Folder_Path = folder
+        TelvaNix.filemodule.condue = New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenDBConnection_Common(TelvaNix.filemodule.condue, CopyOf("UserList.mdb", folder), False, False))
+        TelvaNix.filemodule.ay_First_part = 2024
+        TelvaNix.My.MyProject.Forms.frmmain.DoDataPathOTP_UserlistMdb(1)
+        Return folder
+    End Function
+
+    <Fact>
+    Public Sub UserList_ShowsTheUsersOwnFormItem()
+        UserFolder("userlist")
+        ' An item of the user's own for a form's list, as Add to List keeps it.
+        Execute(TelvaNix.filemodule.condue, "insert into listitemsfrm (mainfieldname, [index], fieldname, category, status, Forms) values (?, ?, ?, ?, ?, ?)",
+                "FORM3CD", "1", "Own item", "1", "-", ",3CD,")
+
+        ' The form loads its icons from curdir1\icons, the spelling the build links to Icons.
+        Dim icons As String = Path.Combine(InstallFolder.Prepare(), "icons")
+        If Not Directory.Exists(icons) Then Process.Start(New ProcessStartInfo("ln", "-s Icons """ & icons & """") With {.UseShellExecute = False}).WaitForExit()
+        Dim list As New TelvaNix.frmUserlist
+        list.form_load_manual()
+        GetType(TelvaNix.frmUserlist).GetMethod("setgrid", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {False})
+        Assert.Equal("Own item", list.msfglist.get_TextMatrix(1, 1))
+        list.Dispose()
+        TelvaNix.filemodule.condue.Close()
+    End Sub
+
+    <Fact>
+    Public Sub DueDates_TheSavedDueDateGoesIntoTheOpenedFile()
+        Dim folder As String = UserFolder("duedates")
+        TelvaNix.filemodule.conothers = New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(TelvaNix.filemodule.conothers, CopyOf("others.mdb", folder)))
+        Execute(TelvaNix.filemodule.conothers, "insert into status_chr (Actual_Status, Actual_Status_Chr, Display_Status) values (?, ?, ?)", "INDIVIDUAL", "I", "Individual")
+        ' The due date the user saved under Tools, Change Due Dates for 2024-2025.
+        Execute(TelvaNix.filemodule.condue, "insert into date_setting (asstyear, windowname, in_dex, colnum, status, [values]) values (?, ?, ?, ?, ?, ?)",
+                "2024", "MAIN", "0.14.00.00.00.00", "3", "I", "31-Jul-2025")
+
+        Dim file As New AxwingridCAERPV1.Axwingrid
+        file.Rows = 5
+        file.Cols = 21
+        file.set_TextMatrix(0, 3, "2024-2025")
+        file.set_TextMatrix(0, 14, "Individual")
+        file.set_TextMatrix(3, 8, "0.14.00.00.00.00")
+        Dim procFormulaReqd As Boolean
+        TelvaNix.modFunction.check_old_file_date_settings(file, True, procFormulaReqd)
+        Assert.True(procFormulaReqd)
+        Assert.Equal(TelvaNix.modFunction.datevalidity("31-Jul-2025"), file.get_TextMatrix(3, 3))
+        TelvaNix.filemodule.condue.Close()
+        TelvaNix.filemodule.conothers.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Form16PartB_ItsLayoutIsReadAndTheEmployerGoesIntoTheFile()
+        Dim folder As String = InstallFolder.NewFolder("form16")
+        TelvaNix.filemodule.conothers = New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(TelvaNix.filemodule.conothers, CopyOf("others.mdb", folder)))
+        TelvaNix.filemodule.ay_First_part = 2024
+        Dim main As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
+        main.Rows = 5
+        main.Cols = 13
+
+        Dim form16 As New TelvaNix.frmform16
+        form16.txtemployernam_16B.Item(0).Text = "Asha"
+        GetType(TelvaNix.frmform16).GetMethod("cmdform16partb_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form16, New Object() {form16.cmdform16partb, EventArgs.Empty})
+        ' The layout of 2024-2025 was read, so the form was made from the file's grid.
+        Assert.Equal("Form16", main.get_TextMatrix(4, 1))
+        Assert.Equal("Asha", main.get_TextMatrix(4, 10))
+        form16.Dispose()
+        TelvaNix.filemodule.conothers.Close()
+    End Sub
+
+    <Fact>
+    Public Sub PrintComputation_TheAssesseesRowTakesTheRevisedReturn()
+        Dim folder As String = InstallFolder.NewFolder("print")
+        TelvaNix.filemodule.conRpt = New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(TelvaNix.filemodule.conRpt, CopyOf("RptTemplate.mdb", folder)))
+        TelvaNix.filemodule.ay_First_part = 2024
+        Dim main As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
+        main.Rows = 5
+        main.Cols = 30
+        main.set_TextMatrix(0, 1, "Ravi Kumar")
+        main.set_TextMatrix(2, 3, "Revised")
+
+        TelvaNix.modFunction2.assessee_info_to_db(main, False)
+        Dim rs As New ADODB.Recordset
+        rs.Open("select Name, revised from assesseeinfo", TelvaNix.filemodule.conRpt, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Assert.False(rs.EOF)
+        Assert.Equal("Ravi Kumar", CStr(rs.Fields("Name").Value))
+        Assert.Equal("Revised", CStr(rs.Fields("revised").Value))
+        rs.Close()
+        TelvaNix.filemodule.conRpt.Close()
+    End Sub
+End Class
