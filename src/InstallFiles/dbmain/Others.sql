@@ -21,6 +21,12 @@ CREATE TABLE listitemsfrm1 (mainfieldname TEXT, [index] TEXT, fieldname TEXT, in
   category TEXT, inputvalidation TEXT, formulaflow TEXT, condition TEXT, single TEXT, status TEXT,
   Forms TEXT, From_Year NUMERIC, To_Year NUMERIC, VCDone TEXT, BatchNum REAL, Extra1 TEXT,
   Extra2 TEXT, Extra3 TEXT, Extra4 TEXT, Extra5 TEXT);
+-- The 3CD list of the same layout, from 2007-2008 on (CheckAndCreateExtraFieldsToDBOthers,
+-- frmmain.87).
+CREATE TABLE listitemsfrm3cd (mainfieldname TEXT, [index] TEXT, fieldname TEXT, input TEXT,
+  category TEXT, inputvalidation TEXT, formulaflow TEXT, condition TEXT, single TEXT, status TEXT,
+  Forms TEXT, From_Year NUMERIC, To_Year NUMERIC, VCDone TEXT, BatchNum REAL, Extra1 TEXT,
+  Extra2 TEXT, Extra3 TEXT, Extra4 TEXT, Extra5 TEXT);
 
 -- Form layouts read by dataforforms_30 (modFunction2.29) and RecreateMIS (modFunction2.72).
 CREATE TABLE Form1 (slno NUMERIC, Label2d TEXT, Forms TEXT, mistable TEXT, miscol TEXT,
