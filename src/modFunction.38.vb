@@ -226,7 +226,7 @@ Partial Module modFunction
                 msgreply = CommonDialog1.ShowDialog(frmmain)
             Else
                 If tflag = True Then
-                    CommonDialog1.filename = CommonDialog1.InitialDirectory & "\" & CommonDialog1.filename & "." & File_Extnsn
+                    CommonDialog1.filename = CommonDialog1.InitialDirectory & "\" & CommonDialog1.filename & ".ttm"
                 Else
                     CommonDialog1.filename = CommonDialog1.InitialDirectory & "\" & CommonDialog1.filename & "." & File_Extnsn
                 End If
