@@ -560,7 +560,8 @@ ErrPart:
 
     '-------------------Start-----------------------------------
     'Purpose       : Makes the year folder of the data path (<path>\<assessment year>) and its
-    '                OtherData folder; ShowMsg tells when they cannot be made
+    '                OtherData folder, and takes the path into use as data_folder_path;
+    '                AvoidMsg keeps quiet when they cannot be made
     'Outputs       : True when both exist
     '------------------End------------------------------------
     Public Function datapathsetting(ByVal DataPath As String, ByVal AssessmentYear As String, Optional ByVal AvoidMsg As Boolean = False) As Boolean
@@ -569,6 +570,7 @@ ErrPart:
         If Trim(DataPath) = "" Then Exit Function
         If Not System.IO.Directory.Exists(DataPath & "\OtherData") Then System.IO.Directory.CreateDirectory(DataPath & "\OtherData")
         If Trim(AssessmentYear) <> "" AndAlso Not System.IO.Directory.Exists(DataPath & "\" & AssessmentYear) Then System.IO.Directory.CreateDirectory(DataPath & "\" & AssessmentYear)
+        data_folder_path = DataPath
         datapathsetting = True
         Exit Function
 ErrPart:
