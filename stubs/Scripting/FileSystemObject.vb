@@ -133,9 +133,10 @@ Namespace Scripting
             Return Directory.Exists(Native(FolderSpec))
         End Function
 
+        ''' <summary>DriveSpec is a drive letter or the path of a drive's root ("C", "C:", "C:\", "\\server\share", "/"); a folder below the root names no drive.</summary>
         Public Function DriveExists(ByVal DriveSpec As String) As Boolean
             Dim d As String = DriveOf(DriveSpec)
-            Return d <> "" AndAlso Directory.Exists(Native(d & If(d.EndsWith(":"), "\", "")))
+            Return d <> "" AndAlso DriveSpec.TrimEnd("\"c, "/"c).Length <= d.Length AndAlso Directory.Exists(Native(d & If(d.EndsWith(":"), "\", "")))
         End Function
 
         Public Function BuildPath(ByVal Path As String, ByVal Name As String) As String
