@@ -1,0 +1,62 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>Jobs that gave a wrong result through a slip: the template save, the data-path change and the restore.</summary>
+Public Class SlipTests
+
+    <Fact>
+    Public Sub process_save_TemplateSavedWithoutTheDialogIsATtmFile()
+        ' File → Template → Save As with automatic save (the setting is not "NO"), in an
+        ' unregistered copy of the tax build as the start leaves it, with a main grid of rows
+        ' (the form definitions that fill it are the maker's).
+        InstallFolder.Prepare()
+        Dim data As String = InstallFolder.NewFolder("data")
+        TelvaNix.filemodule.data_folder_path = data
+        TelvaNix.filemodule.UnRegister = True
+        TelvaNix.filemodule.File_Extnsn = "tax"
+        Dim main As TelvaNix.frmmain = TelvaNix.My.MyProject.Forms.frmmain
+        main.msfg1.Rows = 10
+        main.msfg1.Cols = 40
+        main.txtname(0).Text = "Asha"
+        main.txtname(2).Text = "2024-2025"
+        Assert.Equal("ok", TelvaNix.modFunction.process_save(main.CommonDialog1Save, main.msfg1, True))
+        ' Template → Open lists *.ttm of this folder.
+        Assert.Equal({"Asha_24-25.ttm"}, Directory.GetFiles(Path.Combine(data, "Template")).Select(Function(f) Path.GetFileName(f)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub datapathsetting_TakesTheNewDataPathIntoUse()
+        ' Tools → Options: the settings and the transfer that follow use data_folder_path.
+        Dim old As String = InstallFolder.NewFolder("olddp")
+        Dim newdp As String = InstallFolder.NewFolder("newdp")
+        TelvaNix.filemodule.data_folder_path = old
+        Assert.True(TelvaNix.modTB.datapathsetting(newdp, "2024-2025", True))
+        Assert.Equal(newdp, TelvaNix.filemodule.data_folder_path)
+        Assert.True(Directory.Exists(Path.Combine(newdp, "OtherData")))
+        Assert.True(Directory.Exists(Path.Combine(newdp, "2024-2025")))
+
+        ' A path that cannot hold the folders (here a file) is refused and the old one stays.
+        Dim notAFolder As String = Path.Combine(old, "file.txt")
+        File.WriteAllText(notAFolder, "x")
+        TelvaNix.filemodule.data_folder_path = old
+        Assert.False(TelvaNix.modTB.datapathsetting(notAFolder, "2024-2025", True))
+        Assert.Equal(old, TelvaNix.filemodule.data_folder_path)
+    End Sub
+
+    <Fact>
+    Public Sub RestoreBkUp_RestoresTheBackupFilesOfAFolder()
+        ' Tools → Restore All Backup, Tax data ticked, a backup folder picked with Browse.
+        InstallFolder.Prepare()
+        Dim backup As String = InstallFolder.NewFolder("backup")
+        Dim data As String = InstallFolder.NewFolder("taxdata")
+        File.WriteAllText(Path.Combine(backup, "Asha_24-25.tax.WB"), "one")
+        File.WriteAllText(Path.Combine(backup, "Ravi_24-25.tax.WB"), "two")
+        Dim frm As New TelvaNix.frmRestore
+        Dim restore As MethodInfo = GetType(TelvaNix.frmRestore).GetMethod("RestoreBkUp", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Assert.True(CBool(restore.Invoke(frm, New Object() {backup, data, frm.PrgRestore})))
+        Assert.Equal("one", File.ReadAllText(Path.Combine(data, "Asha_24-25.tax")))
+        Assert.Equal("two", File.ReadAllText(Path.Combine(data, "Ravi_24-25.tax")))
+        frm.Dispose()
+    End Sub
+End Class
