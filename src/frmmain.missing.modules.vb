@@ -436,19 +436,28 @@ ErrHandler:
 
     ''' <summary>
     ''' Makes the data folder in data_folder_path the lasting one: its DP entry (UNC path, owning
-    ''' PC, paths of this install) is written to the data-path list, the temporary-path state ends
-    ''' and the year folders are set up. ShowMsg tells when done.
+    ''' PC, the installs that use it) is written to the data-path list, where this install moves
+    ''' to it from the entries of other paths, the temporary-path state ends and the year folders
+    ''' are set up. ShowMsg tells when done.
     ''' </summary>
     Public Sub save_Data_Path(Optional ByVal ShowMsg As Boolean = False, Optional ByVal SetYearPaths As Boolean = False)
         On Error GoTo ErrHandler
-        Dim dpInfo As New Collection, uncpath As String
+        Dim dpInfo As New Collection, uncpath As String, apps As String = "", r As Integer
         uncpath = data_folder_path
         If isNetworkfold(data_folder_path) <> "NETWORK" Then uncpath = CommonObj.GetGivenPathUNCname_InDll(data_folder_path)
         If Trim(uncpath) = "" Then uncpath = data_folder_path
         dpInfo.Add(uncpath)
         dpInfo.Add("")
         dpInfo.Add(pcname())
-        dpInfo.Add(GetPathsForFile(curdir1))
+        With MDIItax.MSFG_DPList
+            If .Rows = 0 Then LoadCompInfoFileToGrid(MDIItax.MSFG_DPList, 4)
+            For r = 0 To .Rows - 1
+                If UCase(Trim(.get_TextMatrix(r, 0))) = "DP" AndAlso .Cols > 7 Then
+                    If UCase(Trim(.get_TextMatrix(r, 1))) = UCase(Trim(data_folder_path)) Then apps = .get_TextMatrix(r, 7) Else .set_TextMatrix(r, 7, UpdateAppPathInDPList(.get_TextMatrix(r, 7), 0))
+                End If
+            Next
+        End With
+        dpInfo.Add(UpdateAppPathInDPList(apps, 1))
         SaveCompInfoToGrid(MDIItax.MSFG_DPList, "DP", data_folder_path, ReadDP_ID(), dpInfo, False, False, False)
         isTempDP = 0
         If SetYearPaths Then

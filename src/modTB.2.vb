@@ -9,7 +9,8 @@ Partial Module modTB
     '-------------------Start-----------------------------------
     'Purpose       : Reads the row sCode of a company-information grid: column 1 into sUser,
     '                column 2 into sDefault, columns 4 onward into extracol (item 1 is column 4).
-    '                Several rows of one code (the data-path list) are told apart by sUser.
+    '                Several rows of one code (the data-path list) are told apart by sUser;
+    '                a blank sUser there reads the row of this install (CompInfoRow).
     '                A missing row gives blanks.
     '------------------End------------------------------------
     Public Sub GetCompInfoFromGrid(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByVal sCode As String, ByRef sUser As String, Optional ByRef sDefault As String = "", Optional ByRef extracol As Collection = Nothing)
@@ -131,8 +132,9 @@ ErrPart:
     End Function
 
     ' The row of sCode; of several such rows the one whose id (column 2) is sDefault, else the
-    ' one whose value is sUser, else the first. ForSave in the data-path list, where each path
-    ' has its own row, gives -1 for a path not listed yet.
+    ' one whose value is sUser, else the first. In the data-path list, where each path has its
+    ' own row and column 7 names the installs that use it, a blank sUser asks for this install's
+    ' row, and ForSave gives -1 for a path not listed yet.
     Private Function CompInfoRow(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByVal sCode As String, ByVal sUser As String, Optional ByVal sDefault As String = "", Optional ByVal ForSave As Boolean = False) As Integer
         Dim r As Integer
         Dim first As Integer = -1
@@ -142,6 +144,7 @@ ErrPart:
                 If first = -1 Then first = r
                 If Trim(sDefault) <> "" AndAlso msfg1.Cols > 2 AndAlso Trim(msfg1.get_TextMatrix(r, 2)) = Trim(sDefault) Then Return r
                 If byuser = -1 AndAlso Trim(sUser) <> "" AndAlso UCase(Trim(msfg1.get_TextMatrix(r, 1))) = UCase(Trim(sUser)) Then byuser = r
+                If byuser = -1 AndAlso Trim(sUser) = "" AndAlso msfg1 Is MDIItax.MSFG_DPList AndAlso msfg1.Cols > 7 AndAlso WhetherCurrAppPathInDPList(msfg1.get_TextMatrix(r, 7)) Then byuser = r
             End If
         Next
         If byuser <> -1 Then Return byuser
@@ -558,10 +561,14 @@ ErrPart:
         msglog(Err.Description & Space(10) & "CheckTableExist " & TableName, False, True)
     End Function
 
+    Private Declare Function symlink Lib "libc" (ByVal target As String, ByVal linkpath As String) As Integer
+
     '-------------------Start-----------------------------------
     'Purpose       : Makes the year folder of the data path (<path>\<assessment year>) and its
     '                OtherData folder, and takes the path into use as data_folder_path;
-    '                AvoidMsg keeps quiet when they cannot be made
+    '                AvoidMsg keeps quiet when they cannot be made. Where names are matched by
+    '                case (Linux) the code's other spellings of OtherData link to it, as the
+    '                build links them in the default data folder.
     'Outputs       : True when both exist
     '------------------End------------------------------------
     Public Function datapathsetting(ByVal DataPath As String, ByVal AssessmentYear As String, Optional ByVal AvoidMsg As Boolean = False) As Boolean
@@ -569,6 +576,11 @@ ErrPart:
         datapathsetting = False
         If Trim(DataPath) = "" Then Exit Function
         If Not System.IO.Directory.Exists(DataPath & "\OtherData") Then System.IO.Directory.CreateDirectory(DataPath & "\OtherData")
+        If System.IO.Path.DirectorySeparatorChar = "/"c Then
+            For Each otherName As String In New String() {"otherdata", "Otherdata"}
+                If Not System.IO.Directory.Exists(DataPath & "\" & otherName) Then symlink("OtherData", Replace(DataPath, "\", "/") & "/" & otherName)
+            Next
+        End If
         If Trim(AssessmentYear) <> "" AndAlso Not System.IO.Directory.Exists(DataPath & "\" & AssessmentYear) Then System.IO.Directory.CreateDirectory(DataPath & "\" & AssessmentYear)
         data_folder_path = DataPath
         datapathsetting = True
