@@ -35,6 +35,11 @@ Public Class SlipTests
         Assert.Equal(newdp, TelvaNix.filemodule.data_folder_path)
         Assert.True(Directory.Exists(Path.Combine(newdp, "OtherData")))
         Assert.True(Directory.Exists(Path.Combine(newdp, "2024-2025")))
+        ' The code also names OtherData otherdata and Otherdata (RenametempCommonMisBack): where
+        ' names are matched by case, these lead to it as well.
+        For Each otherName As String In New String() {"otherdata", "Otherdata"}
+            Assert.True(Directory.Exists(Path.Combine(newdp, otherName)))
+        Next
 
         ' A path that cannot hold the folders (here a file) is refused and the old one stays.
         Dim notAFolder As String = Path.Combine(old, "file.txt")
@@ -42,6 +47,39 @@ Public Class SlipTests
         TelvaNix.filemodule.data_folder_path = old
         Assert.False(TelvaNix.modTB.datapathsetting(notAFolder, "2024-2025", True))
         Assert.Equal(old, TelvaNix.filemodule.data_folder_path)
+    End Sub
+
+    <Fact>
+    Public Sub save_Data_Path_TheStartAfterADataPathChangeReadsTheNewPath()
+        ' Tools → Options moves this install from its data path to a new one (datapathsetting,
+        ' then save_Data_Path, frmOptions.3.vb); the program then starts again and reads the
+        ' data-path list with no path or id given (frmmain.36.vb).
+        InstallFolder.Prepare()
+        Dim listFile As String = Path.Combine(Path.GetDirectoryName(CStr(TelvaNix.modFunction3.CommonObj.get_regFilePath_fromDll()).Replace("\"c, "/"c)), "CAERP_DPList.txt")
+        Directory.CreateDirectory(Path.GetDirectoryName(listFile))
+        File.Delete(listFile)
+        Dim dpList As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.MDIItax.MSFG_DPList
+        dpList.Rows = 0
+        Dim old As String = InstallFolder.NewFolder("olddp")
+        Dim newdp As String = InstallFolder.NewFolder("newdp")
+        ' This install's row as the start writes it (frmmain.36.vb, a path from the user's settings).
+        Dim startRow As New Collection
+        startRow.Add(old)
+        startRow.Add("")
+        startRow.Add(TelvaNix.modTB.pcname())
+        startRow.Add(TelvaNix.modTB.GetPathsForFile(TelvaNix.filemodule.curdir1))
+        TelvaNix.modTB.SaveCompInfoToGrid(dpList, "DP", old, "", startRow, False, False, False)
+        Assert.True(TelvaNix.modTB.datapathsetting(newdp, "2024-2025", True))
+        TelvaNix.modTB.save_Data_Path(False, False)
+
+        dpList.Rows = 0
+        Dim dp As String = ""
+        Dim dpId As String = ""
+        Dim dpInfo As New Collection
+        TelvaNix.modTB.GetCompInfoFromGrid(dpList, "DP", dp, dpId, dpInfo)
+        Assert.Equal(newdp, dp)
+        ' The old path keeps its row, for the search of all data paths (modFunction3.57.vb).
+        Assert.Equal(2, dpList.Rows)
     End Sub
 
     <Fact>
