@@ -1,9 +1,9 @@
-' Stand-ins for the Windows host programs the program drives through CreateObject: Word, Excel,
-' PowerPoint and Access (Microsoft Office) and TBRepair (a repair tool for the Tally link). None
-' of them exists here. Each is a plain object under the ProgId the program names, with the
-' members the creating code calls, so that code runs on; it opens, shows and saves nothing, and
-' its Version is "0.0". Further members the program reaches for (worksheets, cells, slide shows)
-' are not there and end in the caller's own error handling.
+' Stand-ins for the Windows host programs the program drives through CreateObject: Word,
+' PowerPoint and Access (Microsoft Office) and TBRepair (a repair tool for the Tally link); Excel
+' is in Excel.vb. None of them exists here. Each is a plain object under the ProgId the program
+' names, with the members the creating code calls, so that code runs on; it opens, shows and saves
+' nothing, and its Version is "0.0". Further members the program reaches for (slide shows) are not
+' there and end in the caller's own error handling.
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -38,54 +38,6 @@ Namespace OfficeHosts
         Friend Sub New(ByVal file As String, ByVal revisionCount As Integer)
             FullName = If(Path.DirectorySeparatorChar = "/"c, file.Replace("\"c, "/"c), file)
             Revisions = New ArrayList(New Object(revisionCount - 1) {})
-        End Sub
-
-        Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
-        End Sub
-    End Class
-
-    <ProgId("Excel.Application")>
-    Public Class ExcelApplication
-        Public Property Visible As Boolean
-        Public ReadOnly Property Version As String = "0.0"
-        Public ReadOnly Property Workbooks As New ExcelWorkbooks()
-
-        Public Sub Quit()
-        End Sub
-    End Class
-
-    Public Class ExcelWorkbooks
-        Private ReadOnly books As New List(Of ExcelWorkbook)
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As ExcelWorkbook
-            Get
-                Return books(Index - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return books.Count
-            End Get
-        End Property
-
-        Public Function Add(Optional ByVal Template As String = "") As ExcelWorkbook
-            books.Add(New ExcelWorkbook(Template))
-            Return books(books.Count - 1)
-        End Function
-
-        Public Function Open(ByVal Filename As String) As ExcelWorkbook
-            Return Add(Filename)
-        End Function
-    End Class
-
-    Public Class ExcelWorkbook
-        Public ReadOnly Property FullName As String
-        Public ReadOnly Property Name As String
-
-        Friend Sub New(ByVal file As String)
-            FullName = file
-            Name = Path.GetFileName(file.Replace("\"c, "/"c))
         End Sub
 
         Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
