@@ -14,7 +14,7 @@ Friend Module InstallFolder
         Dim config As String = New DirectoryInfo(Path.GetDirectoryName(here)).Name
         Dim built As String = Path.GetFullPath(Path.Combine(here, "..", "..", "..", "..", "..", "src", "bin", config, "net48"))
         ready = Path.Combine(Path.GetTempPath(), "telvanix-tests-" & Process.GetCurrentProcess().Id)
-        For Each d As String In New String() {"miscdb", "dbmain", "converter", "ReF", "Icons"}
+        For Each d As String In New String() {"miscdb", "dbmain", "converter", "ReF", "Icons", "docs"}
             Directory.CreateDirectory(Path.Combine(ready, d))
             For Each f As String In Directory.GetFiles(Path.Combine(built, d))
                 File.Copy(f, Path.Combine(ready, d, Path.GetFileName(f)), True)
