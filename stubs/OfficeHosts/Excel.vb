@@ -199,7 +199,7 @@ Namespace OfficeHosts
     End Class
 
     Public Class ExcelWorksheet
-        Public Const MaxRows As Integer = 1048576, MaxColumns As Integer = 16384
+        Friend Const MaxRows As Integer = 1048576, MaxColumns As Integer = 16384
         Public ReadOnly Property Parent As ExcelWorkbook
         Public Property Name As String
         Public Property DisplayAutomaticPageBreaks As Boolean
@@ -308,7 +308,7 @@ Namespace OfficeHosts
 
     ''' <summary>Cells of one sheet: one or more rectangular areas, each {top, left, bottom, right}.</summary>
     Public Class ExcelRange
-        Public ReadOnly Property Sheet As ExcelWorksheet
+        Friend ReadOnly Sheet As ExcelWorksheet
         Friend ReadOnly Areas As List(Of Integer())
         Public Property NumberFormat As Object
         Public Property RowHeight As Object
