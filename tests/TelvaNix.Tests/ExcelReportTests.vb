@@ -7,6 +7,49 @@ Imports Xunit
 ''' sheet ("[name]" and its rows, cells joined by tabs); the assertions read that text.
 ''' </summary>
 Public Class ExcelReportTests
+    Implements IDisposable
+
+    ' The program's globals these tests set, and the main grid's size and the cells they fill,
+    ' given back after each test so that the other tests find them as they were.
+    Private ReadOnly globals As Object() = {TelvaNix.filemodule.AssYear, TelvaNix.filemodule.ay_First_part, TelvaNix.filemodule.GST_Software, TelvaNix.filemodule.Formula_Tbl, TelvaNix.filemodule.UnRegister, TelvaNix.modFunction3.IsfrmMISLoad}
+    Private ReadOnly connections As ADODB.Connection() = {TelvaNix.filemodule.conothers, TelvaNix.filemodule.ConCommonMIS, TelvaNix.filemodule.conmis, TelvaNix.filemodule.conBill}
+    Private mainGrid As AxwingridCAERPV1.Axwingrid, mainGridSize As Integer()
+    Private ReadOnly mainGridCells As New List(Of Integer())
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TelvaNix.filemodule.AssYear = CStr(globals(0))
+        TelvaNix.filemodule.ay_First_part = CInt(globals(1))
+        TelvaNix.filemodule.GST_Software = CByte(globals(2))
+        TelvaNix.filemodule.Formula_Tbl = CStr(globals(3))
+        TelvaNix.filemodule.UnRegister = CBool(globals(4))
+        TelvaNix.filemodule.conothers = connections(0)
+        TelvaNix.filemodule.ConCommonMIS = connections(1)
+        TelvaNix.filemodule.conmis = connections(2)
+        TelvaNix.filemodule.conBill = connections(3)
+        TelvaNix.modFunction3.IsfrmMISLoad = CByte(globals(5))
+        If mainGrid IsNot Nothing Then
+            For Each cell As Integer() In mainGridCells
+                mainGrid.set_TextMatrix(cell(0), cell(1), "")
+            Next
+            mainGrid.Rows = mainGridSize(0)
+            mainGrid.Cols = mainGridSize(1)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The open file's main grid holding the cells given (row, column, text), as a saved file
+    ''' holds them; its size (8 x 35 here) comes with the maker's form definitions, not shipped.
+    ''' </summary>
+    Private Sub FillMainGrid(ByVal ParamArray cells As Object())
+        mainGrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
+        mainGridSize = {mainGrid.Rows, mainGrid.Cols}
+        mainGrid.Rows = 8
+        mainGrid.Cols = 35
+        For i As Integer = 0 To cells.Length - 1 Step 3
+            mainGrid.set_TextMatrix(CInt(cells(i)), CInt(cells(i + 1)), CStr(cells(i + 2)))
+            mainGridCells.Add({CInt(cells(i)), CInt(cells(i + 1))})
+        Next
+    End Sub
 
     ''' <summary>The text of a workbook Excel shows, deleted first so that only this run's is read.</summary>
     Private Shared Function ShownFile(ByVal workbookName As String) As String
@@ -108,12 +151,8 @@ Public Class ExcelReportTests
     Public Sub RecentFileEditDetails_ListsEachPcUserAndDate()
         InstallFolder.Prepare()
         TelvaNix.filemodule.ay_First_part = 2024
-        ' The edit list the program keeps in the open file's main grid (its size comes with the
-        ' maker's form definitions, not shipped).
-        Dim grid As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
-        grid.Rows = 8
-        grid.Cols = 35
-        grid.set_TextMatrix(7, 34, "PC1-asha$D$01-Apr-2024 10:00;PC2-ravi-k$D$02-Apr-2024 11:30;")
+        ' The list of edits: pc-user$D$date, one entry each.
+        FillMainGrid(7, 34, "PC1-asha$D$01-Apr-2024 10:00;PC2-ravi-k$D$02-Apr-2024 11:30;")
         Dim shown As String = ShownFile("Book1")
 
         TelvaNix.My.MyProject.Forms.frmmain.mnusubviews_Click_event("SHOWUSERSLIST")
@@ -127,13 +166,10 @@ Public Class ExcelReportTests
     <Fact>
     Public Sub ChangesSummary_ShowsTheFinalisedTotalsAndEachLaterEdit()
         InstallFolder.Prepare()
-        Dim grid As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
-        grid.Rows = 8
-        grid.Cols = 35
-        ' As the file keeps them: the finalising (pc#date#time#three totals) and the edits after it.
-        grid.set_TextMatrix(5, 19, "YES")
-        grid.set_TextMatrix(5, 21, "PC1#01-Apr-2024#10:00:00#500000#12500#0")
-        grid.set_TextMatrix(5, 20, "PC2#02-Apr-2024#11:00:00##510000#13000#500#1450")
+        ' The finalising (pc#date#time#three totals) and the edits after it.
+        FillMainGrid(5, 19, "YES",
+                     5, 21, "PC1#01-Apr-2024#10:00:00#500000#12500#0",
+                     5, 20, "PC2#02-Apr-2024#11:00:00##510000#13000#500#1450")
         Dim shown As String = ShownFile("Book1")
 
         TelvaNix.My.MyProject.Forms.frmmain.mnusubviews_Click_event("FINALISEDFILETRACKCHANGES")
@@ -156,6 +192,7 @@ Public Class ExcelReportTests
         ' A trial balance as the grid holds it: the caption in column 6 on the heading row and
         ' column 4 on the others, amounts in 8 and 9, the level in 11, "H" for a ledger head in 18.
         Dim g As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmTB.MSFgTrialBal
+        Dim size() As Integer = {g.Rows, g.Cols}
         g.Rows = 6
         g.Cols = 22
         For c As Integer = 0 To 21
@@ -181,6 +218,8 @@ Public Class ExcelReportTests
         Dim shown As String = ShownFile("Book1")
 
         TelvaNix.My.MyProject.Forms.frmTB.ExportTrialBalGridToExcel(g)
+        g.Rows = size(0)
+        g.Cols = size(1)
 
         Assert.Equal({"[Trial Balance]",
                       "Particulars" & vbTab & "Debit" & vbTab & "Credit",
