@@ -559,8 +559,9 @@ ErrPart:
     End Function
 
     '-------------------Start-----------------------------------
-    'Purpose       : Makes the year folder of the data path (<path>\<assessment year>) and its
-    '                OtherData folder; ShowMsg tells when they cannot be made
+    'Purpose       : Makes the year folder of the data path (<path>\<assessment year>, under
+    '                GstData in the GST product) and its OtherData folder; ShowMsg tells when
+    '                they cannot be made
     'Outputs       : True when both exist
     '------------------End------------------------------------
     Public Function datapathsetting(ByVal DataPath As String, ByVal AssessmentYear As String, Optional ByVal AvoidMsg As Boolean = False) As Boolean
@@ -568,7 +569,7 @@ ErrPart:
         datapathsetting = False
         If Trim(DataPath) = "" Then Exit Function
         If Not System.IO.Directory.Exists(DataPath & "\OtherData") Then System.IO.Directory.CreateDirectory(DataPath & "\OtherData")
-        If Trim(AssessmentYear) <> "" AndAlso Not System.IO.Directory.Exists(DataPath & "\" & AssessmentYear) Then System.IO.Directory.CreateDirectory(DataPath & "\" & AssessmentYear)
+        If Trim(AssessmentYear) <> "" Then System.IO.Directory.CreateDirectory(DataPath & IIf(GST_Software = 1, "\GstData\", "\") & AssessmentYear)
         datapathsetting = True
         Exit Function
 ErrPart:
