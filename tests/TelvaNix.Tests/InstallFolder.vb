@@ -10,23 +10,30 @@ Friend Module InstallFolder
 
     Public Function Prepare() As String
         If ready IsNot Nothing Then Return ready
-        Dim here As String = Path.GetDirectoryName(GetType(InstallFolder).Assembly.Location)
-        Dim config As String = New DirectoryInfo(Path.GetDirectoryName(here)).Name
-        Dim built As String = Path.GetFullPath(Path.Combine(here, "..", "..", "..", "..", "..", "src", "bin", config, "net48"))
-        ready = Path.Combine(Path.GetTempPath(), "telvanix-tests-" & Process.GetCurrentProcess().Id)
-        For Each d As String In New String() {"miscdb", "dbmain", "converter", "ReF", "Icons"}
-            Directory.CreateDirectory(Path.Combine(ready, d))
-            For Each f As String In Directory.GetFiles(Path.Combine(built, d))
-                File.Copy(f, Path.Combine(ready, d, Path.GetFileName(f)), True)
-            Next
-        Next
-        Directory.CreateDirectory(Path.Combine(ready, "UserData"))
+        ready = Copy(Path.Combine(Path.GetTempPath(), "telvanix-tests-" & Process.GetCurrentProcess().Id))
         TelvaNix.filemodule.curdir1 = ready
         TelvaNix.filemodule.CurUserAPPpath = Path.Combine(ready, "UserData")
         ' As frmsplash_Part2_load does: the support library, then the text tables Encrypt uses.
         TelvaNix.modFunction3.CommonObj = New SARALsupport.Class1()
         TelvaNix.ModFilter.fillencdictionary()
         Return ready
+    End Function
+
+    ''' <summary>A copy of the install folder at dest, with its links (the other spellings of
+    ''' folder names the code uses), less what a run of the program left in it: the user folder
+    ''' and the data folder's files.</summary>
+    Public Function Copy(ByVal dest As String) As String
+        Dim here As String = Path.GetDirectoryName(GetType(InstallFolder).Assembly.Location)
+        Dim config As String = New DirectoryInfo(Path.GetDirectoryName(here)).Name
+        Dim built As String = Path.GetFullPath(Path.Combine(here, "..", "..", "..", "..", "..", "src", "bin", config, "net48"))
+        Directory.CreateDirectory(dest)
+        Process.Start("cp", "-a """ & built & "/."" """ & dest & """").WaitForExit()
+        If Directory.Exists(Path.Combine(dest, "UserData")) Then Directory.Delete(Path.Combine(dest, "UserData"), True)
+        For Each f As String In Directory.GetFiles(Path.Combine(dest, "Welrezo_Data"), "*", SearchOption.AllDirectories)
+            File.Delete(f)
+        Next
+        Directory.CreateDirectory(Path.Combine(dest, "UserData"))
+        Return dest
     End Function
 
     ''' <summary>A new empty folder under the install copy.</summary>
