@@ -564,11 +564,11 @@ ErrPart:
     Private Declare Function symlink Lib "libc" (ByVal target As String, ByVal linkpath As String) As Integer
 
     '-------------------Start-----------------------------------
-    'Purpose       : Makes the year folder of the data path (<path>\<assessment year>) and its
-    '                OtherData folder, and takes the path into use as data_folder_path;
-    '                AvoidMsg keeps quiet when they cannot be made. Where names are matched by
-    '                case (Linux) the code's other spellings of OtherData link to it, as the
-    '                build links them in the default data folder.
+    'Purpose       : Makes the year folder of the data path (<path>\<assessment year>, under
+    '                GstData in the GST product) and its OtherData folder, and takes the path
+    '                into use as data_folder_path; AvoidMsg keeps quiet when they cannot be made.
+    '                Where names are matched by case (Linux) the code's other spellings of
+    '                OtherData link to it, as the build links them in the default data folder.
     'Outputs       : True when both exist
     '------------------End------------------------------------
     Public Function datapathsetting(ByVal DataPath As String, ByVal AssessmentYear As String, Optional ByVal AvoidMsg As Boolean = False) As Boolean
@@ -581,7 +581,7 @@ ErrPart:
                 If Not System.IO.Directory.Exists(DataPath & "\" & otherName) Then symlink("OtherData", Replace(DataPath, "\", "/") & "/" & otherName)
             Next
         End If
-        If Trim(AssessmentYear) <> "" AndAlso Not System.IO.Directory.Exists(DataPath & "\" & AssessmentYear) Then System.IO.Directory.CreateDirectory(DataPath & "\" & AssessmentYear)
+        If Trim(AssessmentYear) <> "" Then System.IO.Directory.CreateDirectory(DataPath & IIf(GST_Software = 1, "\GstData\", "\") & AssessmentYear)
         data_folder_path = DataPath
         datapathsetting = True
         Exit Function
