@@ -20,15 +20,18 @@ Friend Module InstallFolder
     End Function
 
     ''' <summary>A copy of the install folder at dest, with its links (the other spellings of
-    ''' folder names the code uses), less what a run of the program left in it: the user folder
-    ''' and the data folder's files.</summary>
+    ''' folder names the code uses), less what a run of the program left in it: the user folder,
+    ''' the data-path list (Licence, which names that run's data folder) and the data folder's
+    ''' files.</summary>
     Public Function Copy(ByVal dest As String) As String
         Dim here As String = Path.GetDirectoryName(GetType(InstallFolder).Assembly.Location)
         Dim config As String = New DirectoryInfo(Path.GetDirectoryName(here)).Name
         Dim built As String = Path.GetFullPath(Path.Combine(here, "..", "..", "..", "..", "..", "src", "bin", config, "net48"))
         Directory.CreateDirectory(dest)
         Process.Start("cp", "-a """ & built & "/."" """ & dest & """").WaitForExit()
-        If Directory.Exists(Path.Combine(dest, "UserData")) Then Directory.Delete(Path.Combine(dest, "UserData"), True)
+        For Each runFolder As String In New String() {"UserData", "Licence"}
+            If Directory.Exists(Path.Combine(dest, runFolder)) Then Directory.Delete(Path.Combine(dest, runFolder), True)
+        Next
         For Each f As String In Directory.GetFiles(Path.Combine(dest, "Welrezo_Data"), "*", SearchOption.AllDirectories)
             File.Delete(f)
         Next
