@@ -473,7 +473,9 @@ ErrHandler:
     ''' Carries the MIS kept in this user's folder over to the shared one in the data path
     ''' (OtherData), for the common MIS or, with IsStatic, the static one, then clears the
     ''' updation log that was waiting for it. With SetDataPathFirst the data path is made lasting
-    ''' first. Nothing is copied while the shared MIS is busy.
+    ''' first. Nothing is copied while the shared MIS is busy. The local MIS connection is open
+    ''' again afterwards, whoever calls (the close passes FromClose, as does the menu's static
+    ''' step, which goes on to use the connections).
     ''' </summary>
     Public Sub UpdateDatapathMisData(Optional ByVal SetDataPathFirst As Boolean = False, Optional ByVal FromClose As Boolean = False, Optional ByVal IsStatic As Boolean = False, Optional ByVal ForStatic As Boolean = False)
         On Error GoTo ErrHandler
@@ -493,11 +495,8 @@ ErrHandler:
         con = IIf(IsStatic, ConStaticMIS, ConCommonMIS)
         If Not con Is Nothing AndAlso con.State = 1 Then con.Close()
         If CopyFileNew(localdb, sharedb, True, "UpdateDatapathMisData", 5) Then
-            If OpenMdbConnection(con, localdb) Then
-                con.Execute("Delete * From MISUpdationLog")
-                If FromClose Then con.Close()
-            End If
-        ElseIf Not FromClose Then
+            If OpenMdbConnection(con, localdb) Then con.Execute("Delete * From MISUpdationLog")
+        Else
             OpenMdbConnection(con, localdb)
         End If
         Exit Sub

@@ -264,6 +264,8 @@ Public Class JobTests
         mdi.mnuToolsOthers(modTB.menu_index(mdi.mnuToolsOthers, "UPDATMIS")).PerformClick()
         Assert.Equal({"from the user"}, MainWindow.Column(dataPath & MISMDBname, "select Name from MisMark"))
         Assert.Equal({"from the data path"}, MainWindow.Column(user & "StaticMIS.mdb", "select Name from MisMark"))
+        ' The MIS rows written after the job still reach the user's MIS.
+        Assert.Equal(1, ConCommonMIS.State)
     End Sub
 
     <Fact>
