@@ -11,7 +11,7 @@ Public Class ExcelReportTests
 
     ' The program's globals these tests set, and the main grid's size and the cells they fill,
     ' given back after each test so that the other tests find them as they were.
-    Private ReadOnly globals As Object() = {TelvaNix.filemodule.AssYear, TelvaNix.filemodule.ay_First_part, TelvaNix.filemodule.GST_Software, TelvaNix.filemodule.Formula_Tbl, TelvaNix.filemodule.UnRegister, TelvaNix.modFunction3.IsfrmMISLoad}
+    Private ReadOnly globals As Object() = {TelvaNix.filemodule.AssYear, TelvaNix.filemodule.ay_First_part, TelvaNix.filemodule.GST_Software, TelvaNix.filemodule.Formula_Tbl, TelvaNix.filemodule.UnRegister, TelvaNix.modFunction3.IsfrmMISLoad, TelvaNix.filemodule.IsFrmMainLoad}
     Private ReadOnly connections As ADODB.Connection() = {TelvaNix.filemodule.conothers, TelvaNix.filemodule.ConCommonMIS, TelvaNix.filemodule.conmis, TelvaNix.filemodule.conBill}
     Private mainGrid As AxwingridCAERPV1.Axwingrid, mainGridSize As Integer()
     Private ReadOnly mainGridCells As New List(Of Integer())
@@ -27,6 +27,7 @@ Public Class ExcelReportTests
         TelvaNix.filemodule.conmis = connections(2)
         TelvaNix.filemodule.conBill = connections(3)
         TelvaNix.modFunction3.IsfrmMISLoad = CByte(globals(5))
+        TelvaNix.filemodule.IsFrmMainLoad = CByte(globals(6))
         If mainGrid IsNot Nothing Then
             For Each cell As Integer() In mainGridCells
                 mainGrid.set_TextMatrix(cell(0), cell(1), "")
@@ -43,6 +44,8 @@ Public Class ExcelReportTests
     Private Sub FillMainGrid(ByVal ParamArray cells As Object())
         mainGrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
         mainGridSize = {mainGrid.Rows, mainGrid.Cols}
+        ' Emptied first, as a file opens into it, so that no other test's cells are read.
+        mainGrid.Rows = 0
         mainGrid.Rows = 8
         mainGrid.Cols = 35
         For i As Integer = 0 To cells.Length - 1 Step 3
@@ -266,6 +269,8 @@ Public Class ExcelReportTests
         ' As the start asks the licence library (frmSplash, frmmain's load): this copy is not
         ' registered, so it runs as the demo copy, whose checks the file steps pass.
         Dim forms = TelvaNix.My.MyProject.Forms
+        ' The main window has loaded, as at the start (the export shows it only to add a grid).
+        TelvaNix.filemodule.IsFrmMainLoad = 1
         TelvaNix.modFunction3.CommonObj.loadReqdforms(Nothing, forms.frmmodule.Controls(0), Nothing)
         Assert.False(TelvaNix.modFunction.is_registered(forms.frmmain, True))
         For Each old As String In Directory.GetFiles(userData, "ErrorReport_*.xls")

@@ -21,11 +21,6 @@ Public Class GridLayoutTests
     ' with the program's own statement.
     Private Shared Function OpenUserLists() As String()
         Dim install As String = InstallFolder.Prepare()
-        ' The icons the list windows load are named under the folder's other spelling, which the
-        ' build links to it.
-        If Path.DirectorySeparatorChar = "/"c AndAlso Not Directory.Exists(Path.Combine(install, "icons")) Then
-            Process.Start("ln", "-s Icons """ & Path.Combine(install, "icons") & """").WaitForExit()
-        End If
         TelvaNix.filemodule.Miscdb_Folder_Path = InstallFolder.NewFolder("user")
         TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("data")
         Directory.CreateDirectory(Path.Combine(TelvaNix.filemodule.data_folder_path, "Otherdata"))
@@ -82,34 +77,6 @@ Public Class GridLayoutTests
             For Each db As String In dbs
                 Assert.Equal("110 001;400 001;", ListOf(db, "select list from pinlist order by list"))
             Next
-        Finally
-            frm.Close()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub UserList_ListsTheUsersOwnItems()
-        Dim dbs As String() = OpenUserLists()
-        TelvaNix.filemodule.ay_First_part = 2024
-        Dim con As New ADODB.Connection
-        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, dbs(0)))
-        ' The table of items added in the forms, which the program makes at the data path's first
-        ' start (DoDataPathOTP_UserlistMdb), with its statement.
-        con.Execute("create table listitemsfrm ([mainfieldname] text(250),[index] text(250),[fieldname]  text(255),[input] text(250),[category] text(250),[inputvalidation] text(250),[formulaflow] text(250),[condition] text(250),[single] text(250),[status] text(250),[Forms] text(250), From_Year Number, To_Year Number)")
-        con.Execute("insert into ulistitem ([index], fieldname, category, From_Year, To_Year) values ('12', 'Acme Traders', 'EMPLOYER', 0, 0)")
-        con.Execute("insert into ulistitemsub ([index], fieldname, category, From_Year, To_Year) values ('30', 'Flat rent', 'HP', 0, 0)")
-        con.Close()
-        Dim frm As TelvaNix.frmUserlist = TelvaNix.My.MyProject.Forms.frmUserlist
-        Try
-            frm.Show()
-            Raise(frm, "OnActivated", EventArgs.Empty)
-            Dim grid As AxwingridCAERPV1.Axwingrid = frm.msfglist
-            ' The main list's item, a blank row between the tables, then the sub-list's item; the
-            ' hidden columns keep each item's index, category and table.
-            Assert.Equal("Acme Traders|12|EMPLOYER|M", grid.get_TextMatrix(1, 1) & "|" & grid.get_TextMatrix(1, 2) & "|" & grid.get_TextMatrix(1, 3) & "|" & grid.get_TextMatrix(1, 4))
-            Assert.Equal("", grid.get_TextMatrix(2, 1))
-            Assert.Equal("Flat rent|30|HP|S", grid.get_TextMatrix(3, 1) & "|" & grid.get_TextMatrix(3, 2) & "|" & grid.get_TextMatrix(3, 3) & "|" & grid.get_TextMatrix(3, 4))
-            Assert.Equal(0, grid.get_ColWidth(4))
         Finally
             frm.Close()
         End Try

@@ -20,6 +20,8 @@ Friend Module InstallFolder
                 File.Copy(f, Path.Combine(ready, d, Path.GetFileName(f)), True)
             Next
         Next
+        ' The forms load their icons under the folder's other spelling, which the build links to it.
+        If Path.DirectorySeparatorChar = "/"c Then Process.Start(New ProcessStartInfo("ln", "-s Icons """ & Path.Combine(ready, "icons") & """") With {.UseShellExecute = False}).WaitForExit()
         Directory.CreateDirectory(Path.Combine(ready, "UserData"))
         TelvaNix.filemodule.curdir1 = ready
         TelvaNix.filemodule.CurUserAPPpath = Path.Combine(ready, "UserData")

@@ -41,21 +41,34 @@ Public Class ShippedTablesTests
     End Function
 
     <Fact>
-    Public Sub UserList_ShowsTheUsersOwnFormItem()
+    Public Sub UserList_ListsTheUsersOwnItemsOfEachTable()
         UserFolder("userlist")
-        ' An item of the user's own for a form's list, as Add to List keeps it.
+        ' The user's own items as Add to List keeps them: in the main list, the sub-list and a
+        ' form's list.
+        Execute(TelvaNix.filemodule.condue, "insert into ulistitem ([index], fieldname, category) values (?, ?, ?)", "12", "Acme Traders", "EMPLOYER")
+        Execute(TelvaNix.filemodule.condue, "insert into ulistitemsub ([index], fieldname, category) values (?, ?, ?)", "30", "Flat rent", "HP")
         Execute(TelvaNix.filemodule.condue, "insert into listitemsfrm (mainfieldname, [index], fieldname, category, status, Forms) values (?, ?, ?, ?, ?, ?)",
                 "FORM3CD", "1", "Own item", "1", "-", ",3CD,")
 
-        ' The form loads its icons from curdir1\icons, the spelling the build links to Icons.
-        Dim icons As String = Path.Combine(InstallFolder.Prepare(), "icons")
-        If Not Directory.Exists(icons) Then Process.Start(New ProcessStartInfo("ln", "-s Icons """ & icons & """") With {.UseShellExecute = False}).WaitForExit()
-        Dim list As New TelvaNix.frmUserlist
-        list.form_load_manual()
-        GetType(TelvaNix.frmUserlist).GetMethod("setgrid", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {False})
-        Assert.Equal("Own item", list.msfglist.get_TextMatrix(1, 1))
-        list.Dispose()
+        ' View → User List shows the list as a dialog; once it is shown, the window manager
+        ' activates it, and the list is read and closed.
+        Dim list As TelvaNix.frmUserlist = TelvaNix.My.MyProject.Forms.frmUserlist
+        Dim rows As New List(Of String), hiddenWidth As Integer = -1
+        AddHandler list.Shown,
+            Sub()
+                GetType(Windows.Forms.Form).GetMethod("OnActivated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {EventArgs.Empty})
+                For r As Integer = 1 To list.msfglist.Rows - 1
+                    rows.Add(list.msfglist.get_TextMatrix(r, 1) & "|" & list.msfglist.get_TextMatrix(r, 2) & "|" & list.msfglist.get_TextMatrix(r, 3) & "|" & list.msfglist.get_TextMatrix(r, 4))
+                Next
+                hiddenWidth = list.msfglist.get_ColWidth(4)
+                list.Close()
+            End Sub
+        TelvaNix.My.MyProject.Forms.frmmain.mnusubviews_Click_event("USER_LIST")
         TelvaNix.filemodule.condue.Close()
+        ' Each table's items, a blank row between the tables; the hidden columns keep each item's
+        ' index, category and table.
+        Assert.Equal({"Acme Traders|12|EMPLOYER|M", "|||", "Flat rent|30|HP|S", "|||", "Own item|1|1|E"}, rows.ToArray())
+        Assert.Equal(0, hiddenWidth)
     End Sub
 
     <Fact>
@@ -88,7 +101,9 @@ Public Class ShippedTablesTests
         TelvaNix.filemodule.conothers = New ADODB.Connection
         Assert.True(TelvaNix.ModFilter.OpenMdbConnection(TelvaNix.filemodule.conothers, CopyOf("others.mdb", folder)))
         TelvaNix.filemodule.ay_First_part = 2024
+        ' The open file's main grid, emptied first as a file opens into it.
         Dim main As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
+        main.Rows = 0
         main.Rows = 5
         main.Cols = 13
 
@@ -108,7 +123,9 @@ Public Class ShippedTablesTests
         TelvaNix.filemodule.conRpt = New ADODB.Connection
         Assert.True(TelvaNix.ModFilter.OpenMdbConnection(TelvaNix.filemodule.conRpt, CopyOf("RptTemplate.mdb", folder)))
         TelvaNix.filemodule.ay_First_part = 2024
+        ' The open file's main grid, emptied first as a file opens into it.
         Dim main As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
+        main.Rows = 0
         main.Rows = 5
         main.Cols = 30
         main.set_TextMatrix(0, 1, "Ravi Kumar")

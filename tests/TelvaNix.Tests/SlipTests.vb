@@ -9,13 +9,15 @@ Public Class SlipTests
     Public Sub process_save_TemplateSavedWithoutTheDialogIsATtmFile()
         ' File → Template → Save As with automatic save (the setting is not "NO"), in an
         ' unregistered copy of the tax build as the start leaves it, with a main grid of rows
-        ' (the form definitions that fill it are the maker's).
+        ' (the form definitions that fill it are the maker's), emptied first as a file opens
+        ' into it.
         InstallFolder.Prepare()
         Dim data As String = InstallFolder.NewFolder("data")
         TelvaNix.filemodule.data_folder_path = data
         TelvaNix.filemodule.UnRegister = True
         TelvaNix.filemodule.File_Extnsn = "tax"
         Dim main As TelvaNix.frmmain = TelvaNix.My.MyProject.Forms.frmmain
+        main.msfg1.Rows = 0
         main.msfg1.Rows = 10
         main.msfg1.Cols = 40
         main.txtname(0).Text = "Asha"
