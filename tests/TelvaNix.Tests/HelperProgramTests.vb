@@ -15,10 +15,14 @@ Public Class HelperProgramTests
         Return Path.GetFullPath(Path.Combine(here, "..", "..", "..", "..", "..", "src", "bin", config, "net48"))
     End Function
 
-    ''' <summary>The text of the file once it is there, waiting up to a minute for it.</summary>
+    ''' <summary>
+    ''' The text of the file once a whole line is in it (the helper makes the file, then writes its
+    ''' line), waiting up to a minute for it.
+    ''' </summary>
     Private Shared Function WaitForText(ByVal file As String) As String
         For i As Integer = 1 To 600
-            If System.IO.File.Exists(file) Then Return System.IO.File.ReadAllText(file)
+            Dim text As String = If(System.IO.File.Exists(file), System.IO.File.ReadAllText(file), "")
+            If text.EndsWith(vbLf) Then Return text
             Threading.Thread.Sleep(100)
         Next
         Return ""
