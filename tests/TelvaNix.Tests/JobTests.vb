@@ -180,6 +180,7 @@ Public Class GstStartTests
         Dim app As String = InstallFolder.Copy(InstallFolder.NewFolder("gst"))
         Dim start As New ProcessStartInfo("mono", """" & app & "/TelvaNix.exe"" ""LAUNCHER*##Type$GST|""") With {.UseShellExecute = False, .WorkingDirectory = app}
         start.EnvironmentVariables("APPDATA") = app & "/AppData"
+        start.EnvironmentVariables("LANG") = "en_US.UTF-8"
         Dim data As String = app & "/Welrezo_Data/Tax Data"
         Dim window As String = ""
         Using run As Process = Process.Start(start)
@@ -190,7 +191,8 @@ Public Class GstStartTests
                         window = xdotool.StandardOutput.ReadToEnd().Trim()
                         xdotool.WaitForExit()
                     End Using
-                    If window <> "" OrElse run.HasExited Then Exit For
+                    ' The user's copy of the GST MIS is made once the main window is up.
+                    If window <> "" AndAlso Directory.GetFiles(app & "/UserData", "GSTMIS.mdb", SearchOption.AllDirectories).Length > 0 OrElse run.HasExited Then Exit For
                     Threading.Thread.Sleep(500)
                 Next
             Finally
