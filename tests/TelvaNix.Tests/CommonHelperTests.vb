@@ -61,7 +61,7 @@ Public Class CommonHelperTests
         box.Set_FormWidth(0, 0)
         Assert.InRange(box.lblmsg.Width, box.Width * 3 \ 4, box.Width)
         Assert.InRange(box.Height, box.lblmsg.Height, Windows.Forms.Screen.PrimaryScreen.Bounds.Height)
-        box.Dispose()
+        InstallFolder.Unload(box)
     End Sub
 
     <Fact>

@@ -106,7 +106,10 @@ Public Class ExcelReportTests
         Dim mis As New TelvaNix.frmMIS
         mis.form_load_manual()
         mis.cmdexporttoexcel_Click_event()
-        mis.Dispose()
+        ' The MIS window and the one its load made; frmMIS's close closes that one only when
+        ' IsFormLoaded finds it among Application.OpenForms, which Mono lists only once shown.
+        InstallFolder.Unload(mis)
+        InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmmisadop)
 
         Dim lines() As String = File.ReadAllLines(shown)
         Assert.Equal("[Sheet1]", lines(0))
@@ -195,7 +198,6 @@ Public Class ExcelReportTests
         ' A trial balance as the grid holds it: the caption in column 6 on the heading row and
         ' column 4 on the others, amounts in 8 and 9, the level in 11, "H" for a ledger head in 18.
         Dim g As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmTB.MSFgTrialBal
-        Dim size() As Integer = {g.Rows, g.Cols}
         g.Rows = 6
         g.Cols = 22
         For c As Integer = 0 To 21
@@ -221,8 +223,7 @@ Public Class ExcelReportTests
         Dim shown As String = ShownFile("Book1")
 
         TelvaNix.My.MyProject.Forms.frmTB.ExportTrialBalGridToExcel(g)
-        g.Rows = size(0)
-        g.Cols = size(1)
+        InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmTB)
 
         Assert.Equal({"[Trial Balance]",
                       "Particulars" & vbTab & "Debit" & vbTab & "Credit",
@@ -266,12 +267,11 @@ Public Class ExcelReportTests
     <Fact>
     Public Sub ExportToTds_ReportsTheFilesThatCouldNotBeExported()
         Dim userData As String = Path.Combine(InstallFolder.Prepare(), "UserData")
-        ' As the start asks the licence library (frmSplash, frmmain's load): this copy is not
-        ' registered, so it runs as the demo copy, whose checks the file steps pass.
+        ' As frmmain's load asks the licence library: this copy is not registered, so it runs as
+        ' the demo copy, whose checks the file steps pass.
         Dim forms = TelvaNix.My.MyProject.Forms
         ' The main window has loaded, as at the start (the export shows it only to add a grid).
         TelvaNix.filemodule.IsFrmMainLoad = 1
-        TelvaNix.modFunction3.CommonObj.loadReqdforms(Nothing, forms.frmmodule.Controls(0), Nothing)
         Assert.False(TelvaNix.modFunction.is_registered(forms.frmmain, True))
         For Each old As String In Directory.GetFiles(userData, "ErrorReport_*.xls")
             File.Delete(old)

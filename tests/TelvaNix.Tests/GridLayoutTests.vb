@@ -79,6 +79,8 @@ Public Class GridLayoutTests
             Next
         Finally
             frm.Close()
+            ' condue closed, as the start, which opens it itself, finds it.
+            TelvaNix.filemodule.condue.Close()
         End Try
     End Sub
 

@@ -13,8 +13,10 @@ Friend Module InstallFolder
         ready = Copy(Path.Combine(Path.GetTempPath(), "telvanix-tests-" & Process.GetCurrentProcess().Id))
         TelvaNix.filemodule.curdir1 = ready
         TelvaNix.filemodule.CurUserAPPpath = Path.Combine(ready, "UserData")
-        ' As frmsplash_Part2_load does: the support library, then the text tables Encrypt uses.
+        ' As frmsplash_Part2_load does: the support library, which keeps its files (the data-path
+        ' list) in the install folder once it knows the program, then the text tables Encrypt uses.
         TelvaNix.modFunction3.CommonObj = New SARALsupport.Class1()
+        TelvaNix.modFunction3.CommonObj.loadReqdforms(Nothing, TelvaNix.My.MyProject.Forms.frmmodule.lbl, Nothing)
         TelvaNix.ModFilter.fillencdictionary()
         Return ready
     End Function
@@ -38,6 +40,15 @@ Friend Module InstallFolder
         Directory.CreateDirectory(Path.Combine(dest, "UserData"))
         Return dest
     End Function
+
+    ''' <summary>Closes a form that a job loaded and left loaded, as the program closes one
+    ''' it may not have shown (its window made first, then Close), so that the form's own
+    ''' FormClosing and FormClosed run: they clear its loaded flag, which a next load of the
+    ''' form would otherwise take as already done, and give up what it holds.</summary>
+    Public Sub Unload(ByVal frm As Windows.Forms.Form)
+        If Not frm.IsHandleCreated Then frm.Select()
+        frm.Close()
+    End Sub
 
     ''' <summary>A new empty folder under the install copy.</summary>
     Public Function NewFolder(ByVal name As String) As String

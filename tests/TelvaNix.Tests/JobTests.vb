@@ -21,6 +21,14 @@ Friend Module MainWindow
     Public Function Open() As TelvaNix.MDIItax
         If mdi IsNot Nothing Then Return mdi
         InstallFolder.Prepare()
+        ' The start makes the main forms and shows the main form once: the forms that tests of
+        ' single parts made are given up (their jobs reach frmmain and MDIItax, and the Export to
+        ' TDS shows frmmain, whose load then would not run again), and the once-only steps of
+        ' frmmain_Shown and of the splash it hides are still to come.
+        TelvaNix.My.MyProject.Forms.frmmain = Nothing
+        TelvaNix.My.MyProject.Forms.MDIItax = Nothing
+        main_already_activated = 0
+        modFunction3.loadingmainformcalled = False
         ' frmSplash_Load: the product CA-ERP.
         batchno = "1450"
         GST_Software = 0

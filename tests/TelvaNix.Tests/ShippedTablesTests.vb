@@ -113,7 +113,7 @@ Public Class ShippedTablesTests
         ' The layout of 2024-2025 was read, so the form was made from the file's grid.
         Assert.Equal("Form16", main.get_TextMatrix(4, 1))
         Assert.Equal("Asha", main.get_TextMatrix(4, 10))
-        form16.Dispose()
+        InstallFolder.Unload(form16)
         TelvaNix.filemodule.conothers.Close()
     End Sub
 

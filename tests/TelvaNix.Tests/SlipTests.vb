@@ -70,18 +70,24 @@ Public Class SlipTests
         startRow.Add("")
         startRow.Add(TelvaNix.modTB.pcname())
         startRow.Add(TelvaNix.modTB.GetPathsForFile(TelvaNix.filemodule.curdir1))
-        TelvaNix.modTB.SaveCompInfoToGrid(dpList, "DP", old, "", startRow, False, False, False)
-        Assert.True(TelvaNix.modTB.datapathsetting(newdp, "2024-2025", True))
-        TelvaNix.modTB.save_Data_Path(False, False)
+        Try
+            TelvaNix.modTB.SaveCompInfoToGrid(dpList, "DP", old, "", startRow, False, False, False)
+            Assert.True(TelvaNix.modTB.datapathsetting(newdp, "2024-2025", True))
+            TelvaNix.modTB.save_Data_Path(False, False)
 
-        dpList.Rows = 0
-        Dim dp As String = ""
-        Dim dpId As String = ""
-        Dim dpInfo As New Collection
-        TelvaNix.modTB.GetCompInfoFromGrid(dpList, "DP", dp, dpId, dpInfo)
-        Assert.Equal(newdp, dp)
-        ' The old path keeps its row, for the search of all data paths (modFunction3.57.vb).
-        Assert.Equal(2, dpList.Rows)
+            dpList.Rows = 0
+            Dim dp As String = ""
+            Dim dpId As String = ""
+            Dim dpInfo As New Collection
+            TelvaNix.modTB.GetCompInfoFromGrid(dpList, "DP", dp, dpId, dpInfo)
+            Assert.Equal(newdp, dp)
+            ' The old path keeps its row, for the search of all data paths (modFunction3.57.vb).
+            Assert.Equal(2, dpList.Rows)
+        Finally
+            ' The list as the next start is to find it: none, as a first start finds it.
+            File.Delete(listFile)
+            dpList.Rows = 0
+        End Try
     End Sub
 
     <Fact>
@@ -97,6 +103,8 @@ Public Class SlipTests
         Assert.True(CBool(restore.Invoke(frm, New Object() {backup, data, frm.PrgRestore})))
         Assert.Equal("one", File.ReadAllText(Path.Combine(data, "Asha_24-25.tax")))
         Assert.Equal("two", File.ReadAllText(Path.Combine(data, "Ravi_24-25.tax")))
-        frm.Dispose()
+        ' The restore window, and the Options window whose folder copy the restore used.
+        InstallFolder.Unload(frm)
+        InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmOptions)
     End Sub
 End Class

@@ -37,6 +37,10 @@ Public Class StartSwitchTests
             TelvaNix.modFunction4.DoReportToweb("QM", "")
         Finally
             TelvaNix.filemodule.ExeRunningInHiddenMode = 0
+            ' The About window that made the report: the job closes it only when IsFormLoaded
+            ' finds it among Application.OpenForms, which Mono lists only once shown (and the
+            ' hidden mode ends the program after).
+            InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmAbout)
         End Try
         Dim text As String = File.ReadAllText(report)
         Assert.Contains("<REPORTWEB_REQUEST>AUTO-othInfoUpdtMenuNew</REPORTWEB_REQUEST>", text)

@@ -30,8 +30,10 @@ Public Class WebServiceTests
                 ctx.Response.OutputStream.Write(reply, 0, reply.Length)
                 ctx.Response.Close()
             End Sub)
+        ' The service address is the program's own global constant, pointed at this machine (the
+        ' constants the install gives are put back after).
+        Dim installed As TelvaNix.winhidegrid = TelvaNix.My.MyProject.Forms.MDIItax.msfgGlobalConstants
         Try
-            ' The service address is the program's own global constant, pointed at this machine.
             Dim constants As New TelvaNix.winhidegrid
             constants.Rows = 2
             constants.Cols = 2
@@ -46,6 +48,7 @@ Public Class WebServiceTests
             Assert.Contains("<sl_no>ABCDE1234F</sl_no>", request)
         Finally
             listener.Close()
+            TelvaNix.My.MyProject.Forms.MDIItax.msfgGlobalConstants = installed
         End Try
     End Sub
 End Class
