@@ -172,12 +172,15 @@ SubErr:
     End Function
 
     '-------------------Start-----------------------------------
-    'Purpose       : Whether a form named FormName is open; with FormTag, only one whose Tag is it
+    'Purpose       : Whether a form named FormName is loaded: listed in loadedforms_list, where
+    '                each form puts itself on load and takes itself off on close (shown or not),
+    '                or open; with FormTag, only an open one whose Tag is it
     '------------------End------------------------------------
     Public Function IsFormLoaded(ByRef FormName As String, Optional ByRef FormTag As String = "") As Boolean
         On Error GoTo ErrPart
         Dim frm As Form
-        IsFormLoaded = False
+        IsFormLoaded = Trim(FormTag) = "" AndAlso InStr("," & loadedforms_list & ",", "," & UCase(Trim(FormName)) & ",") > 0
+        If IsFormLoaded Then Exit Function
         For Each frm In Application.OpenForms
             If Not frm.IsDisposed Then
                 If UCase(Trim(frm.Name)) = UCase(Trim(FormName)) Then

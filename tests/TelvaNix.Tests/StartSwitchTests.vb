@@ -37,11 +37,9 @@ Public Class StartSwitchTests
             TelvaNix.modFunction4.DoReportToweb("QM", "")
         Finally
             TelvaNix.filemodule.ExeRunningInHiddenMode = 0
-            ' The About window that made the report: the job closes it only when IsFormLoaded
-            ' finds it among Application.OpenForms, which Mono lists only once shown (and the
-            ' hidden mode ends the program after).
-            InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmAbout)
         End Try
+        ' The About window that made the report, never shown, is closed again.
+        Assert.Equal(0, CInt(TelvaNix.filemodule.IsfrmAboutLoad))
         Dim text As String = File.ReadAllText(report)
         Assert.Contains("<REPORTWEB_REQUEST>AUTO-othInfoUpdtMenuNew</REPORTWEB_REQUEST>", text)
         Assert.Contains("<CalledFrom>QMNW path:</CalledFrom>", text)
