@@ -411,9 +411,13 @@ Namespace Scripting
             End Get
         End Property
 
+        ''' <summary>One folder a name, letter case ignored, as on Windows: a link that spells a
+        ''' listed folder's name in another case (the case-alias links) is left out.</summary>
         Public ReadOnly Property SubFolders As IFolderCollection
             Get
-                Return New ItemList(Directory.GetDirectories(full).Select(Function(d) CObj(New Folder(d))))
+                Dim dirs() As String = Directory.GetDirectories(full)
+                Dim isLink = Function(d As String) (IO.File.GetAttributes(d) And FileAttributes.ReparsePoint) <> 0
+                Return New ItemList(dirs.Where(Function(d) Not (isLink(d) AndAlso dirs.Any(Function(o) Not isLink(o) AndAlso String.Equals(o, d, StringComparison.OrdinalIgnoreCase)))).Select(Function(d) CObj(New Folder(d))))
             End Get
         End Property
 

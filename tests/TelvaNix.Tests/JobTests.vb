@@ -83,7 +83,7 @@ Friend Module MainWindow
 
     ' The records of ErrReport.log in the order written (records of 1000 characters; the first
     ' holds the number of the next one).
-    Private Function ErrReport() As List(Of String)
+    Friend Function ErrReport() As List(Of String)
         Dim recs As New List(Of String)
         Dim fname As String = CurUserAPPpath & "/ErrReport.log"
         If Not File.Exists(fname) Then Return recs

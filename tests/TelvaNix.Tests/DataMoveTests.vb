@@ -1,0 +1,31 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>Tools → Options, a new data path: the data folders are moved to it.</summary>
+Public Class DataMoveTests
+
+    <Fact>
+    Public Sub copy_folders_to_new_datapath_MovesOtherDataOnceUnderItsOtherSpellings()
+        ' Two data folders as datapathsetting makes them: OtherData, which the code also names
+        ' otherdata and Otherdata, names that on Windows are the one folder.
+        InstallFolder.Prepare()
+        Dim keep As String = TelvaNix.filemodule.data_folder_path
+        Dim old As String = InstallFolder.NewFolder("olddp")
+        Dim newdp As String = InstallFolder.NewFolder("newdp")
+        Dim notShifted As String = InstallFolder.NewFolder("notshifted")
+        Dim overwritten As String = InstallFolder.NewFolder("overwritten")
+        Assert.True(TelvaNix.modTB.datapathsetting(old, "", True))
+        Assert.True(TelvaNix.modTB.datapathsetting(newdp, "", True))
+        TelvaNix.filemodule.data_folder_path = keep
+        File.WriteAllText(Path.Combine(old, "OtherData", "ServerSettings.txt"), "server")
+        Dim frm As TelvaNix.frmOptions = TelvaNix.My.MyProject.Forms.frmOptions
+        Dim failed As Func(Of Integer) = Function() MainWindow.ErrReport().Where(Function(r) r.Contains("CopyFileNew")).Count()
+        Dim failedBefore As Integer = failed()
+        frm.copy_folders_to_new_datapath(old, newdp, notShifted, overwritten, frm.pb)
+        Assert.Equal("server", File.ReadAllText(Path.Combine(newdp, "OtherData", "ServerSettings.txt")))
+        ' Each file was moved once: none is kept as not shifted, and no copy failed.
+        Assert.Empty(Directory.GetFiles(notShifted, "*", SearchOption.AllDirectories))
+        Assert.Equal(failedBefore, failed())
+        InstallFolder.Unload(frm)
+    End Sub
+End Class
