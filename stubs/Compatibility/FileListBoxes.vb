@@ -76,7 +76,11 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             End Get
             Set(ByVal value As String)
                 Dim newPath As String = Trimmed(value)
-                Dim subFolders As String() = Directory.GetDirectories(OnDisk(newPath))
+                ' One folder a name, letter case ignored, as on Windows: a link that spells a
+                ' sibling folder's name in another case (the build's case-alias links) is left out.
+                Dim all As String() = Directory.GetDirectories(OnDisk(newPath))
+                Dim isLink = Function(f As String) (File.GetAttributes(f) And FileAttributes.ReparsePoint) <> 0
+                Dim subFolders As String() = all.Where(Function(f) Not (isLink(f) AndAlso all.Any(Function(o) Not isLink(o) AndAlso String.Equals(o, f, StringComparison.OrdinalIgnoreCase)))).ToArray()
                 Items.Clear()
                 Dim above As New List(Of String)
                 Dim d As DirectoryInfo = New DirectoryInfo(OnDisk(newPath)).Parent
