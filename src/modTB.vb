@@ -458,6 +458,7 @@ ErrPart:
     '-------------------Start-----------------------------------
     'Purpose       : Opens a file, folder or address with the program the system has for it (or
     '                runs RelativeExePath under the program folder when it is no full path)
+    '                A program given parameters starts through Shell, which hands them on as built
     'Outputs       : True when started; return_var gets the error number on failure
     '------------------End------------------------------------
     Public Function CheckAndShellExecute(ByRef frm As Object, ByRef lpoperation As String, ByVal RelativeExePath As String, Optional ByVal lp_parameters As String = "", Optional ByRef lp_Directory As String = "", Optional ByRef lp_Showcmd As Integer = 1, Optional ByRef ForFile As Boolean = False, Optional ByRef return_var As Integer = 0) As Boolean
@@ -482,7 +483,7 @@ ErrPart:
         If LCase(Trim(lpoperation)) <> "" AndAlso LCase(Trim(lpoperation)) <> "open" Then info.Verb = lpoperation
         If lp_Showcmd = 0 Then info.WindowStyle = ProcessWindowStyle.Hidden
         If lp_Showcmd = 3 Then info.WindowStyle = ProcessWindowStyle.Maximized
-        Process.Start(info)
+        If lp_parameters <> "" Then Shell("""" & target & """ " & lp_parameters, lp_Showcmd) Else Process.Start(info)
         return_var = 0
         CheckAndShellExecute = True
         Exit Function
