@@ -28,4 +28,12 @@ Public Class HelperLaunchTests
         mdi.mnusubtools(modTB.menu_index(mdi.mnusubtools, "UTILITIES")).PerformClick()
         Assert.Contains("#DataPath$" & data_folder_path & "|#Utilities$TRUE|", LoggedBy(curdir1, "Autorepair.exe"))
     End Sub
+
+    <Fact>
+    Public Sub TeamViewer_StartsTheRemoteSupportHelper()
+        Dim mdi = MainWindow.Open()
+        File.Delete(Path.Combine(curdir1, "ref", "HelperProgram.log"))
+        mdi.mnuHelpArray(modTB.menu_index(mdi.mnuHelpArray, "TEAM_VIEWER")).PerformClick()
+        Assert.Equal("TeamviewerQS.exe", LoggedBy(Path.Combine(curdir1, "ref"), "TeamviewerQS.exe").Trim())
+    End Sub
 End Class
