@@ -9,6 +9,8 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
         Private ReadOnly elements As New SortedList(Of Short, Object)
         Private ReadOnly hooked As New List(Of Object)
+        ' The elements Load made; VB6 unloads only these, not those the designer made.
+        Private ReadOnly loaded As New List(Of Object)
         Private initializing As Boolean
 
         Public Sub New()
@@ -108,10 +110,12 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                 items.Insert(items.IndexOf(DirectCast(elements.Values(elements.Count - 1), ToolStripItem)) + 1, DirectCast(o, ToolStripItem))
             End If
             BaseSetIndex(o, CShort(Index))
+            loaded.Add(o)
         End Sub
 
         Public Sub Unload(ByVal Index As Integer)
             Dim o As Object = BaseGetItem(CShort(Index))
+            If Not loaded.Remove(o) Then Err.Raise(362, , "Can't unload controls created at design time")
             BaseResetIndex(o)
             hooked.Remove(o)
             ' Disposing a control or menu item takes it off its form or menu too.

@@ -19,7 +19,7 @@ Public Class HelperProgramTests
     ''' The text of the file once a whole line is in it (the helper makes the file, then writes its
     ''' line), waiting up to a minute for it.
     ''' </summary>
-    Private Shared Function WaitForText(ByVal file As String) As String
+    Friend Shared Function WaitForText(ByVal file As String) As String
         For i As Integer = 1 To 600
             Dim text As String = If(System.IO.File.Exists(file), System.IO.File.ReadAllText(file), "")
             If text.EndsWith(vbLf) Then Return text
