@@ -211,7 +211,7 @@ Partial Friend Class frmblankforms
             ' isNamedit stays 1 only while the name and file-detail boxes are filled below.
             isNamedit = 1
             If ay_First_part >= 2018 Then
-                imgfiledet.Image = System.Drawing.Bitmap.FromFile(curdir1 & "/icons/cellHelp.ico")
+                imgfiledet.Image = ImageFromFile(curdir1 & "/icons/cellHelp.ico")
                 ToolTip1.SetToolTip(imgfiledet, "Click to know more")
             End If
             LbLHelpPan.Text = "Note: Name entered here will be taken to ITR."
@@ -223,7 +223,7 @@ Partial Friend Class frmblankforms
             If UCase(Trim(select_status)) = "INDIVIDUAL" Then
                 If ay_First_part >= 2021 Then
                     lblNamePanDb.Visible = True
-                    ImgClickhere.Image = System.Drawing.Bitmap.FromFile(curdir1 & "\Icons\json.bmp")
+                    ImgClickhere.Image = ImageFromFile(curdir1 & "\Icons\json.bmp")
                     ImgClickhere.Visible = True
                 End If
             End If
@@ -441,7 +441,7 @@ Partial Friend Class frmblankforms
 
                 pic_DmApp.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(txtDMpath.Left) + VB6.PixelsToTwipsX(txtDMpath.Width) + 350)
                 pic_DmApp.Top = txtDMpath.Top
-                pic_DmApp.Image = System.Drawing.Bitmap.FromFile(curdir1 & "\Icons\openPath.ico")
+                pic_DmApp.Image = ImageFromFile(curdir1 & "\Icons\openPath.ico")
 
 
                 ht = ht + VB6.PixelsToTwipsY(txtDMpath.Height) + 300
@@ -457,7 +457,7 @@ Partial Friend Class frmblankforms
 
                 picDMdatapath.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(txtdmDatapath.Left) + VB6.PixelsToTwipsX(txtdmDatapath.Width) + 350)
                 picDMdatapath.Top = txtdmDatapath.Top
-                picDMdatapath.Image = System.Drawing.Bitmap.FromFile(curdir1 & "\Icons\openPath.ico")
+                picDMdatapath.Image = ImageFromFile(curdir1 & "\Icons\openPath.ico")
 
                 fraDataPath.Height = VB6.TwipsToPixelsY(ht + 2100)
             Else
@@ -611,7 +611,7 @@ Partial Friend Class frmblankforms
             Me.Left = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(Screen.PrimaryScreen.Bounds.Width) - VB6.PixelsToTwipsX(Me.Width)) / 2)
             Me.Top = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(Screen.PrimaryScreen.Bounds.Height) - VB6.PixelsToTwipsY(Me.Height)) / 2)
 
-            imghelp.Image = System.Drawing.Bitmap.FromFile(curdir1 & "/icons/cellHelp.ico")
+            imghelp.Image = ImageFromFile(curdir1 & "/icons/cellHelp.ico")
 
             txtmonth.Height = VB6.TwipsToPixelsY(300)
             txtxlpath.Height = VB6.TwipsToPixelsY(300)

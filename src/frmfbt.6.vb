@@ -264,14 +264,14 @@ Partial Friend Class frmfbt
             ' FromFile throws and every later step of fraset is skipped.
             If VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 27)), "GETFRMSUPLST", 0))) = "YES" Or VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 27)), "GETCUSTMRLST", 0))) = "YES" Then
                 If UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 35)), "NAMEBLNK", 0))) = "YES" Then
-                    Pic_Name.Image = System.Drawing.Bitmap.FromFile(curdir1 & "\Icons\SupName_blank.ico")
+                    Pic_Name.Image = ImageFromFile(curdir1 & "\Icons\SupName_blank.ico")
                     If VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 27)), "GETFRMSUPLST", 0))) = "YES" Then
                         Me.ToolTip1.SetToolTip(Pic_Name, "Supplier Name is blank in some rows. Click to update.")
                     Else
                         Me.ToolTip1.SetToolTip(Pic_Name, "Customer Name is blank in some rows. Click to update.")
                     End If
                 Else
-                    Pic_Name.Image = System.Drawing.Bitmap.FromFile(curdir1 & "\Icons\SupName.ico")
+                    Pic_Name.Image = ImageFromFile(curdir1 & "\Icons\SupName.ico")
                     If VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 27)), "GETFRMSUPLST", 0))) = "YES" Then
                         Me.ToolTip1.SetToolTip(Pic_Name, "Supplier Name is blank in some rows. Click to update.")
                     Else
