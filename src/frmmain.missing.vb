@@ -424,8 +424,9 @@ ErrHandler:
         lbltooltip.Visible = False
         If inLeave Or dontgolostfocus Or IsInitializing Then Exit Sub
         If Not txtname(Index).Modified Then Exit Sub
-        ' Moving into the box's pick list keeps the entry open.
-        If Me.ActiveControl Is lstsalaryitems Or Me.ActiveControl Is lstPin(0) Or Me.ActiveControl Is lstPin(1) Then Exit Sub
+        ' Moving into the box's pick list keeps the entry open, and so does focus that stays in the
+        ' box (Mono validates it again each time the main window is activated, as after a message).
+        If Me.ActiveControl Is txtname(Index) Or Me.ActiveControl Is lstsalaryitems Or Me.ActiveControl Is lstPin(0) Or Me.ActiveControl Is lstPin(1) Then Exit Sub
         inLeave = True
         If inputvalidations() Then
             txtname(Index).Modified = False
