@@ -358,24 +358,24 @@ err1:
 
         WingridCellPicture = ""
         Try
-            WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%FileName%M%", "%E%", , , FileName))
+            WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%FileName%M%", "%E%", , True, FileName))
 
             ' A zero argument is left out of the result, so a size or position of 0 cannot be
             ' stored. FileName is always set.
             If Size <> 0 Then
-                WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%Size%M%", "%E%", , , Size))
+                WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%Size%M%", "%E%", , True, Size))
             End If
 
             If ColorDepth <> 0 Then
-                WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%ColorDepth%M%", "%E%", , , ColorDepth))
+                WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%ColorDepth%M%", "%E%", , True, ColorDepth))
             End If
 
             If X <> 0 Then
-                WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%X%M%", "%E%", , , X))
+                WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%X%M%", "%E%", , True, X))
             End If
 
             If Y <> 0 Then
-                WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%Y%M%", "%E%", , , Y))
+                WingridCellPicture = Trim(GetOrSetArgValue(WingridCellPicture, "%S%Y%M%", "%E%", , True, Y))
             End If
 
         Catch ex As Exception

@@ -32,4 +32,31 @@ Public Class HomePageTests
             pin.Text = ""
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SearchOpen_ADoubleClickedFolderRowOpensTheFolder()
+        MainWindow.Open()
+        ' The year folder the dialog lists first.
+        Dim folder As String = data_folder_path & "\2024-2025\Clients"
+        Dim made As Boolean = Not Directory.Exists(folder)
+        Directory.CreateDirectory(folder & "\Sharma")
+        Dim listed As New List(Of String)
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Try
+            Dim asked = MainWindow.MessagesAskedBy(
+                Sub() MainWindow.WithDialog(Of frmopengrid)(
+                    Sub() fm.mnusubfile(modTB.menu_index(fm.mnusubfile, "FILEGRIDOPEN")).PerformClick(),
+                    Sub(dlg)
+                        dlg.msfg1.Row = Enumerable.Range(0, dlg.msfg1.Rows).First(Function(r) Trim(dlg.msfg1.get_TextMatrix(r, 0)) = "Clients")
+                        MainWindow.Raise(dlg.msfg1, "OnDoubleClick")
+                        For r As Integer = 0 To dlg.msfg1.Rows - 1 : listed.Add(Trim(dlg.msfg1.get_TextMatrix(r, 0))) : Next
+                        If dlg.Visible Then MainWindow.Click(dlg.PicUserbtns(1))
+                    End Sub))
+            Assert.Contains("Sharma", listed)
+            Assert.DoesNotContain("571", asked)
+        Finally
+            Directory.Delete(folder & "\Sharma")
+            If made Then Directory.Delete(folder)
+        End Try
+    End Sub
 End Class
