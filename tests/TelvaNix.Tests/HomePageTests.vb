@@ -1,0 +1,62 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Xunit
+Imports TelvaNix
+
+''' <summary>Entries on the Home Page and the open dialog reached from it, as a user makes them.</summary>
+<Collection("main window")>
+Public Class HomePageTests
+
+    <Fact>
+    Public Sub PinCode_AWrongPinIsToldOnceAndTheUserStaysInTheBox()
+        Dim mdi = MainWindow.Open()
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Dim pin As TextBox = fm.txtname(8)
+        Dim told As Integer = MainWindow.Boxes.Count
+        ' The user types "40A601"; the box's key filter keeps the digits.
+        pin.Text = "40601"
+        pin.Modified = True
+        fm.ActiveControl = pin
+        Try
+            ' Tab, and the main window activated again, as a window manager does when the message closes.
+            fm.SelectNextControl(pin, True, True, True, True)
+            For i As Integer = 1 To 3
+                mdi.Activate()
+                Application.DoEvents()
+            Next
+            Assert.Equal(1, MainWindow.Boxes.Skip(told).Count(Function(b) b.Contains("Invalid PIN code")))
+            Assert.Same(pin, fm.ActiveControl)
+        Finally
+            pin.Modified = False
+            fm.SelectNextControl(pin, True, True, True, True)
+            pin.Text = ""
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SearchOpen_ADoubleClickedFolderRowOpensTheFolder()
+        MainWindow.Open()
+        ' The year folder the dialog lists first.
+        Dim folder As String = data_folder_path & "\2024-2025\Clients"
+        Dim made As Boolean = Not Directory.Exists(folder)
+        Directory.CreateDirectory(folder & "\Sharma")
+        Dim listed As New List(Of String)
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Try
+            Dim asked = MainWindow.MessagesAskedBy(
+                Sub() MainWindow.WithDialog(Of frmopengrid)(
+                    Sub() fm.mnusubfile(modTB.menu_index(fm.mnusubfile, "FILEGRIDOPEN")).PerformClick(),
+                    Sub(dlg)
+                        dlg.msfg1.Row = Enumerable.Range(0, dlg.msfg1.Rows).First(Function(r) Trim(dlg.msfg1.get_TextMatrix(r, 0)) = "Clients")
+                        MainWindow.Raise(dlg.msfg1, "OnDoubleClick")
+                        For r As Integer = 0 To dlg.msfg1.Rows - 1 : listed.Add(Trim(dlg.msfg1.get_TextMatrix(r, 0))) : Next
+                        If dlg.Visible Then MainWindow.Click(dlg.PicUserbtns(1))
+                    End Sub))
+            Assert.Contains("Sharma", listed)
+            Assert.DoesNotContain("571", asked)
+        Finally
+            Directory.Delete(folder & "\Sharma")
+            If made Then Directory.Delete(folder)
+        End Try
+    End Sub
+End Class
