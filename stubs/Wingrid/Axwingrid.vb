@@ -724,6 +724,8 @@ Namespace AxwingridCAERPV1
         ' Applies a change to the format of each cell FillRange names.
         Private Sub SetFmt(ByVal change As Action(Of CellFmt, Integer, Integer))
             Dim r1, c1, r2, c2 As Integer
+            ' An empty grid has no cell to format (the file list formats its list, empty or not).
+            If mRows.Count = 0 Or mCols.Count = 0 Then Return
             FillRange(r1, c1, r2, c2)
             For r As Integer = r1 To r2
                 For c As Integer = c1 To c2
