@@ -74,13 +74,15 @@ Namespace Scripting
         Private ReadOnly OnWindows As Boolean = Path.DirectorySeparatorChar = "\"c
 
         ''' <summary>
-        ''' The program's path as this system names it: on Linux "\" becomes "/", and a part that
-        ''' matches a name on disk only when letter case is ignored takes that name.
+        ''' The program's path as this system names it: on Linux "\" becomes "/", separators in a
+        ''' row are one, as Windows takes them (the drive "/" and "\welrezo_backup" make
+        ''' "/\welrezo_backup", which Mono would take for a network path), and a part that matches
+        ''' a name on disk only when letter case is ignored takes that name.
         ''' </summary>
         Friend Function Native(ByVal p As String) As String
             If p Is Nothing Then Return ""
             If OnWindows Then Return p
-            p = p.Replace("\"c, "/"c)
+            p = Regex.Replace(p.Replace("\"c, "/"c), "/{2,}", "/")
             If p = "" OrElse IO.File.Exists(p) OrElse Directory.Exists(p) Then Return p
             Try
                 Dim parts() As String = p.Split("/"c)
