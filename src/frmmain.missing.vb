@@ -391,7 +391,7 @@ ErrHandler:
                     msg = pankeypress(txtname(6), KeyAscii)
                 End If
             Case 11
-                msg = GSTINkeypress_TZ(txtname(11), KeyAscii)
+                msg = special_keypress_validations(txtname(11), KeyAscii, "TZ", Nothing, True)
             Case 8
                 If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or KeyAscii = 32) Then KeyAscii = 0
         End Select
