@@ -477,7 +477,7 @@ ErrPart:
                 Exit Function
             End If
         End If
-        info = New ProcessStartInfo(target, lp_parameters)
+        info = New ProcessStartInfo(target)
         info.UseShellExecute = True
         If Trim(lp_Directory) <> "" Then info.WorkingDirectory = lp_Directory
         If LCase(Trim(lpoperation)) <> "" AndAlso LCase(Trim(lpoperation)) <> "open" Then info.Verb = lpoperation
