@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Xunit
 Imports TelvaNix
 
@@ -11,8 +10,7 @@ Public Class PaintLockTests
     Public Sub TickingAnIncomeHead_LoadsItsRowsWithoutAnError()
         MainWindow.Open()
         Dim fm = TelvaNix.My.MyProject.Forms.frmmain
-        Dim log As String = CurUserAPPpath & "/ErrReport.log"
-        Dim before As Integer = File.ReadAllText(log).Length
+        Dim before As Integer = MainWindow.ErrReport().Count
         Dim counts() As Integer = {headsselected, cntSalary, cntSalarycombo, oldvalueSalary}
         Dim saved As Boolean = changes_saved, edited As Byte = is_subtable_edited
         ' A failed lock sends showhead to the reconnect ladder, which in a plain start ends the
@@ -30,6 +28,6 @@ Public Class PaintLockTests
             headsselected = counts(0) : cntSalary = counts(1) : cntSalarycombo = counts(2) : oldvalueSalary = counts(3)
             changes_saved = saved : auto_changes_saved = saved : is_subtable_edited = edited
         End Try
-        Assert.DoesNotContain("Proc: showhead,", File.ReadAllText(log).Substring(before))
+        Assert.DoesNotContain(MainWindow.ErrReport().Skip(before), Function(r) r.Contains("Proc: showhead,"))
     End Sub
 End Class
