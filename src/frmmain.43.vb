@@ -49,8 +49,8 @@ ErrHand:
         ' An empty entry is treated as the old value.
         If cmb.Text = "" Then cmb.Text = CShort(oldval)
 
-        ' A value lower than the old one is refused and the old value is restored. The function
-        ' returns True only when a higher value reaches comboclick.
+        ' A value lower than the old one is refused, the old value is restored and the function
+        ' returns False. An unchanged value returns True; a higher one reaches comboclick first.
         If Val(cmb.Text) < oldval Then
             MsgWelrezo("570")
             cmb.Text = CShort(oldval)
@@ -59,7 +59,7 @@ ErrHand:
         End If
 
         If oldval = Val(cmb.Text) Then
-
+            headsel = True
             Exit Function
         End If
 
