@@ -59,4 +59,24 @@ Public Class HomePageTests
             If made Then Directory.Delete(folder)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub IncomeHead_ATickedHeadLetsTheToolsPreCheckGoOn()
+        MainWindow.Open()
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Dim counts() As Integer = {headsselected, cntSalary, cntSalarycombo, oldvalueSalary}
+        ' The user ticks "Number of Employers", then presses Alt+P, whose Tools button first runs this check.
+        MainWindow.Click(fm.ChkArray(0))
+        Try
+            Assert.Equal(CheckState.Checked, fm.ChkArray(0).CheckState)
+            Assert.True(fm.ProcessBeforeToolBarClick(2))
+        Finally
+            ' The page as it was (an untick here finds none of the head's rows, the maker's, and keeps its counts).
+            IsInitializing = True
+            fm.ChkArray(0).CheckState = CheckState.Unchecked
+            IsInitializing = False
+            fm.cmbArray(0).Enabled = False
+            headsselected = counts(0) : cntSalary = counts(1) : cntSalarycombo = counts(2) : oldvalueSalary = counts(3)
+        End Try
+    End Sub
 End Class
