@@ -34,6 +34,26 @@ Public Class HomePageTests
     End Sub
 
     <Fact>
+    Public Sub City_EnterMovesOnToPinCode()
+        Dim mdi = MainWindow.Open()
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Dim city As TextBox = fm.txtname(5)
+        ' The keys SendKeysNew sends go to the active window: the main window takes the keyboard,
+        ' as a click on it does.
+        Process.Start("xdotool", "windowfocus --sync " & mdi.Handle.ToString()).WaitForExit()
+        fm.ActiveControl = city
+        ' Enter through the box's key handler, in a message loop as the program runs (Mono's DoEvents
+        ' leaves Tab to the box, which does not move on).
+        Dim run As New ApplicationContext
+        mdi.BeginInvoke(Sub()
+                            GetType(TextBox).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(city, New Object() {New KeyPressEventArgs(ChrW(13))})
+                            mdi.BeginInvoke(Sub() run.ExitThread())
+                        End Sub)
+        Application.Run(run)
+        Assert.Same(fm.txtname(8), fm.ActiveControl)
+    End Sub
+
+    <Fact>
     Public Sub SearchOpen_ADoubleClickedFolderRowOpensTheFolder()
         MainWindow.Open()
         ' The year folder the dialog lists first.
