@@ -411,15 +411,20 @@ ErrHandler:
     End Sub
 
     ''' <summary>
-    ''' From 2019 the state is typed in txtname(19), which takes the place of txtname(7); earlier
-    ''' years keep txtname(7). The foreign-address box comes with the state box from 2050.
+    ''' From 2019 the state is typed in txtname(19), which takes the place of txtname(7) (its spot,
+    ''' its turn after the PAN and, with Label1(34), its label); earlier years keep txtname(7).
+    ''' The foreign-address box comes with the state box from 2050.
     ''' </summary>
     Public Sub StateTextboxVisible()
         On Error GoTo ErrHandler
         With frmmain
             .txtname(19).SetBounds(.txtname(7).Left, .txtname(7).Top, .txtname(7).Width, .txtname(7).Height)
+            .txtname(19).TabIndex = .txtname(7).TabIndex
+            .Label1(34).Location = .Label1(7).Location
             .txtname(19).Visible = ay_First_part >= 2019
+            .Label1(34).Visible = ay_First_part >= 2019
             .txtname(7).Visible = ay_First_part < 2019
+            .Label1(7).Visible = ay_First_part < 2019
             .chkState.Visible = ay_First_part >= 2050
         End With
         Exit Sub
