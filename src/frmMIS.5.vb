@@ -28,6 +28,8 @@ Partial Friend Class frmMIS
         Call Set_Itemdata()
         load_asst_yr_combo(cmbAssessmentyr, False, "", "")
         cmbAssessmentyr.Text = AssYear
+        ' Any failure, such as a missing icon file, jumps to Err_Handler and skips the rest of the
+        ' setup, including the edition check below.
         Pic_Assess_Det.Image = ImageFromFile(curdir1 & "\icons\cmb3.ico")
         Pic_compDet.Image = ImageFromFile(curdir1 & "\icons\cmb3.ico")
         Pic_satatus.Image = ImageFromFile(curdir1 & "\icons\cmb3.ico")
