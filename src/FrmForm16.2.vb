@@ -381,9 +381,9 @@ errorhandler:
             End If
         Next
 
-        If Trim(lineQstr4) <> "" Then rsmaster.Fields("grid_date").Value = lineQstr4
-        If Trim(lineQstr1) <> "" Then rsmaster.Fields("grid_bank").Value = lineQstr1
-        If Trim(lineQstr2) <> "" Then rsmaster.Fields("bsr_code").Value = lineQstr2
+        If Trim(lineQstr4) <> "" Then rsmaster.Fields("grid_date").Value = lineQstr4 Else rsmaster.Fields("grid_date").Value = System.DBNull.Value
+        If Trim(lineQstr1) <> "" Then rsmaster.Fields("grid_bank").Value = lineQstr1 Else rsmaster.Fields("grid_bank").Value = System.DBNull.Value
+        If Trim(lineQstr2) <> "" Then rsmaster.Fields("bsr_code").Value = lineQstr2 Else rsmaster.Fields("bsr_code").Value = System.DBNull.Value
 
         ' grid of date
         ' *****************
@@ -582,6 +582,7 @@ errorhandler:
         Exit Sub
 errorhandler:
         msglog(Err.Description & "frmform16_Resize", False, True)
+        alreadyresizeform16 = False
 
     End Sub
 
