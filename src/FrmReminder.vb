@@ -258,6 +258,13 @@ Errhand:  'Upon Error
 
         IsFrmReminderLoad = 0
 
+        'Releasing the renewal picture
+        If PicRenewal.Image IsNot Nothing Then
+            Dim renewalImage As Image = PicRenewal.Image
+            PicRenewal.Image = Nothing
+            renewalImage.Dispose()
+        End If
+
         'Un-setting the form name in the converted_loaded_list
         Unset_loadedformslist(Me.Name)
 
