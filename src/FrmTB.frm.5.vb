@@ -108,6 +108,7 @@ Partial Friend Class frmTB
 		
 		Exit Sub
 L0: 
+        AdjExitRowColChange = PrevExitRowColChange
         msglog(Err.Description & Space(10) & "CreateNewAdjustEntryRow", False, True)
 	End Sub
 	
@@ -233,6 +234,7 @@ L0:
 		
 		Exit Sub
 L0: 
+        AdjExitRowColChange = PrevExitRowColChange
         msglog(Err.Description & Space(10) & "EditAdjustmentEntry", False, True)
 	End Sub
 	
@@ -495,6 +497,7 @@ L0:
         AdjExitRowColChange = PrevExitRowColChange
         Exit Sub
 L0:
+        AdjExitRowColChange = PrevExitRowColChange
         msglog(Err.Description & Space(10) & "AdjustEntryAppearnce", False, True)
     End Sub
 #End Region
