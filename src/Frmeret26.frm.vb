@@ -133,6 +133,10 @@ Partial Friend Class frmEreturnSubmit
                     Else
                         ' If the helper grid cannot be added, the method returns here before any
                         ' rounding is done.
+                        For m = LBound(RoundoffCols) To j - 1
+                            frmmain.Controls.Remove(frmmain.Controls(MsfgRoundoffcols_Adjust & m))
+                        Next
+                        If SortnAdjCols > 0 Then msfgtempform26.Cols = msfgtempform26.Cols - SortnAdjCols
                         Exit Sub
                     End If
                     Exit For
