@@ -45,7 +45,7 @@ Partial Friend Class frmforms
                 SpecialErrorMsgLog("loadfrm1 If rsdis.EOF = True Or rsdis.BOF = True Then", "loadfrm11", "tabl_name =" & tabl_name & ", CurStatus_Char=" & CurStatus_Char & ", ref_table_name=" & ref_table_name & ",frmforms_form_name=" & frmforms_form_name, Nothing, True, False, False, False, -1)
                 close_and_open_con_again("loadform1", "", chk_2Chk, 4, Nothing, False, False, True, "")
             End If
-            rsdis.Close() : rsdis = Nothing : rstdatfrmforms = Nothing
+            rsdis.Close() : rsdis = Nothing : rstdatfrmforms = Nothing : form1_loading_flag = 0
             Exit Sub
         End If
         chk_2Chk = 0
