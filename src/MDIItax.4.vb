@@ -43,7 +43,7 @@ MDIForm_Load_Error:
                 Call saral_repair(55, Me, Err.Description & Space(10) & "MDIForm_Load", "SHOW", False, False, False)
             ElseIf InStr(1, UCase(Err.Description), "WINGRIDCAERPV1.OCX") > 0 Then
                 Call saral_repair(64, Me, Err.Description & Space(10) & "MDIForm_Load", "SHOW", False, False, False)
-            ElseIf (InStr(1, UCase(Err.Description), "MSINET.OCX") > 0 Or InStr(1, Err.Description, "MSWINSCK.OCX") > 0) And (STaxRunInNW) Then
+            ElseIf (InStr(1, UCase(Err.Description), "MSINET.OCX") > 0 Or InStr(1, UCase(Err.Description), "MSWINSCK.OCX") > 0) And (STaxRunInNW) Then
                 Call saral_repair(23, Me, Err.Description & Space(10) & "MDIForm_Load", "SHOW", False, False, False)
             Else
                 Call saral_repair(22, Me, Err.Description & Space(10) & "MDIForm_Load", "SHOW", False, False, False)
@@ -113,6 +113,7 @@ MDIForm_Load_Error:
 MDIForm_Resize_Error:
 
         msglog(Err.Description() & Space(10) & "MDIForm_Resize", False, True)
+        sw = False
     End Sub
 
     Private Sub closeselect(ByRef Cancel As Boolean)
