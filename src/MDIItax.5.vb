@@ -347,6 +347,9 @@ err_:
         Else
             Iubound = UBound(arr)
         End If
+        If Iubound < 1 OrElse Not IsDate(arr(0)) Then
+            GoTo show_
+        End If
 
         ' The log counts as already handled only if its last-modified time (to the second) and its
         ' size both match the "date^size" pair in the status file. Any difference discards the
