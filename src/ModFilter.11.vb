@@ -68,11 +68,11 @@ Partial Module ModFilter
         If temp <> "" Then
             If (RangeStr = "") Then
                 If temp = TrueVal Then
-                    xlSH.Cells(xlRw, xlcol).underline = True
+                    xlSH.Cells(xlRw, xlcol).Font.Underline = True
                 End If
             Else
                 If temp = TrueVal Then
-                    xlSH.Range(RangeStr).underline = True
+                    xlSH.Range(RangeStr).Font.Underline = True
                 End If
             End If
         End If
