@@ -269,6 +269,7 @@ Errhand:
         Dim errString As String
         errString = Err.Description & ",IsStatic:=" & IsStatic & Space(10) & "ISCommonMISBusy ERL=" & Erl()
         msglog(errString)
+        If fNum <> 0 Then FileClose(fNum)
     End Function
 
     '''''''''''''''''''''''''''''
