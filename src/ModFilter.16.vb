@@ -183,7 +183,9 @@ Errorhandler:
             ' The lock lasts only while that handle is open, so whoever ends the job must close
             ' it. Returning False here means this caller now holds the lock.
             ifreeLockfile(BlockForBigFirm) = FreeFile()
+            CheckFileLock = True
             FileOpen(ifreeLockfile(BlockForBigFirm), FileLockPath, OpenMode.Binary, OpenAccess.Write, OpenShare.LockWrite)
+            CheckFileLock = False
             If BlockForBigFirm = 1 Then
                 arr(0) = "PYMassimport"
             ElseIf BlockForBigFirm = 3 Then
@@ -383,7 +385,7 @@ Errorhandler:
             subfieldname1(j) = Mid(subfieldname, i, p - i)
             If p = 0 Then Exit For
             i = p + 1
-            k = i
+            k = i - 1
             j = j + 1
         Next k
         p = j - 1
@@ -425,7 +427,7 @@ Errorhandler:
             subfieldname1(j) = Mid(subfieldname, i, p - i)
             If p = 0 Then Exit For
             i = p + 1
-            k = i
+            k = i - 1
             j = j + 1
         Next k
         p = j - 1
