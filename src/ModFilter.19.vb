@@ -293,10 +293,19 @@ Err_:
 				End If
 				For idx = LBound(arrPageToBeCut) To lngLoopCtr
 					If Trim(arrPageToBeCut(idx)) <> "" Then
-						' The page count is edited in place as one ASCII byte, and the kids below
-						' are moved rather than removed, so the file keeps its exact byte length.
-						rCount = Val(Chr(pdfBytes(s2))) - 1
-						pdfBytes(s2) = Asc(CStr(rCount))
+						' The page count is edited in place, padded with spaces to its old width,
+						' and the kids below are moved rather than removed, so the file keeps its
+						' exact byte length.
+						countStr = ""
+						x = s2
+						Do While Chr(pdfBytes(x)) >= "0" And Chr(pdfBytes(x)) <= "9"
+							countStr = countStr & Chr(pdfBytes(x))
+							x = x + 1
+						Loop
+						countStr = CStr(Val(countStr) - 1).PadRight(Len(countStr))
+						For x = 0 To Len(countStr) - 1
+							pdfBytes(s2 + x) = Asc(countStr.Chars(x))
+						Next x
 						rCount = 0
 						bytePos = s3
 						Do While rCount < Val(Trim(arrPageToBeCut(idx))) - 1
