@@ -92,12 +92,14 @@ Partial Module ModFilter
 								End If
 							Case "D" 'Date
 								If (Trim(SourceVal) = "") And (Trim(ComprVal) = "") Then
-									chkequal = TrueVal
+									chkequal = FalseVal
 								Else
 									SourceVal = datevalidity(Trim(SourceVal))
 									ComprVal = datevalidity(Trim(ComprVal))
 									If (Trim(SourceVal) <> "") And (Trim(ComprVal) <> "") Then
 										If Not (CDate(SourceVal) = CDate(ComprVal)) Then chkequal = TrueVal
+									Else
+										chkequal = TrueVal
 									End If
 								End If
 						End Select
