@@ -85,6 +85,7 @@ Partial Module ModFilter
             If OpenDBConnection_Common(conMISDB, strClientDB, False, False, -1, True, 0, False, False, "GenerateReportinXl") = False Then
                 conMISDB = Nothing
                 rsRotation = Nothing
+                xlApp.Quit()
                 xlApp = Nothing
                 xlBook = Nothing
                 xlSheet = Nothing
@@ -108,7 +109,7 @@ Partial Module ModFilter
                 conMISDB.Execute("Update [MIS67] set [Due_date]='17-Oct-2016' where [Due_date] ='30-Sep-2016'")
             End If
             If Mid(year_folder_Chk, 1, 4) = 2017 Then
-                ConCommonMIS.Execute("Update [MIS78] set [Due_date]='05-Aug-2017' where [Due_date] ='31-Jul-2017'")
+                conMISDB.Execute("Update [MIS78] set [Due_date]='05-Aug-2017' where [Due_date] ='31-Jul-2017'")
             End If
 
             ' The latest due dates are refreshed only for years from 2017 on.
@@ -158,10 +159,12 @@ Partial Module ModFilter
 
                             If Not (DatabaseType And 1) = 1 Then
                                 close_adodbconnection_common(conMISDB, True)
+                                DeleteFileNew(FileName_Clnt, "GenerateReportinXl", "")
                             End If
                             conMISDB = Nothing
                             rsRotation = Nothing
                             fso = Nothing
+                            xlApp.Quit()
                             xlApp = Nothing
                             xlBook = Nothing
                             xlSheet = Nothing
@@ -357,9 +360,12 @@ Partial Module ModFilter
 
                                 If Not (DatabaseType And 1) = 1 Then
                                     close_adodbconnection_common(conMISDB, True)
+                                    DeleteFileNew(FileName_Clnt, "GenerateReportinXl", "")
                                 End If
                                 conMISDB = Nothing
                                 close_recordsetcommon(rsRotation, 0, 0, True)
+                                xlBook.Close(False)
+                                xlApp.Quit()
                                 xlApp = Nothing
                                 xlBook = Nothing
                                 xlSheet = Nothing
@@ -374,9 +380,12 @@ Partial Module ModFilter
 
                                 If Not (DatabaseType And 1) = 1 Then
                                     close_adodbconnection_common(conMISDB, True)
+                                    DeleteFileNew(FileName_Clnt, "GenerateReportinXl", "")
                                 End If
                                 conMISDB = Nothing
                                 close_recordsetcommon(rsRotation, 0, 0, True)
+                                xlBook.Close(False)
+                                xlApp.Quit()
                                 xlApp = Nothing
                                 xlBook = Nothing
                                 xlSheet = Nothing
@@ -441,6 +450,8 @@ Partial Module ModFilter
 
         Exit Sub
 Err_Handler:
+        If Not xlBook Is Nothing Then xlBook.Close(False)
+        If Not xlApp Is Nothing Then xlApp.Quit()
         xlApp = Nothing
         xlBook = Nothing
         xlSheet = Nothing
@@ -448,6 +459,7 @@ Err_Handler:
         msglog(Err.Description & Space(10) & "GenerateReportinXl", False, True)
         If Not (DatabaseType And 1) = 1 Then
             close_adodbconnection_common(conMISDB, True)
+            If FileName_Clnt <> "" Then DeleteFileNew(FileName_Clnt, "GenerateReportinXl", "")
         Else
             conMISDB = Nothing
         End If
