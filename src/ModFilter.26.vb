@@ -347,14 +347,14 @@ Err_: 'label
                 If CheckCounter = 5 Then AvoidRecovery = True
                 Resume  'Label
             End If
-        ElseIf Not AvoidRecovery And InStr(1, DBNameCaption, "Too many active users.", CompareMethod.Text) > 0 Then
+        ElseIf Not AvoidRecovery And CheckCounter < 3 And InStr(1, DBNameCaption, "Too many active users.", CompareMethod.Text) > 0 Then
             If CheckCounter < 3 Then
                 CheckCounter = CheckCounter + 1
                 If CheckCounter = 3 Then AvoidRecovery = True
                 Sleep(1000)
                 Resume  'Label
             End If
-        ElseIf Not AvoidRecovery And InStr(1, DBNameCaption, "The database has been placed in a state by user", CompareMethod.Text) > 0 And InStr(1, DBNameCaption, "on machine", CompareMethod.Text) > 0 And InStr(1, DBNameCaption, "that prevents it from being opened or locked", CompareMethod.Text) > 0 Then
+        ElseIf Not AvoidRecovery And CheckCounter < 3 And InStr(1, DBNameCaption, "The database has been placed in a state by user", CompareMethod.Text) > 0 And InStr(1, DBNameCaption, "on machine", CompareMethod.Text) > 0 And InStr(1, DBNameCaption, "that prevents it from being opened or locked", CompareMethod.Text) > 0 Then
             If CheckCounter < 3 Then
                 CheckCounter = CheckCounter + 1
                 If CheckCounter = 3 Then AvoidRecovery = True
@@ -423,14 +423,14 @@ Err_: 'label
                 If CheckCounter = 5 Then AvoidRecovery = True
                 Resume  'Label
             End If
-        ElseIf Not AvoidRecovery And InStr(1, Err.Description, "Too many active users.", CompareMethod.Text) > 0 Then
+        ElseIf Not AvoidRecovery And CheckCounter < 3 And InStr(1, Err.Description, "Too many active users.", CompareMethod.Text) > 0 Then
             If CheckCounter < 3 Then
                 CheckCounter = CheckCounter + 1
                 If CheckCounter = 3 Then AvoidRecovery = True
                 Sleep(1000)
                 Resume  'Label
             End If
-        ElseIf Not AvoidRecovery And InStr(1, Err.Description, "The database has been placed in a state by user", CompareMethod.Text) > 0 And InStr(1, Err.Description, "on machine", CompareMethod.Text) > 0 And InStr(1, Err.Description, "that prevents it from being opened or locked", CompareMethod.Text) > 0 Then
+        ElseIf Not AvoidRecovery And CheckCounter < 3 And InStr(1, Err.Description, "The database has been placed in a state by user", CompareMethod.Text) > 0 And InStr(1, Err.Description, "on machine", CompareMethod.Text) > 0 And InStr(1, Err.Description, "that prevents it from being opened or locked", CompareMethod.Text) > 0 Then
             If CheckCounter < 3 Then
                 CheckCounter = CheckCounter + 1
                 If CheckCounter = 3 Then AvoidRecovery = True
