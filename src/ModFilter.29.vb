@@ -422,11 +422,11 @@ Partial Module ModFilter
                     Call CheckAndShell(RepairEXEName, sQS, True, AppWinStyle.NormalFocus, -1, "")
                 Else
                     windir = get_OS_Version("")
-                    ' The "WINDOWS 8" test here has no CompareMethod.Text, unlike the other two
-                    ' tests, so it follows the module's Option Compare setting.
+                    ' The "WINDOWS 8" test here uses CompareMethod.Text, like the other two
+                    ' tests, so it ignores case.
                     If InStr(1, windir, "WINDOWS 7", CompareMethod.Text) > 0 Or _
                        UCase(windir) = "WINDOWS VISTA" Or _
-                              InStr(1, windir, "WINDOWS 8") > 0 Then
+                              InStr(1, windir, "WINDOWS 8", CompareMethod.Text) > 0 Then
 
                         If Not ((ExeRunningInHiddenMode = 4) Or (ExeRunningInHiddenMode = 8)) Then
                             MsgBoxvb6("There is a serious error which will not allow 'Welrezo CA-ERP' to function properly. Hence 'Welrezo CA-ERP' will close now." & vbNewLine & _
