@@ -100,7 +100,7 @@ Partial Module ModFilter
                                 End If
                             Case "D"
                                 If Trim(srcStr) = "" And Trim(strngCondn) = "" Then
-                                    condnstatus = TrueVal
+                                    condnstatus = FalseVal
                                 Else
                                     srcStr = datevalidity(Trim(srcStr), 0, 0)
                                     strngCondn = datevalidity(Trim(strngCondn), 0, 0)
@@ -361,18 +361,19 @@ errHand:
         msglog(Err.Description & Space(10) & "EvalauteCondn", False, True)
     End Function
     ''' <summary>
-    ''' A group containing OR anywhere is true if any TRUE appears in it, and this check runs before
-    ''' AND, so a group with both OR and AND is treated as OR. Text with neither is passed through
+    ''' A group containing OR is split at each OR and is true if any part has a TRUE and no FALSE,
+    ''' so AND binds before OR. Text with neither is passed through
     ''' unchanged.
     ''' </summary>
     Function evaluate(ByRef inmoststr As String) As String
         On Error GoTo errHand
         If InStr(1, inmoststr, "OR", CompareMethod.Text) > 0 Then
-            If InStr(1, inmoststr, TrueVal, CompareMethod.Binary) > 0 Then
-                evaluate = TrueVal
-            Else
-                evaluate = FalseVal
-            End If
+            evaluate = FalseVal
+            For Each orpart As String In Split(inmoststr, "OR", -1, CompareMethod.Text)
+                If InStr(1, orpart, TrueVal, CompareMethod.Binary) > 0 And InStr(1, orpart, FalseVal, CompareMethod.Binary) = 0 Then
+                    evaluate = TrueVal
+                End If
+            Next
         ElseIf InStr(1, inmoststr, "AND", CompareMethod.Text) > 0 Then
             If InStr(1, inmoststr, FalseVal, CompareMethod.Binary) > 0 Then
                 evaluate = FalseVal
