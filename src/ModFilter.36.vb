@@ -94,7 +94,7 @@ Partial Module ModFilter
                                 MisPriorityCurRecSrc = ""
                                 MisPriorityCurRecDest = ""
                                 If Not IsDBNull(rstemp.Fields("Date_time").Value) Then
-                                    MisPriorityCurRecDest = Trim(rsdest.Fields("Date_time").Value)
+                                    MisPriorityCurRecDest = Trim(rstemp.Fields("Date_time").Value)
                                 End If
                                 If Not IsDBNull(rsSrc.Fields("Date_time").Value) Then
                                     MisPriorityCurRecSrc = Trim(rsSrc.Fields("Date_time").Value)
