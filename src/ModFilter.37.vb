@@ -12,14 +12,14 @@ Partial Module ModFilter
         Dim l, Cnt0, lastrowIndex, GstRowCnt01 As Integer
         Dim invnumdatecol As String, InvoiceNumcolstr As String, ShowProgressbar As Boolean
         Dim HeadArr() As String, tmparr() As String, colar() As String, arrridArr() As String, ColScoreOrTouchedInfoArr() As String, numbervar1() As String
-        Dim TempcolnumArr() As Integer, isoRowDict, ovsRowDict As Dictionary(Of String, String)
+        Dim TempcolnumArr() As Integer, isoRowDict, ovsRowDict, pairRowDict As Dictionary(Of String, String)
         Dim Flag_DefaultView As Boolean, OldFrow As Integer, ovscoreval As Double, Flag26Alast3ColV As Integer, frmwinhideGrid As winhidegrid
         Dim SheetIdCol, AmountCompareCol, dval, Cnt4, rowidcolwingrid, CellBackColorCol As Integer
         ' -2 means no HEADCOMPARE column was found, so the tax-column loops fall back to
         ' UBound(HeadArr). -1 means the HEADCOMPARE cell is empty, so those loops run zero times.
         Dim Num_Of_ColsforMatch As Integer = -2
         Dim vlReconRowCount, i0, i1, Cnt5, cnt1, arrridUbound, rowarrayubound, Num_Of_ColsforPair, rindx As Integer
-        Dim colval, colval1, rc1, firstrowIndex, lastrow2 As Integer, i_Coll As Byte
+        Dim colval, colval1, rc1, firstrowIndex, lastrow2 As Integer, i_Coll As Integer
         Dim CellColorName As String, ColScoreOrTouchedInfo_Str As String, PrevpairingKey As String, IsoGroupid As String, CellValueStr As String
         Dim ScoreDiff As Double, returnflag As Boolean
         Dim RCNoMatchColStr As String, reconcilematchAllColStr As String, TabSortColsStr As String, Num_Of_ColsforNoMatch As Integer, Num_of_TabSummCols As Integer
@@ -133,6 +133,7 @@ Partial Module ModFilter
 
         isoRowDict = New Dictionary(Of String, String)
         ovsRowDict = New Dictionary(Of String, String)
+        pairRowDict = New Dictionary(Of String, String)
         ColScoreOrTouchedInfoArr = New String(CSIDL_USERAPPDATA - 1) {}
 
         ' The rule-grid view is used when ay_First_part is 2022 or later, or 2021 with an annual
@@ -269,7 +270,7 @@ Partial Module ModFilter
 
                     ' A rule row whose SHEETID is "isolated" does no pairing. Each unmarked row
                     ' gets an id from template 0 (origin) or 1 (other side), and the counter
-                    ' advances only when the id text changes.
+                    ' advances once per such row.
                     If .get_TextMatrix(i0, SheetIdCol) <> "isolated" Then
                         cnt1 = Cnt0
                         Do While cnt1 < lastrowIndex
@@ -282,6 +283,7 @@ Partial Module ModFilter
                                 firstrowIndex = cnt1
                                 isoRowDict.Clear()
                                 ovsRowDict.Clear()
+                                pairRowDict.Clear()
 
                                 ' A group is a run of consecutive rows whose key column is equal
                                 ' after Trim and UCase. This depends on the sort at 205/211 having
@@ -345,10 +347,10 @@ Partial Module ModFilter
                                     For i_Coll = LBound(tmparr) To Num_Of_ColsforPair
                                         For rindx = LBound(colar) + 1 To rowarrayubound - 1
                                             colval = CInt(Val(colar(rindx)))
-                                            If Not (i0 <> 5 AndAlso InStr(1, msfg1.get_TextMatrix(colval, 35), "$%M$%1$%M$%") <> 0) Then
+                                            If Not (i0 <> 5 AndAlso InStr(1, msfg1.get_TextMatrix(colval, 35), "$%M$%1$%M$%") <> 0) AndAlso Not pairRowDict.ContainsKey(colval) Then
                                                 rc1 = -1 : ScoreDiff = -1
                                                 For colval1 = firstrowIndex To lastrow2
-                                                    If Not (isoRowDict.ContainsKey(colval1)) Then
+                                                    If Not (isoRowDict.ContainsKey(colval1) OrElse pairRowDict.ContainsKey(colval1)) Then
                                                         If Not (i0 <> 5 AndAlso InStr(1, msfg1.get_TextMatrix(colval1, 35), "$%M$%1$%M$%") <> 0) Then
                                                             returnflag = True
                                                             ' For a "match" HEADCOMPARE rule, each listed tax
@@ -396,6 +398,8 @@ Partial Module ModFilter
                                                 ' setflags_forfile_edit is called only when the text
                                                 ' actually changes.
                                                 If rc1 <> -1 Then
+                                                    pairRowDict.Add(colval, colval)
+                                                    pairRowDict.Add(rc1, rc1)
                                                     For colval1 = firstrowIndex To lastrow2
                                                         If colval1 = colval OrElse colval1 = rc1 Then
                                                             If InStr(1, msfg1.get_TextMatrix(colval1, 35), "$%M$%1$%M$%") = 0 Then
@@ -487,7 +491,7 @@ Partial Module ModFilter
                                                                                     msfg1.let_Cell(FlexCellSettings.flexcpForeColor, colval1, InvNumColnum, colval1, InvNumColnum, 8388608)
                                                                                 End If
                                                                             Else
-                                                                                If SWClosing = False AndAlso msfg1.get_Cell(FlexCellSettings.flexcpForeColor, colval1, CInt(.get_TextMatrix(1, i1)), colval1, CInt(.get_TextMatrix(1, i1))) <> 8388608 Then
+                                                                                If SWClosing = False AndAlso .get_TextMatrix(1, i1) <> "" AndAlso msfg1.get_Cell(FlexCellSettings.flexcpForeColor, colval1, CInt(.get_TextMatrix(1, i1)), colval1, CInt(.get_TextMatrix(1, i1))) <> 8388608 Then
                                                                                     msfg1.let_Cell(FlexCellSettings.flexcpForeColor, colval1, CInt(.get_TextMatrix(1, i1)), colval1, CInt(.get_TextMatrix(1, i1)), 8388608)
                                                                                 End If
                                                                             End If
@@ -536,11 +540,11 @@ Partial Module ModFilter
                                                                 End If
                                                             End If
                                                         Else
-                                                            ' Rows in the group that are not in this pair lose
-                                                            ' their old marker only on the first pass and the
+                                                            ' Rows in the group that are in no pair of this pass
+                                                            ' lose their old marker only on the first pass and the
                                                             ' first mode. Their reason is cleared once they are
                                                             ' unmarked.
-                                                            If i0 = 5 AndAlso i_Coll = 0 AndAlso InStr(1, msfg1.get_TextMatrix(colval1, 35), "$%M$%1$%M$%") > 0 Then
+                                                            If i0 = 5 AndAlso i_Coll = 0 AndAlso Not pairRowDict.ContainsKey(colval1) AndAlso InStr(1, msfg1.get_TextMatrix(colval1, 35), "$%M$%1$%M$%") > 0 Then
                                                                 msfg1.set_TextMatrix(colval1, 35, RemoveSpaceColSpecialStringValues(msfg1.get_TextMatrix(colval1, 35), "M"))
                                                             End If
                                                             If InStr(1, msfg1.get_TextMatrix(colval1, 35), "$%M$%1$%M$%") = 0 AndAlso Flag26Alast3ColV <> -1 Then
@@ -559,7 +563,7 @@ Partial Module ModFilter
                                                     ' only for rows in ovsRowDict that are still
                                                     ' unmarked.
                                                     For colval1 = firstrowIndex To lastrow2
-                                                        If i0 = 5 AndAlso i_Coll = 0 AndAlso InStr(1, msfg1.get_TextMatrix(colval1, 35), "$%M$%1$%M$%") > 0 Then
+                                                        If i0 = 5 AndAlso i_Coll = 0 AndAlso Not pairRowDict.ContainsKey(colval1) AndAlso InStr(1, msfg1.get_TextMatrix(colval1, 35), "$%M$%1$%M$%") > 0 Then
                                                             msfg1.set_TextMatrix(colval1, 35, RemoveSpaceColSpecialStringValues(msfg1.get_TextMatrix(colval1, 35), "M"))
                                                         End If
                                                         If ovsRowDict.ContainsKey(colval1) AndAlso Flag26Alast3ColV <> -1 Then
@@ -603,16 +607,15 @@ Partial Module ModFilter
                                 If UCase(Trim(msfg1.get_TextMatrix(cnt1, GSTcolnum))) = mmpaycode Then
                                     If msfg1.get_TextMatrix(cnt1, 6) <> Replace(arrridArr(0), "*", VB6.Format(vlReconRowCount, "0000")) Then
                                         msfg1.set_TextMatrix(cnt1, 6, Replace(arrridArr(0), "*", VB6.Format(vlReconRowCount, "0000")))
-                                        vlReconRowCount = vlReconRowCount + 1
                                         setflags_forfile_edit(False)
                                     End If
                                 Else
                                     If msfg1.get_TextMatrix(cnt1, 6) <> Replace(arrridArr(1), "*", VB6.Format(vlReconRowCount, "0000")) Then
                                         msfg1.set_TextMatrix(cnt1, 6, Replace(arrridArr(1), "*", VB6.Format(vlReconRowCount, "0000")))
-                                        vlReconRowCount = vlReconRowCount + 1
                                         setflags_forfile_edit(False)
                                     End If
                                 End If
+                                vlReconRowCount = vlReconRowCount + 1
                                 If SWClosing = False Then
                                     For i1 = SheetIdCol + 1 To Cnt4
                                         If .get_TextMatrix(1, i1) <> "" Then
@@ -905,7 +908,7 @@ Partial Module ModFilter
                     pb1.Value = pb1.Value + 1
                 End If
                 rowIndex = matchfirstrowIndex
-                Do Until rowIndex > matchlastrowIndex
+                Do Until rowIndex >= matchlastrowIndex
                     ' Two adjacent rows pair as a rate difference when they have the same key,
                     ' different tax rates and different origins. Both get "3", and the step of 2
                     ' consumes the pair.
@@ -984,7 +987,7 @@ Partial Module ModFilter
                         ' Adjacent rows with the same key, a different Invoice No. and different
                         ' origins get "4", and their Invoice No. cell is coloured like the rate
                         ' pair above.
-                        If Not (RCNoMatchColStr = "" OrElse msfg1.get_TextMatrix(rowIndex, NumofColsSort) <> msfg1.get_TextMatrix(rowIndex + 1, NumofColsSort) OrElse UCase(Trim(msfg1.get_TextMatrix(rowIndex, InvNumColnum))) = UCase(Trim(msfg1.get_TextMatrix(rowIndex + 1, InvNumColnum))) OrElse UCase(Trim(msfg1.get_TextMatrix(rowIndex, GSTcolnum))) = UCase(Trim(msfg1.get_TextMatrix(rowIndex + 1, GSTcolnum)))) Then
+                        If Not (RCNoMatchColStr = "" OrElse rowIndex = matchlastrowIndex OrElse msfg1.get_TextMatrix(rowIndex, NumofColsSort) <> msfg1.get_TextMatrix(rowIndex + 1, NumofColsSort) OrElse UCase(Trim(msfg1.get_TextMatrix(rowIndex, InvNumColnum))) = UCase(Trim(msfg1.get_TextMatrix(rowIndex + 1, InvNumColnum))) OrElse UCase(Trim(msfg1.get_TextMatrix(rowIndex, GSTcolnum))) = UCase(Trim(msfg1.get_TextMatrix(rowIndex + 1, GSTcolnum)))) Then
                             msfg1.set_TextMatrix(rowIndex, 6, "4")
                             msfg1.set_TextMatrix(rowIndex + 1, 6, "4")
                             If SWClosing = False Then
