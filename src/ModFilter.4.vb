@@ -199,7 +199,9 @@ ErrOccured:
         Next
 
         'destroy the dummy axmsafr control
-        frmmain.Controls.Remove(frmmain.Controls("MsfgDummy"))
+        Dim ctlDummy As System.Windows.Forms.Control = frmmain.Controls("MsfgDummy")
+        frmmain.Controls.Remove(ctlDummy)
+        ctlDummy.Dispose()
 
         'Checks for the text in file that matches the OSS/TX/CST...
         CondExp = getcolnum("comboText", MSFGFilter, 0, "", False)
@@ -272,6 +274,11 @@ ErrOccured:
 NormalExit:
         Exit Function
 ErrPart:
+        ctlDummy = frmmain.Controls("MsfgDummy")
+        If Not ctlDummy Is Nothing Then
+            frmmain.Controls.Remove(ctlDummy)
+            ctlDummy.Dispose()
+        End If
         Avoidformloadforvarref = 1
 
         If cmbIdentity = "ADVPLNR" Then
