@@ -64,10 +64,13 @@ Partial Module ModFilter
             colnum = GetGSTColnum(msfg, msfg.get_TextMatrix(currow, 14), "Uploaded", -1, -1)
             If DeleteRow Then
                 If colnum <> -1 Then
+                    If Trim(msfg.get_TextMatrix(currow, colnum)) <> "" Then
+                        Return False
+                    End If
                     If msfg.Cols > 35 Then
                         ' Column 35 is read only when the grid has more than 35 columns, so
                         ' narrower grids never index past the last column.
-                        If Trim(msfg.get_TextMatrix(currow, colnum)) <> "" Or VB.InStr(1, msfg.get_TextMatrix(currow, 35), "$%JSONIMPORT$%", CompareMethod.Text) > 0 Then
+                        If VB.InStr(1, msfg.get_TextMatrix(currow, 35), "$%JSONIMPORT$%", CompareMethod.Text) > 0 Then
                             Return False
                         End If
                     End If
