@@ -168,7 +168,7 @@ Partial Module ModFilter
                 If msfg1.TextMatrix(iCol, 14) = msfg1.TextMatrix(CurrRow, 14) Then
                     If iCol <> CurrRow Then
                         flgNewGranule = True
-                        For igranvals = 0 To UBound(arrGLBgranules)
+                        For igranvals = 0 To IIf(ubGLBgranules <> -2, ubGLBgranules, UBound(arrGLBgranules))
                             If UCase(Trim(msfg1.TextMatrix(iCol, arrGLBgranules(igranvals)))) <> UCase(Trim(msfg1.TextMatrix(CurrRow, arrGLBgranules(igranvals)))) Then
                                 flgNewGranule = False
                                 Exit For
@@ -177,7 +177,7 @@ Partial Module ModFilter
                         If Not flgNewGranule Then
                             If flgprev = True Then
                                 flgNewGranule = True
-                                For igranvals = 0 To UBound(arrGLBgranules)
+                                For igranvals = 0 To IIf(ubGLBgranules <> -2, ubGLBgranules, UBound(arrGLBgranules))
                                     If UCase(Trim(msfg1.TextMatrix(iCol, arrGLBgranules(igranvals)))) <> arroldgranvals(igranvals) Then
                                         flgNewGranule = False
                                         Exit For
@@ -374,9 +374,11 @@ ErrHandler:
         Next
 
         If GST_Software = 1 And ay_First_part < 2020 Then
-            msfg1.TextMatrix(1, 6) = ""
-            rowsel = 0
-            Call processformula(msfg1, rowsel, True)
+            If InStr(1, msfg1.TextMatrix(0, 13), "$%FULLVIEW$%", CompareMethod.Text) > 0 Then
+                msfg1.TextMatrix(1, 6) = ""
+                rowsel = 0
+                Call processformula(msfg1, rowsel, True)
+            End If
         Else
             msfg1.TextMatrix(0, 27) = Replace(msfg1.TextMatrix(0, 27), "$%FULLVIEW$%YES$%FULLVIEW$%", "")
             If flpFullViewIndex <> -1 Then
