@@ -182,7 +182,7 @@ errhandler:
 
             ' The sort key goes in a temporary column to the right of the used range, which is
             ' deleted after sorting.
-            SortRangeCol = .Worksheet.UsedRange.columns.count + 1
+            SortRangeCol = .Worksheet.UsedRange.column + .Worksheet.UsedRange.columns.count
 
             .Worksheet.Range(.Worksheet.Cells(SortRangeRow, SortRangeCol), .Worksheet.Cells(SortRangeRow + .rows.count - 1, SortRangeCol)).value = arr
 
