@@ -302,6 +302,8 @@ errHandler:
         Exit Function
 errHandler:
         DatabaseType = tempdbtype
+        SQLConversion = False
+        errinSettings = 1
         Dim errDesc As String
         errDesc = Err.Description & Space(10) & "SQLConversionfromAccess"
         msglog(errDesc, False, True)
