@@ -53,13 +53,18 @@ ErrHandler:
             ' The template is copied under the target name so the workbook built from it takes
             ' that name rather than the template's.
             fso.CopyFile(xlt_Path, xlFileName, True)
+            On Error Resume Next
             xlWB = xlapp.Workbooks.add(xlFileName)
+            Dim lngAddErr As Integer = Err.Number
+            Dim strAddErr As String = Err.Description
+            On Error GoTo ErrHandler
             ' The copy is no longer needed once Workbooks.Add has built a new workbook from it.
             If no_dsc_xlt Then
                 Call deleteFolderNew(fy_temp_path, "AddExcelWorkBook")
             Else
                 fso.DeleteFile(xlFileName, True)
             End If
+            If lngAddErr <> 0 Then Err.Raise(lngAddErr, , strAddErr)
         Else
             xlWB = xlapp.Workbooks.add(xlt_Path)
         End If
