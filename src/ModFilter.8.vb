@@ -309,6 +309,8 @@ Partial Module ModFilter
                                 ' Val stops at the first comma, so "1,234.50" would read as 1
                                 ' without this removal.
                                 CellText = Replace(CellText, ",", "")
+                                ' As when merging, amounts that are not positive count as 0.
+                                If Val(CellText) < 0 Then CellText = "0"
                             Else
                                 CellText = msfgtemp.get_TextMatrix(RowNo, CInt(ArgnumArr(TempI)))
                             End If
