@@ -189,6 +189,7 @@ Partial Module ModFilter
         End With
 
         lngRow = getrownum(strid, getcolnum("Id", MsfgLstCond, 0, "", False), MsfgLstCond, 1)
+        If lngRow <> -1 Then
         For intCnt = CInt(lngRow) To MsfgLstCond.Rows - 1
             ' Rows for one filter must sit together in the stored list. The loop starts at the
             ' first matching row and leaves at the first row with another Id. Val compares the Ids
@@ -235,6 +236,7 @@ Partial Module ModFilter
                 Exit For
             End If
         Next
+        End If
         ' Messages load only when both the stored message list and the target message grid are
         ' passed. Passing just one of them leaves the messages unloaded.
         If Not MsfgLstMsg Is Nothing And Not MsfgMsg Is Nothing Then
