@@ -252,7 +252,7 @@ Partial Module modFunction
                     msg = "695"
                     If MsgWelrezo(msg, "", "", "") = vbNo Then
                         KeyAscii = 0
-                        If InStr(1, LTrim(txtinput.Text), "  ") < 0 Then
+                        If InStr(1, LTrim(txtinput.Text), "  ") = 0 Then
                             txtinput.Text = txtinput.Text & "  "
                             txtinput.SelectionStart = Len(LTrim(txtinput.Text)) + 2
                         End If
@@ -588,7 +588,7 @@ L3:
                             txtinput.Width = VB6.TwipsToPixelsX(txtsettings(LTrim(txtinput.Text), frm.pictooltip, False, True))
                         Else
                             If txtsettings(LTrim(txtinput.Text), frm.pictooltip, False, True) >= VB6.PixelsToTwipsX(frm.Width - txtinput.Left) - 600 Then
-                                txtinput.Width = VB6.TwipsToPixelsX(frm.Width - VB6.PixelsToTwipsX(txtinput.Left) - 600)
+                                txtinput.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(frm.Width - txtinput.Left) - 600)
                             Else
                                 txtinput.Width = VB6.TwipsToPixelsX(txtsettings(LTrim(txtinput.Text), frm.pictooltip, False, True))
                             End If
