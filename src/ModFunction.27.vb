@@ -43,6 +43,7 @@ Partial Module modFunction
 		Dim tmpstring_special As String
 		Dim Yrch_foc_changed As Boolean
 		Dim Prevredraw As Boolean
+		Dim Redrawoff As Byte = 0
 
 		Dim Formloadingenabled As Boolean
 		Dim act_col As Integer
@@ -283,8 +284,10 @@ Partial Module modFunction
 						' whatever it was, not forced on.
 						Prevredraw = msfg1.Redraw
 						msfg1.Redraw = False
+						Redrawoff = 1
 						addemployer(msfg1, tabl, rsaddemployer, smallestcoutnourownum, countourscopy, tmprownum, False)
 						msfg1.Redraw = Prevredraw
+						Redrawoff = 0
 
 					Next
 					If rsaddemployer.State = 1 Then
@@ -532,6 +535,7 @@ Partial Module modFunction
 				If UCase(msfg1.FindForm.Name) = "FRMFBT" Then
 					Rejtfrmuseraction = msfg1.Redraw
 					msfg1.Redraw = False
+					Redrawoff = 2
 				End If
 				Processformula_calledproc = "subformname1"
 				Processformula(msfg1, filemodule.rowsel, False, False, False, False, False, False, "", 0)
@@ -557,6 +561,7 @@ Partial Module modFunction
 				If UCase(msfg1.FindForm.Name) = "FRMFBT" Then
 					msfg1.Redraw = Rejtfrmuseraction
 				End If
+				Redrawoff = 0
 			End If
 			'17Feb2010
 
@@ -629,10 +634,15 @@ Partial Module modFunction
 		End If
 
 		Exit Sub
-' On any error, placetxtflag is restored and rsaddemployer is closed before returning.
+' On any error, placetxtflag and a suspended redraw are restored and rsaddemployer is closed before returning.
 AbortSub:
 		SpecialErrorMsgLog(Err.Description, "subformname", "listtext=" & listtext & ",Fromyrch=" & Fromyrch & ",msfg1.FindForm.Name=" & msfg1.FindForm.Name & ",FrmUserAction=" & FrmUserAction, msfg1, True, False, False, False, -1)
 		filemodule.placetxtflag = Prevplacetxtflag
+		If Redrawoff = 1 Then
+			msfg1.Redraw = Prevredraw
+		ElseIf Redrawoff = 2 Then
+			msfg1.Redraw = Rejtfrmuseraction
+		End If
 		close_recordsetcommon(rsaddemployer, 0, 0, True)
 
 	End Sub
