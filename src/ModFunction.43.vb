@@ -371,7 +371,7 @@ ErrorHandler_Renamed:
                 End If
             End If
             If occend = 0 Then Exit For
-            occstart = occend + 1 : j = occstart : occstr = occstr + 1
+            occstart = occend + 1 : j = occstart - 1 : occstr = occstr + 1
         Next j
         ' From year 2019, if the loop ended before all columns were filled, formulas are counted
         ' as backslashes plus one after dropping a trailing "\". For example, "A\B\" with three
