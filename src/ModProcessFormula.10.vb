@@ -211,9 +211,9 @@ errgetArgColVal_eh:
         RS.Open("Select * from BSRCode where BsrCode = '" & Replace(Bsrcode, "'", "''") & "'", conothers, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
         If Not RS.EOF And Not RS.BOF Then
             If GetBranch = False Then
-                GetBankOrBranch = RS.Fields("BankName").Value
+                If Not IsDBNull(RS.Fields("BankName").Value) Then GetBankOrBranch = RS.Fields("BankName").Value
             Else
-                GetBankOrBranch = RS.Fields("BranchName").Value
+                If Not IsDBNull(RS.Fields("BranchName").Value) Then GetBankOrBranch = RS.Fields("BranchName").Value
             End If
         End If
         ' This applies to bank names only. When the table gives no name, the first grid row whose
