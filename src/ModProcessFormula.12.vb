@@ -251,6 +251,8 @@ Partial Module ModProcessFormula
                                 convert_IO_Click_event(msfg1, ioval, Val(Trim(ArgArr(1))), UCase(Trim(ArgArr(3))), True, cellstyle)
                             End If
                             GetOrPutStr = "TRUE"
+                        Else
+                            GetOrPutStr = "FALSE"
                         End If
                     End If
                 Else
@@ -330,6 +332,8 @@ Partial Module ModProcessFormula
                                 SwtchChkBox(msfg1, ioval, Val(Trim(ArgArr(1))), Val(chkval), False)
                             End If
                             GetOrPutStr = "TRUE"
+                        Else
+                            GetOrPutStr = "FALSE"
                         End If
                     End If
                 Else
