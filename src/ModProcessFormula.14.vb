@@ -363,6 +363,7 @@ Partial Module ModProcessFormula
         Exit Function
 
 ErrPart:
+        frow = sngMsfgCurrentRow
         msglog(Err.Description & Space(10) & "GetSwValueFrm26As", False, True)
     End Function
 
