@@ -61,7 +61,7 @@ Partial Module ModProcessFormula
 
             If InStr(1, formularest, "[") > 0 Then
                 p1 = 1
-                Do While InStr(p1, Trim(formularest), "[") > 0
+                Do While InStr(p1, formularest, "[") > 0
                     p1 = InStr(p1, formularest, "[")
                     Dim stoppert11 As String
                     Dim stoppert2 As String
@@ -189,7 +189,7 @@ Partial Module ModProcessFormula
             value = Replace(value, "--", "")
         Else
             p1 = 1
-            Do While InStr(p1, Trim(tst2), "[") > 0
+            Do While InStr(p1, tst2, "[") > 0
                 p1 = InStr(p1, tst2, "[")
                 Dim stoppert1 As String
                 Dim stoppert22 As String
