@@ -205,11 +205,11 @@ error_Renamed:
         start_bracket = InStr(1, code, "@") + 1
         str_str = Trim(Mid(code, start_bracket, InStr(start_bracket, code, ",") - start_bracket))
         If InStr(1, UCase(str_str), "UP") > 0 Then
-            up_down = Trim(Mid(str_str, 1, InStr(1, str_str, "UP") - 1))
-            count1 = CInt(Val(Trim(Mid(str_str, InStr(1, str_str, "P") + 1))))
+            up_down = Trim(Mid(str_str, 1, InStrRev(UCase(str_str), "UP") - 1))
+            count1 = CInt(Val(Trim(Mid(str_str, InStrRev(UCase(str_str), "UP") + 2))))
         ElseIf InStr(1, UCase(str_str), "DN") > 0 Then
-            up_down = Trim(Mid(str_str, 1, InStr(1, str_str, "DN") - 1))
-            count1 = CInt(Val(Trim(Mid(str_str, InStr(1, str_str, "N") + 1))))
+            up_down = Trim(Mid(str_str, 1, InStrRev(UCase(str_str), "DN") - 1))
+            count1 = CInt(Val(Trim(Mid(str_str, InStrRev(UCase(str_str), "DN") + 2))))
         End If
         ' After the first "," and before ")" come col_start and the comparison date. A further
         ' comma-separated item sets flag_addition.
