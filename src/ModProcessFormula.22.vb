@@ -36,7 +36,7 @@ Partial Module ModProcessFormula
                     code = Replace(code, "%%ID%%" & CStr(idno) & "%%ID%%", "")
                 End If
                 If InStr(1, UCase(code), "IN") > 0 Then
-                    tempstring = Trim(Mid(code, InStr(1, code, "IN") + 2))
+                    tempstring = Trim(Mid(code, InStr(1, UCase(code), "IN") + 2))
                     If Len(tempstring) > 1 Then
                         ' Drop ")" only when it is the last character.
                         If InStr(1, tempstring, ")") = Len(tempstring) Then tempstring = Mid(tempstring, 1, InStr(1, tempstring, ")") - 1)
@@ -304,6 +304,7 @@ L0:
                 Exit For
             End If
         Next
+        If rowno < 0 Then rowno = 0
         For rowno = rowno To msfg1.Rows - 1 'start msfg1(from searched currentrow
             temptxt2no = InStr(1, msfg1.TextMatrix(rowno, 17), "+") - 1
             temptxt3no = CShort(Mid(msfg1.TextMatrix(rowno, 8), txtno, 2))
