@@ -97,22 +97,26 @@ er_:
         On Error GoTo er_
         Dim col_no As Integer
         Dim direction As String, row_Renamed As Integer
+        Dim posIN, posUP, posDN As Integer
         IsValueexist_in_col = ""
         ' categ is ByRef, so the caller sees it without "@" and without the direction suffix.
         categ = Replace(categ, "@", "")
-        If InStr(1, UCase(categ), "IN") > 0 Then
-            col_no = CInt(Val(Trim(Mid(categ, InStr(1, categ, "N") + 1))))
-            categ = Trim(Mid(categ, 1, InStr(1, categ, "IN") - 1))
+        posIN = InStrRev(UCase(categ), "IN")
+        posUP = InStrRev(UCase(categ), "UP")
+        posDN = InStrRev(UCase(categ), "DN")
+        If posIN > 0 And posIN > posUP And posIN > posDN Then
+            col_no = CInt(Val(Trim(Mid(categ, posIN + 2))))
+            categ = Trim(Mid(categ, 1, posIN - 1))
             direction = "IN"
         Else
-            If InStr(1, UCase(categ), "UP") > 0 Then
-                col_no = CInt(Val(Trim(Mid(categ, InStr(1, categ, "P") + 1))))
-                categ = Trim(Mid(categ, 1, InStr(1, categ, "UP") - 1))
+            If posUP > 0 And posUP > posDN Then
+                col_no = CInt(Val(Trim(Mid(categ, posUP + 2))))
+                categ = Trim(Mid(categ, 1, posUP - 1))
                 direction = "UP"
             Else
-                If InStr(1, UCase(categ), "DN") > 0 Then
-                    col_no = CInt(Val(Trim(Mid(categ, InStr(1, categ, "N") + 1))))
-                    categ = Trim(Mid(categ, 1, InStr(1, categ, "DN") - 1))
+                If posDN > 0 Then
+                    col_no = CInt(Val(Trim(Mid(categ, posDN + 2))))
+                    categ = Trim(Mid(categ, 1, posDN - 1))
                     direction = "DOWN"
                 End If
             End If
@@ -179,7 +183,7 @@ er_:
         ' Without a date column, the result is simply the next row's key, or tcode when the
         ' category changes.
         If dattrp = -1 Then
-            If Trim(msfg1.get_TextMatrix(frow + 1, 14)) <> Trim(msfg1.get_TextMatrix(frow, 14)) Then
+            If frow + 1 >= msfg1.Rows OrElse Trim(msfg1.get_TextMatrix(frow + 1, 14)) <> Trim(msfg1.get_TextMatrix(frow, 14)) Then
                 Return tcode
             End If
             Return Trim(msfg1.get_TextMatrix(frow + 1, 8))
@@ -279,7 +283,7 @@ er_:
                     End If
                 End If
                 ' Stops at the last row of the category block.
-                If (Trim(msfg1.get_TextMatrix(start_row + 1, 14)) <> Trim(msfg1.get_TextMatrix(start_row, 14))) Then
+                If start_row + 1 >= msfg1.Rows OrElse (Trim(msfg1.get_TextMatrix(start_row + 1, 14)) <> Trim(msfg1.get_TextMatrix(start_row, 14))) Then
                     Exit For
                 End If
             Next 'start_row
@@ -305,7 +309,7 @@ er_:
                     debugging = top_row
                 End If
 
-                If (Trim(msfg1.get_TextMatrix(r1 + 1, 14)) <> Trim(msfg1.get_TextMatrix(r1, 14))) Then Exit For
+                If r1 + 1 >= msfg1.Rows OrElse (Trim(msfg1.get_TextMatrix(r1 + 1, 14)) <> Trim(msfg1.get_TextMatrix(r1, 14))) Then Exit For
                 datar = msfg1.get_TextMatrix(r1 + 1, dattrp)
                 If Trim(datar) <> "" Then
                     If Trim(msfg1.get_TextMatrix(r1 + 1, colno)) <> "" Then
