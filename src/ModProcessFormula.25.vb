@@ -56,7 +56,7 @@ ErrHand:
             code = Replace(code, "ß", "", 1, -1, CompareMethod.Binary)
             separator_colpresent = True
         ElseIf (InStr(1, code, "`CS`", CompareMethod.Text) > 0) Then
-            code = Replace(code, "`CS`", "", 1, -1, CompareMethod.Binary)
+            code = Replace(code, "`CS`", "", 1, -1, CompareMethod.Text)
             run_field_cal = True
         End If
         Dim categ_str, prov_str As String
@@ -244,11 +244,11 @@ ErrHand:
         If InStr(1, UCase(source_col_str), "UP", CompareMethod.Binary) > 0 Then 'up10p13
             ' The source field has the form "@10UP13", which gives prov_str "10" and c1 = 13. The
             ' DN form reads the column after the first "N" instead.
-            prov_str = Trim(Mid(source_col_str, 2, InStr(1, source_col_str, "UP", CompareMethod.Binary) - 2))
-            c1 = Val(Trim(Mid(source_col_str, InStr(1, source_col_str, "P", CompareMethod.Binary) + 1)))
+            prov_str = Trim(Mid(source_col_str, 2, InStr(1, source_col_str, "UP", CompareMethod.Text) - 2))
+            c1 = Val(Trim(Mid(source_col_str, InStr(1, source_col_str, "P", CompareMethod.Text) + 1)))
         ElseIf InStr(1, UCase(source_col_str), "DN", CompareMethod.Binary) > 0 Then 'dn10n13
-            prov_str = Trim(Mid(source_col_str, 2, InStr(1, source_col_str, "DN", CompareMethod.Binary) - 2))
-            c1 = Val(Trim(Mid(source_col_str, InStr(1, source_col_str, "N", CompareMethod.Binary) + 1)))
+            prov_str = Trim(Mid(source_col_str, 2, InStr(1, source_col_str, "DN", CompareMethod.Text) - 2))
+            c1 = Val(Trim(Mid(source_col_str, InStr(1, source_col_str, "N", CompareMethod.Text) + 1)))
         End If
 
         ' The first digit of prov_str selects the block of rows to scan, so "10" starts at
