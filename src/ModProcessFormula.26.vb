@@ -175,21 +175,21 @@ Partial Module ModProcessFormula
                 End If
         End Select
         ' The keyword is found case-sensitively, which works because code was uppercased; IN is
-        ' tested before UP and DN. Example: "XABC IN 4" gives pos "ABC" (the first character is
-        ' skipped) and cp "4". cp is taken after the first N or P anywhere in the text, not after
-        ' the keyword itself.
+        ' matched at its last occurrence, and of IN, UP and DN the one found last is used.
+        ' Example: "XABC IN 4" gives pos "ABC" (the first character is skipped) and cp "4". cp is
+        ' taken after the keyword itself.
         updatestr = Mid(code, InStr(code, ",") + 1)
         updatestr = Mid(updatestr, 1, Len(updatestr) - 1)
-        If InStr(1, updatestr, "IN") > 0 Then
-            pos = Trim(Mid(updatestr, 2, InStr(1, updatestr, "IN") - 2))
-            direction = "IN" : cp = Trim(Mid(updatestr, InStr(1, updatestr, "N") + 1))
+        If InStrRev(updatestr, "IN") > InStrRev(updatestr, "UP") And InStrRev(updatestr, "IN") > InStrRev(updatestr, "DN") Then
+            pos = Trim(Mid(updatestr, 2, InStrRev(updatestr, "IN") - 2))
+            direction = "IN" : cp = Trim(Mid(updatestr, InStrRev(updatestr, "IN") + 2))
         Else
-            If InStr(1, updatestr, "UP") > 0 Then
-                pos = Trim(Mid(updatestr, 2, InStr(1, updatestr, "UP") - 2))
-                direction = "UP" : cp = Trim(Mid(updatestr, InStr(1, updatestr, "P") + 1))
-            ElseIf InStr(1, updatestr, "DN") > 0 Then
-                pos = Trim(Mid(updatestr, 2, InStr(1, updatestr, "DN") - 2))
-                direction = "DOWN" : cp = Trim(Mid(updatestr, InStr(1, updatestr, "N") + 1))
+            If InStrRev(updatestr, "UP") > InStrRev(updatestr, "DN") Then
+                pos = Trim(Mid(updatestr, 2, InStrRev(updatestr, "UP") - 2))
+                direction = "UP" : cp = Trim(Mid(updatestr, InStrRev(updatestr, "UP") + 2))
+            ElseIf InStrRev(updatestr, "DN") > 0 Then
+                pos = Trim(Mid(updatestr, 2, InStrRev(updatestr, "DN") - 2))
+                direction = "DOWN" : cp = Trim(Mid(updatestr, InStrRev(updatestr, "DN") + 2))
             End If
         End If
         ' Only the first row whose column 8 matches is used. Below it, the row whose column 0
