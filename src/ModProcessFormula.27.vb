@@ -55,7 +55,7 @@ Partial Module ModProcessFormula
 							' again. The bare primary already listed becomes primary, Separator,
 							' first secondary; the new pair goes to ofstr. Rows A/x, A/y, B/z with
 							' "-" give "A-xßBßA-yß".
-							strReturn = Replace("ß" & strReturn, "ß" & ipstr & "ß", "ß" & ipstr & Separator & target_seccat & "ß")
+							strReturn = Replace("ß" & strReturn, "ß" & ipstr & "ß", "ß" & ipstr & Separator & target_seccat & "ß", 1, -1, vbTextCompare)
 							If Len(strReturn) > 0 Then strReturn = Mid(strReturn, 2)
 						Else
 							dictseccat.Add(UCase(ipstr), Trim(msfg1.get_TextMatrix(rw, CInt(SecondaryCol))))
@@ -148,7 +148,7 @@ LocalErr:
 						clitem = Trim(Mid(clitem, 1, InStr(1, clitem, ":") - 1))
 						If clitem = "" Then clitem = ":"
 					Else
-						If InStr(1, ipstr2, Space(2)) > 0 Then
+						If InStr(1, clitem, Space(2)) > 0 Then
 							clitem = Trim(Mid(clitem, 1, InStr(1, clitem, Space(2)) - 1))
 						End If
 					End If
