@@ -67,7 +67,7 @@ Partial Module ModProcessFormula
                 strIndexResult = ""
 
                 tmpLR_FF = Mid(strLikedLabel1, 1, InStr(1, strLikedLabel1, "^") - 1)
-                strValue2 = Mid(strLikedLabel2, 1, InStr(1, strLikedLabel2, "^") - 1)
+                If InStr(1, strLikedLabel2, "^") > 0 Then strValue2 = Mid(strLikedLabel2, 1, InStr(1, strLikedLabel2, "^") - 1) Else strValue2 = ""
                 If InStr(1, tmpLR_FF, "[") > 0 Then tmpLR_FF = Replace(Replace(tmpLR_FF, "[", "("), "]", ")") 'Yearly=[600,0]|Quatrly=[0,60]|
                 If strValue2 <> "" Then If Mid(strValue2, Len(strValue2)) <> "|" Then strValue2 = strValue2 & "|"
 
