@@ -48,7 +48,7 @@ Partial Module ModProcessFormula
                     ChildCode = Replace(ChildCode, "%%ID%%" & IDPos & "%%ID%%", "", 1, -1, CompareMethod.Binary)
                 End If
                 If InStr(1, UCase(ChildCode), "IN", CompareMethod.Binary) > 0 Then
-                    ChildCode = Mid(ChildCode, InStr(1, ChildCode, "IN", CompareMethod.Binary) + 2)
+                    ChildCode = Mid(ChildCode, InStr(1, UCase(ChildCode), "IN", CompareMethod.Binary) + 2)
                     IndexStr = Trim(ChildCode)
                     If Len(IndexStr) > 1 Then
                         If InStr(1, IndexStr, ")", CompareMethod.Binary) = Len(IndexStr) Then
