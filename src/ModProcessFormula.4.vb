@@ -69,14 +69,14 @@ Partial Module ModProcessFormula
                     'Do Nothing
                 Else
                     ' Column 3 holds the row's default text, and anything from "#" on is ignored.
-                    ' A default containing "S" is read as a space count, so "S5" gives five
+                    ' A default of "S" followed by a number is read as a space count, so "S5" gives five
                     ' spaces.
                     s = Trim(MDIItax.MSFGforms.TextMatrix(rw, 3))
                     If InStr(s, "#") > 0 Then
                         s = Mid(s, 1, InStr(s, "#") - 1)
                     End If
 
-                    If InStr(1, s, "S") > 0 Then    'Generate the required # of spaces
+                    If Left(s, 1) = "S" AndAlso IsNumeric(Mid(s, 2)) Then    'Generate the required # of spaces
                         j = CShort(Mid(s, 2))
                         valu = Space(j)
                     Else
@@ -261,6 +261,10 @@ ErrHandler:
                 word = tpstr + "h"
             ElseIf UCase(Mid(tpstr, Len(tpstr) - 1)) = "VE" Then
                 word = Mid(tpstr, 1, Len(tpstr) - 2) + "fth"
+            ElseIf UCase(Right(tpstr, 4)) = "NINE" Then
+                word = Mid(tpstr, 1, Len(tpstr) - 1) + "th"
+            ElseIf UCase(Right(tpstr, 1)) = "Y" Then
+                word = Mid(tpstr, 1, Len(tpstr) - 1) + "ieth"
             Else
                 word = tpstr + "th"
             End If
@@ -577,7 +581,7 @@ ErrHandler:
                 midname = ""
                 lnname = Mid(mdlname, 2)
             Else
-                midname = Mid(mdlname, 2, pos1 - 1)
+                midname = Mid(mdlname, 2, pos1 - 2)
                 lnname = Mid(mdlname, pos1 + 1)
             End If
         End If
