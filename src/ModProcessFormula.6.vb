@@ -229,7 +229,7 @@ Partial Module ModProcessFormula
 
         ElseIf InStr(1, UCase(strwr), "DN", CompareMethod.Binary) > 0 Then
             sfieldtype = Trim(Mid(strwr, 2, InStr(1, strwr, "DN", CompareMethod.Binary) - 2))
-            sumdwntr = Val(Trim(Mid(strwr, InStr(1, strwr, "N", CompareMethod.Binary) + 1)))
+            sumdwntr = Val(Trim(Mid(strwr, InStr(1, strwr, "DN", CompareMethod.Binary) + 2)))
             upflag = False
         End If
         'in fun amt subtract
