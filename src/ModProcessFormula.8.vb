@@ -52,26 +52,26 @@ Partial Module ModProcessFormula
         End If
         ' The first of IN, UP, DN found, checked in that order, sets the direction.
         If InStr(1, UCase(code), "IN") > 0 Then
-            findex = Trim(Mid(code, 2, InStr(1, code, "IN") - 2))
+            findex = Trim(Mid(code, 2, InStr(1, UCase(code), "IN") - 2))
             GrdIndexValue = "IN"
             If errflag = 1 Then
-                col_side = Trim(Mid(code, InStr(1, code, "IN") + 2))
+                col_side = Trim(Mid(code, InStr(1, UCase(code), "IN") + 2))
             Else
                 target_col = VB.Val(Trim(Mid(code, InStr(1, code, "N") + 1)))
             End If
         ElseIf InStr(1, UCase(code), "UP") > 0 Then
-            findex = Trim(Mid(code, 2, InStr(1, code, "UP") - 2))
+            findex = Trim(Mid(code, 2, InStr(1, UCase(code), "UP") - 2))
             GrdIndexValue = "UP"
             If errflag = 1 Then
-                col_side = Trim(Mid(code, InStr(1, code, "UP") + 2))
+                col_side = Trim(Mid(code, InStr(1, UCase(code), "UP") + 2))
             Else
                 target_col = VB.Val(Trim(Mid(code, InStr(1, code, "P") + 1)))
             End If
         ElseIf InStr(1, UCase(code), "DN") > 0 Then
-            findex = Trim(Mid(code, 2, InStr(1, code, "DN") - 2))
+            findex = Trim(Mid(code, 2, InStr(1, UCase(code), "DN") - 2))
             GrdIndexValue = "DOWN"
             If errflag = 1 Then
-                col_side = Trim(Mid(code, InStr(1, code, "DN") + 2))
+                col_side = Trim(Mid(code, InStr(1, UCase(code), "DN") + 2))
             Else
                 target_col = VB.Val(Trim(Mid(code, InStr(1, code, "N") + 1)))
             End If
@@ -321,9 +321,9 @@ err_Renamed:
 
         categ = Replace(categ, "@", "")
         If InStr(1, UCase(categ), "UP") > 0 Then
-            categ = Trim(Mid(categ, 1, InStr(1, categ, "UP") - 1))
+            categ = Trim(Mid(categ, 1, InStrRev(UCase(categ), "UP") - 1))
         ElseIf InStr(1, UCase(categ), "DN") > 0 Then
-            categ = Trim(Mid(categ, 1, InStr(1, categ, "DN") - 1))
+            categ = Trim(Mid(categ, 1, InStrRev(UCase(categ), "DN") - 1))
         End If
 
         Rtn_val = "0"
