@@ -228,7 +228,7 @@ megaformula:
                             Else
                                 strresult = ""
                                 x = InStr(x + 1, formula, "@")
-                                spc = InStrRev(formula, "(", x) + 1
+                                If x > 0 Then spc = InStrRev(formula, "(", x) + 1
                                 If x - spc > 0 Then
                                     strresult = Mid(formula, spc, x - spc)
                                 End If
