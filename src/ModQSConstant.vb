@@ -542,7 +542,7 @@ Public Const GC_OthersEfilingTblPrimary_Key = "[IF([MID([GETVALF(@0.01.00.00.00.
                                              "[IF([GETVALF(!@0.01.00.00.00.00IN14)]=Individual)?" &
                                                  "[IF([MIDSTR([MIDSTR([FORM1GETVALF(@6.55.05.00.00.00IN20)],,±C±,,±C±,,0)],,^2|,,^,,0)]=1)?" &
                                                  "$Z:$Y]:$Z]]" &
-                                        ":[IF(@0.01.00.00.00.00IN14=Individual)?" &
+                                        ":[IF([GETVALF(!@0.01.00.00.00.00IN14)]=Individual)?" &
                                           "[IF([MIDSTR([MIDSTR([FORM1GETVALF(@1.00.17.12.00.00IN20)],,±C±,,±C±,,0)],,^4|,,^,,0)]=1)?" &
                                               "$X:" &
                                               "[IF([INSTR(1,[FORM1GETVALF(@1.00.05.02.00.00IN12)],2)]>0)?" &
