@@ -84,7 +84,7 @@ Partial Module ModXML
         FormName = ""
         schema_error = ""
 
-        Last_EreturnData = "frmforms_form_name:" & frmforms_form_name & ",Specialxmlflag:" & CStr(Specialxmlflag) & ",FrmXML.Tag:" & frmmain.FrmXML.Tag & Format(Now, "dd-mmm-yyyy hh:mm:ss tt")
+        Last_EreturnData = "frmforms_form_name:" & frmforms_form_name & ",Specialxmlflag:" & CStr(Specialxmlflag) & ",FrmXML.Tag:" & frmmain.FrmXML.Tag & Format(Now, "dd-MMM-yyyy hh:mm:ss tt")
         If json = 1 Then
             json_name = ".json"
         Else
