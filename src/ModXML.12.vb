@@ -203,7 +203,7 @@ Partial Module ModXML
                             s = s & "Dot (.) not permitted!,"
                         Else
                             If gst_software = 1 Or (gst_software = 0 And json = 1) Then
-                                If IsNumeric(value) AndAlso value <> Val(value) Then
+                                If IsNumeric(value) AndAlso Len(value) > 1 AndAlso Left(value, 1) = "0" Then
                                     s = s & "First digit cannot be zero,"
                                 End If
                             End If
@@ -296,6 +296,8 @@ Partial Module ModXML
                     If Right(sexpectedlist, 1) <> "," Then
                         If InStrRev(sexpectedlist, ",") > 0 Then
                             sexpectedlist = Mid(sexpectedlist, 1, InStrRev(sexpectedlist, ","))
+                        Else
+                            sexpectedlist = sexpectedlist & ","
                         End If
                     End If
                     ' A leading comma is added so every entry is wrapped as ",entry,". A blank
@@ -333,9 +335,9 @@ Partial Module ModXML
 
 
                 If Not berror Then
-                    ' sflag ends in a comma at this point. Dropping it and adding ")" turns
+                    ' When sflag ends in a comma, dropping it and adding ")" turns
                     ' "(A,B," into "(A,B)", which is shown as "(A, B)".
-                    sflag = Mid(sflag, 1, Len(sflag) - 1) & ")"
+                    sflag = IIf(Right(sflag, 1) = ",", Mid(sflag, 1, Len(sflag) - 1), sflag) & ")"
                     s = s & "Value should be any one of the following viz. " & Replace(sflag, ",", ", ") & ", "
                 Else
                     ' For flags 3 and 4, a blank value that the list explicitly allows clears both
@@ -1397,14 +1399,14 @@ Partial Module ModXML
         If Trim(s_max_value) <> "-" And Trim(s_max_value) <> "" Then
             If value <> "" Then
                 ' Non-date limits are compared with Val, which reads only the leading number. Date
-                ' limits go through CDate on both sides, and text CDate cannot read raises an
-                ' error that ends at err_.
+                ' limits go through CDate on both sides, only when is_date_fromDLL accepts both
+                ' the value and the limit.
                 If UCase(Trim(stemp)) <> "DATE" Then
                     If Val(value) > Val(s_max_value) Then
                         s = s & "value cannot exceed " & Val(s_max_value) & ","
                     End If
                 Else
-                    If CDate(value) > CDate(s_max_value) Then
+                    If CommonObj.is_date_fromDLL(value) AndAlso CommonObj.is_date_fromDLL(s_max_value) AndAlso CDate(value) > CDate(s_max_value) Then
                         s = s & "Date cannot exceed " & s_max_value & ","
                     End If
 
