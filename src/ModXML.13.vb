@@ -789,8 +789,8 @@ Partial Module ModXML
                             flexRegHead_flag = True
                         End If
 
-                        ConData = Replace(Replace(Replace(ConData, "&", "&amp;"), ">", "&gt;"), "<", "&lt;")
                         If json = 1 Then strProgNewjson = Replace(Replace(ConData, "\", "\\"), """", "\""")
+                        ConData = Replace(Replace(Replace(ConData, "&", "&amp;"), ">", "&gt;"), "<", "&lt;")
                         If Lable <> "" Then
                             Newfstg = Replace(strline, Lable, ConData)
                             If json = 1 Then strprojson = Replace(strprogxml, Lable, strProgNewjson)
