@@ -465,9 +465,9 @@ Errorhandler:
         btnSpace = VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(1).FindForm.Width) / 15
         frmmain.lblErrWarningButton(0).Visible = True
         If frmmain.lblErrWarningButton(1).Visible = False Then
-            frmmain.lblErrWarningButton(0).Left = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).FindForm.Width) - (VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).Width) + VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(1).Width) + btnSpace)) / 2))
+            frmmain.lblErrWarningButton(0).Left = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).FindForm.Width) - VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).Width)) / 2))
         Else
-            frmmain.lblErrWarningButton(0).Left = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).FindForm.Width) - (VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).Width) + btnSpace)) / 2))
+            frmmain.lblErrWarningButton(0).Left = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).FindForm.Width) - (VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).Width) + VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(1).Width) + btnSpace)) / 2))
             ' Button 1 is placed 300 twips to the right of button 0's right edge.
             frmmain.lblErrWarningButton(1).Left = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).Left)) + VB6.PixelsToTwipsX(frmmain.lblErrWarningButton(0).Width) + 300))
         End If
