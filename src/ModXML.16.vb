@@ -167,9 +167,9 @@ ErrHandler:
             End If
             If InStr(1, tmpFOrmula, "!!") > 0 Then
                 sp_function = Trim(frmmain.msfg1.TextMatrix(pos_index, 19))
-                ' These are the two characters after the second "\\" marker in column 19. Only a
+                ' These are the two characters after the second "\" in column 19. Only a
                 ' positive number triggers the next-source substitution.
-                BackSubFunc = Mid$(sp_function, InStr(InStr(1, sp_function, "\\") + 1, sp_function, "\\") + 1, 2)
+                BackSubFunc = Mid$(sp_function, InStr(InStr(1, sp_function, "\") + 1, sp_function, "\") + 1, 2)
 
                 ' This builds the "!!<row>" suffix, for example "!!45" for main grid row 45, which
                 ' is the form LocateRepeatSourceErrLink reads back as the source row.
