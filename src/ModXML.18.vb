@@ -46,7 +46,7 @@ Partial Module ModXML
                     For I = lst_Row + 1 To lst_Row_max
                         If CheckingString = UCase(Trim(msfgxml.TextMatrix(I, 2))) Then
                             Max_repetition_count = Max_repetition_count + 1
-                            Str_max_checked_rownumber_lastrow = Str_max_checked_rownumber_lastrow & "|" & lst_Row
+                            Str_max_checked_rownumber_lastrow = Str_max_checked_rownumber_lastrow & "|" & I
                         Else
                             Exit For
                         End If
@@ -114,7 +114,7 @@ Partial Module ModXML
                         If Not (Trim(msfgxml.TextMatrix(lst_Row, 2)) = "" Or Trim(msfgxml.TextMatrix(lst_Row, 2)) = "-") Then
                             ' Deletes from the bottom up, so removing a row never shifts the
                             ' indices still to be visited. Stops once the excess count is used up.
-                            For Max_rep = I To 0 Step -1
+                            For Max_rep = I - 1 To 0 Step -1
                                 If Tot_remove_row_count = 0 Then Exit For
                                 msfgxml.RemoveItem(Max_rep)
                                 lst_Row_max = lst_Row_max - 1
