@@ -64,7 +64,7 @@ Partial Module ModXML
 
         ' Quotes are escaped because the file text is placed inside a double-quoted string in the
         ' template. Line breaks were stripped above for the same reason.
-        contents = Replace(contents, "~1~", Replace(Digest_file_copyPath, """", "\"""))
+        contents = Replace(contents, "~1~", Replace(Replace(Digest_file_copyPath, "\", "\\"), """", "\"""))
         contents = Replace(contents, "~2~", Secret_Key)
         contents = Replace(contents, "~3~", iterations)
 
@@ -234,7 +234,6 @@ ErrHand:
         Catch ex As Exception
             err_str = err_str & Space(10) & "$%$ Proc: decrypt_ais_json    Error :" & Err.Description & " $%$"
             modFunction.msglog(Err.Description & Space(10) & "decrypt_ais_json")
-        Finally
             modTB.SpecialErrorMsgLog("decrypt_ais_json_NEW - Procedure failed to decrypt AIS json", "decrypt_ais_json", "Error = " & err_str & Space(10) & " Json file path = " & Json_File_Path & _
                                                                                                  "  pwd = *****" & "  DestFilename = " & DestFilename & _
                                                                                                  "  isoffline = " & isoffline & "  cur_task = " & cur_task)
@@ -306,9 +305,15 @@ ErrHand:
                 Loop
                 Exit Function
             Else
-                ' Once the signer has exited, pauses 1 s and gives up early if it left DSCerr.log.
-                ' Either way the result stays False.
+                ' Once the signer has exited, pauses 1 s, looks for the signature file again, and
+                ' gives up early if it left DSCerr.log.
                 If IsTaskRunning("XML Digital Signer") = False Then Sleep(1000)
+                tempFile = Dir(FileFolder & "\" & panstr & "_*.signature")
+                If Trim(tempFile) <> "" Then
+                    IS_DS_FileCreated = True
+                    SignFilepath = FileFolder & "\" & Trim(tempFile)
+                    Exit Function
+                End If
                 If (IsTaskRunning("XML Digital Signer") = False) AndAlso filesys1.FileExists(CurUserAPPpath & "\DSCerr.log") Then Exit Function
             End If
         End While
