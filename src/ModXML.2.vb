@@ -19,7 +19,7 @@ Partial Module ModXML
         Dim i As Integer, line2 As String, line3 As String, selValue As String, selKey As String
         Dim getFormulaField As String
         Dim position As String
-        Dim frm_row As Integer
+        Dim frm_row As Integer = filemodule.frow
         Dim search_ign_err As Integer = -1
         Dim Aggr_row_chk As Boolean
         Dim form_row As Byte
@@ -86,8 +86,8 @@ Partial Module ModXML
                 End If
 
                 If InStr(1, msfgError_warning.get_TextMatrix(i, 32), "[") > 0 Then
-                    ' frow is zeroed while column 32 formulas are evaluated and restored only at
-                    ' the normal exit.
+                    ' frow is zeroed while column 32 formulas are evaluated and restored at
+                    ' exit.
                     filemodule.frow = 0
                     If InStr(1, msfgError_warning.get_TextMatrix(i, 32), "!!") = 0 Then
                         ' The evaluated result overwrites the formula in place, so later calls see
@@ -153,6 +153,7 @@ Partial Module ModXML
         msfgxmlerr.FixedRows = 1
         Exit Sub
 ErrHandler:
+        filemodule.frow = frm_row
         msglog(Err.Description & Space(10) & "fill_xml_error_grid", False, True)
     End Sub
 
