@@ -97,7 +97,7 @@ Partial Module ModXML
                 End If
             Else
                 '<XMLCommentFld>BLOCKMSGBLOCKTYPE:ALLOW_XML_SAVE,BLOCKMSG:As per Section 139(5) of Income Tax Act return of income can be revised by the taxpayer by 31st December of the Assessment Year or business reorganisation by 31 st March of the Assessment year,whichever is earlier.WebDate:07-Jan-2015,WebTime:11.23.22 AM</XMLCommentFld>
-                If UCase(Trim(sBlockType)) = "ALLOW_XML _SAVE" Then
+                If UCase(Trim(sBlockType)) = "ALLOW_XML_SAVE" Then
                     'Earlier return : As per Section 139(5) of Income Tax Act return of income can be revised by the taxpayer by 31st December of the Assessment Year or business reorganisation by 31 st March of the Assessment year,whichever is earlier.
                     'Now    : For Filing belated/updated returns,use the Forms 139(4) / 139(8A). (i.e. for movement from accepted return header to return preparation pending)
                     MsgWelrezo("1864", "Msg", sBlockMsg, "")
