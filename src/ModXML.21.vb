@@ -242,7 +242,7 @@ Errorhandle:
             ' for the same key can still be used.
             For curpos = 0 To txt_webreceived_file.Rows - 1
                 If UCase(Trim(txt_webreceived_file.TextMatrix(curpos, 0))) = UCase(Trim(FormName)) And Trim(txt_webreceived_file.TextMatrix(curpos, 1)) = Trim(ay) Then
-                    If DateDiff(DateInterval.Hour, CDate(txt_webreceived_file.TextMatrix(curpos, 3)), CDate(Format(Now, "dd-MMM-yyyy hh:mm:ss tt"))) <= 24 Then
+                    If DateDiff(DateInterval.Hour, CDate(Replace(txt_webreceived_file.TextMatrix(curpos, 3), ".", ":")), CDate(Format(Now, "dd-MMM-yyyy hh:mm:ss tt"))) <= 24 Then
                         webreceived_value_local = Trim(txt_webreceived_file.TextMatrix(curpos, 2))
                         schemablockmsgfromtxt = True
                         Exit Function
