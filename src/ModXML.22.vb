@@ -88,7 +88,7 @@ Partial Module ModXML
             Dim CheckHeadCode As String = "", CheckHeadname As String = ""
             ' Marking, prompting and opening run only when row 0, column 0 reads "MAIN", case
             ' ignored. Otherwise the grid is left as parsed.
-            If UCase(.MsfgLinkedwindow.TextMatrix(0, 0)) = "MAIN" Then
+            If .MsfgLinkedwindow.Rows > 0 AndAlso UCase(.MsfgLinkedwindow.TextMatrix(0, 0)) = "MAIN" Then
                 ' This loop walks from the last row up, as do the removal loops below, so deleting
                 ' row k does not shift rows not yet visited.
                 For k = .MsfgLinkedwindow.Rows - 1 To 0 Step -1
@@ -545,6 +545,9 @@ Partial Module ModXML
                         If frmmain.fraprogress.Visible Then pBarIncrement(frmmain.ProgressBar2, 10)
                     End If
                 End If
+            ElseIf .MsfgLinkedwindow.Rows = 0 Then
+                ' An empty payload leaves the linked window closed, as the error path did.
+                clearLinkedwindowDetails()
             End If
         End With
         Erase arr2
