@@ -127,6 +127,7 @@ ErrHandler:
             encrypted_json = Replace(encrypted_json, vbCr, "")
             encrypted_json = Replace(encrypted_json, vbLf, "")
             FileClose(fileno)
+            fileno = 0
 
             decrypted_data = Decrypt_AIS(encrypted_json, password, haserr, errmsg)
 
@@ -137,6 +138,7 @@ ErrHandler:
                 FileOpen(fileno, DestFilename, OpenMode.Output, OpenAccess.Write, OpenShare.Shared, -1)
                 PrintLine(fileno, decrypted_data)
                 FileClose(fileno)
+                fileno = 0
 
                 Call Ais_proc(DestFilename, UCase(Trim$(cur_task)), False, cur_file_num_singl0_mult1or2, isdataimportedOnce, prev_json_fy)
 
@@ -149,6 +151,7 @@ ErrHandler:
 
         Catch ex As Exception
             errmsg = errmsg & Space(10) & "$%$ Proc: decrypt_ais_json_NEW    Error :" & Err.Description & " $%$"
+            If fileno <> 0 Then FileClose(fileno)
             proc_stack = proc_stack & ">gd"
             ' The exception path passes an empty prev_json_fy, unlike the path above.
             decrypt_ais_json(Json_File_Path, password, DestFilename, isoffline, cur_task, errmsg, cur_file_num_singl0_mult1or2, isdataimportedOnce, "")
