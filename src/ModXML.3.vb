@@ -113,8 +113,8 @@ Partial Module ModXML
                             Exit Do
                         End If
                     Else
-                        ' In JSON all name parts must be on the same line as the first name. The
-                        ' loop ends only when the surname is found on that line.
+                        ' In JSON the middle name must be on the same line as the first name. The
+                        ' loop ends when a surname is found.
                         If InStr(1, VB.UCase(c_Line), Chr(34) & "FIRSTNAME" & Chr(34) & ":" & Chr(34), CompareMethod.Binary) > 0 Then
                             c_out = Mid(c_Line, InStr(1, c_Line, Chr(34) & "FIRSTNAME" & Chr(34) & ":" & Chr(34), CompareMethod.Text) + Len(Chr(34) & "FIRSTNAME" & Chr(34) & ":" & Chr(34)))
                             c_out = Mid(c_out, 1, InStr(1, c_out, Chr(34), CompareMethod.Binary) - 1)
@@ -124,12 +124,12 @@ Partial Module ModXML
                                 c_out = Mid(c_out, 1, InStr(1, c_out, Chr(34), CompareMethod.Binary) - 1)
                                 Get_Info_From_XML = Get_Info_From_XML & " " & c_out
                             End If
-                            If InStr(1, VB.UCase(c_Line), Chr(34) & "SURNAMEORORGNAME" & Chr(34) & ":" & Chr(34), CompareMethod.Binary) > 0 Then
-                                c_out = Mid(c_Line, InStr(1, c_Line, Chr(34) & "SURNAMEORORGNAME" & Chr(34) & ":" & Chr(34), CompareMethod.Text) + Len(Chr(34) & "SURNAMEORORGNAME" & Chr(34) & ":" & Chr(34)))
-                                c_out = Mid(c_out, 1, InStr(1, c_out, Chr(34), CompareMethod.Binary) - 1)
-                                Get_Info_From_XML = Get_Info_From_XML & " " & c_out
-                                Exit Do
-                            End If
+                        End If
+                        If InStr(1, VB.UCase(c_Line), Chr(34) & "SURNAMEORORGNAME" & Chr(34) & ":" & Chr(34), CompareMethod.Binary) > 0 Then
+                            c_out = Mid(c_Line, InStr(1, c_Line, Chr(34) & "SURNAMEORORGNAME" & Chr(34) & ":" & Chr(34), CompareMethod.Text) + Len(Chr(34) & "SURNAMEORORGNAME" & Chr(34) & ":" & Chr(34)))
+                            c_out = Mid(c_out, 1, InStr(1, c_out, Chr(34), CompareMethod.Binary) - 1)
+                            Get_Info_From_XML = Get_Info_From_XML & " " & c_out
+                            Exit Do
                         End If
                     End If
                 Loop
@@ -181,7 +181,7 @@ Partial Module ModXML
         c_FSO = Nothing
         ' LTrim drops the leading space left when the middle name or surname came without a first
         ' name before it.
-        Get_Info_From_XML = LTrim(VB.Replace(VB.Replace(VB.Replace(Get_Info_From_XML, "&amp;", "&", , , CompareMethod.Binary), "&gt;", ">", , , CompareMethod.Binary), "&lt;", "<", , , CompareMethod.Binary))
+        Get_Info_From_XML = LTrim(VB.Replace(VB.Replace(VB.Replace(Get_Info_From_XML, "&gt;", ">", , , CompareMethod.Binary), "&lt;", "<", , , CompareMethod.Binary), "&amp;", "&", , , CompareMethod.Binary))
         If ch_File_format = "JSON" Then
             ' Backslashes are unescaped before escaped quotes, so \\ becomes \.
             Get_Info_From_XML = Replace(Replace(Get_Info_From_XML, "\\", "\", , , CompareMethod.Binary), "\" & Chr(34), Chr(34), , , CompareMethod.Binary)
