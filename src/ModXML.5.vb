@@ -73,9 +73,12 @@ Partial Module ModXML
                         ichkjumpflag = False
                         If GST_Software = 0 And json = 0 Then
                         If ichkjumpflag = False Then
-                            ' Removes from the open tag up to the first row holding the closing
-                            ' tag, whatever the nesting.
-                            Do While InStr(1, UCase(Trim(msfgxml.TextMatrix(i, 7))), UCase("</" & sXmlStr & ">")) <= 0
+                            ' Removes from the open tag up to the matching closing tag, with m
+                            ' tracking depth for same-name nesting.
+                            m = 0
+                            Do While InStr(1, UCase(Trim(msfgxml.TextMatrix(i, 7))), UCase("</" & sXmlStr & ">")) <= 0 Or m > 1
+                                If UCase(Trim(msfgxml.TextMatrix(i, 7))) = UCase("<" & sXmlStr & ">") Then m = m + 1
+                                If InStr(1, UCase(Trim(msfgxml.TextMatrix(i, 7))), UCase("</" & sXmlStr & ">")) > 0 Then m = m - 1
                                 If GST_Software = 1 Or json = 1 Then
                                     msfgxml.TextMatrix(i, 0) = "$DEL$"
                                     i = i + 1
