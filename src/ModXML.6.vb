@@ -357,7 +357,7 @@ Partial Module ModXML
                                 newline = Trim(searchValue & l_QUES & Xml_data)
 
                                 If json = 1 Then
-                                    str_json_replace = Trim(json_open_close_brak & l_QUES & json_str)
+                                    str_json_replace = Trim(json_open_close_brak & str_Escape & json_str)
                                 End If
 
                             End If
@@ -413,8 +413,9 @@ Partial Module ModXML
                         Ispnb_Group = False
                     Else
                         ' When no form row matched, the token is still replaced and validated,
-                        ' using the value that is cleared at the start of each scanned form row.
+                        ' using an empty value.
                         If ismulitple_Group_Tag = False And InStr(1, msfgxml.TextMatrix(previous_Rcount, 4), "S") <= 0 Then
+                            l_QUES = ""
                             l_str = vbNullString
                             XMLReplace(msfgxml, l_QUES, previous_Rcount, 0, Specialxmlflag, False, json, l_str, "")
                             If exit_required(l_str, "XMLReplace", Prg) Then Exit Function
@@ -514,12 +515,12 @@ Partial Module ModXML
                         Dirty = True
                     End If
 
-                    l_QUES = Replace(l_QUES, "&", "&amp;")
-                    l_QUES = Replace(l_QUES, ">", "&gt;")
-                    l_QUES = Replace(l_QUES, "<", "&lt;")
                     If json = 1 Then
                         str_Escape = Replace(Replace(l_QUES, "\", "\\", 1), Chr(34), "\" & Chr(34), 1)
                     End If
+                    l_QUES = Replace(l_QUES, "&", "&amp;")
+                    l_QUES = Replace(l_QUES, ">", "&gt;")
+                    l_QUES = Replace(l_QUES, "<", "&lt;")
                     If Not Replace_string = "" Then
                         newline = Replace(xmlvartype, Replace_string, l_QUES)
                         If json = 1 Then str_json_replace = Replace(json_var_name, Replace_string, str_Escape)
