@@ -110,10 +110,10 @@ Partial Module ModXML
                 oRsGlob.Open(sSql, ConOtherAY, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly, ADODB.CommandTypeEnum.adCmdText)
             End If
             sType = Trim(sType)
-            ' Quotes are doubled because the value is embedded in a Filter string.
-            search = Trim(Replace(search, "'", "''"))
+            ' Quotes are doubled only inside the Filter string, since the value is embedded there.
+            search = Trim(search)
             If flg1 = 0 Then
-                oRsGlob.Filter = "Description='" & Replace(sType, "'", "''") & "' and List_items = '" & search & "'"
+                oRsGlob.Filter = "Description='" & Replace(sType, "'", "''") & "' and List_items = '" & Replace(search, "'", "''") & "'"
                 If Not (oRsGlob.EOF) Then
                     If Not IsDBNull(oRsGlob.Fields("code").Value) Then
                         XMLGetConvertedCode = oRsGlob.Fields("code").Value
