@@ -23,7 +23,7 @@ Partial Module ModXML
         Dim Rs, PrvRs As String
         '.........
         Rem_PH_data = Nothing : Rem_PH_data3 = Nothing
-        Rs = "" : PrvRs = ""
+        Rs = "" : PrvRs = "" : PrvOr = -1
         ' caniE is cleared for the load and restored on every exit path, including the error
         ' handler.
         LastCm = caniE
@@ -138,8 +138,9 @@ Partial Module ModXML
                     ' open.
                     If TotServicesSelected > 1 Then
                         If PrvOr <> -1 Then
-                            If PrvRs <> Encrypt(Trim(Rem_PH_data.ValidCoding), ed) Then
-                                AddAndcopyRows(frmmain.msfgxml, PrvOr, .Rows - 1, TotServicesSelected, PrvRs)
+                            If PrvRs <> Encrypt(Rem_PH_data.ValidCoding, ed) Then
+                                AddAndcopyRows(frmmain.msfgxml, PrvOr, r - 1, TotServicesSelected, PrvRs)
+                                r = r + (r - PrvOr) * (TotServicesSelected - 1) : rt = .Rows
                                 PrvOr = -1
                             End If
                         End If
@@ -208,6 +209,11 @@ Partial Module ModXML
                         rt = .Rows
                     End If
                 Loop
+                If TotServicesSelected > 1 And PrvOr <> -1 Then
+                    AddAndcopyRows(frmmain.msfgxml, PrvOr, r - 1, TotServicesSelected, PrvRs)
+                    r = r + (r - PrvOr) * (TotServicesSelected - 1)
+                    PrvOr = -1
+                End If
                 .RowHeight(r) = 0
                 r = r + 1
                 .Rows = r
