@@ -230,6 +230,7 @@ ErrorHandler:
                         If IslabelSorted = 0 Then
                             Lbl_SearchStartRow = 1 'need to search of lable starting form 1 st row because the label is behind in form1 s.p
                         End If
+                        strLable1 = ""
                         For k = Lbl_SearchStartRow To MSFGforms.Rows - 1
                             If InStr(1, MSFGforms.get_TextMatrix(k, 1), Lable) > 0 Then
                                 strLable1 = Trim(MSFGforms.get_TextMatrix(k, cntxml))
@@ -237,6 +238,7 @@ ErrorHandler:
                                 Exit For
                             End If
                         Next k
+                        If k > MSFGforms.Rows - 1 Then k = 0
 
                         'check if Multiple label is present or not
                         If InStr(strLable1, "^") <> 0 Then
