@@ -200,7 +200,7 @@ Partial Module ModYrch
 												matchcount = 0
 												firsttime = False
 												For actual_oldrow = Sl_oldfirstrow To precol
-													If IIf(InStr(1, frmmain.MSFGsw.Item(srcrow).TextMatrix(0, 19), "F") > 0, Trim(MSFGYRCH.TextMatrix(actual_oldrow, 3)), Trim(MDIItax.MSFGYRCH.TextMatrix(actual_oldrow, 1))) <> "" Then
+													If IIf(InStr(1, frmmain.MSFGsw.Item(srcrow).TextMatrix(i, 19), "F") > 0, Trim(MSFGYRCH.TextMatrix(actual_oldrow, 3)), Trim(MSFGYRCH.TextMatrix(actual_oldrow, 1))) <> "" Then
 														matchcount = matchcount + 1
 														If matchcount = l Then firsttime = True : Exit For
 													End If
@@ -284,13 +284,14 @@ Partial Module ModYrch
 															End If
 															i = i + 1
 														Loop
+														If i > (frmmain.MSFGsw.Item(srcrow).Rows - 1) Then i = i - 1 : firstrowmatched = True
 													End If
 													' From 2020, rows flagged $%FirstcolNR$% are copied
 													' by the ipcol_empty test. Other rows need text in
 													' the old input column (3 for "F" rows, else 1).
 													' Both need IsConditionColumnAcceptable.
 													If ((ay_First_part >= 2020 And InStr(1, frmmain.MSFGsw.Item(srcrow).TextMatrix(i, 27), "$%FirstcolNR$%", vbTextCompare) > 0)) Then
-														If Not ipcol_empty(MSFGYRCH, i, False, True) AndAlso IsConditionColumnAcceptable(MSFGYRCH, rsYrCh, actual_oldrow, srcrow) = True Then
+														If Not ipcol_empty(MSFGYRCH, actual_oldrow, False, True) AndAlso IsConditionColumnAcceptable(MSFGYRCH, rsYrCh, actual_oldrow, srcrow) = True Then
 															firsttime = True
 														End If
 													ElseIf IIf(InStr(1, frmmain.MSFGsw.Item(srcrow).TextMatrix(i, 19), "F") > 0, Trim(MSFGYRCH.TextMatrix(actual_oldrow, 3)), Trim(MSFGYRCH.TextMatrix(actual_oldrow, 1))) <> "" AndAlso IsConditionColumnAcceptable(MSFGYRCH, rsYrCh, actual_oldrow, srcrow) = True Then
