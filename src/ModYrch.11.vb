@@ -39,7 +39,7 @@ Partial Module ModYrch
                 If InStr(1, MSFGYRCH.TextMatrix(mainrow, 19), Chr(92)) > 0 Then
                     srcind = InStr(1, Trim(MSFGYRCH.TextMatrix(mainrow, 19)), Chr(92)) + 1
                     endind = InStr(srcind, Trim(MSFGYRCH.TextMatrix(mainrow, 19)), Chr(92))
-                    Codelen = Val(Trim(Mid(Trim(MSFGYRCH.TextMatrix(mainrow, 19)), srcind, endind - srcind)))
+                    If endind > 0 Then Codelen = Val(Trim(Mid(Trim(MSFGYRCH.TextMatrix(mainrow, 19)), srcind, endind - srcind)))
                 End If
                 '** For the categories in the dest subwindow
                 catlist = catlist & ","
