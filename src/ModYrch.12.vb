@@ -70,7 +70,7 @@ err_:
 			Next 
 			listselected_yrch = rowsel
 			msfg1.TextMatrix(rowsel, colsel) = listtext & "  "
-			msfg1.TextMatrix(rowsel, 17) = Trim(rssel.Fields("subwindow").Value)
+			msfg1.TextMatrix(rowsel, 17) = Trim(rssel.Fields("subwindow").Value.ToString)
 			If IsDBNull(rssel.Fields("inputvalidation").Value) = False Then
 				If Trim(rssel.Fields("inputvalidation").Value) <> "" And Trim(rssel.Fields("inputvalidation").Value) <> "-" Then msfg1.TextMatrix(rowsel, 15) = Trim(rssel.Fields("inputvalidation").Value.ToString) & ",/" & msfg1.TextMatrix(rowsel, 15)
 			End If
