@@ -103,6 +103,7 @@ Partial Module ModYrch
                             End If
                         End If
                     Next aun
+                    If aun < 0 Then Exit For
                 End If
             Else
                 ' search could not be searched if code of item is blank in flex window.
@@ -154,6 +155,7 @@ err_renamed:
                 val2 = msfg_yrch.TextMatrix(filgridrow, valn)
 
                 For i = 1 To col - 35 Step 1
+                    If greaterval = 1 Then val2 = ""
                     val2 = Mid(val2, greaterval)
                     greaterval = InStr(1, val2, "\") + 1
                 Next i
