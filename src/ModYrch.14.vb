@@ -399,7 +399,8 @@ Partial Module ModYrch
 err_handler:
         ' The result is whatever was assigned before the error, or False if nothing was.
         msglog(Err.Description & Space(10) & "ListItemsExistCheck", False, True)
-        close_recordsetcommon(rs, 0, 0, True)
+        rowsel = rowsel_old : colsel = colsel_old : placetxtflag = placetxtflag_old
+        If Rspassed_closed_flag = 0 Then close_recordsetcommon(rs, 0, 0, True)
 
         Exit Function
     End Function
