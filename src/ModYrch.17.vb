@@ -206,6 +206,13 @@ errproc:
         msglog(msg & " gotosubwindowwhileopen ", False, True)
 
         close_recordsetcommon(RsSubFieldName, 0, 0, True)
+        If rssublist.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rssublist.Close()
+        End If
+        If Not obj Is Nothing Then
+            obj.Close()
+            obj = Nothing
+        End If
     End Sub
 
 
