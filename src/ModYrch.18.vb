@@ -182,8 +182,8 @@ err_Renamed:
 
                             ' A label also matches on the text before its first double space, e.g.
                             ' "Salary  (gross)" matches "Salary".
-                            If InStr(msfg1.TextMatrix(pos2, 1), "  ") > 0 Then
-                                If Mid(UCase(Trim(msfg1.TextMatrix(pos2, 1))), 1, InStr(msfg1.TextMatrix(pos2, 1), "  ") - 1) = UCase(Trim(field2)) Then
+                            If InStr(Trim(msfg1.TextMatrix(pos2, 1)), "  ") > 0 Then
+                                If Mid(UCase(Trim(msfg1.TextMatrix(pos2, 1))), 1, InStr(Trim(msfg1.TextMatrix(pos2, 1)), "  ") - 1) = UCase(Trim(field2)) Then
 
                                     If InStr(1, msfg1.TextMatrix(pos2, field3), "-") > 0 Then
                                         get_sumcs_yrch = CStr(Val(get_sumcs_yrch) + Val(CStr(Math.Abs(val_clear_coma(msfg1.TextMatrix(pos2, field3))) * -1)))
@@ -228,6 +228,7 @@ err_Renamed:
                 ' The search ends at the next slot that is not -1, or at the last grid row if
                 ' there is none. For example, with slots {0, -1, 40} and field1 "0.18...", rows 0
                 ' to 40 are searched.
+                pos2 = -1
                 For pos1 = CInt(Val(CStr(Mid(Trim(field1), 1, 1) + 1))) To UBound(yrcharrindexposition)
                     pos2 = yrcharrindexposition(pos1)
                     If pos2 <> -1 Then Exit For
