@@ -86,10 +86,10 @@ errHandler:
                     ' after the call. The error path restores it as well.
                     colsel = coli
                     If vald = "MAIN" Then
-                        j = CInt(Val(Mid(Trim(msfg1.TextMatrix(rowsel, 8)), 1, 1)))
-                        Call selectfromlist(msfg1, "", samppanjiri, rssalaryitems(j), rowsel, coli, False, False, False, False)
+                        j = CInt(Val(Mid(Trim(msfg1.TextMatrix(currow, 8)), 1, 1)))
+                        Call selectfromlist(msfg1, "", samppanjiri, rssalaryitems(j), currow, coli, False, False, False, False)
                     Else
-                        Call selectfromlist(msfg1, "", samppanjiri, rssublist, rowsel, coli, False, False, False, False)
+                        Call selectfromlist(msfg1, "", samppanjiri, rssublist, currow, coli, False, False, False, False)
                     End If
                     colsel = colsel1
                     If samppanjiri.Items.Count > 0 Then
@@ -128,7 +128,7 @@ errpart:
     Private Sub SavePYImportedFileDetails(ByVal PYFilePath As String)
         On Error GoTo errHandler
         Dim tempSelrs As New ADODB.Recordset
-        Dim filerow1 As Integer
+        Dim filerow1 As Integer = frow
         If GST_Software <> 1 Then
             If ay_First_part < 2018 Then
                 tempSelrs.Open("select * from yearchdel where action='PYFileDetails'", ConOtherAY, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
@@ -164,6 +164,7 @@ errpart:
         tempSelrs.Close()
         Exit Sub
 errHandler:
+        frow = filerow1
         Dim errString As String = Err.Description & Space(10) & "SavePYImportedFileDetails"
         msglog(errString, False, True)
         close_recordsetcommon(tempSelrs, 0, 0, True)
@@ -320,7 +321,7 @@ L1:
         If Trim(npfilename) <> "" Then FilePath = ModProcessFormula.GetOrSetArgValue(FilePath, "%S%" & strFileName & "%M%", "%E%", "", True, npfilename)
         If Trim(npLockType) <> "" Then FilePath = FilePath & npLockType
         If Trim(TBrevKey) <> "" Then FilePath = FilePath & TBrevKey
-        If Trim(npCrDrTot) <> "" Then FilePath = ModProcessFormula.GetOrSetArgValue(FilePath, "%S%" & strFileLockType & "%M%", "%E%", "", True, npCrDrTot)
+        If Trim(npCrDrTot) <> "" Then FilePath = ModProcessFormula.GetOrSetArgValue(FilePath, "%S%" & strCrDrTotRowKey & "%M%", "%E%", "", True, npCrDrTot)
         If Trim(pynpDrTot) <> "" Then FilePath = ModProcessFormula.GetOrSetArgValue(FilePath, "%S%" & strDrtotTotRowKey & "%M%", "%E%", "", True, pynpDrTot)
         ' The previous value of (6,20) is moved to (6,21) before (6,20) is overwritten or cleared.
         ' If (6,20) was blank, (6,21) is blanked too.
