@@ -32,6 +32,7 @@ Partial Module ModYrch
         ' column 14. A row is removed only when the next row has the same column 14 value, so the
         ' last row of each group is always kept.
         For rr As Integer = firstMainRow To MSFG1.Rows - 2 'bcoz we need to compare current rowindex and rowindex next to it.
+            If rr > MSFG1.Rows - 2 Then Exit For
             flgDeleteRow = False
             If Trim(MSFG1.get_TextMatrix(rr, 9)) = "0" Then
                 If Trim(MSFG1.get_TextMatrix(rr, 14)) = Trim(MSFG1.get_TextMatrix(rr + 1, 14)) Then
