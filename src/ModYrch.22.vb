@@ -210,6 +210,7 @@ Partial Module ModYrch
                                                     ' When the child window sets disableupdation, the
                                                     ' whole routine stops at once.
                                                     If disableupdation = True Then
+                                                        rsmatch.Close()
                                                         Exit Sub
                                                     End If
                                                 End If
