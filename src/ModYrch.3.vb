@@ -219,7 +219,7 @@ ErrHandler3:
                     If InStr(1, argument, "#OTHERCOL_TO_PRIMARYCOL$YES|", vbBinaryCompare) > 0 Then
                         If AddNewRowIfNeeded = True Then
                             If FilChk = False Then
-                                If tempinput(finish1) = summingrowvalue Then
+                                If Val(tempinput(finish1)) = summingrowvalue Then
                                     If ListItemsExistCheck(WindownameCY, msfg1, MsfgSource, i, rw, 0, FilChk, False, True, csr, k, Nothing) Then
                                         If FilChk = False Then
                                             Exit Function
@@ -304,9 +304,13 @@ ErrHandler3:
         For i = 8 To 21
             Select Case True
                 Case i = 8
-                    ' If column 14 has no "*", nn is 0 and Mid raises. The handler logs it after
-                    ' the new row was already inserted.
+                    ' Without a "*" in column 14 or a "." after it in column 8 there is no
+                    ' counter, and column 8 is copied as it is.
                     nn = InStr(1, Trim(msfg1.get_TextMatrix(rowsel, 14)), "*", vbBinaryCompare)
+                    If nn = 0 OrElse InStr(nn, Trim(msfg1.get_TextMatrix(rowsel, 8)), ".", vbBinaryCompare) = 0 Then
+                        msfg1.set_TextMatrix(rowsel + 1, 8, msfg1.get_TextMatrix(rowsel, 8))
+                        Exit Select
+                    End If
                     ' The counter is read from column 8 at the "*" position given by column 14, up
                     ' to the next ".", then incremented. Example: column 14 "AB*" and column 8
                     ' "AB07.1" give nn 3, piece "07", counter 8.
@@ -346,7 +350,8 @@ ErrHandler3:
             End Select
         Next
         ' This uses nn and tempnew from the column 8 pass, which always runs first in the loop.
-        msfg1.set_TextMatrix(rowsel + 1, 13, setdatafornextFlexRow(Trim(msfg1.get_TextMatrix(rowsel, 13)), nn, tempnew, 0))
+        ' Without a counter, column 13 keeps the copy made in the loop.
+        If tempnew <> "" Then msfg1.set_TextMatrix(rowsel + 1, 13, setdatafornextFlexRow(Trim(msfg1.get_TextMatrix(rowsel, 13)), nn, tempnew, 0))
         Exit Sub
 ErrHandler:
         modFunction.msglog(Err.Description & " addrow_form1_yrch ")
