@@ -151,7 +151,7 @@ Partial Module ModYrch
                                                     Criteriavala = "\" & Criteriavala
                                                     CriteriavalSa = "\" & CriteriavalSa
 
-                                                    Call form1_putvaluestocolumns_yrch(msfg1, flexrow, CriteriavalSa, Criteriavala, kGreyIndex, MsfgSource, False, False, Trim(RS_FILEACCESS.Fields(Flex_col_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_col_pos).Value), Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value))
+                                                    Call form1_putvaluestocolumns_yrch(msfg1, flexrow, CriteriavalSa, Criteriavala, kGreyIndex, MsfgSource, False, False, mainrowsstr, IterValue, Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value))
                                                     Exit For
                                                 End If
                                             End If
@@ -193,15 +193,17 @@ Partial Module ModYrch
                                             If ay_First_part >= 2020 Then
                                                 ' From 2020 the anchor moves to the last row of the
                                                 ' contiguous run sharing this column 14 value. If
-                                                ' the run reaches the last grid row, no differing
-                                                ' row is found and the anchor stays on the first
-                                                ' match.
+                                                ' the run reaches the last grid row, the anchor
+                                                ' is that last row.
                                                 For flexrowendforw = flexrow To msfg1.Rows - 1
                                                     If excstr <> Trim(msfg1.TextMatrix(flexrowendforw, 14)) Then
                                                         flexrow = flexrowendforw - 1
                                                         Exit For
                                                     End If
                                                 Next
+                                                If flexrowendforw > msfg1.Rows - 1 Then
+                                                    flexrow = msfg1.Rows - 1
+                                                End If
                                             End If
                                             flex_dummy_criteria_col = flexrow
                                             Exit For
@@ -248,15 +250,15 @@ Partial Module ModYrch
                                                         Dim AccountedOnColm As String
                                                         Dim CriteriavalYearchangefrom As String
                                                         Dim vrstr41, vrstr42 As String
-                                                        AccountedOnColm = Trim(RS_FILEACCESS.Fields(Flex_col_pos).Value)
-                                                        vrstr41 = Trim(RS_FILEACCESS.Fields(Cond_col_pos).Value)
+                                                        AccountedOnColm = mainrowsstr
+                                                        vrstr41 = IterValue
                                                         CriteriavalYearchangefrom = Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value)
                                                         vrstr42 = Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value)
                                                         AddCond = form1_putvaluestocolumns_yrch_new(msfg1, flexrow, CriteriavalSa, Criteriavala, source_col, MsfgSource, explanation, False, False, AccountedOnColm, vrstr41, CriteriavalYearchangefrom, vrstr42, True)
                                                         inchildwindow = SaveInchildwindow
                                                     Else
                                                         addrow_form1_yrch(msfg1)
-                                                        form1_putvaluestocolumns_yrch(msfg1, flexrow, CriteriavalSa, Criteriavala, source_col, MsfgSource, False, False, Trim(RS_FILEACCESS.Fields(Flex_col_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_col_pos).Value), Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value))
+                                                        form1_putvaluestocolumns_yrch(msfg1, flexrow, CriteriavalSa, Criteriavala, source_col, MsfgSource, False, False, mainrowsstr, IterValue, Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value))
                                                         AddCond = True
                                                     End If
                                                     ' Each written row moves the target one row down and
@@ -361,7 +363,7 @@ Partial Module ModYrch
                                                             Criteriavala = "\" & Criteriavala
                                                             CriteriavalSa = "\" & CriteriavalSa
 
-                                                            Call form1_putvaluestocolumns_yrch(MDIItax.MSFGforms, flexrow, CriteriavalSa, Criteriavala, kGreyIndex, MsfgSource, True, True, Trim(RS_FILEACCESS.Fields(Flex_col_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_col_pos).Value), Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value))
+                                                            Call form1_putvaluestocolumns_yrch(MDIItax.MSFGforms, flexrow, CriteriavalSa, Criteriavala, kGreyIndex, MsfgSource, True, True, mainrowsstr, IterValue, Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value))
                                                             Exit For
                                                         End If
                                                     End If
@@ -425,6 +427,9 @@ Partial Module ModYrch
                                                                             Exit For
                                                                         End If
                                                                     Next
+                                                                    If flexrowendforw > MDIItax.MSFGforms.Rows - 1 Then
+                                                                        flexrow = MDIItax.MSFGforms.Rows - 1
+                                                                    End If
                                                                 End If
                                                                 flex_dummy_criteria_col = flexrow
                                                                 Exit For
@@ -493,15 +498,15 @@ Partial Module ModYrch
                                                                     Dim AccountedOnColm As String
                                                                     Dim CriteriavalYearchangefrom As String
                                                                     Dim vrstr41, vrstr42 As String
-                                                                    AccountedOnColm = Trim(RS_FILEACCESS.Fields(Flex_col_pos).Value)
-                                                                    vrstr41 = Trim(RS_FILEACCESS.Fields(Cond_col_pos).Value)
+                                                                    AccountedOnColm = mainrowsstr
+                                                                    vrstr41 = IterValue
                                                                     CriteriavalYearchangefrom = Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value)
                                                                     vrstr42 = Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value)
                                                                     AddCond = form1_putvaluestocolumns_yrch_new(MDIItax.MSFGforms, flexrow, CriteriavalSa, Criteriavala, source_col, MsfgSource, explanation, True, True, AccountedOnColm, vrstr41, CriteriavalYearchangefrom, vrstr42, True)
                                                                     inchildwindow = SaveInchildwindow
                                                                 Else
                                                                     addrow_form1_yrch(MDIItax.MSFGforms)
-                                                                    form1_putvaluestocolumns_yrch(MDIItax.MSFGforms, flexrow, CriteriavalSa, Criteriavala, source_col, MsfgSource, True, True, Trim(RS_FILEACCESS.Fields(Flex_col_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_col_pos).Value), Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value))
+                                                                    form1_putvaluestocolumns_yrch(MDIItax.MSFGforms, flexrow, CriteriavalSa, Criteriavala, source_col, MsfgSource, True, True, mainrowsstr, IterValue, Trim(RS_FILEACCESS.Fields(Keycolumn_pos).Value), Trim(RS_FILEACCESS.Fields(Cond_val_col_pos).Value))
                                                                     AddCond = True
                                                                 End If
                                                                 ' Rows here go to the subtable grid, so only flexrow
