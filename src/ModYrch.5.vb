@@ -479,6 +479,8 @@ Partial Module ModYrch
         'means columns added in the latest version were not present in that grid so we are clearing
         'columns 17,31,34 in 5.2 file ay 08-09 .we found this column values added by older version since
         'it is common for all versions version look into the matter ......
+        ' And binds first: AY 2018 always, AY 2019 only for files older than "5.2.4", as the
+        ' row-4 layout check in modFunction.28 (AY 2017 and earlier always, 2018 below "5.2.4").
         If Val(Mid(frmmain.txtname(2).Text, 1, 4)) = 2018 Or Val(Mid(frmmain.txtname(2).Text, 1, 4)) = 2019 And fversion < "5.2.4" Then
             msfg1.set_TextMatrix(4, 17, "")
             msfg1.set_TextMatrix(4, 31, "")
@@ -1023,8 +1025,11 @@ file_err_yrch:
             FileClose(grid_Save_int_from_to)
         End If
         If importall = 2 Or importall = 3 Then
-            tmpFullImportCtl.set_TextMatrix(tmpFullImportCtl.Row, 1, "File has been corrupted!")
-            tmpFullImportCtl.set_TextMatrix(tmpFullImportCtl.Row, 2, "1")
+            If tmpFullImportCtl Is Nothing Then tmpFullImportCtl = CType(frmmain.Controls.Item("PyMassImprtGrd"), AxwingridCAERPV1.Axwingrid)
+            If tmpFullImportCtl IsNot Nothing Then
+                tmpFullImportCtl.set_TextMatrix(tmpFullImportCtl.Row, 1, "File has been corrupted!")
+                tmpFullImportCtl.set_TextMatrix(tmpFullImportCtl.Row, 2, "1")
+            End If
         Else
             Call MsgWelrezo("666", "")
         End If
