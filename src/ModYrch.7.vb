@@ -16,6 +16,7 @@ Partial Module ModYrch
         Dim formulaofwinname As String
         Dim msgsrchformsg As String
         Dim chk_msg_regular As Boolean '27/07/2009
+        Dim seenmsgs As New System.Collections.Generic.List(Of String)
         rsyrch = New ADODB.Recordset
         msgsrchformsg = ""
         valueofformula = ""
@@ -35,10 +36,11 @@ Partial Module ModYrch
         If rsyrch.EOF = False And rsyrch.BOF = False Then
             Do While rsyrch.EOF = False
                 If IsDBNull(rsyrch.Fields("msg").Value) = False Then
-                    ' Only a message equal to the previous row's is skipped. The query has no
-                    ' ORDER BY, so repeats that are not adjacent are handled again.
-                    If msgsrchformsg <> rsyrch.Fields("msg").Value Then
+                    ' A message already handled on an earlier row is skipped, wherever it
+                    ' occurs in the unordered result.
+                    If seenmsgs.Contains(CStr(rsyrch.Fields("msg").Value)) = False Then
                         msgsrchformsg = rsyrch.Fields("msg").Value
+                        seenmsgs.Add(msgsrchformsg)
                         valueofformula = ""
                         ' From 2024 a message containing "[" is evaluated as a formula and its
                         ' result becomes the prompt text. Earlier years always show the raw text.
