@@ -38,6 +38,7 @@ Partial Module ModYrch
         Dim messagetodisplay As String
         Dim RefrecCAEYrch As New ADODB.Recordset
         Dim PrevYR As String
+        Dim grouphandled As Boolean
 
 
         RefrecCAEYrch.CursorLocation = CursorLocationEnum.adUseClient
@@ -75,6 +76,9 @@ Partial Module ModYrch
                 RefrecCAEYrch.Open("select * from yearchange where (instr(1,yearchange.Status,'" & Replace(CurStatus_Char, "'", "''") & "')<=0  or isnull(yearchange.status) = true) and newwindowname= '" & Replace(SWIDcl, "'", "''") & "' and isnull(values)=false and isnull(Updated)=true and ucase(trim(GST))='YES' order by newindex", ConnYrCh, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
             End If
             newwindname = False
+            ' creat_sw_ok_yrch marks the rows of a group without values Updated, so only an empty
+            ' group leaves nothing marked.
+            grouphandled = Not (RefrecCAEYrch.EOF And RefrecCAEYrch.BOF)
             If Not RefrecCAEYrch.EOF And Not RefrecCAEYrch.BOF And creat_sw_ok_yrch(RefrecCAEYrch) Then
                 RefrecCAEYrch.MoveFirst()
                 If Trim(SWIDcl) = "MAIN" Then
@@ -407,8 +411,9 @@ Partial Module ModYrch
             End If
             ' Each call handles only the first window group and marks its rows Updated, so the
             ' next call moves on to the next group. Recursion stops when the first query finds no
-            ' pending rows, and depth grows by one for each window group.
-            Call yrchdbtogrid(ConnYrCh)
+            ' pending rows or the reopened group query finds none, and depth grows by one for
+            ' each window group.
+            If grouphandled Then Call yrchdbtogrid(ConnYrCh)
         End If
         If RefrecCAEYrch.State = 1 Then RefrecCAEYrch.Close()
         Exit Sub
