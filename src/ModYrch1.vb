@@ -385,7 +385,7 @@ Partial Module ModYrch
                                                 gotosubwindowwhileopen(ConnYrCh, msfg1, filename, Trim(MDIItax.MSFGYRCH.get_TextMatrix(tempyearwindarray, 17)), yrcharrindexposition, True, chkyrchexist)
                                                 totalsubwindowcolumns = 5
                                                 ' A set chkyrchexist stops the whole scan at once.
-                                                If chkyrchexist = True Then Exit Sub
+                                                If chkyrchexist = True Then close_recordsetcommon(rs) : Exit Sub
                                             Else
                                                 ' totalsubwindowcolumns is saved and put back around
                                                 ' the child-window call, so its value afterwards is
@@ -394,7 +394,7 @@ Partial Module ModYrch
                                                 chkyrchexist = False
                                                 gotochildwindowwhileopen(ConnYrCh, msfg1, filename, Trim(MDIItax.MSFGYRCH.get_TextMatrix(tempyearwindarray, 17)), yrcharrindexposition, True, -1, "", chkyrchexist)
                                                 totalsubwindowcolumns = chkcount4
-                                                If chkyrchexist = True Then Exit Sub
+                                                If chkyrchexist = True Then close_recordsetcommon(rs) : Exit Sub
                                             End If
                                         End If
                                     End If
