@@ -76,10 +76,12 @@ errHandler:
             End If
         End If
         detect_excel = True
-        'Application/excel is visible to user
-        xlapp.Visible = True
-        ' -4140 is Excel's xlMinimized: the application is shown, then minimized.
-        xlapp.WindowState = -4140
+        If hideflag = False Then
+            'Application/excel is visible to user
+            xlapp.Visible = True
+            ' -4140 is Excel's xlMinimized: the application is shown, then minimized.
+            xlapp.WindowState = -4140
+        End If
         Exit Function
 errhandler:
         msglog(Err.Description & Space(10) & "detect_excel", False, True)
