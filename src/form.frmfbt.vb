@@ -190,7 +190,7 @@ Partial Friend Class frmfbt
 ' On any error the workbook is closed unsaved, and Excel quits only if no other workbook is left
 ' open. ExportSuccessful is left as the caller passed it.
 ErrHandler:
-		If Not is_tempErrorXL Then
+		If Not is_tempErrorXL AndAlso objXL IsNot Nothing Then
 			objXL.ScreenUpdating = True
 			objXL.EnableEvents = True
 		End If
