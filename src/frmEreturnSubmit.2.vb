@@ -207,6 +207,7 @@ err_Renamed:
         ' NewFilePath is ByRef, so tempPath comes back as the full name of the copied file, and
         ' that is what gets opened below. For an invalid PDF it comes back blank.
         MoveFileToOrgPath(ZipPath, tempPath, ".pdf", ERI_ITRV_Down, isChromeBrowser, ishdmPDF, savein_invalidfoldr)
+        If ishdmPDF = False And fs.FileExists(tempPath) = False Then Exit Sub
         Call DeleteFileNew(ZipPath, "NewOpenPdfFile")
         If Trim(frmmain.msfg1.TextMatrix(1, 4)) = "" Then
             ' Invalid PDFs are not opened for password filling.
@@ -343,6 +344,7 @@ err_Renamed:
         Exit Sub
 1000:
         Avoidformloadforvarref = 0
+        NewFilePath = ""
         msglog(Err.Description & Space(10) + "FrmEret_MoveFileToOrgPath")
 
     End Sub
