@@ -112,6 +112,8 @@ Partial Friend Class frmEreturnSubmit
 227:    frmmain.MsfgInter(InterGridIndx).Cols = 0
 
 232:    If Not ModFilter.addGridControl(frmmain, "rulesGrid") Then
+            frmmain.MsfgInter.Unload(TempGridIndx)
+            frmmain.MsfgInter.Unload(InterGridIndx)
 233:        filemodule.rowsel = temprowsel
 234:        filemodule.colsel = tempcolsel
 235:        frmVbBrowserPopUp.fraFrm26ASDwnLd.Visible = False
@@ -122,6 +124,9 @@ Partial Friend Class frmEreturnSubmit
 
 239:    If IS_ERI_Import = False Then
 245:        If Not ModFilter.addGridControl(frmmain, "form26ASgrid") Then
+                frmmain.MsfgInter.Unload(TempGridIndx)
+                frmmain.MsfgInter.Unload(InterGridIndx)
+                RemoveGridControl("rulesGrid")
 246:            filemodule.rowsel = temprowsel
 247:            filemodule.colsel = tempcolsel
 248:            frmVbBrowserPopUp.fraFrm26ASDwnLd.Visible = False
@@ -153,6 +158,12 @@ Partial Friend Class frmEreturnSubmit
         'read the downloaded Form 26AS text file into the temporary grid
 259:    If Not modTB.FileReadWrite(filemodule.curdir1 & "\miscdb\Form26AS.txt", True, 25, "", "RA", arrFileData, "", frmmain.MsfgInter(TempGridIndx), "", "", False, False, "cmdForm26ASimport_Click", False, Nothing) Then
             frmmain.MsfgInter.Unload(TempGridIndx)
+            frmmain.MsfgInter.Unload(InterGridIndx)
+            If filemodule.ExportSWtoExcel > 0 Then
+                RemoveGridControl("Msfg26ASTempDetailed")
+            End If
+            RemoveGridControl("form26ASgrid")
+            RemoveGridControl("rulesGrid")
             filemodule.rowsel = temprowsel
             filemodule.colsel = tempcolsel
             frmVbBrowserPopUp.fraFrm26ASDwnLd.Visible = False
@@ -217,10 +228,10 @@ Partial Friend Class frmEreturnSubmit
         ' A FormatResult of 3 ends the run here. Values 1 and 2 only add a line to the final
         ' message for assessment year 2023 onward.
         If FormatResult = 3 Then
-            Exit Sub
+            GoTo Remove_Grids
         End If
         If bResult = False And filemodule.Form26asTxtImprt >= 1 Then
-            Exit Sub
+            GoTo Remove_Grids
         End If
 
         'merge start rows with the matching end rows
@@ -464,7 +475,7 @@ Partial Friend Class frmEreturnSubmit
                         End If
                     Else
 449:                    If filemodule.ay_First_part >= 2023 Then
-                            modTB.MsgWelrezo("2998", "var", "export", "")
+                            modTB.MsgWelrezo("2998", "var", "import", "")
                         Else
 450:                        modTB.MsgWelrezo("267", "var", "import", "")
                         End If
@@ -498,8 +509,8 @@ Partial Friend Class frmEreturnSubmit
                 End If
 
 473:            If UCase(Replace(PanInForm26, " ", "")) <> UCase(Trim(Replace(frmmain.txtname(6).Text, " ", ""))) Then
+                    bResult = False
 474:                If Not modFunction2.URLchangeCheck(Me, "FORM26AS ERROR4", False, TmrURLchange, "PAN entered in the software does not match with the PAN in Form 26AS.", "cmdForm26ASimport_Click") Then
-                        bResult = False
 475:                    If filemodule.ExportSWtoExcel > 0 Then
 476:                        modTB.MsgWelrezo("269", "var", "exported to Excel", "")
                         Else
@@ -640,6 +651,7 @@ Partial Friend Class frmEreturnSubmit
 560:                                            If InStr(1, frmmain.msfg1.get_TextMatrix(frmmain.msfg1.Row, 17), "+") > 0 Then
 584:                                                TableName = Trim(frmmain.msfg1.get_TextMatrix(SwRowNumLocal, 1))
 585:                                                If InStr(1, TableName, ":") > 0 Then TableName = Mid(TableName, 1, InStr(1, TableName, ":") - 1)
+                                                ConfirmMsg = ""
 588:                                                If Not bDataFound Then
 589:                                                    ConfirmMsg = "There is no data in Form 26AS to be imported to " & TableName & " table. Do you want to delete the existing data in " & TableName & " table?"
                                                     Else
@@ -782,7 +794,7 @@ Partial Friend Class frmEreturnSubmit
                             If Not bImportDone And Not bUserDeclined Then
                                 If Not modFunction2.URLchangeCheck(Me, "FORM26AS ERROR6", False, TmrURLchange, "Data for import is not available in Form 26AS.", "cmdForm26ASimport_Click") Then
                                     If filemodule.ay_First_part >= 2023 Then
-                                        If filemodule.ExportSWtoExcel = 1 Then
+                                        If filemodule.ExportSWtoExcel > 0 Then
                                             modTB.MsgWelrezo("2998", "", "", "")
                                         Else
                                             modTB.MsgWelrezo("2997", "", "", "")
@@ -824,12 +836,13 @@ Partial Friend Class frmEreturnSubmit
             End If
         End If
 
+Remove_Grids:
         ' The Msfg26ASTempDetailed control exists only when exporting.
         If filemodule.ExportSWtoExcel > 0 Then
-            frmmain.Controls.Remove(frmmain.Controls("Msfg26ASTempDetailed"))
+            RemoveGridControl("Msfg26ASTempDetailed")
         End If
-679:    frmmain.Controls.Remove(frmmain.Controls("form26ASgrid"))
-680:    frmmain.Controls.Remove(frmmain.Controls("rulesGrid"))
+679:    RemoveGridControl("form26ASgrid")
+680:    RemoveGridControl("rulesGrid")
 681:    frmmain.MsfgInter.Unload(InterGridIndx)
 
 684:    frmVbBrowserPopUp.PicUserBtns(3).Enabled = True
@@ -845,6 +858,23 @@ Err_Handler:
         filemodule.colsel = tempcolsel
         frmVbBrowserPopUp.fraFrm26ASDwnLd.Visible = False
         modTB.SpecialErrorMsgLog(Err.Description, "cmdForm26ASimport_Click-2", "SwName: " & sSwName & "SWrow: " & SwRowNumLocal & "Erl: " & Erl, Nothing, True, False, False, False, -1)
+        On Error GoTo -1
+        On Error Resume Next
+        If TempGridIndx > 0 Then frmmain.MsfgInter.Unload(TempGridIndx)
+        If InterGridIndx > 0 Then frmmain.MsfgInter.Unload(InterGridIndx)
+        If filemodule.ExportSWtoExcel > 0 Then RemoveGridControl("Msfg26ASTempDetailed")
+        RemoveGridControl("form26ASgrid")
+        RemoveGridControl("rulesGrid")
+        frmVbBrowserPopUp.PicUserBtns(3).Enabled = True
+        frmVbBrowserPopUp.imgXlExport.Enabled = True
         bResult = False
+    End Sub
+
+    Private Sub RemoveGridControl(ByVal ctlName As String)
+        Dim ctl As Control = frmmain.Controls(ctlName)
+        If ctl IsNot Nothing Then
+            frmmain.Controls.Remove(ctl)
+            ctl.Dispose()
+        End If
     End Sub
 End Class
