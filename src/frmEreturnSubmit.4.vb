@@ -132,10 +132,14 @@ ErrorExcelExport:
 		If xlAppObj IsNot Nothing Then
 			xlAppObj.EnableEvents = True
 			xlAppObj.ScreenUpdating = True
+			If xlWorkBookObj IsNot Nothing Then ExcelWorkBookClose(xlWorkBookObj, False)
+			xlAppObj.Quit()
 		End If
 		
 		xlAppObj = Nothing
 		xlWorkBookObj = Nothing
+		frmVbBrowserPopUp.chkTDS.CheckState = chkTDS_checked
+		frmVbBrowserPopUp.chkAdvSelfASSMNT.CheckState = chkAdvSelfAsmnt_checked
 		
 		Call msglog(Err.Description & Space(10) & "FrmEret_imgXlExport_Click", False, True)
 	End Sub
@@ -202,7 +206,7 @@ ErrorExcelExport:
 					msfgRoundoffCols.TextMatrix(msfgRoundoffCols.Rows - 1, 0) = CStr(rowIndex)
 					msfgRoundoffCols.TextMatrix(msfgRoundoffCols.Rows - 1, 1) = CStr(val_clear_coma(msfg.TextMatrix(rowIndex, col)))
 				End If
-				msfg.TextMatrix(rowIndex, columnDecimalpart) = Mid(msfg.TextMatrix(rowIndex, col), InStr(1, msfg.TextMatrix(rowIndex, col), ".", CompareMethod.Binary) + 1)
+				msfg.TextMatrix(rowIndex, columnDecimalpart) = If(InStr(1, msfg.TextMatrix(rowIndex, col), ".", CompareMethod.Binary) > 0, Mid(msfg.TextMatrix(rowIndex, col), InStr(1, msfg.TextMatrix(rowIndex, col), ".", CompareMethod.Binary) + 1), "00")
 				' A single decimal digit is scaled, so ".5" is stored as 50.
 				If Len(Trim(msfg.TextMatrix(rowIndex, columnDecimalpart))) = 1 Then
 					msfg.TextMatrix(rowIndex, columnDecimalpart) = Val(msfg.TextMatrix(rowIndex, columnDecimalpart)) * 10
@@ -238,6 +242,9 @@ ErrorExcelExport:
 		End If
 		diff_absolute = System.Math.Abs(Diff_actual_total)
 		If diff_absolute = 0 Then
+			If col_temp2 > 0 Then
+				msfg.Cols = msfg.Cols - col_temp2
+			End If
 			Exit Function
 		End If
 		
