@@ -144,9 +144,10 @@ Partial Friend Class frmEreturnSubmit
         Append_data_to_grd(Msfgform26AS, MsfgRead26AS, inform_user_data_not_imported)
         If inform_user_data_not_imported = 3 Then Exit Sub
         Exit Sub
-' Errors are only logged, and bResult keeps whatever value it already had.
+' Errors are logged, and bResult is set to False.
 ErrHand:
         msglog(Err.Description & Space(10) & "FrmEret_formatForm26AS_Grid", False, True)
+        bResult = False
     End Sub
 
     Private Sub Load_Form26AS_Txt_to_grd(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal filePath As String)
