@@ -163,8 +163,7 @@ Partial Friend Class frmEreturnSubmit
                                     copyRowNo = copyRowNo + 1
                                     If Msfg_form26ASgrid.Rows <= temprownum + copyRowNo Then
                                         Msfg_form26ASgrid.Rows = Msfg_form26ASgrid.Rows + 1
-                                        ' Only rows actually added are counted, so the end of the
-                                        ' range follows the real growth of the grid.
+                                        ' Only rows actually added are counted.
                                         totalrowsmatched = totalrowsmatched + 1
                                     End If
                                     ToFindSign = "FORMAT_DATE_COLUMN_NAME"
@@ -238,7 +237,7 @@ Partial Friend Class frmEreturnSubmit
                 ' For prefill sections the range starts at the blank separator row above the new
                 ' header and ends one row past the appended value rows.
                 sourcerowposfromAyCol = asrRowStartPos + 1
-                destrowposfromAyCol = temprownum + totalrowsmatched + 1
+                destrowposfromAyCol = Msfg_form26ASgrid.Rows
 
             Else
                 results = Nothing
@@ -516,6 +515,7 @@ Partial Friend Class frmEreturnSubmit
         ' it.
         If FP <> -1 Then
             frmmain.MsfgInter.Unload(CShort(FP))
+            FP = -1
         End If
 
         ' Moving the count column to position 0 and then the section-id column to position 0
@@ -614,6 +614,10 @@ erl:
         ' Any runtime error sets the caller's flag to 3. The grid-size limit error gets its own
         ' notice and every other error the general one; both are logged.
         inform_user_data_not_imported = 3
+        If FP <> -1 Then
+            frmmain.MsfgInter.Unload(CShort(FP))
+            FP = -1
+        End If
 
         If InStr(errmsg, "Invalid Col value. (Rows X Cols) cannot exceed (30000 X 100) in Limited version.", vbTextCompare) > 0 Then
             MsgWelrezo("3077", "", "", "")
