@@ -405,7 +405,7 @@ ErrHandler:
                 eventArgs.NewValue = eventArgs.CurrentValue
                 Call Listbox_Select(lststatus, True, False)
                 lststatus.Visible = False
-                Pic_compDet.Visible = True
+                Pic_satatus.Visible = True
                 txt_Satus_1.Text = "All status"
             ElseIf eventArgs.Index = 1 And eventArgs.NewValue = System.Windows.Forms.CheckState.Checked Then
                 eventArgs.NewValue = eventArgs.CurrentValue
@@ -415,7 +415,7 @@ ErrHandler:
                     lststatus.SetItemChecked(0, False)
                     Call Listbox_Select(lststatus, True, False)
                     lststatus.Visible = False
-                    Pic_compDet.Visible = True
+                    Pic_satatus.Visible = True
                     txt_Satus_1.Text = "All status"
                 ElseIf lststatus.GetItemChecked(1) Then
                     lststatus.SetItemChecked(1, False)
