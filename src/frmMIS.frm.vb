@@ -168,10 +168,9 @@ Partial Friend Class frmMIS
                 ' Blank or null Net_Tax is set to '0' for the advance-tax filter; after the query
                 ' opens it is set back to ' ', which also blanks any Net_Tax that was '0' before.
                 conmis.Execute("Update MIS" & strAssyr & " SET MIS" & strAssyr & ".Net_Tax = '0' WHERE (MIS" & strAssyr & ".Net_Tax=' ') Or (MIS" & strAssyr & ".Net_Tax Is Null);") ''17-Jun-2019
-                ' This is an assignment, not an append, so it replaces the ward condition built
-                ' above. For example, Net_Tax 12000 and tds 6000 leave 6000, which is over 5000,
-                ' so the row is included.
-                strTaxCategorywhere = " And (iif(isnull(Net_Tax),0,val(Net_Tax)) - iif(isnull(tds),0,val(tds)))>5000 "       '01-Apr-2019
+                ' This is appended to the ward condition built above. For example, Net_Tax 12000
+                ' and tds 6000 leave 6000, which is over 5000, so the row is included.
+                strTaxCategorywhere = strTaxCategorywhere & " And (iif(isnull(Net_Tax),0,val(Net_Tax)) - iif(isnull(tds),0,val(tds)))>5000 "       '01-Apr-2019
                 wbname = wbname & "Advance tax payable cases , "
             End If
 
@@ -182,12 +181,12 @@ Partial Friend Class frmMIS
 
 
             rst.Open("select " & tempstr & " from MIS" & strAssyr & " where name like '" & Replace(txtNamesearch.Text, "'", "''") & "%' And " & strstatus & " asstyear like '" & Replace(cmbAssessmentyr.Text, "'", "''") & "'" & strTaxCategorywhere & " order by status,name", conmis, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
-            If CheckFieldvalid(cmbAssessmentyr.Text, "Net_Tax") Then
+            If frmmisadop.optadtax.Checked = True And CheckFieldvalid(cmbAssessmentyr.Text, "Net_Tax") Then
                 conmis.Execute("Update MIS" & strAssyr & " SET MIS" & strAssyr & ".Net_Tax = ' ' WHERE (MIS" & strAssyr & ".Net_Tax='0');") ''24-Jul-2018
             End If
         Else
             wbname = "Welrezo GST - MIS report - "
-            rst.Open("select " & tempstr & " from MIS" & strAssyr & " where " & strstatus & " order by [Taxpayer_type],[Legal_Name]", conmis, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+            rst.Open("select " & tempstr & " from MIS" & strAssyr & IIf(strstatus = "", "", " where " & strstatus) & " order by [Taxpayer_type],[Legal_Name]", conmis, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
         End If
 
         ' The recordset is empty only when EOF and BOF are both true.
