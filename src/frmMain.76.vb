@@ -47,8 +47,14 @@ Partial Friend Class frmmain
 
         Exit Function
 ErrGentn:
-        ' After an error is logged, the function returns the empty string set at the start.
+        ' After an error is logged, the function returns an error message, and edit flags are
+        ' reset and the file is closed.
         msglog(Err.Description & Space(10) & "ExportDataToXML", False, True)
+        ExportDataToXML = "Technical error occurred. Please contact Welrezo Customer Care."
+        On Error GoTo -1
+        On Error Resume Next
+        setflags_forfile_edit(True)
+        imgclosefile_ClickEvent()
 
     End Function
     Private Sub TxtTooltip_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TxtTooltip.Click
@@ -412,16 +418,16 @@ ErrGen:
         Else
             UB = UBound(TrackChangeValuesArray)
         End If
-        TrackChangeValuesArray(3) = Format(Now, "hh:mm:ss tt")
-        TrackChangeValuesArray(4) = get_result_from_formula(msfg1, GetGlobalConstantValue("Gross Total Income", ""))  ' GROSSTOT
-        TrackChangeValuesArray(5) = get_result_from_formula(msfg1, GetGlobalConstantValue("Net Tax", ""))   'NETTAX
-        TrackChangeValuesArray(6) = get_result_from_formula(msfg1, GetGlobalConstantValue("Net tax payable", ""))   'NETPAYTAX
         If UB < 7 Then
             ' The row is widened to eight fields so that index 7 can take the batch number. Fields
             ' 0 to 2 of the existing row are kept as they were.
             ReDim Preserve TrackChangeValuesArray(7)
             UB = UBound(TrackChangeValuesArray)
         End If
+        TrackChangeValuesArray(3) = Format(Now, "hh:mm:ss tt")
+        TrackChangeValuesArray(4) = get_result_from_formula(msfg1, GetGlobalConstantValue("Gross Total Income", ""))  ' GROSSTOT
+        TrackChangeValuesArray(5) = get_result_from_formula(msfg1, GetGlobalConstantValue("Net Tax", ""))   'NETTAX
+        TrackChangeValuesArray(6) = get_result_from_formula(msfg1, GetGlobalConstantValue("Net tax payable", ""))   'NETPAYTAX
         TrackChangeValuesArray(7) = batchno
         strTrackChges = Join(TrackChangeValuesArray, "#")
         msfg1.TextMatrix(5, 20) = msfg1.TextMatrix(5, 20) & strTrackChges
