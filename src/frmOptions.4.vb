@@ -101,7 +101,7 @@ PROC_ERR:
 		If Err.Number = 68 OrElse InStr(1, UCase(Err.Description), "NOT READY") > 0 Then
 			MsgWelrezo("989", "", "", "")
 			txtdatapath.Text = tmppath
-		ElseIf InStr(1, UCase(Err.Description), " Device unavailable") > 0 Then 
+		ElseIf InStr(1, UCase(Err.Description), "DEVICE UNAVAILABLE") > 0 Then 
 			MsgWelrezo("989", "", "", "")
 			txtdatapath.Text = tmppath
 		Else
