@@ -226,8 +226,8 @@ label33:
                     DPMergeChk = False
                 End If
             End If
-            ' bDontOverWrite is not passed on, so subfolders always run with it at 0.
-            Call copy_folders_to_new_datapath(fldr.path, dest & "\" & fldr.Name, srcOld & "\" & fldr.Name, destOld & "\" & fldr.Name, pb, Restore, DPMergeChk, shortcutpath, msgStr, STDataPathShift)
+            ' bDontOverWrite is passed on, so subfolders run with the caller's value.
+            Call copy_folders_to_new_datapath(fldr.path, dest & "\" & fldr.Name, srcOld & "\" & fldr.Name, destOld & "\" & fldr.Name, pb, Restore, DPMergeChk, shortcutpath, msgStr, STDataPathShift, bDontOverWrite)
 
             If pb.Value + 1 >= pb.Maximum Then
                 pb.Value = 0
