@@ -275,6 +275,7 @@ ErrHandler:
         Dim TotalTblOld As Integer
         Dim oExcel As Object = Nothing
         Dim oBook As Object = Nothing
+        Dim PrevPrimaryKey As String = PrimaryKey
 
         TblnamesList = Split(TblnamesStr, "!")
         ' An empty list sets the upper bound to -1, so no table is merged.
@@ -394,7 +395,7 @@ ProcessTbl:
                         Else
                             ' When the table is missing in the new database, the whole table is
                             ' copied from the old file, with its password, by SELECT INTO.
-                            NewCon.Execute("SELECT [" & NewTbl & "].* INTO " & NewTbl & " FROM [" & oldMDBPath & ";pwd=" & db_password & "]." & NewTbl)
+                            NewCon.Execute("SELECT [" & NewTbl & "].* INTO [" & NewTbl & "] FROM [" & oldMDBPath & ";pwd=" & db_password & "].[" & NewTbl & "]")
 
                         End If
                     End If
@@ -444,6 +445,11 @@ Nextrec:    RsTables.MoveNext()
 
 ErrHandler:
         msglog(Err.Description & Space(10) & "Get_TblLst_Merge", False, True)
+        PrimaryKey = PrevPrimaryKey
+        If oBook IsNot Nothing Then oBook.Close(False)
+        If oExcel IsNot Nothing Then oExcel.Quit()
+        oBook = Nothing
+        oExcel = Nothing
         Call close_recordsetcommon(RsTables, 0, 0, False)
         Call close_adodbconnection_common(OldCon, True)
         Call close_adodbconnection_common(NewCon, True)
