@@ -52,7 +52,7 @@ Partial Friend Class frmOptions
                 ' The temp drive must hold both folders, but only when the new folder is not
                 ' empty. GetSpecialFolder(2) is the temp folder. For example, 300 MB old plus 200
                 ' MB new needs more than 500 MB free there.
-                If fs.GetFolder(New_Data_Path).Size <> 0 Then
+                If fs.FolderExists(New_Data_Path) AndAlso fs.GetFolder(New_Data_Path).Size <> 0 Then
                     If fs.GetDrive(SpecialFolder).FreeSpace <= (old_folder_size + new_folder_size) Then
                         FreeSpaceInTmp = True
                     End If
