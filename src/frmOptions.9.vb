@@ -117,12 +117,22 @@ Partial Class frmOptions
         ' True is returned only after the write-back succeeds. On any error the function returns
         ' Nothing.
         MergeTxtFile = True
-        My.Forms.frmmain.Controls.Remove(My.Forms.frmmain.Controls("MSFGSRC"))
-        My.Forms.frmmain.Controls.Remove(My.Forms.frmmain.Controls("MSFGDEST"))
+        RemoveTempGrid("MSFGSRC")
+        RemoveTempGrid("MSFGDEST")
         Exit Function
 ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "MergeTxtFile", False, True)
+        RemoveTempGrid("MSFGSRC")
+        RemoveTempGrid("MSFGDEST")
     End Function
+
+    Private Sub RemoveTempGrid(ByVal gridName As String)
+        Dim grid As System.Windows.Forms.Control = My.Forms.frmmain.Controls(gridName)
+        If grid IsNot Nothing Then
+            My.Forms.frmmain.Controls.Remove(grid)
+            grid.Dispose()
+        End If
+    End Sub
 
     Private Sub AppendTwoTxtFiles(ByVal sFilePath As String, ByVal destpath As String)
         On Error GoTo ErrHandler
