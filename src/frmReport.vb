@@ -93,6 +93,7 @@ EventExitSub:
 
     Public Sub common_FormGen()
         Dim scrnvw As Boolean
+        Dim redrawSaved As Boolean
         On Error GoTo err123
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
         frmmain.Label4.Visible = False
@@ -171,6 +172,7 @@ EventExitSub:
                 ' The previous Redraw state is saved so it can be put back after the grid is
                 ' filled.
                 scrnvw = frmmain.msfgxml.Redraw
+                redrawSaved = True
                 frmmain.msfgxml.Redraw = False
                 Call generate_forms(filename, pbar_frm1(0), 2, 0, False, Specialxmlflag, ServicesSelected, ImprtMultShtArryMthd:=ImprtMultShtArryMthd, json:=json)
                 frmmain.msfgxml.Redraw = scrnvw
@@ -195,6 +197,10 @@ EventExitSub:
         Me.Close()
         Exit Sub
 err123:
+        Call msglog(Err.Description & Space(10) & "common_FormGen")
+        If redrawSaved Then
+            frmmain.msfgxml.Redraw = scrnvw
+        End If
         Me.Cursor = System.Windows.Forms.Cursors.Default
         frmmain.Label4.Visible = True
         If ExportDataToTDS = 0 Then
@@ -209,7 +215,6 @@ err123:
         End If
         AvoidfrmActivated = 0
         Me.Close()
-        Call msglog(Err.Description & Space(10) & "common_FormGen")
     End Sub
 
     Public Function CheckTheExcelANDBlock_RETURN() As Boolean
