@@ -16,6 +16,7 @@ Partial Friend Class frmRestore
 	''' Set only by ReplaceBuck to skip the CheckedChanged caused by its own revert.
 	''' </summary>
 	Dim forceSet As Boolean
+	Dim OtherRestoreFailed As Boolean
 	
 	Private Sub chkOtherData_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkOtherData.CheckStateChanged
 		'This Function will prepare grid for keeping Other files Information in it
@@ -490,6 +491,7 @@ ErrTrap:
         fso = Nothing
         Exit Sub
 ErrTrap:
+        OtherRestoreFailed = True
         msglog(Err.Description & Space(10) & "RestoreOtherData")
     End Sub
 	
@@ -779,6 +781,7 @@ ErrHand:
         Dim fso As New Scripting.FileSystemObject
 
         Dim pend_file As Boolean
+        OtherRestoreFailed = False
         For cnt_rest_othr = 1 To MsfgOtherData.Rows - 1
             ' The progress bar restarts for each grid row.
             PrgRestore.Value = 1
@@ -869,8 +872,9 @@ ErrHand:
         If pend_file = True Then
             RestoreOpenFile = 2
         End If
-        ' Returns True whenever the loop finishes, even if files were skipped or queued. On error
-        ' it returns Nothing, which the caller's Boolean reads as False.
+        ' Returns True when the loop finishes, even if files were skipped or queued, unless a file
+        ' failed to restore. On error it returns Nothing, which the caller's Boolean reads as False.
+        If OtherRestoreFailed Then Return False
         Return True
 Error_Renamed:
         msglog(Err.Description & Space(10) & "ChkForRestoring_OtherFile")
@@ -927,7 +931,7 @@ Error_Renamed:
             End If
         End If
         ' A bare drive like "E:" gets a "\" so the built path is rooted at the drive.
-        If Mid(BackUpPath, Len(BackUpPath)) = ":" Then
+        If Strings.Right(BackUpPath, 1) = ":" Then
             BackUpPath = BackUpPath & "\"
         End If
         BackUpTaxMainPath = fso.BuildPath(BackUpPath, "welrezo_backup\tax")
