@@ -20,7 +20,7 @@ Partial Friend Class frmSal1
         On Error GoTo err_Renamed
 
 
-        If UnlockWithMsg(Me, 0, True, False) = False Then KeyCode = 0 : Exit Sub
+        If UnlockWithMsg(Me, 0, True, False) = False Then KeyCode = 0 : eventArgs.SuppressKeyPress = True : Exit Sub
         If KeyCode = 13 And shift = 1 Then
             ' Only Shift+Enter sets movewhere; every other key clears it.
             movewhere = True
@@ -58,6 +58,7 @@ Partial Friend Class frmSal1
 
 
             If Mid(Trim(fmt), 1, 1) = "L" Or Mid(UCase(Trim(fmt)), 1, 1) = "W" Then
+                eventArgs.SuppressKeyPress = (KeyCode = System.Windows.Forms.Keys.Delete Or KeyCode = System.Windows.Forms.Keys.Back)
                 KeyCode = 0
                 Exit Sub
             End If
@@ -71,6 +72,7 @@ Partial Friend Class frmSal1
 
                         If txtinput.SelectionStart = 0 And Len(txtinput.Text) > 1 Then
                             KeyCode = 0
+                            eventArgs.SuppressKeyPress = True
                             Exit Sub
                         End If
                     End If
