@@ -20,6 +20,7 @@ Partial Friend Class frmSal1
         Dim fno As Integer
         Dim gridsel As String
         Dim ssel As Boolean
+        Dim lstref As New Microsoft.VisualBasic.Collection
         myfrm = msfg1.FindForm
         ' Saved so that the error handler can put Gridfocus back to this value.
         ssel = Gridfocus
@@ -191,6 +192,8 @@ Partial Friend Class frmSal1
                                     ' rwend is one row past the last item written. srow then goes
                                     ' back to rwstart, so each list column starts on the same row.
                                     rwend = srow
+                                    If lstref.Contains(msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col) Then lstref.Remove(msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col)
+                                    lstref.Add("=$" & Excelcol(Y) & "$" & rwstart & ":$" & Excelcol(Y) & "$" & rwend, msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col)
                                     Y = Y + 1
 
                                     srow = rwstart
@@ -236,7 +239,7 @@ Partial Friend Class frmSal1
                                         If InStr(1, gridsel, "," & col & ",") > 0 Then
 
                                             For i = 0 To no_of_instructions - 1
-                                                With Wksheets.Range(Excelcol(Y) & srow).validation
+                                                With Wksheets.Range(Excelcol(Y) & (srow + i)).validation
                                                     ' Validation.Add raises an error if the cell already
                                                     ' has validation, so any existing rule is deleted
                                                     ' first.
@@ -244,7 +247,7 @@ Partial Friend Class frmSal1
                                                     ' Type 3 is a list, AlertStyle 1 is a stop alert
                                                     ' that rejects values outside the list, and Operator
                                                     ' 1 is xlBetween.
-                                                    .add(Type:=3, AlertStyle:=1, Operator:=1, Formula1:="=$A$" & rwstart & ":$A$" & rwend & "")
+                                                    .add(Type:=3, AlertStyle:=1, Operator:=1, Formula1:=If(lstref.Contains(msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col), lstref(msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col), "=$A$" & rwstart & ":$A$" & rwend & ""))
                                                     .IgnoreBlank = True
                                                     .InCellDropdown = True
                                                     .InputTitle = ""
@@ -254,7 +257,6 @@ Partial Friend Class frmSal1
                                                     .ShowInput = True
                                                     .ShowError = True
                                                 End With
-                                                If i <= no_of_instructions - 1 Then srow = srow + 1
                                             Next i
 
                                         End If
@@ -263,7 +265,7 @@ Partial Friend Class frmSal1
                                 Y = Y + 1
                             End If
                         Next col
-                        srow = srow + 1
+                        srow = srow + IIf(no_of_instructions > 1, no_of_instructions, 1)
                     End If
                 End If
             Next w
@@ -282,10 +284,13 @@ Partial Friend Class frmSal1
         Wkbk = Nothing
         x = Nothing
         Exit Sub
-' Restores the redraw, the saved Gridfocus and the cursor. The Excel instance is left as it was.
+' Restores the redraw, the saved Gridfocus, the row/column change flag and the cursor, and shows
+' any Excel instance that was created.
 ERR1:
         msfg.Redraw = True
         Gridfocus = ssel
+        no_rwcl_chg = 0
+        If Not x Is Nothing Then x.Visible = True
         System.Windows.Forms.Cursor.Current = Cursors.Arrow
         msglog(Err.Description & Space(10) & "ExportGridDesign", False, True)
 
