@@ -416,9 +416,9 @@ Err_Renamed:
                 copyfromfile = copyfolder.BuildPath(data_folder_path, "\JSON\" & frmmain.txtname(2).Text)
             End If
             copyfromfile = copyfromfile & "\" & GetXlFileName(currSubwindName, Replace(frmmain.txtname(6).Text, " ", ""), False)
-            ' The extension is taken from the first "." in the source path. For example,
+            ' The extension is taken from the source file name. For example,
             ' "C:\a\b.xlsx" gives ".xlsx".
-            copyfromfile = copyfromfile & Mid(clipboard_text, InStr(1, clipboard_text, "."))
+            copyfromfile = copyfromfile & System.IO.Path.GetExtension(clipboard_text)
             ' A copy is made only when source and destination differ. They are compared trimmed
             ' and ignoring case, or by UNC name when the destination resolves to a non-blank one.
             If Not (Trim(UCase(clipboard_text)) = Trim(UCase(copyfromfile)) Or Trim(UCase(CommonObj.GetGivenPathUNCname_InDll(copyfromfile))) <> "" And Trim(UCase(CommonObj.GetGivenPathUNCname_InDll(clipboard_text))) = Trim(UCase(CommonObj.GetGivenPathUNCname_InDll(copyfromfile)))) Then 'if not same files then move the file to activeclient folder
