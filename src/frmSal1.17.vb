@@ -297,7 +297,7 @@ ErrHandler:
                 ' of picNext, with no gap.
                 picPrev.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(picdelete.Top) - 100)
                 picNext.Top = picPrev.Top
-                picNext.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Left) + VB6.PixelsToTwipsX(Me.Width) - VB6.PixelsToTwipsX(picNext.Width) - 300)
+                picNext.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Width) - VB6.PixelsToTwipsX(picNext.Width) - 300)
                 picPrev.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(picNext.Left) - VB6.PixelsToTwipsX(picNext.Width))
             End If
         End If
