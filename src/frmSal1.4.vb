@@ -119,7 +119,7 @@ Partial Friend Class frmSal1
             End If
         Else
             If ay_First_part >= 2024 And ay_First_part < 2050 Then
-                rar.Fields("address").Value = Trim(frmmain.msfg1.get_TextMatrix(0, 5)) & "," & a_strtemp & gridaddress
+                rar.Fields("address").Value = Trim(frmmain.msfg1.get_TextMatrix(0, 5)) & a_strtemp & IIf(a_strtemp <> "" And gridaddress <> "", ", ", "") & gridaddress
             Else
                 rar.Fields("address").Value = Trim(frmmain.msfg1.get_TextMatrix(0, 5)) & gridaddress
             End If
