@@ -169,7 +169,7 @@ Partial Friend Class frmSal1
                     If MsgWelrezo("283") = vbNo Then
                         ' Answering No to message 283 drops the key and hides the editor.
                         KeyAscii = 0
-                        If InStr(1, LTrim(txtinput.Text), "  ") < 0 Then
+                        If InStr(1, LTrim(txtinput.Text), "  ") = 0 Then
                             txtinput.Text = txtinput.Text & "  "
                             txtinput.SelectionStart = Len(LTrim(txtinput.Text)) + 2
                         End If
