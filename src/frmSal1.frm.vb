@@ -80,7 +80,7 @@ err_Renamed:
 						' past the last row.
 						Do While msfg1.get_RowHeight(tprow + 1) = 0
 							tprow = tprow + 1
-							If tprow > msfg1.Rows - 1 Then Exit Do
+							If tprow + 1 > msfg1.Rows - 1 Then Exit Do
 							If msfg1.get_RowHeight(tprow + 1) > 0 Then
 								msfg1.set_RowHeight(tprow + 1, 45)
 								Exit Do
