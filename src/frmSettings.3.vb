@@ -115,7 +115,7 @@ Partial Friend Class frmSettings
 		MsfgOptionsGrid.Focus()
 		
 		' Refresh mode only touches rows whose hidden or shown state changes after this edit.
-		If grpTypeDisplayed <> 1 Then 
+		If grpTypeDisplayed <> -1 Then 
             setrowheight_ForHideRowformula(grpTypeDisplayed, True)
         End If
 		
