@@ -4,11 +4,11 @@ Imports ADODB
 Imports System.IO
 Partial Friend Class frmSettings
     Inherits System.Windows.Forms.Form
+    Private MergeDataFailed As Boolean
 
     Public Function SQLConversion(ByVal sourceType As Byte) As Boolean
         On Error GoTo Err_
-        ' The Err_ handler below does not set the return value, so a run that jumps there returns
-        ' whatever value was last assigned to SQLConversion.
+        ' The Err_ handler below sets the return value to False.
         SQLConversion = True
         Dim conStr2Get_MDFPath As String, conStr2Get_LDFPath As String, SQLInstanceName As String
         Dim varReturn As Boolean, SrcConString As String, Pwd As String, uid As String, selOLDFILEPATH As String, LDFPath As String, MDFPath As String
@@ -200,17 +200,20 @@ Partial Friend Class frmSettings
             ' The merge reads from ConCommonMIS while it still points at the old database. It
             ' therefore has to run before that connection is reopened on the new one.
             Call MergeDataFromsqltoSQl(conStr2Get_LDFPath, False)
+            If MergeDataFailed Then GoTo Err_
 
             If ConCommonMIS.State = 1 Then ConCommonMIS.Close()
             frmmain.openSqlConnection(conStr2Get_LDFPath, ConCommonMIS, "SQLConversion", False)
             SetMisConnection("")
 
             Call MergeDataFromsqltoSQl(conStr2Get_MDFPathStatic, True)
+            If MergeDataFailed Then GoTo Err_
             If ConStaticMIS.State = 1 Then ConStaticMIS.Close()
             frmmain.openSqlConnection(conStr2Get_MDFPathStatic, ConStaticMIS, "SQLConversion", False)
         End If
-        Return True
+        Return SQLConversion
 Err_:
+        SQLConversion = False
         DatabaseType = varDatabaseType
         errdescription = Err.Description & Space(10) & "SQLConversion"
         msglog(errdescription, False, True)
@@ -225,6 +228,7 @@ Err_:
     Public Sub MergeDataFromsqltoSQl(ByVal sqlconnectionstring As String, Optional ByRef IsStatic As Boolean = False)
         On Error GoTo Err_
         Dim errstr As String, ErrDescription As String, fsize As String, NewConStrMsg As String, ConsourceSql As Connection
+        MergeDataFailed = True
         ' Nothing is merged unless the old connection was open; that connection is reopened first
         ' so the copy starts on a fresh session.
         If Check_OLDSQLOPENED(IsStatic) = False Then
@@ -250,6 +254,7 @@ Err_:
             End If
         End If
         ConsourceSql.Close()
+        MergeDataFailed = False
         Exit Sub
 Err_:
         NewConStrMsg = Err.Description & Space(10) & "MergeDataFromsqltoSQl"
