@@ -278,7 +278,7 @@ Err_Renamed:
         For j = 0 To msfg1.Cols - 1
             hidestr = UCase(Trim(msfg1.TextMatrix(colhideRow, j)))
             'if hide is there then hide the column
-            If hidestr = "HIDE" Or Val(hidestr) = 0 Then
+            If hidestr = "HIDE" Or (InStr(1, hidestr, "=") = 0 And Val(hidestr) = 0) Then
                 msfg1.ColWidth(j) = 0
             ElseIf InStr(1, hidestr, "=") > 0 Then
                 msfg1.ColWidth(j) = Val(Mid(hidestr, InStr(1, hidestr, "=") + 1))
