@@ -436,7 +436,7 @@ passerr:
                 kpmg = True
                 kpmg = False
             Else
-                If fso.GetFileVersion(curdir1 & "\ref\wingridCAERPV1.OCX") > fso.GetFileVersion(wingrid_sysotpdllpath & "\wingridCAERPV1.OCX") Then kpmg = True
+                If IsFileVersionNewer(fso.GetFileVersion(curdir1 & "\ref\wingridCAERPV1.OCX"), fso.GetFileVersion(wingrid_sysotpdllpath & "\wingridCAERPV1.OCX")) Then kpmg = True
             End If
             ' After registration, the OCX in the system folder must exist and not be older than
             ' the copy in "\ref". Otherwise the program ends.
@@ -444,7 +444,7 @@ passerr:
                 DllCopyAndRegister(Me, "", "Registrwingridocx_Sysotp", "wingridCAERPV1.OCX", True)
                 If fso.FileExists(wingrid_sysotpdllpath & "\wingridCAERPV1.OCX") = False Then
                     downlcopied = True
-                ElseIf fso.GetFileVersion(curdir1 & "\ref\wingridCAERPV1.OCX") > fso.GetFileVersion(wingrid_sysotpdllpath & "\wingridCAERPV1.OCX") Then
+                ElseIf IsFileVersionNewer(fso.GetFileVersion(curdir1 & "\ref\wingridCAERPV1.OCX"), fso.GetFileVersion(wingrid_sysotpdllpath & "\wingridCAERPV1.OCX")) Then
                     downlcopied = True
                 End If
                 If downlcopied = True Then
@@ -472,6 +472,13 @@ err1:
         Call msglog(Err.Description & Space(10) & "Registrwingridocx_Sysotp", False, True)
         fso = Nothing
     End Sub
+
+    Private Function IsFileVersionNewer(ByVal sNewVer As String, ByVal sOldVer As String) As Boolean
+        Dim vNew As System.Version = Nothing
+        Dim vOld As System.Version = Nothing
+        If System.Version.TryParse(sNewVer, vNew) AndAlso System.Version.TryParse(sOldVer, vOld) Then Return vNew > vOld
+        Return sNewVer > sOldVer
+    End Function
 
     Public Function FormComponents() As System.ComponentModel.ComponentCollection
         FormComponents = components.Components
@@ -591,12 +598,14 @@ err1:
             If Isfileexist(curdir1 & "\Ref\MatchRefCRC.txt", bCalledFromService) Then Call MatchCRC(True)
             Call CheckAndAddMinorBatchNumber()
         End If
+        On Error GoTo err2
         ' File number 254 is held open for the rest of the session with LockWrite.
         FileOpen(254, CurUserAPPpath & "\Used.cnt", OpenMode.Random, OpenAccess.ReadWrite, OpenShare.LockWrite, 500)
         Call msglog("    Program opening time : " & Now, False, False)
         ' Each required folder that is missing closes the splash and stops part 2 early.
         If check_folder_create_if_not(curdir1 & "\Icons", False, "Nothing") = False Then
             If ExeRunningInHiddenMode = 0 And RecreateMISAutoContinue = False Then MsgBoxvb6("'Icons' Folder does not exist.", MsgBoxStyle.Information, "Program ending.")
+            frmSplash_loadcompleted = 0
             If Me.IsHandleCreated = False Then
                 Me.Select()
             End If
@@ -605,6 +614,7 @@ err1:
         End If
         If check_folder_create_if_not(curdir1 & "\dbmain", False, "Nothing") = False Then
             If ExeRunningInHiddenMode = 0 And RecreateMISAutoContinue = False Then MsgBoxvb6("'dbmain' Folder does not exist. Re-install 'Welrezo CA-ERP' to fix the problem.", MsgBoxStyle.Critical + MsgBoxStyle.ApplicationModal, "Welrezo")
+            frmSplash_loadcompleted = 0
             If Me.IsHandleCreated = False Then
                 Me.Select()
             End If
@@ -613,6 +623,7 @@ err1:
         End If
         If check_folder_create_if_not(curdir1 & "\Miscdb", False, "Nothing") = False Then
             If ExeRunningInHiddenMode = 0 And RecreateMISAutoContinue = False Then MsgBoxvb6("'Miscdb' Folder does not exist.", MsgBoxStyle.Information, "Program ending.")
+            frmSplash_loadcompleted = 0
             If Me.IsHandleCreated = False Then
                 Me.Select()
             End If
