@@ -258,7 +258,7 @@ Partial Friend Class frmTB
 					' Both sides are wrapped in "<SEPG>" so that only a whole stored name counts
 					' as a match. A name that is a prefix of another, such as "ABC" inside "ABC
 					' Ltd", is not taken as already present.
-					If InStr(1, "<SEPG>" & frmmain.msfg1.TextMatrix(1, 15) & "<SEPG>", "<SEPG>" & GetXmlKeyVal(Tlyresponse, "SVCURRENTCOMPANY") & "<SEPG>", CompareMethod.Text) = 0 Then
+					If InStr(1, "<SEPG>" & frmmain.msfg1.TextMatrix(1, 15) & "<SEPG>", "<SEPG>" & Replace_str(GetXmlKeyVal(Tlyresponse, "SVCURRENTCOMPANY"), "xml to normal", False) & "<SEPG>", CompareMethod.Text) = 0 Then
                         frmmain.msfg1.TextMatrix(1, 15) = frmmain.msfg1.TextMatrix(1, 15) & "<SEPG>" & Replace_str(GetXmlKeyVal(Tlyresponse, "SVCURRENTCOMPANY"), "xml to normal", False) '27.10.08
 					End If
 				End If
