@@ -31,6 +31,7 @@ Partial Friend Class frmTB
             IncrmtProgressBar(pb1, 1, Nothing)
             If UCase(Trim(MsfgXmlRead.get_TextMatrix(j, 0))) = UCase(Trim(str_name)) Then
                 str_lvl_starrow = j
+                str_lvl_lastrow = MsfgXmlRead.Rows - 1
                 For i = str_lvl_starrow + 1 To MsfgXmlRead.Rows - 1
                     If UCase(Trim(MsfgXmlRead.get_TextMatrix(i, 0))) <> UCase(Trim(str_name)) Then
                         str_lvl_lastrow = i - 1
