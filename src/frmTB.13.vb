@@ -259,7 +259,7 @@ eventExceptionHandler:
             If (6 = oldcol) Then
                 ' In column 6, the box starts after the measured width of the column 3 text. Both
                 ' columns 4 and 6 edit the name held in column 4.
-                txtinput.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(msfgMain.Left) + msfgMain.CellLeft + txtsettings(msfgMain.TextMatrix(oldrow, 3), pictooltip, False, True) + 38)
+                txtinput.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(msfgMain.Left) + msfgMain.CellLeft + txtsettings(msfgMain.TextMatrix(oldrow, 3), PicTB, False, True) + 38)
                 txtinput.Width = VB6.TwipsToPixelsX(msfgMain.CellWidth - txtsettings(msfgMain.TextMatrix(oldrow, 3), PicTB, False, True) - 38)
             Else
                 txtinput.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(msfgMain.Left) + msfgMain.CellLeft)
