@@ -121,10 +121,10 @@ Partial Friend Class frmTB
                 Diffamt = 0
             End If
             If Diffamt <> 0 Then
-                ' With neither an existing rounding row nor a TOTAL row, the new row goes at the
+                ' Without a TOTAL row, the new row goes at the
                 ' end. Otherwise it is inserted at the TOTAL row's index, which pushes TOTAL down
                 ' one row.
-                If ExistRoundRow = 0 And diffrow = 0 Then
+                If diffrow = 0 Then
                     msfgTBTotal.AddItem("")
                     RoundOFRow = msfgTBTotal.Rows - 1
                 Else
@@ -150,7 +150,7 @@ Partial Friend Class frmTB
         ' total is raised by the difference. For example, debit 1001 and credit 1000 put 1 in
         ' credit, and TOTAL then shows 1001 on both sides.
         If Val(CStr(tot_debamt)) > Val(CStr(tot_creamt)) Then
-            If Diffamt <> 0 Then
+            If Diffamt <> 0 And RoundOFRow <> 0 Then
                 If Trailbal_flag Then
                     msfgTBTotal.TextMatrix(RoundOFRow, 20) = "I"
                     ChalVal = 5
@@ -163,7 +163,7 @@ Partial Friend Class frmTB
                 msfgTBTotal.TextMatrix(RoundOFRow, 8) = ""
             End If
         ElseIf Val(CStr(tot_debamt)) < Val(CStr(tot_creamt)) Then
-            If Diffamt <> 0 Then
+            If Diffamt <> 0 And RoundOFRow <> 0 Then
                 If Trailbal_flag Then
                     msfgTBTotal.TextMatrix(RoundOFRow, 20) = "E"
                     ChalVal = 6
