@@ -119,7 +119,7 @@ LocalErr:
 
         ' A row of -1 means the caller had no map row. It is looked up from TempTargetIndex, and
         ' with none given nothing is recomputed.
-        If CDbl(maprw) = -1 Then
+        If InStr(1, maprw, " | ") = 0 AndAlso CDbl(maprw) = -1 Then
             If Trim(TempTargetIndex) <> "" Then
                 maprw = getIndexRow_frmMapGrd(TempTargetIndex, frmTBMap.MSFgTree, 8)
             Else
@@ -214,7 +214,7 @@ LocalErr:
         ' Even then, only on reload or while the main grid has no ledger rows.
         If Not ((ay_First_part < 2024) OrElse (UCase(select_status) = "DOMESTIC COMPANY")) Then
             '' first load TB sample ~ 
-            If ReloadSetting OrElse MDIItax.GrdTrBalMain(0).Rows < 8 Then
+            If ReloadSetting OrElse MDIItax.GrdTrBalMain(0).Rows <= 8 Then
                 modTB.ApplydefaultsettingforTB(frmmain.MsfgInter.Item(0))
             End If
         End If
