@@ -377,7 +377,7 @@ ErrHandler:
             If Not PrevYrFlag Then find_nature(MsfgTBGrid.get_TextMatrix(Row, 20), Row, MsfgTBGrid)
         Else
             ' Row stays 0 when no appropriation row was found, so nothing is written.
-            If Row > 8 Then
+            If Row >= 8 Then
                 StrTemp = MsfgTBGrid.get_TextMatrix(Row, PosCol)
                 StrTemp = CheckForDecimal(StrTemp, False, "")
                 MsfgTBGrid.set_TextMatrix(Row, PosCol, StrTemp)
