@@ -38,6 +38,8 @@ Partial Friend Class frmTB
 		Dim autoDeleteDispClm As Boolean
         Dim temp As Boolean
         Dim MsgText As String
+        Dim argsDeleted As Boolean
+        Dim hiddenGrid As Object
 
         app1 = Nothing
         wks = Nothing
@@ -122,6 +124,7 @@ Partial Friend Class frmTB
         putDeleteArg(MsfgBS, CStr(BSSchCol1) & "," & CStr(BSSchCol2), CStr(BSArgCol1) & "," & CStr(BSArgCol2), getrownum("header", 0, MsfgBS, 1) + 2)
 
         putDeleteArg(MsfgPL, CStr(PLSchCol1) & "," & CStr(PLSchCol2), CStr(PLArgCol1) & "," & CStr(PLArgCol2), getrownum("header", 0, MsfgPL, 1) + 3)
+        argsDeleted = True
 
         'if row height for any schedule is different then convert it to default resizable
         MsfgSch.set_RowHeight(-1, 0)
@@ -148,6 +151,7 @@ Partial Friend Class frmTB
                     wks = app1.Worksheets(lPage)
                     pos_from = 0
                     temp = MsfgBS.Visible
+                    hiddenGrid = MsfgBS
                     MsfgBS.Visible = False
                     pos_to = getrownum("Colwidth", 0, MsfgBS, 1)
                     lastExportRow = ExportToExcelTB_BS_PL(MsfgBS, excel1, app1, wks, "B/S", "", False)
@@ -158,6 +162,7 @@ Partial Friend Class frmTB
                     If IsSchedulesPresent("B/S") Then
                         pos_from = 0
                         temp = MsfgSch.Visible
+                        hiddenGrid = MsfgSch
                         MsfgSch.Visible = False
                         lastExportRow = ExportToExcelTB_BS_PL(MsfgSch, excel1, app1, wks, "B/S", getHeadingValue(), True)
                         MsfgSch.Visible = temp
@@ -169,6 +174,7 @@ Partial Friend Class frmTB
                     wks = app1.Worksheets(lPage)
                     pos_from = 0
                     temp = MsfgPL.Visible
+                    hiddenGrid = MsfgPL
                     MsfgPL.Visible = False
                     lastExportRow = ExportToExcelTB_BS_PL(MsfgPL, excel1, app1, wks, "P&L", "", False)
                     MsfgPL.Visible = temp
@@ -179,6 +185,7 @@ Partial Friend Class frmTB
                     If IsSchedulesPresent("P&L") Then
                         pos_from = 0
                         temp = MsfgSch.Visible
+                        hiddenGrid = MsfgSch
                         MsfgSch.Visible = False
                         lastExportRow = ExportToExcelTB_BS_PL(MsfgSch, excel1, app1, wks, "P&L", getHeadingValue(), True)
                         MsfgSch.Visible = temp
@@ -227,6 +234,7 @@ Partial Friend Class frmTB
             putDeletedArgBack(MsfgBS, CStr(BSArgCol1) & "," & CStr(BSArgCol2), getrownum("header", 0, MsfgBS, 1) + 2)
 
             putDeletedArgBack(MsfgPL, CStr(PLArgCol1) & "," & CStr(PLArgCol2), getrownum("header", 0, MsfgPL, 1) + 3)
+            argsDeleted = False
             If Trim(sOptPrevYrPrintEdit) <> "" Then GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrPrint, 2, True, sOptPrevYrPrintEdit, False)
             If Trim(sOptPrevYrViewEdit) <> "" Then GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrView, 2, True, sOptPrevYrViewEdit, False)
         End If
@@ -241,7 +249,7 @@ Partial Friend Class frmTB
 
         StoreUsedFeatureInFile("Balance Sheet", False)
         Exit Sub
-' Only the caption and the progress panel are reset here.
+' The caption, the progress panel, the hidden grid, the deleted columns and the changed settings are reset here.
 Err1:
         '---------------------------------------------------------
         'Calling Vb6 function
@@ -249,6 +257,24 @@ Err1:
         lblpb.Text = Heading
         frapb.Visible = False
         msglog(Err.Description & Space(10) & "mnuExptoExlBsPl_Click", False, True)
+        On Error GoTo -1
+        On Error Resume Next
+        If Not hiddenGrid Is Nothing Then hiddenGrid.Visible = temp
+        If EditingPrevCol Then
+            GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrView, 2, True, sOptPrevYrViewEdit, False)
+            If IdentifySheet = 1 Then
+                PreparePL(False, False)
+            Else
+                PrepareBS(False, False)
+            End If
+        Else
+            If argsDeleted Then
+                putDeletedArgBack(MsfgBS, CStr(BSArgCol1) & "," & CStr(BSArgCol2), getrownum("header", 0, MsfgBS, 1) + 2)
+                putDeletedArgBack(MsfgPL, CStr(PLArgCol1) & "," & CStr(PLArgCol2), getrownum("header", 0, MsfgPL, 1) + 3)
+            End If
+            If Trim(sOptPrevYrPrintEdit) <> "" Then GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrPrint, 2, True, sOptPrevYrPrintEdit, False)
+            If Trim(sOptPrevYrViewEdit) <> "" Then GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrView, 2, True, sOptPrevYrViewEdit, False)
+        End If
         '---------------------------------------------------------
     End Sub
 	
