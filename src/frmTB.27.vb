@@ -343,8 +343,8 @@ err_Renamed:
 			txtAdjentry.Focus()
 			txtAdjentry.SelectionLength = 0
 			txtAdjentry.BringToFront()
-			If KeyAscii <> System.Windows.Forms.Keys.Down And KeyAscii <> System.Windows.Forms.Keys.Up And KeyAscii <> System.Windows.Forms.Keys.Right And KeyAscii <> System.Windows.Forms.Keys.Left Then
-				SendKeysNew(Chr(KeyAscii), False)
+			If KeyAscii <> 0 Then
+				SendKeysNew("{" & Chr(KeyAscii) & "}", False)
 			End If
 		Else
 			' Enter is turned into F2.
