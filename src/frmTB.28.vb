@@ -51,7 +51,7 @@ Partial Friend Class frmTB
             ' start capitalised; the caret is then restored.
             If currow = 1 Then
                 If Len(txtAdjentry.Text) <> 0 Then
-                    If Mid(txtAdjentry.Text, Len(txtAdjentry.Text), 1) <> " " Then
+                    If Mid(txtAdjentry.Text, 1, 1) <> " " Then
                         txtAdjentry.Text = makestartupper(txtAdjentry.Text)
                         txtAdjentry.SelectionStart = currow
                     End If
@@ -73,6 +73,14 @@ PROC_ERR:
                 AdjListTextEvent = False
             End If
             MsfgAdjEntry.Focus()
+        End If
+        If KeyCode = 40 Then
+            'down key
+            If MsfgAdjEntry.TextMatrix(oldrow, 9) = "E" And InStr(1, "#" & MsfgAdjEntry.TextMatrix(3, oldcol) & "#", "#L#") > 0 Then
+                If lstAdjentry.Visible = True Then
+                    lstAdjentry.Focus()
+                End If
+            End If
         End If
         If KeyCode = 0 Then
             eventArgs.SuppressKeyPress = True
@@ -103,12 +111,7 @@ PROC_ERR:
                     keypress_date_validations(txtAdjentry, KeyAscii)
                 ElseIf InStr(1, "#" & MsfgAdjEntry.TextMatrix(3, oldcol) & "#", "#L#") > 0 Then
 
-                    If KeyAscii = 40 Then
-                        'down key
-                        If lstAdjentry.Visible = True Then
-                            lstAdjentry.Focus()
-                        End If
-                    End If
+                    ' The down key is handled in txtAdjentry_KeyDown.
 
                 End If
             ElseIf MsfgAdjEntry.TextMatrix(oldrow, 9) = "N" Then
