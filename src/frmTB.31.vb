@@ -229,8 +229,8 @@ Err:
                 ArrIndex = ArrIndex + 1
             End If
         Next
-        ' With fewer than three dates the grid order is kept.
-        If ArrIndex >= 3 Then
+        ' With fewer than two dates the grid order is kept.
+        If ArrIndex >= 2 Then
             QuickSort(arr, 0, ArrIndex - 1, "DATE")
         End If
         ArrIndex = 0
@@ -250,7 +250,7 @@ Err:
                 End If
             Next
             tempDate = arr(col)
-            If (ArrIndex - col) >= 3 Then
+            If (ArrIndex - col) >= 2 Then
                 QuickSort(Arr2, col, ArrIndex - 1, "")
             End If
         Next
@@ -407,13 +407,13 @@ Err:
             Exit Function
         End If
         For j = TempRow To msfgMain.Rows - 1
-            If FindVochNo = msfgMain.get_TextMatrix(j, 1) Then
+            If FindVochNo = Val(msfgMain.get_TextMatrix(j, 1)) Then
                 CheckForSameVoucherNo = True
                 Exit For
             End If
         Next
         For j = TempRow To 8 Step -1
-            If FindVochNo = msfgMain.get_TextMatrix(j, 1) Then
+            If FindVochNo = Val(msfgMain.get_TextMatrix(j, 1)) Then
                 CheckForSameVoucherNo = True
                 Exit For
             End If
