@@ -118,7 +118,7 @@ chk_error:
         Dim colcount As Integer
         For colcount = 0 To MsfgCurr.Cols - 1
             linestr = UCase(Trim(MsfgCurr.TextMatrix(colhideRow, colcount)))
-            If linestr = "HIDE" Or Val(linestr) = 0 Then
+            If linestr = "HIDE" Or (Val(linestr) = 0 And InStr(1, linestr, "=") = 0) Then
                 MsfgCurr.ColWidth(colcount) = 0
             ElseIf InStr(1, linestr, "=") > 0 Then
                 MsfgCurr.ColWidth(colcount) = Val(Mid(linestr, InStr(1, linestr, "=") + 1))
