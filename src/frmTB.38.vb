@@ -38,7 +38,7 @@ Partial Friend Class frmTB
                 Next
                 ' Unbalanced entries are not posted. Their names are appended as ", name" to
                 ' MsgString, and the function returns True.
-                If Val(TempSumDr) <> Val(TempSumCr) Then
+                If CDec(TempSumDr) <> CDec(TempSumCr) Then
                     AdjEntriesToBS = True
                     MsgString = MsgString & ", " & Trim(MsfgClosingEntry.TextMatrix(RowNumForGetRowNum, 2))
                 Else
@@ -60,7 +60,7 @@ Partial Friend Class frmTB
                     End If
                 End If
                 ' Moves the outer scan on past the rows just handled.
-                i = j
+                i = Math.Max(i, j - 1)
             End If
         Next
         trial_msfgroundoff(MsfgTbCurGrid, RoundOffToRs, False)
