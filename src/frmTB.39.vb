@@ -314,8 +314,10 @@ Partial Friend Class frmTB
             Next
             If total_opp_value - total_col_value > 0 Then
                 MsfgTbCurGrid.set_TextMatrix(row_Appr, col_for_entry, total_opp_value - total_col_value)
+                MsfgTbCurGrid.set_TextMatrix(row_Appr, opp_col_for_entry, "")
             Else
                 MsfgTbCurGrid.set_TextMatrix(row_Appr, opp_col_for_entry, Math.Abs(total_opp_value - total_col_value))
+                MsfgTbCurGrid.set_TextMatrix(row_Appr, col_for_entry, "")
             End If
 
             ' The tree and layout are refreshed only if a row or entry was added.
