@@ -322,7 +322,9 @@ Partial Friend Class frmTB
         MsfgCurr.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
 Exit Sub
 ErrHndl:
+        ExitRowColChange = ExitRowCol
         msglog((Err.Description) & Space(10) & "SetAppearenceBsPL", False, True)
+        MsfgCurr.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
     End Sub
 
     Private Sub txtBSPl_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtBSPL.KeyDown
@@ -363,6 +365,7 @@ ErrHandler:
 
         Exit Sub
 ErrHndl:
+        ExitRowColChange = ExitRowCol
         msglog((Err.Description) & Space(10) & "txtBSPL_LostFocus", False, True)
     End Sub
 End Class
