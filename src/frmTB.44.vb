@@ -33,7 +33,7 @@ quicksort_Err:
         i = low
         j = high
         ' The first element of the range is the pivot, and the final Swap moves it to index j.
-        pivotitem = a(low)
+        If TempSort = "DATE" Then pivotitem = a(low) Else pivotitem = Val(a(low))
         While (i < j)
 
             If TempSort = "DATE" Then
@@ -83,7 +83,9 @@ quicksort_Err:
         Exit Function
 
 quicksort_Err:
+        Dim partitionErr As System.Exception = Err.GetException()
         msglog((Err.Description & Space(10) & "quicksortpartition"), False, True)
+        Throw partitionErr
     End Function
 
     Sub Swap(ByRef a As String, ByRef b As String)
@@ -141,6 +143,7 @@ quicksort_Err:
         xlapp.Visible = True
         Exit Sub
 Err_Renamed:
+        If xlapp IsNot Nothing Then xlapp.Visible = True
         msglog((Err.Description & Space(10) & "ExportLedgerLinkedToXl"), False, True)
     End Sub
 
@@ -345,13 +348,13 @@ mnuProfitandLoss_Click_Error:
             If Trim(msfg1.TextMatrix(copyDragRow, CopyDragCol)) <> "" Then
                 lbltooltip.Text = "  " & msfg1.TextMatrix(copyDragRow, CopyDragCol)
                 pictooltip.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(picB.Top) + 100)
-                pictooltip.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(picR.Left) - VB6.PixelsToTwipsX(pictooltip.Width))
                 lbltooltip.AutoSize = True
                 lbltooltip.Left = 0
                 lbltooltip.Top = 0
                 ' The tooltip box is 200 twips wider and 50 twips taller than the auto-sized
                 ' label.
                 pictooltip.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(lbltooltip.Width) + 200)
+                pictooltip.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(picR.Left) - VB6.PixelsToTwipsX(pictooltip.Width))
                 pictooltip.BackColor = lbltooltip.BackColor
                 pictooltip.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(lbltooltip.Height) + 50)
                 lbltooltip.Visible = True
