@@ -355,6 +355,7 @@ Errhand:
         Exit Sub
 Errhand:
         Call msglog(Err.Description & Space(10) & "LoadMapGrid", False, True)
+        If table_count > 0 AndAlso frmmain.MsfgInter.UBound() = table_count Then frmmain.MsfgInter.Unload(table_count)
     End Sub
 
     Private Sub MsfgMappingRes_KeyUpEvent(sender As Object, e As AxwingridCAERPV1.__wingrid_KeyUpEvent) Handles MsfgMappingRes.KeyUpEvent
