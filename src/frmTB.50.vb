@@ -327,7 +327,7 @@ LocalErr:
             If dontCallColoringEvent = False Then
                 colorUnlinked_event(Mid((msgIndex), 1, 1), False)
                 If Mid((msgIndex), 1, 1) <> Mid((OldShiftIndex), 1, 1) Then
-                    colorUnlinked_event(Mid((ShiftIndex), 1, 1), False)
+                    colorUnlinked_event(Mid((OldShiftIndex), 1, 1), False)
                 End If
             End If
         End If
