@@ -140,7 +140,7 @@ ErrHandler:
 
         ' If the frame would run past the grid's bottom edge, it is moved above the current cell
         ' instead.
-        If VB6.PixelsToTwipsY(FraNarration.Top) + VB6.PixelsToTwipsY(FraNarration.Height) > VB6.PixelsToTwipsY(MsfgCurrGrid.Height) Then
+        If VB6.PixelsToTwipsY(FraNarration.Top) + VB6.PixelsToTwipsY(FraNarration.Height) > VB6.PixelsToTwipsY(MsfgCurrGrid.Top) + VB6.PixelsToTwipsY(MsfgCurrGrid.Height) Then
             FraNarration.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(MsfgCurrGrid.Top) - (0 - MsfgCurrGrid.CellHeight + VB6.PixelsToTwipsY(FraNarration.Height)) + MsfgCurrGrid.CellTop)
         End If
         imgclose(4).Top = VB6.TwipsToPixelsY(200)
@@ -334,7 +334,7 @@ ErrHandler:
         Dim Index As Integer = CmdNarration.GetIndex(eventSender)
         On Error GoTo ErrHandler
 
-        If Index = 0 And Index = 1 Then
+        If Index = 0 Or Index = 1 Then
             If UnlockWithMsg((Me), 1, False, False) = False Then
                 Exit Sub
             End If
