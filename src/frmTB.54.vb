@@ -390,7 +390,7 @@ Partial Friend Class frmTB
                     Call PL_total(Rows, EndRow, CYPOS, CYNEG, PYPOS, PYNEG)
                     ' A row is still added when the current year is zero but the previous year
                     ' is positive.
-                    If Val(CYPOS) = 0 And Val(CYNEG) = 0 And (Val(PYPOS) > 0 Or Val(PYPOS) > 0) Then
+                    If Val(CYPOS) = 0 And Val(CYNEG) = 0 And (Val(PYPOS) > 0 Or Val(PYNEG) > 0) Then
                         CheckAddItem = True
                     End If
                     ' Rows whose group name lacks "TOTAL" yield group subtotals. The others
@@ -439,7 +439,7 @@ Partial Friend Class frmTB
                                 If Rows <> 0 And EndRow <> 0 Then
                                     CheckAddItem = False
                                     Call PL_total(Rows, EndRow, CYPOS, CYNEG, PYPOS, PYNEG)
-                                    If Val(CYPOS) = 0 And Val(CYNEG) = 0 And (Val(PYPOS) > 0 Or Val(PYPOS) > 0) Then
+                                    If Val(CYPOS) = 0 And Val(CYNEG) = 0 And (Val(PYPOS) > 0 Or Val(PYNEG) > 0) Then
                                         CheckAddItem = True
                                     End If
                                 End If
