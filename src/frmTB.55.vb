@@ -130,12 +130,13 @@ Partial Friend Class frmTB
         ' starting.
         PicUserBtns(0).Enabled = False
         cmd_master_outgrid_Click(cmd_master_outgrid, New System.EventArgs())
-        If entry_REPEAT = True Then Exit Sub
+        If entry_REPEAT = True Then PicUserBtns(0).Enabled = True : Exit Sub
         lblgtooltip.Visible = False
         PicUserBtns(0).Enabled = True
 
         Exit Sub
 CmdImport_err:
+        PicUserBtns(0).Enabled = True
         msglog(Err.Description & Space(10) & "cmdimport_Click_frmtly", False, True) 'ERROR Msg
     End Sub
     Private Sub cmdRepair_Click()
