@@ -476,7 +476,7 @@ ErrHandler:
                     If UCase(Trim(GetOptionsGridValue(OptGrdPrevYrView))) = "NO" Then
                         ' A next row whose code is a single character is top-level, so this row
                         ' has no child below it.
-                        If Len(Trim(.get_TextMatrix(l + 1, 11))) = 1 Then
+                        If l = .Rows - 1 OrElse Len(Trim(.get_TextMatrix(l + 1, 11))) = 1 Then
                             .RemoveItem(l)
                             l = l - 1
                         Else
@@ -496,7 +496,7 @@ ErrHandler:
                     GoTo nextRow
                 End If
 
-                If Len(Trim(.get_TextMatrix(l + 1, 11))) = 1 Then
+                If l = .Rows - 1 OrElse Len(Trim(.get_TextMatrix(l + 1, 11))) = 1 Then
                     .RemoveItem(l)
                     l = l - 1
                     GoTo nextRow
