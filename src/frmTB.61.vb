@@ -298,7 +298,7 @@ Err:
                 If IdentifySheet = 2 Then
                     ' A balance-sheet row whose total is shown in a new row cannot show
                     ' details in a schedule.
-                    If getArgColVal("TOTALINNEWROW", MsfgBS.TextMatrix(MsfgBS.Row, BSArgCol1)) = TrueVal Then
+                    If getArgColVal("TOTALINNEWROW", MsfgBS.TextMatrix(MsfgBS.Row, stardespcol)) = TrueVal Then
                         MsgWelrezo("399", "", "", "")
                         Exit Sub
                     End If
