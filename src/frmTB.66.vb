@@ -430,8 +430,8 @@ ErrHand:
                         Exit For
                     End If
                 Next
-                ' Next then adds 1, so the row that ended the run is not examined as a new start.
-                i = j
+                ' Next then adds 1, so the row that ended the run is examined as a possible new start.
+                If j > i Then i = j - 1
             End If
         Next
         Return True
