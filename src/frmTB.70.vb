@@ -164,10 +164,9 @@ Partial Friend Class frmTB
                 End If
             Else
                 If Not PLgrpWRow = -1 And PLgrpRow = -1 Then
-                    ' The main grid gets a group row only when the working grid has no
-                    ' opening-balance row. Here only column 11 is carried over; columns 19, 22 and
-                    ' 27 stay on the child row.
-                    If Not appropWORow = -1 And appropWRow = -1 Then
+                    ' The main grid gets a group row when it has an opening-balance row. Here
+                    ' only column 11 is carried over; columns 19, 22 and 27 stay on the child row.
+                    If Not appropWORow = -1 Then
                         MDIItax.GrdTrBalMain(0).AddItem("", appropWORow)
                         If IsTBvertical() Then
                             MDIItax.GrdTrBalMain(0).TextMatrix(appropWORow, 4) = "P&L appropriation"
