@@ -50,6 +50,10 @@ Partial Friend Class frmTB
         Exit Sub
 err_:
         msglog(Err.Description & Space(10) & "ChangeTBAccordingToVerticalBS", False, True)
+        If Not caniE Then caniE = xform
+        On Error GoTo -1
+        On Error Resume Next
+        If im > 0 Then frmmain.MsfgInter.Unload(im)
     End Sub
     ''' <summary>
     ''' Rules are applied one at a time, in grid order, between the header and end markers. Each
@@ -179,8 +183,11 @@ err_:
                                     SourceRowtoFill = GetAcountRow(msfgTB, msfgrules.get_TextMatrix(xrow, DestinationIndx), NewGrpNature, "", False, False)
                                     If Trim(ShiftBelowRowth) = "" Then
                                         DestinationRow = GetAcountRow(msfgTB, AcirowOrig, NewGrpNature, DestinationSearchingAttributes_, False, False)
-                                        ParentAcoutIndex = Trim(msfgTB.get_TextMatrix(DestinationRow, 11)) 'indexof acirow
+                                    Else
+                                        DestinationRow = GetAcountRow(msfgTB, UCase(Trim(ShiftBelowRowth)), NewGrpNature, DestinationSearchingAttributes_, False, False)
+                                        If DestinationRow = -1 Then DestinationRow = GetAcountRow(msfgTB, AcirowOrig, NewGrpNature, DestinationSearchingAttributes_, False, False)
                                     End If
+                                    ParentAcoutIndex = Trim(msfgTB.get_TextMatrix(DestinationRow, 11)) 'indexof acirow
                                     For ParentRow = DestinationRow + 1 To msfgTB.Rows - 1
                                         If Mid$(Trim(msfgTB.get_TextMatrix(ParentRow, 11)), 1, Len(ParentAcoutIndex & ".")) <> ParentAcoutIndex & "." Then
                                             Exit For
@@ -262,8 +269,8 @@ err_:
                             ParentRow = SourceRowtoFill + 1
                             ' ParentRow is not advanced, because RemoveItem moves the next row up
                             ' into the same position.
-                            Do While InStr(1, msfgTB.get_TextMatrix(ParentRow, 11), ParentAcoutIndex & ".") > 0
-                                If ParentRow < msfgTB.Rows - 1 Then
+                            Do While ParentRow < msfgTB.Rows AndAlso InStr(1, msfgTB.get_TextMatrix(ParentRow, 11), ParentAcoutIndex & ".") > 0
+                                If ParentRow < msfgTB.Rows Then
                                     msfgTB.RemoveItem(ParentRow)
                                 Else
                                     Exit Do
