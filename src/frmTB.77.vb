@@ -217,6 +217,7 @@ err_Renamed:
 
                     MainGrpTotFormula = InStr(1, formula, "[MAINGRPTOT(")
                     Dim MainGrpAcName As String
+                    If MainGrpTotFormula > 0 Then
                     ' The account name runs from the "(" after the token to the next ")". For
                     ' example, "[MAINGRPTOT(Sales)]-500" gives "Sales". The name is read only from
                     ' the part before "/", and the same name is then replaced in formulaOth.
@@ -249,6 +250,7 @@ err_Renamed:
                     ' Only the first occurrence of the token is replaced.
                     formula = Replace$(formula, "[MAINGRPTOT(" & MainGrpAcName & ")]", ResultVal, 1, , 1)
                     formulaOth = Replace$(formulaOth, "[MAINGRPTOT(" & MainGrpAcName & ")]", valOth, 1, , 1)
+                    End If
 
                     LessGrpTotFormula = InStr(1, formula, "[LESSGRPTOT(")
                     If LessGrpTotFormula > 0 Then
