@@ -79,7 +79,7 @@ err_:
 
                 Dim Founded As Boolean
                 Founded = False
-                valoffActivePos = InStr(1, strFormula, FuncKeyword, Microsoft.VisualBasic.CompareMethod.Binary) + Len(FuncKeyword)
+                valoffActivePos = InStr(1, strFormula, FuncKeyword, Microsoft.VisualBasic.CompareMethod.Text) + Len(FuncKeyword)
 
                 Dim FoundedRow As Integer
                 Dim argument As String
@@ -97,7 +97,7 @@ err_:
                             ' closing bracket are dropped along with the call, so each call must
                             ' sit inside a one-character wrapper. For example, "10+[VALOF(Sales)]"
                             ' with Sales = 250 becomes "10+250".
-                            strFormula = Mid(strFormula, 1, InStr(1, strFormula, FuncKeyword, Microsoft.VisualBasic.CompareMethod.Binary) - 2) & ret_val & Mid(strFormula, InStr(valoffActivePos, strFormula, ")", Microsoft.VisualBasic.CompareMethod.Binary) + 2)
+                            strFormula = Mid(strFormula, 1, InStr(1, strFormula, FuncKeyword, Microsoft.VisualBasic.CompareMethod.Text) - 2) & ret_val & Mid(strFormula, InStr(valoffActivePos, strFormula, ")", Microsoft.VisualBasic.CompareMethod.Binary) + 2)
                             Founded = True
                             Exit For
                         End If
@@ -107,7 +107,7 @@ err_:
                 ' A name with no usable row is replaced by 0, so the loop always removes the call
                 ' and ends.
                 If Founded = False Then
-                    strFormula = Mid(strFormula, 1, InStr(1, strFormula, FuncKeyword, Microsoft.VisualBasic.CompareMethod.Binary) - 2) & "0" & Mid(strFormula, InStr(valoffActivePos, strFormula, ")", Microsoft.VisualBasic.CompareMethod.Binary) + 2)
+                    strFormula = Mid(strFormula, 1, InStr(1, strFormula, FuncKeyword, Microsoft.VisualBasic.CompareMethod.Text) - 2) & "0" & Mid(strFormula, InStr(valoffActivePos, strFormula, ")", Microsoft.VisualBasic.CompareMethod.Binary) + 2)
                 End If
             End While
         Next
