@@ -30,7 +30,7 @@ Partial Friend Class frmTB
                         Indx1LEN = Len(Indx1)
                     End If
                     If Indx2LEN = 0 Then
-                        Indx1LEN = Len(Indx2)
+                        Indx2LEN = Len(Indx2)
                     End If
                     If Val(Mid(Indx1, 1, Indx1LEN)) = Val(Mid(Indx2, 1, Indx2LEN)) Then
                         Indx1 = Mid(Indx1, InStr(Indx1, ".") + 1)
