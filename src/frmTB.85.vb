@@ -287,6 +287,7 @@ Partial Friend Class frmTB
                 Next
                 rowno = rowno + 1
             Loop
+            If stkrevrowendgrpres > rowno_opngbal Then stkrevrowendgrpres = stkrevrowendgrpres + (k - rowno_opngbal)
             For rowno = rowno_opngbal + 1 To k
                 ' Only the first occurrence of the Stock-in-Hand row's column 11 index is replaced
                 ' with the Opening stock row's index, which moves the inserted items under Opening
