@@ -12,7 +12,7 @@ Partial Friend Class frmTB
         GetCompInfoFromGrid(MDIItax.Msfg_UserInfo, "BS_Icon_click", TB_Import_Date)
         If TB_Import_Date <> "" Then
             ' A stored date of today or later suppresses the icon.
-            If DateDiff(DateInterval.Day, CDate(TB_Import_Date), CDate(Format(Today, "dd-mmm-yyyy"))) <= 0 Then
+            If DateDiff(DateInterval.Day, CDate(TB_Import_Date), CDate(Format(Today, "dd-MMM-yyyy"))) <= 0 Then
                 Exit Sub
             End If
         End If
