@@ -115,6 +115,7 @@ ErrHand:
             If SchOrgLen <> 0 Then Exit For
             If UCase(Trim(MsfgSch.TextMatrix(PLCurrRow, SchTypeCol))) <> UCase(Trim(MsfgSch.TextMatrix(RefRow, SchTypeCol))) Then Exit For
         Next
+        If RefRow > MsfgSch.Rows - 1 Then RearrangePLCount = RearrangePLCount + 1
         ' Each row is moved by inserting a blank at PLActRow, copying into it, and removing the
         ' source. When the target is above, the insert pushes the source down one, so PLCurrRow is
         ' bumped first and PLActRow afterwards. When the target is below, the removal pulls rows
