@@ -390,12 +390,14 @@ Partial Friend Class frmTB
 							' row gets colour across all columns, #ISGRP$YES| and a blank
 							' previous-year cell.
 							If (count = 1) Then
+								grp_head_row = -1
 								For j = (BelowAddition - 1) To 0 Step -1
 									If Trim(MsfgSch.get_TextMatrix(j, SchTBIndexCol)) & "." = Mid(Trim(MsfgSch.get_TextMatrix(BelowAddition, SchTBIndexCol)), 1, InStrRev(Trim(MsfgSch.get_TextMatrix(BelowAddition, SchTBIndexCol)), ".", -1,  )) Then
 										grp_head_row = j
 										Exit For
 									End If
 								Next 
+								If grp_head_row <> -1 Then
 								MsfgSch.Row = grp_head_row
 								MsfgSch.Col = 0
 								MsfgSch.ColSel = MsfgSch.Cols - 1
@@ -403,6 +405,7 @@ Partial Friend Class frmTB
 								MsfgSch.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
 								MsfgSch.set_TextMatrix(grp_head_row, SchOrgNumCol, MsfgSch.get_TextMatrix(grp_head_row, SchOrgNumCol) & "#ISGRP$YES|")
 								MsfgSch.set_TextMatrix(grp_head_row, PrevSchDrCol, "")
+								End If
 							End If
 							If ShowNegative = "LESS" Then
 								Call MoveChildUnderParent(MsfgSch, SchTBIndexCol, BelowAddition, SchRsCol1, PrevSchDrCol)
