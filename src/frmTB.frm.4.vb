@@ -432,6 +432,7 @@ ErrHand:
 
         Exit Sub
 ErrHand:
+        ExitRowColChange = PrevExitFlagonTB
         Call msglog(Err.Description & Space(10) & "GetPrevYearValue", False, True)
     End Sub
 			
