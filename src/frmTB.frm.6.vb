@@ -24,6 +24,7 @@ Partial Friend Class frmTB
         Dim DesColmn, tacc As Integer
         Dim PrevTotalR2, PrevTotalR1, CurTotalR1, CurTotalR2 As Double
         Dim CellPictAlign As Integer
+        Dim DrSectionStarted As Boolean
 
 
         BS_preparation = False
@@ -133,12 +134,16 @@ Partial Friend Class frmTB
                             ' header row. With the header at row 10, the Cr section starts at row
                             ' 12. The end is whatever row was last appended by BS_search_TB.
                             section_wise_total_start_row = SRow + 1
+                            DrSectionStarted = False
                             'as all balances which are displayed in B/s are filled in same grid
                             section_wise_total_end_row = MsfgBS.Rows - 1
                         ElseIf MsfgBS.get_TextMatrix(i, 2) = "Dr" Then
                             ' Skips one row past the Cr section's last row. If Cr rows run 12 to
                             ' 20, the Dr section is taken to start at row 22.
-                            section_wise_total_start_row = section_wise_total_end_row + 2
+                            If Not DrSectionStarted Then
+                                section_wise_total_start_row = section_wise_total_end_row + 2
+                                DrSectionStarted = True
+                            End If
                             section_wise_total_end_row = MsfgBS.Rows - 1
                         End If
 
@@ -147,6 +152,7 @@ Partial Friend Class frmTB
                         LastRowTotalBSDetails = "0" 'uptil current sch ,there is no cr amount
                         Formls = "0" 'uptil current sch ,there is no dr amount
                         BS_total(section_wise_total_start_row, section_wise_total_end_row, LastRowTotalBSDetails, Formls)
+                        DrSectionStarted = False
 
                         'In case there is a total(total if reqd , is created by user by formulas) call to function which does arithmatic operations on cells
                         'For CreditTotal In case there is a total call to function which does arithmatic operations on cells
