@@ -372,18 +372,19 @@ ErrHandler:
         End If
 
         If SchRow = -1 Then
-            SchRow = i
-            For j = SchRow To MsfgSch.Rows - 1
+            For j = i To MsfgSch.Rows - 1
                 If getArgColVal(SCHORGNUM, Trim(MsfgSch.TextMatrix(j, SchOrgNumCol))) = SchLen And UCase(Trim(MsfgSch.TextMatrix(j, SchTypeCol))) = SchType Then
                     SchRow = j : Exit For
                 End If
             Next j
         End If
+        ' True also when no schedule row has this origin number, so the renumbering loop of
+        ' SchBSPLReNumber moves on instead of trying numbers without end.
+        UpdateBSPLSch = True
         If SchRow = -1 Then
             Exit Function
         End If
 
-        UpdateBSPLSch = True
         If SchNew = "" Then
             '   There is no schedule with the no. in  "SchNew"
             If MsgWelrezo("391", "", "", "") = 6 Then
