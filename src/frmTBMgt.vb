@@ -155,7 +155,10 @@ ErrHandler:
         old_ExitRowColChange = ExitRowColChange
 
 		ExitRowColChange = True
-        If MsfgSch.Rows = 2 Then Exit Sub
+        If MsfgSch.Rows = 2 Then
+            ExitRowColChange = old_ExitRowColChange
+            Exit Sub
+        End If
 
         MsfgSch.Visible = False
 		' Every row starts hidden. Only the header and the matching schedule's rows get height
@@ -225,6 +228,7 @@ ErrHandler:
 
         Exit Sub
 ErrHandler:
+        ExitRowColChange = old_ExitRowColChange
         msglog(Err.Description & Space(10) & "pop_schgrid", False, True)
 	End Sub
 	
