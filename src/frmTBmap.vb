@@ -185,7 +185,7 @@ ErrHand:
 		NoOfRows = msfgReqrdList.Rows
 		
 		msfgReqrdList.Top = TwipsToPixelsY(PixelsToTwipsY(msfgMain.Top))
-		msfgReqrdList.Height = TwipsToPixelsY(PixelsToTwipsY(msfgMain.Top) + PixelsToTwipsY(msfgMain.Height) - (2 * rowheight))
+		msfgReqrdList.Height = TwipsToPixelsY(PixelsToTwipsY(msfgMain.Height) - (2 * rowheight))
 		msfgReqrdList.Left = TwipsToPixelsX(PixelsToTwipsX(msfgMain.Left) + msfgMain.CellLeft)
 		msfgReqrdList.set_ColWidth(ColNum, msfgMain.CellWidth)
 		
@@ -880,8 +880,7 @@ ErrHand:
     ''' Finds the first Y or "F/" head whose level column equals the nature, then selects the child
     ''' of that head's topmost ancestor. Example: head row 40, parent 30, grandparent 5 with no
     ''' parent selects row 30, and first_blank_level ends as 5. A head with no parent selects
-    ''' itself. When the nature is empty or "-", or nothing matches, the function falls through and
-    ''' yields 0, the Integer default.
+    ''' itself. When the nature is empty or "-", or nothing matches, the function returns -1.
     ''' </summary>
     Private Function GetSpecialMappingRow(ByRef MainNatureStr As String) As Integer
         On Error GoTo ErrHand
@@ -933,7 +932,7 @@ ErrHand:
         End If
 
 
-        Exit Function
+        Return -1
 ErrHand:
         msglog(Err.Description & Space(10) & "GetSpecialMappingRow", False, True)
     End Function
