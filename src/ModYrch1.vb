@@ -97,7 +97,7 @@ Partial Module ModYrch
                     ' column 19. For "x\3\5", multtableindex is 3 and alias1 is 5.
                     msbrngindex = (InStr(1, Trim(msfg1.get_TextMatrix(yycc, 19)), "\") + 1)
                     msbrngnextindex = InStr(msbrngindex, Trim(msfg1.get_TextMatrix(yycc, 19)), "\")
-                    multtableindex = Val(Trim(Mid(Trim(msfg1.get_TextMatrix(yycc, 19)), msbrngindex, msbrngnextindex - msbrngindex)))
+                    If msbrngnextindex > 0 Then multtableindex = Val(Trim(Mid(Trim(msfg1.get_TextMatrix(yycc, 19)), msbrngindex, msbrngnextindex - msbrngindex)))
                 End If
 
 
@@ -160,7 +160,7 @@ Partial Module ModYrch
                         If InStr(1, MDIItax.MSFGYRCH.get_TextMatrix(tempyearwindarray, 19), "\") > 0 Then
                             msbrngindex = (InStr(1, Trim(MDIItax.MSFGYRCH.get_TextMatrix(tempyearwindarray, 19)), "\") + 1)
                             msbrngnextindex = InStr(msbrngindex, Trim(MDIItax.MSFGYRCH.get_TextMatrix(tempyearwindarray, 19)), "\")
-                            multtableindex2 = Val(Trim(Mid(Trim(MDIItax.MSFGYRCH.get_TextMatrix(tempyearwindarray, 19)), msbrngindex, msbrngnextindex - msbrngindex)))
+                            If msbrngnextindex > 0 Then multtableindex2 = Val(Trim(Mid(Trim(MDIItax.MSFGYRCH.get_TextMatrix(tempyearwindarray, 19)), msbrngindex, msbrngnextindex - msbrngindex)))
                         End If
 
                         If UCase(Trim(windowname)) = "MAIN" Then
