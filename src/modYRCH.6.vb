@@ -85,7 +85,7 @@ Partial Module ModYrch
                     ist = InStr(1, Trim(msfg1.get_TextMatrix(x, 19)), "\") + 1
                     i = InStr(ist, Trim(msfg1.get_TextMatrix(x, 19)), "\")
 
-                    strnewform_Comp = Val(Trim(Mid(Trim(msfg1.get_TextMatrix(x, 19)), ist, i - ist)))
+                    If i > 0 Then strnewform_Comp = Val(Trim(Mid(Trim(msfg1.get_TextMatrix(x, 19)), ist, i - ist)))
 
                 End If
                 If UCase(Trim(windowname)) = "MAIN" Then
@@ -140,7 +140,7 @@ Partial Module ModYrch
                     If InStr(1, MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 19), "\") > 0 Then
                         ist = InStr(1, Trim(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 19)), "\") + 1
                         i = InStr(ist, Trim(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 19)), "\")
-                        strnewform = Val(Trim(Mid(Trim(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 19)), ist, i - ist)))
+                        If i > 0 Then strnewform = Val(Trim(Mid(Trim(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 19)), ist, i - ist)))
 
                     End If
                     ' A missing form number counts as 1 on both sides, so unnumbered rows match
