@@ -249,7 +249,7 @@ Partial Friend Class frmTB
 
         StoreUsedFeatureInFile("Balance Sheet", False)
         Exit Sub
-' The caption, the progress panel, the hidden grid, the deleted columns and the changed settings are reset here.
+' The caption, the progress panel, the hidden grid, the deleted columns and the changed settings are reset here, and Excel is shown.
 Err1:
         '---------------------------------------------------------
         'Calling Vb6 function
@@ -259,6 +259,7 @@ Err1:
         msglog(Err.Description & Space(10) & "mnuExptoExlBsPl_Click", False, True)
         On Error GoTo -1
         On Error Resume Next
+        If excel1 IsNot Nothing Then excel1.Visible = True
         If Not hiddenGrid Is Nothing Then hiddenGrid.Visible = temp
         If EditingPrevCol Then
             GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrView, 2, True, sOptPrevYrViewEdit, False)
