@@ -158,4 +158,30 @@ Public Class GridLayoutTests
         FileClose(fnum)
         Assert.Equal(bkup & "|" & TelvaNix.filemodule.data_folder_path & ";" & TelvaNix.filemodule.data_folder_path & "\Ravi Kumar_24-25.wtx|01-Jan-2025;", found)
     End Sub
+
+    <Fact>
+    Public Sub TrialBalanceTotal_LeavesTheHeaderRowsAloneWhenNoDifferenceRowIsThere()
+        InstallFolder.Prepare()
+        TelvaNix.modFunction3.Avoidformloadforvarref = 1
+        Dim tb As TelvaNix.frmTB = TelvaNix.My.MyProject.Forms.frmTB
+        TelvaNix.modFunction3.Avoidformloadforvarref = 0
+        Try
+            ' Eight heading rows, a debit of 1000 (code 5.1), a credit of 900 (6.1) and the TOTAL
+            ' row (8); no "Difference in trial balance" row below it.
+            Dim g As AxwingridCAERPV1.Axwingrid = tb.MSFgTrialBal
+            g.Rows = 11
+            g.Cols = 28
+            g.set_TextMatrix(8, 11, "5.1")
+            g.set_TextMatrix(8, 8, "1000")
+            g.set_TextMatrix(9, 11, "6.1")
+            g.set_TextMatrix(9, 9, "900")
+            g.set_TextMatrix(10, 11, "8")
+
+            GetType(TelvaNix.frmTB).GetMethod("trailbal_total", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tb, New Object() {g, False})
+
+            Assert.Equal({"", "", ""}, {g.get_TextMatrix(0, 8), g.get_TextMatrix(0, 9), g.get_TextMatrix(0, 20)})
+        Finally
+            tb.Close()
+        End Try
+    End Sub
 End Class
