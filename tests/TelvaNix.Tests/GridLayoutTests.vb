@@ -159,12 +159,63 @@ Public Class GridLayoutTests
         Assert.Equal(bkup & "|" & TelvaNix.filemodule.data_folder_path & ";" & TelvaNix.filemodule.data_folder_path & "\Ravi Kumar_24-25.wtx|01-Jan-2025;", found)
     End Sub
 
-    <Fact>
-    Public Sub TrialBalanceTotal_LeavesTheHeaderRowsAloneWhenNoDifferenceRowIsThere()
-        InstallFolder.Prepare()
+    ' The trial balance window as a variable reference, without its load.
+    Private Shared Function TrialBalanceWindow() As TelvaNix.frmTB
         TelvaNix.modFunction3.Avoidformloadforvarref = 1
         Dim tb As TelvaNix.frmTB = TelvaNix.My.MyProject.Forms.frmTB
         TelvaNix.modFunction3.Avoidformloadforvarref = 0
+        Return tb
+    End Function
+
+    <Fact>
+    Public Sub TrialBalance_BlankLedgerOnTheLastRowIsRemoved()
+        InstallFolder.Prepare()
+        Dim tb As TelvaNix.frmTB = TrialBalanceWindow()
+        Try
+            ' A group with one ledger that has a balance and, on the last row, one that has none.
+            Dim g As AxwingridCAERPV1.Axwingrid = tb.MSFgTrialBalAdj
+            g.Rows = 11
+            g.Cols = 22
+            g.set_TextMatrix(8, 4, "Capital Account") : g.set_TextMatrix(8, 11, "1") : g.set_TextMatrix(8, 18, "H")
+            g.set_TextMatrix(9, 4, "Ravi Kumar") : g.set_TextMatrix(9, 11, "1.1") : g.set_TextMatrix(9, 9, "250000")
+            g.set_TextMatrix(10, 4, "Suresh Shah") : g.set_TextMatrix(10, 11, "1.2")
+            GetType(TelvaNix.frmTB).GetMethod("RemoveBlankGroupsAndLedgers", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tb, New Object() {g})
+            Assert.Equal(10, g.Rows)
+            Assert.Equal("Ravi Kumar", g.get_TextMatrix(9, 4))
+        Finally
+            tb.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosingEntries_MissingLedgerOfTheSecondEntryIsFound()
+        InstallFolder.Prepare()
+        Dim tb As TelvaNix.frmTB = TrialBalanceWindow()
+        Try
+            Dim g As AxwingridCAERPV1.Axwingrid = tb.MSFgTrialBal
+            g.Rows = 10
+            g.Cols = 22
+            g.set_TextMatrix(8, 4, "Cash") : g.set_TextMatrix(8, 18, "N")
+            g.set_TextMatrix(9, 4, "Rent") : g.set_TextMatrix(9, 18, "N")
+            ' Two entries one below the other: Rent to Cash, then Salary (not in the trial balance)
+            ' to Cash. Column 2 starts an entry, column 1 holds its number, 9 "E", 4 and 6 the ledgers.
+            Dim ce As AxwingridCAERPV1.Axwingrid = tb.MsfgClosingEntry
+            ce.Rows = 10
+            ce.Cols = 13
+            For Each r As Integer In {8, 9}
+                ce.set_TextMatrix(r, 1, CStr(r - 7)) : ce.set_TextMatrix(r, 2, CStr(r - 7)) : ce.set_TextMatrix(r, 9, "E")
+                ce.set_TextMatrix(r, 4, If(r = 8, "Rent", "Salary")) : ce.set_TextMatrix(r, 6, "Cash")
+            Next
+            Assert.False(CBool(GetType(TelvaNix.frmTB).GetMethod("CheckIfAdjEntryLedgersExists", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tb, New Object() {g})))
+        Finally
+            tb.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TrialBalanceTotal_LeavesTheHeaderRowsAloneWhenNoDifferenceRowIsThere()
+        InstallFolder.Prepare()
+        Dim tb As TelvaNix.frmTB = TrialBalanceWindow()
         Try
             ' Eight heading rows, a debit of 1000 (code 5.1), a credit of 900 (6.1) and the TOTAL
             ' row (8); no "Difference in trial balance" row below it.
