@@ -454,7 +454,7 @@ Partial Module ModXML
                                 blockmsg = getArgColVal("BLOCKMSG", itr_status)
                                 If Trim(blockmsg) <> "" Then
                                     ' BLOCKTYPE rules: with YESNO, answering No cancels the save.
-                                    ' "ALLOW_XML _SAVE" (matched exactly, space included) shows
+                                    ' ALLOW_XML_SAVE shows
                                     ' the message, saves, and later skips the submit calls. BLOCK
                                     ' shows the message and cancels. Any other value only shows
                                     ' the message.
@@ -463,7 +463,7 @@ Partial Module ModXML
                                             Dont_sendtoweb = True
                                         End If
                                     Else
-                                        If UCase(Trim(blocktype)) = "ALLOW_XML _SAVE" Then
+                                        If UCase(Trim(blocktype)) = "ALLOW_XML_SAVE" Then
                                             MsgWelrezo("1864", "Msg", blockmsg, "")
                                             xml_save_formarrage_block_msg = True
                                         Else
