@@ -1,0 +1,57 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>The e-return (XML/JSON return file) job: reading a return, checking and trimming its rows (ModXML).</summary>
+Public Class EReturnTests
+
+    ' A template grid as the e-return builds it: every rule column "-", 40 columns.
+    Private Shared Function TemplateGrid(ByVal rows As Integer) As TelvaNix.winhidegrid
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = rows
+        grid.Cols = 40
+        For r As Integer = 0 To rows - 1
+            For c As Integer = 0 To 39
+                grid.TextMatrix(r, c) = "-"
+            Next
+        Next
+        Return grid
+    End Function
+
+    <Fact>
+    Public Sub Get_Info_From_XML_ReadsTheOrganisationNameOfAJsonReturn()
+        InstallFolder.Prepare()
+        Dim file As String = Path.Combine(InstallFolder.NewFolder("ret"), "ITR6.json")
+        System.IO.File.WriteAllText(file, "{""ITR"":{""PartA_GEN1"":{""OrgName"":{""SurNameOrOrgName"":""ACME TRADERS PRIVATE LIMITED""},""PAN"":""AAACA1234A""}}}")
+        Assert.Equal("ACME TRADERS PRIVATE LIMITED", TelvaNix.ModXML.Get_Info_From_XML(file, "ASSESSE NAME"))
+    End Sub
+
+    <Fact>
+    Public Sub XMLValidateData_AcceptsTheOnlyValueOfAOneEntryList()
+        InstallFolder.Prepare()
+        TelvaNix.filemodule.ay_First_part = 2024
+        Dim grid As TelvaNix.winhidegrid = TemplateGrid(2)
+        grid.TextMatrix(1, 12) = "STRING"
+        grid.TextMatrix(1, 14) = "Y"
+        Assert.Equal("", TelvaNix.ModXML.XMLValidateData(grid, 1, "Y"))
+    End Sub
+
+    <Fact>
+    Public Sub Xml_MaxOcuurlimit_ErrChek_RemovesOnlyTheExcessRepeats()
+        InstallFolder.Prepare()
+        Dim grid As TelvaNix.winhidegrid = TemplateGrid(6)
+        For r As Integer = 1 To 3
+            grid.TextMatrix(r, 2) = "Donee"
+            grid.TextMatrix(r, 7) = "<Donee>D" & r & "</Donee>"
+            grid.TextMatrix(r, 18) = "1"
+            grid.TextMatrix(r, 4) = "/DEL/"
+        Next
+        grid.TextMatrix(4, 2) = "Total"
+        grid.TextMatrix(4, 7) = "<Total>9</Total>"
+        grid.TextMatrix(5, 1) = "LASTROW"
+        TelvaNix.ModXML.Xml_MaxOcuurlimit_ErrChek(grid, 0)
+        Assert.Equal(4, grid.Rows)
+        Assert.Equal("<Donee>D1</Donee>", grid.TextMatrix(1, 7))
+        Assert.Equal("<Total>9</Total>", grid.TextMatrix(2, 7))
+        Assert.Equal("LASTROW", grid.TextMatrix(3, 1))
+    End Sub
+End Class
