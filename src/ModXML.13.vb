@@ -308,6 +308,7 @@ Partial Module ModXML
                                 Endrow = Endrow + (msfgxml.Rows - Long_row) '13032013
                             Else
                                 If IslabelSorted = 0 Then Lbl_SearchStartRow = 1
+                                StrTemp_iskipfill = ""
                                 For x = Lbl_SearchStartRow To MSFGforms.Rows - 1
                                     If InStr(1, MSFGforms.get_TextMatrix(x, 1), Lable, vbBinaryCompare) Then
                                         StrTemp_iskipfill = Trim(MSFGforms.get_TextMatrix(x, iChkingIndexCol)) '14072020
@@ -362,6 +363,7 @@ Partial Module ModXML
                                         Exit For
                                     End If
                                 Next
+                                If x > MSFGforms.Rows - 1 Then x = 0
                                 ' ConValue is the first entry as read before the cell was cut.
                                 ' With no separator it is the whole cell.
                                 If InStr(StrTemp_iskipfill, strseperator) Then
@@ -617,6 +619,7 @@ Partial Module ModXML
                     Lable = Mid(strline, InStr(1, strline, "~"))
                     Lable = Mid(Lable, 1, InStr(InStr(1, Lable, "~") + 1, Lable, "~"))
                     If IslabelSorted = 0 Then Lbl_SearchStartRow = 1
+                    ConData = ""
                     For x = Lbl_SearchStartRow To MSFGforms.Rows - 1
 
                         If InStr(1, MSFGforms.get_TextMatrix(x, 1), Lable, vbBinaryCompare) Then
@@ -669,6 +672,7 @@ Partial Module ModXML
                         End If
 
                     Next
+                    If x > MSFGforms.Rows - 1 Then x = 0
                     If GST_Software = 1 Or (ay_First_part >= 2023 And bln_IndexSearchFALSE) Then '25072015
                         If Trim(StrAppFirstValue) <> "" Then msfgxml.set_TextMatrix(y, 33, StrAppFirstValue)
                         If GST_Software = 1 Then
