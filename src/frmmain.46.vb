@@ -146,7 +146,7 @@ ErrHand:
             End If
             If resp = vbNo Then
                 key = 0
-                If InStr(1, LTrim(Me.txtinput.Text), "  ") < 0 Then
+                If InStr(1, LTrim(Me.txtinput.Text), "  ") = 0 Then
                     Me.txtinput.Text = Me.txtinput.Text & "  "
                     Me.txtinput.SelectionStart = Len(LTrim(Me.txtinput.Text)) + 2
                 End If
