@@ -16,4 +16,28 @@ Public Class FormulaTests
         ' Text with no formula comes back as it is.
         Assert.Equal("plain text", TelvaNix.ModProcessFormula.get_result_from_formula(grid, "plain text"))
     End Sub
+
+    <Fact>
+    Public Sub process_all_formula_FillsEveryColumnWhenTheLastFormulaIsOneCharacter()
+        InstallFolder.Prepare()
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 3
+        grid.Cols = 30
+        grid.TextMatrix(2, 12) = "5,7"
+        TelvaNix.filemodule.frow = 2
+        TelvaNix.modFunction.process_all_formula(grid, "1\2")
+        Assert.Equal("2", grid.TextMatrix(2, 7))
+    End Sub
+
+    <Fact>
+    Public Sub get_result_from_formula_ReadsAReferenceWrittenWithLowercaseIn()
+        InstallFolder.Prepare()
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 2
+        grid.Cols = 30
+        grid.TextMatrix(1, 8) = "0.01.00.00.00.00"
+        grid.TextMatrix(1, 14) = "Individual"
+        TelvaNix.filemodule.frow = 1
+        Assert.Equal("Individual", TelvaNix.ModProcessFormula.get_result_from_formula(grid, "[SGETVALF(@0.01.00.00.00.00in14)]"))
+    End Sub
 End Class
