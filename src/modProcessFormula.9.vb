@@ -186,9 +186,9 @@ Error_Renamed:
         On Error GoTo Error_Renamed
         categ = Trim(Replace(categ, "@", ""))
         If InStr(1, UCase(categ), "UP") > 0 Then
-            categ = Trim(Mid(categ, 1, InStr(1, categ, "UP") - 1))
+            categ = Trim(Mid(categ, 1, InStrRev(UCase(categ), "UP") - 1))
         ElseIf InStr(1, UCase(categ), "DN") > 0 Then
-            categ = Trim(Mid(categ, 1, InStr(1, categ, "DN") - 1))
+            categ = Trim(Mid(categ, 1, InStrRev(UCase(categ), "DN") - 1))
         End If
         Dim temp As String
         Dim srow As Integer
