@@ -39,11 +39,11 @@ Partial Module ModProcessFormula
 
         index = Trim(Mid(orig_code, InStr(j, orig_code, ",") + 1, InStr(j, orig_code, ")") - InStr(j, orig_code, ",") - 1))
         If InStr(1, UCase(xstring), "UP") > 0 Then
-            temp_string = Trim(Mid(xstring, 2, InStr(1, xstring, "UP") - 2))
+            temp_string = Trim(Mid(xstring, 2, InStrRev(UCase(xstring), "UP") - 2))
             upflag = True
 
         ElseIf InStr(1, UCase(xstring), "DN") > 0 Then
-            temp_string = Trim(Mid(xstring, 2, InStr(1, xstring, "DN") - 2))
+            temp_string = Trim(Mid(xstring, 2, InStrRev(UCase(xstring), "DN") - 2))
             upflag = False
         End If
         ' A sub window switches the search to the main grid, starting at row 20. Clearing
