@@ -220,16 +220,16 @@ Partial Module ModProcessFormula
         End If
 
         ' "@N4UP20" gives sfieldtype "N4" (the text between "@" and "UP") and sumdwntr 20 (the
-        ' number after the first "P"). With neither UP nor DN present, sfieldtype is "", sumdwntr
+        ' number after "UP"). With neither UP nor DN present, sfieldtype is "", sumdwntr
         ' is 0 and upflag is False.
         If InStr(1, UCase(strwr), "UP", CompareMethod.Binary) > 0 Then
-            sfieldtype = Trim(Mid(strwr, 2, InStr(1, strwr, "UP", CompareMethod.Binary) - 2))
-            sumdwntr = Val(Trim(Mid(strwr, InStr(1, strwr, "P", CompareMethod.Binary) + 1)))
+            sfieldtype = Trim(Mid(strwr, 2, InStr(1, UCase(strwr), "UP", CompareMethod.Binary) - 2))
+            sumdwntr = Val(Trim(Mid(strwr, InStr(1, UCase(strwr), "UP", CompareMethod.Binary) + 2)))
             upflag = True
 
         ElseIf InStr(1, UCase(strwr), "DN", CompareMethod.Binary) > 0 Then
-            sfieldtype = Trim(Mid(strwr, 2, InStr(1, strwr, "DN", CompareMethod.Binary) - 2))
-            sumdwntr = Val(Trim(Mid(strwr, InStr(1, strwr, "DN", CompareMethod.Binary) + 2)))
+            sfieldtype = Trim(Mid(strwr, 2, InStr(1, UCase(strwr), "DN", CompareMethod.Binary) - 2))
+            sumdwntr = Val(Trim(Mid(strwr, InStr(1, UCase(strwr), "DN", CompareMethod.Binary) + 2)))
             upflag = False
         End If
         'in fun amt subtract
