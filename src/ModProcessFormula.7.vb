@@ -18,17 +18,17 @@ Partial Module ModProcessFormula
 		Dim i As Integer
 		Code_internal = ""
 		If InStr(1, UCase(code), "IN") > 0 Then
-			Code_internal = Trim(Mid(code, 2, InStr(1, code, "IN") - 2))
+			Code_internal = Trim(Mid(code, 2, InStr(1, UCase(code), "IN") - 2))
 			operator_Renamed = "IN"
-			clmNo = Val(Trim(Mid(code, InStr(1, code, "N") + 1)))
+			clmNo = Val(Trim(Mid(code, InStr(1, UCase(code), "N") + 1)))
 		ElseIf InStr(1, UCase(code), "UP") > 0 Then 
-			Code_internal = Trim(Mid(code, 2, InStr(1, code, "UP") - 2))
+			Code_internal = Trim(Mid(code, 2, InStr(1, UCase(code), "UP") - 2))
 			operator_Renamed = "UP"
-			clmNo = Val(Trim(Mid(code, InStr(1, code, "P") + 1)))
+			clmNo = Val(Trim(Mid(code, InStr(1, UCase(code), "P") + 1)))
 		ElseIf InStr(1, UCase(code), "DN") > 0 Then 
-			Code_internal = Trim(Mid(code, 2, InStr(1, code, "DN") - 2))
+			Code_internal = Trim(Mid(code, 2, InStr(1, UCase(code), "DN") - 2))
 			operator_Renamed = "DOWN"
-			clmNo = Val(Trim(Mid(code, InStr(1, code, "N") + 1)))
+			clmNo = Val(Trim(Mid(code, InStr(1, UCase(code), "N") + 1)))
 		End If
 
         ' For this grid, columns above 35 move down by 14, so 40 becomes 26.
