@@ -108,6 +108,8 @@ Partial Module ModFilter
                                         If CDate(srcStr) <> CDate(strngCondn) Then
                                             condnstatus = TrueVal
                                         End If
+                                    Else
+                                        condnstatus = TrueVal
                                     End If
                                 End If
                             Case Else
