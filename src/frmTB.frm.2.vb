@@ -60,14 +60,15 @@ err_trap:
     Function evaluate(ByVal inmoststr As String) As String
         On Error GoTo evaluate_eh
         Dim logicstr As String
-        ' OR is tested first, so a group holding both OR and AND is judged as OR. A group with
-        ' neither word is returned unchanged.
+        ' A group holding OR is split at each OR and is true if any part has a TRUE and no FALSE,
+        ' so AND binds before OR. A group with neither word is returned unchanged.
         If InStr(1, inmoststr, "OR") > 0 Then
-            If InStr(1, inmoststr, TrueVal) > 0 Then
-                logicstr = TrueVal
-            Else
-                logicstr = FalseVal
-            End If
+            logicstr = FalseVal
+            For Each orpart As String In Split(inmoststr, "OR")
+                If InStr(1, orpart, TrueVal) > 0 And InStr(1, orpart, FalseVal) = 0 Then
+                    logicstr = TrueVal
+                End If
+            Next
         ElseIf InStr(1, inmoststr, "AND") > 0 Then
             If InStr(1, inmoststr, FalseVal) > 0 Then
                 logicstr = FalseVal
