@@ -304,9 +304,11 @@ nextarstm_ln:
         End If
         MSFGdif.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
         If ay_First_part < 2020 Then
-            MSFGsw.set_TextMatrix(1, 6, "")
-            rowsel = 0
-            processformula(MSFGsw, rowsel, True, False, False, False, False, False, "", 0)
+            If InStr(1, MSFGsw.get_TextMatrix(0, 13), "$%FULLVIEW$%", CompareMethod.Text) > 0 Then
+                MSFGsw.set_TextMatrix(1, 6, "")
+                rowsel = 0
+                processformula(MSFGsw, rowsel, True, False, False, False, False, False, "", 0)
+            End If
         Else
             MSFGsw.set_TextMatrix(0, 27, Replace(MSFGsw.get_TextMatrix(0, 27), "$%FULLVIEW$%YES$%FULLVIEW$%", ""))
             If ay_FULLVIEWcolno <> -1 Then
