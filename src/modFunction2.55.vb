@@ -421,12 +421,14 @@ Partial Module modFunction2
         SelectChkBoxesForXlImport(msfg, ary, True)
         ary = Nothing
         If (GST_Software = 1 And ay_First_part < 2020) Then
-            msfg.TextMatrix(1, 6) = ""
-            SaveFrow = rowsel
-            rowsel = 0
-            processformula(msfg, rowsel, True, False, False, False, False, False, "", 0)
+            If InStr(1, msfg.TextMatrix(0, 13), "$%FULLVIEW$%", vbTextCompare) > 0 Then
+                msfg.TextMatrix(1, 6) = ""
+                SaveFrow = rowsel
+                rowsel = 0
+                processformula(msfg, rowsel, True, False, False, False, False, False, "", 0)
 
-            rowsel = SaveFrow
+                rowsel = SaveFrow
+            End If
         Else
             If show Then
                 ' Columns flagged in Values that have a positive prepared width are set back to
