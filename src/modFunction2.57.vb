@@ -1375,13 +1375,15 @@ Partial Module modFunction2
             End If
         End If
         If filemodule.GST_Software = 1 And filemodule.ay_First_part < 2020 Then
-            msfg1.set_TextMatrix(1, 6, "")
-            tmpRowsel = filemodule.rowsel
-            filemodule.rowsel = 0
-            If Not PEimport And Not flagP Then
-                modFunction.processformula(msfg1, filemodule.rowsel, True, False, False, False, False, False, "", 0)
+            If InStr(1, msfg1.get_TextMatrix(0, 13), "$%FULLVIEW$%", CompareMethod.Text) > 0 Then
+                msfg1.set_TextMatrix(1, 6, "")
+                tmpRowsel = filemodule.rowsel
+                filemodule.rowsel = 0
+                If Not PEimport And Not flagP Then
+                    modFunction.processformula(msfg1, filemodule.rowsel, True, False, False, False, False, False, "", 0)
+                End If
+                filemodule.rowsel = tmpRowsel
             End If
-            filemodule.rowsel = tmpRowsel
         Else
             msfg1.set_TextMatrix(0, 27, Replace(msfg1.get_TextMatrix(0, 27), "$%FULLVIEW$%YES$%FULLVIEW$%", ""))
             If Not fullViewRow = -1 Then
