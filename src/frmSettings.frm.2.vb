@@ -181,9 +181,9 @@ L1:
         MsfgOptionsGrid.TextMatrix(OptOldRow, OptOldCol) = Trim(lstOpts.Text)
         lstOpts.Visible = False
         MsfgOptionsGrid.Focus()
-        ' Group type 1 keeps its row heights; other groups have them recalculated after every
-        ' commit.
-        If grpTypeDisplayed <> 1 Then
+        ' Group type -1 (the default filter) keeps its row heights; other groups have them
+        ' recalculated after every commit.
+        If grpTypeDisplayed <> -1 Then
             Call setrowheight_ForHideRowformula(grpTypeDisplayed, True)
         End If
         Exit Sub
