@@ -359,7 +359,7 @@ ErrHandler:
                             ' stay hidden, and only the next visible row is narrowed.
                             Do While msfg.RowHeight(filemodule.tprow + 1) = 0
                                 filemodule.tprow = filemodule.tprow + 1
-                                If filemodule.tprow > msfg.Rows - 1 Then Exit Do
+                                If filemodule.tprow + 1 > msfg.Rows - 1 Then Exit Do
                                 If msfg.RowHeight(filemodule.tprow + 1) > 0 Then
                                     msfg.RowHeight(filemodule.tprow + 1) = 45
                                     Exit Do
