@@ -107,4 +107,20 @@ Public Class SlipTests
         InstallFolder.Unload(frm)
         InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmOptions)
     End Sub
+
+    <Fact>
+    Public Sub RestoreWindow_WithNoPeriodicBackupFolder_StillFillsItsPaths()
+        ' Tools → Restore All Backup before any periodic backup folder was set.
+        InstallFolder.Prepare()
+        Dim mdi = TelvaNix.My.MyProject.Forms.MDIItax, kept As String = ""
+        TelvaNix.modTB.GetCompInfoFromGrid(mdi.Msfg_ServerSetting, "PeriodicBackupPath", kept, "", Nothing)
+        TelvaNix.modTB.SaveCompInfoToGrid(mdi.Msfg_ServerSetting, "PeriodicBackupPath", "", "", Nothing)
+        Dim frm As New TelvaNix.frmRestore
+        Try
+            Assert.EndsWith("Buck1", frm.txtBackUpPath.Text)
+        Finally
+            InstallFolder.Unload(frm)
+            TelvaNix.modTB.SaveCompInfoToGrid(mdi.Msfg_ServerSetting, "PeriodicBackupPath", kept, "", Nothing)
+        End Try
+    End Sub
 End Class
