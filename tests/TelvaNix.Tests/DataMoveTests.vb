@@ -28,4 +28,17 @@ Public Class DataMoveTests
         Assert.Equal(failedBefore, failed())
         InstallFolder.Unload(frm)
     End Sub
+
+    <Fact>
+    Public Sub ChkAndContinueDPMerge_TakesANewDataPathThatDoesNotExistYet()
+        ' Tools → Options, a new data path typed as a folder the shift is to make.
+        InstallFolder.Prepare()
+        Dim old As String = InstallFolder.NewFolder("olddp")
+        File.WriteAllText(Path.Combine(old, "a.tax"), "data")
+        Dim newdp As String = Path.Combine(InstallFolder.NewFolder("parent"), "newdp")
+        Dim frm As TelvaNix.frmOptions = TelvaNix.My.MyProject.Forms.frmOptions
+        Dim chk = GetType(TelvaNix.frmOptions).GetMethod("ChkAndContinueDPMerge", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Assert.True(CBool(chk.Invoke(frm, New Object() {old, newdp})))
+        InstallFolder.Unload(frm)
+    End Sub
 End Class
