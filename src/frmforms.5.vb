@@ -131,8 +131,10 @@ Partial Friend Class frmforms
         ExportSuccessful = True
         Exit Sub
 ErrHandler:
-        objXL.ScreenUpdating = True
-        objXL.EnableEvents = True
+        If objXL IsNot Nothing Then
+            objXL.ScreenUpdating = True
+            objXL.EnableEvents = True
+        End If
 
         Call msglog(Err.Description & Space(10) & "mnuexport_Click_Event", False, True)
         ' Cleanup runs under Resume Next so a failing close or quit does not loop back into the
