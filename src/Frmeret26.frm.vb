@@ -134,7 +134,7 @@ Partial Friend Class frmEreturnSubmit
                         ' If the helper grid cannot be added, the method returns here before any
                         ' rounding is done.
                         For m = LBound(RoundoffCols) To j - 1
-                            frmmain.Controls.Remove(frmmain.Controls(MsfgRoundoffcols_Adjust & m))
+                            RemoveGridControl(MsfgRoundoffcols_Adjust & m)
                         Next
                         If SortnAdjCols > 0 Then msfgtempform26.Cols = msfgtempform26.Cols - SortnAdjCols
                         Exit Sub
@@ -208,7 +208,7 @@ ErrHand:
                     AdjustRoundOffdiffer(frmmain.Controls(MsfgRoundoffcols_Adjust & i), msfgtempForm26as, "DEC", Abs(variance2), 6, RowValue, j)
                 End If
                 ' After the grand total pass, the helper grid is removed from frmmain.
-                frmmain.Controls.Remove(frmmain.Controls(MsfgRoundoffcols_Adjust & i))
+                RemoveGridControl(MsfgRoundoffcols_Adjust & i)
             Else
                 ' Without a grand total, the sums overwrite the last existing row, and the
                 ' difference goes one column further right.
