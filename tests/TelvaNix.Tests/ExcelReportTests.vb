@@ -294,4 +294,41 @@ Public Class ExcelReportTests
                      File.ReadAllLines(report(0)).Take(5).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub MisSummaryReport_WithoutTheAdvanceTaxOption_KeepsAStoredNetTaxOfZero()
+        InstallFolder.Prepare()
+        TelvaNix.filemodule.AssYear = "2024-2025"
+        TelvaNix.filemodule.GST_Software = 0
+        TelvaNix.filemodule.Formula_Tbl = "Formula"
+        TelvaNix.filemodule.conothers = New ADODB.Connection
+        OpenCopy(TelvaNix.filemodule.conothers, "miscdb/others.mdb")
+        Execute(TelvaNix.filemodule.conothers,
+                "alter table Formula add column Name text, Net_Tax text",
+                "insert into Formula values ('Frame', '1', '2')",
+                "insert into Formula values ('InterfaceName', 'Name', 'Net Tax')",
+                "insert into Formula values ('Default_Select', '1', '1')",
+                "insert into Formula values ('ZeroReplace', '', '')",
+                "insert into Formula values ('ViewMisXlOrder', '1', '2')",
+                "insert into Formula values ('XLColumnwidth', '20', '10')")
+        TelvaNix.filemodule.ConCommonMIS = New ADODB.Connection
+        OpenCopy(TelvaNix.filemodule.ConCommonMIS, "miscdb/MIS.mdb")
+        Execute(TelvaNix.filemodule.ConCommonMIS,
+                "create table MIS45 (Name text, Net_Tax text, Status text, asstyear text)",
+                "insert into MIS45 values ('Asha Rao', '0', 'Individual', '2024-2025')")
+        TelvaNix.filemodule.conmis = TelvaNix.filemodule.ConCommonMIS
+        ShownFile("Book1")
+
+        Dim mis As New TelvaNix.frmMIS
+        mis.form_load_manual()
+        mis.cmdexporttoexcel_Click_event()
+        InstallFolder.Unload(mis)
+        InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmmisadop)
+
+        ' The export reads the table; the zero it holds stays as it was.
+        Dim rs As New ADODB.Recordset
+        rs.Open("select Net_Tax from MIS45", TelvaNix.filemodule.conmis)
+        Assert.Equal("0", CStr(rs.Fields("Net_Tax").Value))
+        rs.Close()
+    End Sub
+
 End Class
