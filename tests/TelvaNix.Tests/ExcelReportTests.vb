@@ -331,4 +331,43 @@ Public Class ExcelReportTests
         rs.Close()
     End Sub
 
+    <Fact>
+    Public Sub MisSummaryReport_ForAWardWithTheAdvanceTaxOption_ListsThatWardOnly()
+        InstallFolder.Prepare()
+        TelvaNix.filemodule.AssYear = "2024-2025"
+        TelvaNix.filemodule.GST_Software = 0
+        TelvaNix.filemodule.Formula_Tbl = "Formula"
+        TelvaNix.filemodule.conothers = New ADODB.Connection
+        OpenCopy(TelvaNix.filemodule.conothers, "miscdb/others.mdb")
+        Execute(TelvaNix.filemodule.conothers,
+                "alter table Formula add column Name text, Net_Tax text, TDS text, Ward text",
+                "insert into Formula values ('Frame', '1', '2', '2', '1')",
+                "insert into Formula values ('InterfaceName', 'Name', 'Net Tax', 'TDS', 'Ward')",
+                "insert into Formula values ('Default_Select', '1', '1', '1', '1')",
+                "insert into Formula values ('ZeroReplace', '', '', '', '')",
+                "insert into Formula values ('ViewMisXlOrder', '1', '3', '4', '2')",
+                "insert into Formula values ('XLColumnwidth', '20', '10', '10', '10')")
+        TelvaNix.filemodule.ConCommonMIS = New ADODB.Connection
+        OpenCopy(TelvaNix.filemodule.ConCommonMIS, "miscdb/MIS.mdb")
+        Execute(TelvaNix.filemodule.ConCommonMIS,
+                "create table MIS45 (Name text, Net_Tax text, TDS text, Ward text, Status text, asstyear text)",
+                "insert into MIS45 values ('Asha Rao', '12000', '0', 'W1', 'Individual', '2024-2025')",
+                "insert into MIS45 values ('Ravi Kumar', '12000', '0', 'W2', 'Individual', '2024-2025')")
+        TelvaNix.filemodule.conmis = TelvaNix.filemodule.ConCommonMIS
+        Dim shown As String = ShownFile("Book1")
+
+        Dim mis As New TelvaNix.frmMIS
+        mis.form_load_manual()
+        ' As the user picks ward W1 and the advance-tax option in the window of options.
+        TelvaNix.My.MyProject.Forms.frmmisadop.cmbward.Text = "W1"
+        TelvaNix.My.MyProject.Forms.frmmisadop.optadtax.Checked = True
+        mis.cmdexporttoexcel_Click_event()
+        InstallFolder.Unload(mis)
+        InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmmisadop)
+
+        Dim lines() As String = File.ReadAllLines(shown)
+        Assert.Equal("Asha Rao" & vbTab & "W1" & vbTab & "12000" & vbTab & "0", lines(3))
+        Assert.Equal("", lines(4))
+    End Sub
+
 End Class
