@@ -1,0 +1,38 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>The Forms window's load of a form's fields from the year's database.</summary>
+Public Class FormsWindowTests
+
+    <Fact>
+    Public Sub LoadForm_WithNoFieldsForTheForm_EndsTheLoading()
+        InstallFolder.Prepare()
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), "Others.mdb")
+        File.WriteAllBytes(db, New Byte() {})
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        ' The form's row names its data table, which lists no field for it.
+        con.Execute("create table frmforms (form_name text, DATA text)")
+        con.Execute("insert into frmforms values ('FORM10E', 'Form10E_Data')")
+        con.Execute("create table Form10E_Data (fieldname text, [index] integer)")
+        Dim saved As Object() = {TelvaNix.filemodule.ConOtherAY, TelvaNix.filemodule.frmforms_form_name, TelvaNix.filemodule.ref_table_name, TelvaNix.filemodule.ay_First_part}
+        Try
+            TelvaNix.filemodule.ConOtherAY = con
+            TelvaNix.filemodule.frmforms_form_name = "FORM10E"
+            TelvaNix.filemodule.ref_table_name = ""
+            TelvaNix.filemodule.ay_First_part = 2023
+            Dim forms As New TelvaNix.frmforms
+            forms.loadform1()
+            InstallFolder.Unload(forms)
+            ' While the flag is set, no formula of the open file is worked out.
+            Assert.Equal(0, CInt(TelvaNix.filemodule.form1_loading_flag))
+        Finally
+            TelvaNix.filemodule.form1_loading_flag = 0
+            TelvaNix.filemodule.ConOtherAY = CType(saved(0), ADODB.Connection)
+            TelvaNix.filemodule.frmforms_form_name = CStr(saved(1))
+            TelvaNix.filemodule.ref_table_name = CStr(saved(2))
+            TelvaNix.filemodule.ay_First_part = CInt(saved(3))
+            con.Close()
+        End Try
+    End Sub
+End Class
