@@ -19,4 +19,18 @@ Public Class YearChangeTests
             TelvaNix.filemodule.ay_First_part = year
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SubwindowSum_AGroupReachingRowZeroIsCountedOnce()
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 2
+        grid.Cols = 9
+        For r As Integer = 0 To 1
+            grid.set_TextMatrix(r, 0, "SAL+1")
+            grid.set_TextMatrix(r, 8, "1.2")
+        Next
+        grid.set_TextMatrix(0, 5, "100")
+        grid.set_TextMatrix(1, 5, "200")
+        Assert.Equal("300", TelvaNix.ModYrch.search_subwindow_And_GetSumval_yrch(grid, "SAL,@1.2IN5`YG`"))
+    End Sub
 End Class
