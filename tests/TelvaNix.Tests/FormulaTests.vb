@@ -40,4 +40,16 @@ Public Class FormulaTests
         TelvaNix.filemodule.frow = 1
         Assert.Equal("Individual", TelvaNix.ModProcessFormula.get_result_from_formula(grid, "[SGETVALF(@0.01.00.00.00.00in14)]"))
     End Sub
+
+    <Fact>
+    Public Sub get_sum_cat_str_SumsTheColumnAfterDnForAnN4FieldType()
+        InstallFolder.Prepare()
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 3
+        grid.Cols = 30
+        grid.TextMatrix(1, 14) = "N4" : grid.TextMatrix(1, 1) = "ABC"
+        grid.TextMatrix(1, 4) = "7" : grid.TextMatrix(1, 20) = "100"
+        TelvaNix.filemodule.frow = 0
+        Assert.Equal("100", TelvaNix.ModProcessFormula.get_sum_cat_str(grid, "(@N4DN20,ABC)`EQ`"))
+    End Sub
 End Class
