@@ -26,4 +26,23 @@ Public Class FilterTests
         cond.set_TextMatrix(1, 3, "01/04/2023")
         Assert.Equal(1, CInt(TelvaNix.ModFilter.ChkCondition(src, cond, 1, 0, 0, 1)))
     End Sub
+
+    <Fact>
+    Public Sub CheckDelCopyRCMenuEnabled_RefusesDeletingAnUploadedRowOfANarrowGrid()
+        InstallFolder.Prepare()
+        Dim gst As Byte = TelvaNix.filemodule.GST_Software, inchild As Boolean = TelvaNix.filemodule.inchildwindow
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 2 : grid.Cols = 20
+        grid.set_TextMatrix(0, 16, "Uploaded")
+        grid.set_TextMatrix(1, 14, "B2B")
+        grid.set_TextMatrix(1, 16, "Y")
+        Try
+            TelvaNix.filemodule.GST_Software = 1
+            TelvaNix.filemodule.inchildwindow = True
+            Assert.False(TelvaNix.ModFilter.CheckDelCopyRCMenuEnabled(grid, 1, True))
+        Finally
+            TelvaNix.filemodule.GST_Software = gst
+            TelvaNix.filemodule.inchildwindow = inchild
+        End Try
+    End Sub
 End Class
