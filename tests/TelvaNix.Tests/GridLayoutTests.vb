@@ -235,4 +235,33 @@ Public Class GridLayoutTests
             tb.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ClosingEntries_EntryRightAfterAnotherIsPosted()
+        InstallFolder.Prepare()
+        Dim tb As TelvaNix.frmTB = TrialBalanceWindow()
+        Try
+            Dim g As AxwingridCAERPV1.Axwingrid = tb.MSFgTrialBal
+            g.Rows = 11
+            g.Cols = 28
+            For Each r As Integer In {8, 9, 10}
+                g.set_TextMatrix(r, 4, {"Cash", "Rent", "Salary"}(r - 8)) : g.set_TextMatrix(r, 18, "N")
+            Next
+            g.set_TextMatrix(8, 9, "5000") : g.set_TextMatrix(9, 8, "2000") : g.set_TextMatrix(10, 8, "3000")
+            ' Two balanced entries one below the other: Rent to Cash 100, then Salary to Cash 50.
+            Dim ce As AxwingridCAERPV1.Axwingrid = tb.MsfgClosingEntry
+            ce.Rows = 10
+            ce.Cols = 13
+            For Each r As Integer In {8, 9}
+                ce.set_TextMatrix(r, 1, CStr(r - 7)) : ce.set_TextMatrix(r, 2, CStr(r - 7)) : ce.set_TextMatrix(r, 9, "E") : ce.set_TextMatrix(r, 10, CStr(r - 7))
+                ce.set_TextMatrix(r, 4, If(r = 8, "Rent", "Salary")) : ce.set_TextMatrix(r, 6, "Cash")
+                ce.set_TextMatrix(r, 5, If(r = 8, "100", "50")) : ce.set_TextMatrix(r, 7, If(r = 8, "100", "50"))
+            Next
+            Dim args As Object() = {g, ""}
+            Assert.False(CBool(GetType(TelvaNix.frmTB).GetMethod("AdjEntriesToBS", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tb, args)))
+            Assert.Equal(3050.0, Val(Replace(g.get_TextMatrix(10, 8), ",", "")))
+        Finally
+            tb.Close()
+        End Try
+    End Sub
 End Class
