@@ -264,4 +264,23 @@ Public Class GridLayoutTests
             tb.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ProfitAndLoss_ValueOfInLowerCaseIsReplaced()
+        InstallFolder.Prepare()
+        Dim tb As TelvaNix.frmTB = TrialBalanceWindow()
+        Try
+            ' A P&L row "Sales" of 250 (description column 3, value column 4), read by a formula
+            ' that writes its value-of call in lower case.
+            Dim g As AxwingridCAERPV1.Axwingrid = tb.MsfgPL
+            g.Rows = 10
+            g.Cols = 6
+            g.set_TextMatrix(8, 3, "Sales") : g.set_TextMatrix(8, 4, "250")
+            Dim args As Object() = {"10+[valof(Sales)]", 3, 4, g, 8, 9}
+            GetType(TelvaNix.frmTB).GetMethod("ReplaceValOfFunction", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tb, args)
+            Assert.Equal("10+250", args(0))
+        Finally
+            tb.Close()
+        End Try
+    End Sub
 End Class
