@@ -283,4 +283,31 @@ Public Class GridLayoutTests
             tb.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub BalanceSheet_ClearedScheduleNumberLeavesAnotherSchedule()
+        InstallFolder.Prepare()
+        Dim tb As TelvaNix.frmTB = TrialBalanceWindow()
+        Dim bf As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+        Try
+            GetType(TelvaNix.frmTB).GetMethod("SetColNumbersForBSPLGeneration", bf).Invoke(tb, Nothing)
+            Dim c As Func(Of String, Integer) = Function(f) CInt(GetType(TelvaNix.frmTB).GetField(f, bf).GetValue(tb))
+            Dim orgCol As Integer = c("BSOrgSchCol1"), schCol As Integer = c("BSSchCol1")
+            ' Sheet row 2 (origin 7, schedule B9) has no schedule row; schedule B1 (origin 3) has.
+            Dim g As AxwingridCAERPV1.Axwingrid = tb.MsfgBS
+            g.Rows = 3 : g.Cols = 20
+            g.set_TextMatrix(2, orgCol, "7") : g.set_TextMatrix(2, schCol, "B9")
+            Dim s As AxwingridCAERPV1.Axwingrid = tb.MsfgSch
+            s.Rows = 3 : s.Cols = 8
+            s.set_TextMatrix(2, c("SchNumCol"), "B1") : s.set_TextMatrix(2, c("SchOrgNumCol"), "#SCHORGNUM$3|")
+            s.set_TextMatrix(2, c("SchTypeCol"), "B/S")
+            GetType(TelvaNix.frmTB).GetField("CurRowBs", bf).SetValue(tb, 2)
+            GetType(TelvaNix.frmTB).GetField("CurColBs", bf).SetValue(tb, schCol)
+            ' The user clears the number of sheet row 2.
+            GetType(TelvaNix.frmTB).GetMethod("UpdateBSPLSch", bf).Invoke(tb, New Object() {g, "", "B/S", False, False})
+            Assert.Equal("B1", s.get_TextMatrix(2, c("SchNumCol")))
+        Finally
+            tb.Close()
+        End Try
+    End Sub
 End Class
