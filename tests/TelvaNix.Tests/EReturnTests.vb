@@ -54,4 +54,13 @@ Public Class EReturnTests
         Assert.Equal("<Total>9</Total>", grid.TextMatrix(2, 7))
         Assert.Equal("LASTROW", grid.TextMatrix(3, 1))
     End Sub
+
+    <Fact>
+    Public Sub XMLValidateData_ReportsAnInvalidDateOnARowWithAMaximumDate()
+        InstallFolder.Prepare()
+        Dim grid As TelvaNix.winhidegrid = TemplateGrid(2)
+        grid.TextMatrix(1, 12) = "DATE"
+        grid.TextMatrix(1, 22) = "31-Mar-2025"
+        Assert.Contains("Invalid Date", TelvaNix.ModXML.XMLValidateData(grid, 1, "31-Feb-2024"))
+    End Sub
 End Class
