@@ -40,6 +40,7 @@ Partial Friend Class frmTB
         Dim MsgText As String
         Dim argsDeleted As Boolean
         Dim hiddenGrid As Object
+        Dim exportFailed As Boolean
 
         app1 = Nothing
         wks = Nothing
@@ -221,7 +222,8 @@ Partial Friend Class frmTB
         lblpb.Text = Heading
         frapb.Visible = False
         ' After a rebuild, the view setting gets its saved value back and only the statement shown
-        ' on screen is prepared again.
+        ' on screen is prepared again. The error handler comes back here too, with exportFailed set.
+RestoreSettings:
         If EditingPrevCol Then
             GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrView, 2, True, sOptPrevYrViewEdit, False)
             If IdentifySheet = 1 Then
@@ -231,13 +233,16 @@ Partial Friend Class frmTB
             End If
             EditingPrevCol = False
         Else
-            putDeletedArgBack(MsfgBS, CStr(BSArgCol1) & "," & CStr(BSArgCol2), getrownum("header", 0, MsfgBS, 1) + 2)
+            If argsDeleted Then
+                putDeletedArgBack(MsfgBS, CStr(BSArgCol1) & "," & CStr(BSArgCol2), getrownum("header", 0, MsfgBS, 1) + 2)
 
-            putDeletedArgBack(MsfgPL, CStr(PLArgCol1) & "," & CStr(PLArgCol2), getrownum("header", 0, MsfgPL, 1) + 3)
+                putDeletedArgBack(MsfgPL, CStr(PLArgCol1) & "," & CStr(PLArgCol2), getrownum("header", 0, MsfgPL, 1) + 3)
+            End If
             argsDeleted = False
             If Trim(sOptPrevYrPrintEdit) <> "" Then GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrPrint, 2, True, sOptPrevYrPrintEdit, False)
             If Trim(sOptPrevYrViewEdit) <> "" Then GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrView, 2, True, sOptPrevYrViewEdit, False)
         End If
+        If exportFailed Then Exit Sub
         excel1.Visible = True
         ' IdentifySheet 1 means the P&L view was open, so sheet 3 is shown. A value of 2 shows
         ' sheet 1. Any other value leaves the template's active sheet.
@@ -249,7 +254,7 @@ Partial Friend Class frmTB
 
         StoreUsedFeatureInFile("Balance Sheet", False)
         Exit Sub
-' The caption, the progress panel, the hidden grid, the deleted columns and the changed settings are reset here, and Excel is shown.
+' The caption, the progress panel and the hidden grid are reset here and Excel is shown; the deleted columns and the changed settings are put back at RestoreSettings.
 Err1:
         '---------------------------------------------------------
         'Calling Vb6 function
@@ -261,21 +266,8 @@ Err1:
         On Error Resume Next
         If excel1 IsNot Nothing Then excel1.Visible = True
         If Not hiddenGrid Is Nothing Then hiddenGrid.Visible = temp
-        If EditingPrevCol Then
-            GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrView, 2, True, sOptPrevYrViewEdit, False)
-            If IdentifySheet = 1 Then
-                PreparePL(False, False)
-            Else
-                PrepareBS(False, False)
-            End If
-        Else
-            If argsDeleted Then
-                putDeletedArgBack(MsfgBS, CStr(BSArgCol1) & "," & CStr(BSArgCol2), getrownum("header", 0, MsfgBS, 1) + 2)
-                putDeletedArgBack(MsfgPL, CStr(PLArgCol1) & "," & CStr(PLArgCol2), getrownum("header", 0, MsfgPL, 1) + 3)
-            End If
-            If Trim(sOptPrevYrPrintEdit) <> "" Then GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrPrint, 2, True, sOptPrevYrPrintEdit, False)
-            If Trim(sOptPrevYrViewEdit) <> "" Then GetCurSetting(frmmain.MsfgInter(0), OptGrdPrevYrView, 2, True, sOptPrevYrViewEdit, False)
-        End If
+        exportFailed = True
+        GoTo RestoreSettings
         '---------------------------------------------------------
     End Sub
 	
