@@ -199,9 +199,7 @@ ErrOccured:
         Next
 
         'destroy the dummy axmsafr control
-        Dim ctlDummy As System.Windows.Forms.Control = frmmain.Controls("MsfgDummy")
-        frmmain.Controls.Remove(ctlDummy)
-        ctlDummy.Dispose()
+        RemoveGridControl("MsfgDummy")
 
         'Checks for the text in file that matches the OSS/TX/CST...
         CondExp = getcolnum("comboText", MSFGFilter, 0, "", False)
@@ -274,11 +272,7 @@ ErrOccured:
 NormalExit:
         Exit Function
 ErrPart:
-        ctlDummy = frmmain.Controls("MsfgDummy")
-        If Not ctlDummy Is Nothing Then
-            frmmain.Controls.Remove(ctlDummy)
-            ctlDummy.Dispose()
-        End If
+        RemoveGridControl("MsfgDummy")
         Avoidformloadforvarref = 1
 
         If cmbIdentity = "ADVPLNR" Then

@@ -174,6 +174,16 @@ ErrHandler:
 
     End Function
 
+    ' Takes a grid that addGridControl put on frmmain off it again and frees it; a name that is
+    ' not there is left alone.
+    Public Sub RemoveGridControl(ByVal ctlName As String)
+        Dim ctl As System.Windows.Forms.Control = frmmain.Controls(ctlName)
+        If ctl IsNot Nothing Then
+            frmmain.Controls.Remove(ctl)
+            ctl.Dispose()
+        End If
+    End Sub
+
     Public Function AddOrDeleteArg(ByRef argument As String, ByRef ArgumentName As String, ByRef ArgumentVal As String, Optional ByRef delete As Boolean = False) As Object
         On Error GoTo ErrHandler
         Dim ls_temp_arg_string As String

@@ -869,12 +869,4 @@ Err_Handler:
         frmVbBrowserPopUp.imgXlExport.Enabled = True
         bResult = False
     End Sub
-
-    Private Sub RemoveGridControl(ByVal ctlName As String)
-        Dim ctl As Control = frmmain.Controls(ctlName)
-        If ctl IsNot Nothing Then
-            frmmain.Controls.Remove(ctl)
-            ctl.Dispose()
-        End If
-    End Sub
 End Class

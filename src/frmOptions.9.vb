@@ -117,22 +117,14 @@ Partial Class frmOptions
         ' True is returned only after the write-back succeeds. On any error the function returns
         ' Nothing.
         MergeTxtFile = True
-        RemoveTempGrid("MSFGSRC")
-        RemoveTempGrid("MSFGDEST")
+        RemoveGridControl("MSFGSRC")
+        RemoveGridControl("MSFGDEST")
         Exit Function
 ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "MergeTxtFile", False, True)
-        RemoveTempGrid("MSFGSRC")
-        RemoveTempGrid("MSFGDEST")
+        RemoveGridControl("MSFGSRC")
+        RemoveGridControl("MSFGDEST")
     End Function
-
-    Private Sub RemoveTempGrid(ByVal gridName As String)
-        Dim grid As System.Windows.Forms.Control = My.Forms.frmmain.Controls(gridName)
-        If grid IsNot Nothing Then
-            My.Forms.frmmain.Controls.Remove(grid)
-            grid.Dispose()
-        End If
-    End Sub
 
     Private Sub AppendTwoTxtFiles(ByVal sFilePath As String, ByVal destpath As String)
         On Error GoTo ErrHandler
