@@ -21,7 +21,7 @@ Partial Friend Class frmblankforms
 		' Shows column 0 of the first row whose column 5 equals the upper-cased combo text. If no
 		' row matches, the previous number stays.
 		For i = 0 To MSF_CADestailsFromFile.Rows - 1
-			If Trim(MSF_CADestailsFromFile.TextMatrix(i, 5)) = Trim(UCase(cmbCAName.Text)) Then
+			If Trim(UCase(MSF_CADestailsFromFile.TextMatrix(i, 5))) = Trim(UCase(cmbCAName.Text)) Then
 				LblCAmemnum.Text = Trim(MSF_CADestailsFromFile.TextMatrix(i, 0))
 				Exit For
 			End If
@@ -73,7 +73,7 @@ LblErr1:
 			temp_pan = Trim(MSF_CADestailsFromFile.TextMatrix(0, MemNum_col))
 		ElseIf MSF_CADestailsFromFile.Rows > 1 Then
 			For j1 = 0 To MSF_CADestailsFromFile.Rows - 1
-				If Trim(UCase(MSF_CADestailsFromFile.TextMatrix(j1, Pan_col))) = Trim(UCase(cmbCAName.Text)) Then
+				If Trim(UCase(MSF_CADestailsFromFile.TextMatrix(j1, Pan_col))) = Trim(UCase(IIf(cmbCAName.Visible, cmbCAName.Text, lblCA.Text))) Then
 					temp_updateca_name = Trim(MSF_CADestailsFromFile.TextMatrix(j1, Name_col))
 					temp_pan = Trim(MSF_CADestailsFromFile.TextMatrix(j1, MemNum_col))
 					Exit For
@@ -287,8 +287,10 @@ LblErr1:
                 End If
               
                 lblCA.Visible = False
-                optexistCA.Visible = True
-                optexistCA.Checked = True
+                If impcon <> 42 Then
+                    optexistCA.Visible = True
+                    optexistCA.Checked = True
+                End If
             End If
         ElseIf cnt = 0 Then
             If impcon = 42 Then '42=DeleteCAPasswordForAll
