@@ -396,7 +396,7 @@ errhand:
                             If Is_3cdjsonImport = 0 Then
                                 msfgNotImport.set_TextMatrix(rowcnt, 0, Rst.Fields("Xml_filename").Value)
                                 DictPanName = Trim(getArgColVal("PANNAME", frmmain.msfg1.get_TextMatrix(5, 4)))
-                                If DictPanName = "" Or InStr(1, Replace(DictPanName, Space(1), ""), "x", CompareMethod.Text) > 0 Then ' If empty name take from main screen, Also If entry is in XX format
+                                If DictPanName = "" Or InStr(1, Replace(DictPanName, Space(1), ""), "xx", CompareMethod.Text) > 0 Then ' If empty name take from main screen, Also If entry is in XX format
                                     msfgNotImport.set_TextMatrix(rowcnt, 1, frmmain.txtname.Item(0).Text)
                                 Else
                                     msfgNotImport.set_TextMatrix(rowcnt, 1, DictPanName)
