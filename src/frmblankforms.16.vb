@@ -95,7 +95,7 @@ Partial Friend Class frmblankforms
                 End If
             Else
                 If msfgNotImport.Rows > 0 Then
-                    XLworkBook.Sheets.add(Before:=XLworkBook.Sheets(XLworkBook.Sheets.count), count:=1)
+                    XLworkBook.Sheets.add(Before:=XLworkBook.Sheets(XLworkBook.Sheets.count), count:=IIf(invcells > 0, 2, 1))
                 Else
                     If invcells > 0 Then
                         XLworkBook.Sheets.add(Before:=XLworkBook.Sheets(XLworkBook.Sheets.count), count:=1)
@@ -368,7 +368,6 @@ Partial Friend Class frmblankforms
 err_handler:
         NewSheet = Nothing
         XLworkBook = Nothing
-        XLApp = Nothing
         invalidxml = Nothing
         Erase arr1
         Erase xferrarr1
@@ -376,6 +375,16 @@ err_handler:
         msglog(Err.Description & Space(10) & "ExpNotImpDetailsFrmGridtoExcel", False, True)
         close_recordsetcommon(rc, 0, 0, False)
         rc = Nothing
+        ' Excel is shown again as on the normal way out. An Excel that fails here is not raised to
+        ' the caller.
+        On Error GoTo -1
+        On Error Resume Next
+        If XLApp IsNot Nothing Then
+            XLApp.ScreenUpdating = True
+            XLApp.EnableEvents = True
+            XLApp.Visible = True
+        End If
+        XLApp = Nothing
     End Sub
 
 #End Region
