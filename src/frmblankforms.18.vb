@@ -134,6 +134,7 @@ Partial Friend Class frmblankforms
         Dweldata = ObjInputWorkSheet.Range(ObjInputWorkSheet.Cells(irow, 1), ObjInputWorkSheet.Cells(get_TextUsedRangeRowCol(ObjInputWorkSheet, False, False, True, False), get_TextUsedRangeRowCol(ObjInputWorkSheet, False, False, False, True))).value
         If Not ExcelWasOpen Then
             ExcelWorkBookClose(InputWorkbook, True)
+            InputWorkbook = Nothing
         End If
 
         ' Rows with a blank tax ID are skipped, and itcp counts only the rows written, so grid
@@ -206,6 +207,9 @@ Partial Friend Class frmblankforms
 ErrHand:
         ' Any runtime error lands here and is logged with the routine name.
         msglog(Err.Description & Space(10) & "Mass_XML_Download", False, True)
+        If Not ExcelWasOpen AndAlso Not InputWorkbook Is Nothing Then
+            ExcelWorkBookClose(InputWorkbook, True)
+        End If
         If bUnloadflg = True Then
             form_closed_in_code = False
         End If
