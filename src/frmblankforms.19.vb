@@ -59,6 +59,7 @@ Partial Friend Class frmblankforms
         griddata = xlSheet.Range(xlSheet.Cells(excelrow, 1), xlSheet.Cells(get_TextUsedRangeRowCol(xlSheet, False, False, True, False), get_TextUsedRangeRowCol(xlSheet, False, False, False, True))).value
         ' Values are already copied into griddata, so the workbook can be closed before the loop.
         If Not WithTemplate Then ExcelWorkBookClose(xlBooks, True)
+        xlBooks = Nothing
 
         For excelrow = 1 To UBound(griddata, 1)
             ' Rows with a blank PAN are skipped, and i counts only kept rows, so the grid has no
@@ -110,6 +111,8 @@ Partial Friend Class frmblankforms
         Exit Sub
 Proc_Err:
         msglog(Err.Description & Space(10) & "Import_IT_Password", False, True)
+        If Not WithTemplate AndAlso xlBooks IsNot Nothing Then ExcelWorkBookClose(xlBooks, True)
+        If frmmain.Controls.ContainsKey("MsfgLoginDetailsXML") Then frmmain.Controls.Remove(frmmain.Controls("MsfgLoginDetailsXML"))
         ' If Close raised the error, the flag is cleared so the form is not left marked as closed
         ' by code.
         If closing_in_code Then form_closed_in_code = False
@@ -132,7 +135,7 @@ Proc_Err:
             rssmis.Fields("password_enc").value = password_encryption(pass_wd, 0)
             rssmis.Fields("PAN").value = pan_str
             rssmis.Fields("Date_Birth").value = DOB
-            rssmis.Fields("Date_time").value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+            rssmis.Fields("Date_time").value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
             updaterecord = 1
             rssmis.Update()
             updaterecord = 0
@@ -160,7 +163,7 @@ Proc_Err:
             If passflag = 1 And dobflag = 1 Then
                 rssmis.Fields("password_enc").value = password_encryption(pass_wd, 0)
                 rssmis.Fields("Date_Birth").value = DOB
-                rssmis.Fields("Date_time").value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                rssmis.Fields("Date_time").value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                 updaterecord = 1
                 rssmis.Update()
                 updaterecord = 0
@@ -168,14 +171,14 @@ Proc_Err:
             ElseIf passflag = 1 Then
                 rssmis.Fields("password_enc").value = password_encryption(pass_wd, 0)
 
-                rssmis.Fields("Date_time").value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                rssmis.Fields("Date_time").value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                 updaterecord = 1
                 rssmis.Update()
                 updaterecord = 0
                 If (DatabaseType And 1) <> 1 Then SaveMisUpdationINUpdationLog("static_MIS", pan_str, "UPDATE", "password_enc", False, False)
             ElseIf dobflag = 1 Then
                 rssmis.Fields("Date_Birth").value = DOB
-                rssmis.Fields("Date_time").value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                rssmis.Fields("Date_time").value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                 updaterecord = 1
                 rssmis.Update()
                 updaterecord = 0
