@@ -131,7 +131,7 @@ Errorhandler:
 		lblGSTuploadStatus.Width = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(FraGSTupload.Width) - 100))
 		' The status label fills down to the button's top. txt_response is laid over the label at
 		' the same size, less 100 twips of width.
-		lblGSTuploadStatus.Height = cmdGSTnext.Top
+		lblGSTuploadStatus.Height = cmdGSTnext.Top - lblGSTuploadStatus.Top
 		txt_response.Width = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(lblGSTuploadStatus.Width) - 100))
 		txt_response.Height = lblGSTuploadStatus.Height
 		txt_response.Left = lblGSTuploadStatus.Left
