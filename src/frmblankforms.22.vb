@@ -179,6 +179,7 @@ FileDeatilBoxMouseDown_Error:
         Exit Function
 ErrHandler:
         ff = Nothing
+        Check_MoveTaxFileOnGroupChange = False
         Call MsgLog(Err.Description & Space(10) & "Check_MoveTaxFileOnGroupChange", False, True)
         Exit Function
     End Function
