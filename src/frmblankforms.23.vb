@@ -55,6 +55,7 @@ PROC_ERR:
                 ' text box as input.
                 e.IsInputKey = False
                 Dim keyValue As Integer = e.KeyData
+                RemoveHandler txtentermno.KeyPress, AddressOf txtentermno_KeyPress
                 AddHandler txtentermno.KeyPress, AddressOf txtentermno_KeyPress
                 If keyValue = 0 Then e.IsInputKey = True
 
