@@ -291,7 +291,7 @@ Partial Friend Class frmblankforms
             ToolTip1.SetToolTip(cmdbrowse_XMLToTDS, "Browse for folder containing Welrezo CA-ERP files from which data has to be exported to Welrezo TDS Software.")
 
         ElseIf impcon = 15 Or impcon = 35 Or impcon = 41 Or impcon = 43 Then
-            FraPYMassImport.Left = 0
+            FraImportPdf.Left = 0
             FraImportPdf.Top = 0
             Me.Width = FraImportPdf.Width
             Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(FraImportPdf.Height) + 300)
@@ -365,7 +365,7 @@ Partial Friend Class frmblankforms
             Me.Width = FraImportFromXml.Width
             Me.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(FraImportFromXml.Height) + 300)
             FraImportFromXml.Visible = True
-            FraImportPdf.BringToFront()
+            FraImportFromXml.BringToFront()
             PicImportHelp.Image = ImageFromFile(curdir1 & "\Icons\cellHelpNew.ico")
             ToolTip1.SetToolTip(cmdxmlimportBrowse, "Browse for folder containing 'xml' files from which data has to be imported to Welrezo CA-ERP.")
             lblxmlImportNote.Text = "Note: The computation details of each 'xml' file in the given folder will be imported to a new CA-ERP file. However, if CA-ERP file with same PAN exist, then existing salary data in the CA-ERP file will be overwritten."
