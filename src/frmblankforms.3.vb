@@ -68,8 +68,8 @@ Partial Friend Class frmblankforms
         Dim datevalue As String
         Dim ayYear As Integer
 
-        ' -2 means the table list has not been split yet. The error handler tests for it and falls
-        ' back to UBound(tbllst).
+        ' -2 means the table list has not been split yet. The error handler tests for it and skips
+        ' closing the staging recordsets.
         cntTblLst = -2
         lleft = -2
         rec_Loop = Nothing
@@ -358,7 +358,7 @@ Partial Friend Class frmblankforms
 
                 ' Single quotes in the form number are doubled so it stays inside the SQL string
                 ' literal.
-                s_Formula = s_Formula & "and (isnull(Applicable_Forms)=true or trim(Applicable_Forms)='' or instr(1,','+ trim(ucase(Applicable_Forms)) + ',',','" & Replace(FormName, "'", "''") & ",')>0)"
+                s_Formula = s_Formula & "and (isnull(Applicable_Forms)=true or trim(Applicable_Forms)='' or instr(1,','+ trim(ucase(Applicable_Forms)) + ',','," & Replace(FormName, "'", "''") & ",')>0)"
             Else
                 s_Formula = s_Formula & "and (isnull(Applicable_Forms)=true or trim(Applicable_Forms)='')"
             End If
@@ -407,7 +407,7 @@ Partial Friend Class frmblankforms
                 formtogrid(frmmain, frmmain.msfg1, -1, -1)
             End If
 
-            rec_Loop.MoveFirst()
+            If Not rec_Loop.EOF Then rec_Loop.MoveFirst()
             If IsMassImport = True Then
                 pBarIncrement(frmmain.PbarMassImport.Item(1), 10)
             Else
@@ -725,7 +725,7 @@ Partial Friend Class frmblankforms
                 End If
             Next tt
         End If
-        If rec_Loop.State = ADODB.ObjectStateEnum.adStateOpen Then rec_Loop.Close()
+        If Not rec_Loop Is Nothing AndAlso rec_Loop.State = ADODB.ObjectStateEnum.adStateOpen Then rec_Loop.Close()
 
         For tt = LBound(tbllst) To cntTblLst
             If rec_res(tt).State = ADODB.ObjectStateEnum.adStateOpen Then
@@ -749,9 +749,11 @@ ErrHandler:
         End If
         Call msglog(Err.Description & Space(10) & "converted_to_form", False, True)
         close_recordsetcommon(rec_Loop, 0, 0, False)
-        For tt = LBound(tbllst) To IIf(Not cntTblLst = -2, cntTblLst, UBound(tbllst))
-            close_recordsetcommon(rec_res(tt), 0, 0, False)
-        Next tt
+        If Not cntTblLst = -2 Then
+            For tt = LBound(tbllst) To cntTblLst
+                close_recordsetcommon(rec_res(tt), 0, 0, False)
+            Next tt
+        End If
     End Function
 
 End Class
