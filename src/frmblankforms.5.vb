@@ -190,9 +190,9 @@ Partial Friend Class frmblankforms
 			' When bit 0 of DatabaseType is set, the merge goes straight into the open shared
 			' connection (mode 1). Otherwise it goes through the temporary file (mode 2).
 			If (DatabaseType And 1) = 1 Then
-                ' The target store is chosen only from the database name, and dbname is only
-                ' filled in the SQL branch.
-                If InStr(1, dbname, "CA-ERP_MIS", CompareMethod.Text) > 0 Or InStr(1, dbname, "GST_MIS", CompareMethod.Text) > 0 Then
+                ' For a SQL source the target store is chosen from the database name. For an Access
+                ' source it follows the file name matched above.
+                If InStr(1, dbname, "CA-ERP_MIS", CompareMethod.Text) > 0 Or InStr(1, dbname, "GST_MIS", CompareMethod.Text) > 0 Or (ImportTypeSQL = 2 And Not isStaticMIS) Then
                     ret = MISDataUpdate_FromDifferentDB(ImportTypeSQL, 1, ConMis, ConCommonMIS, MISPath, "")
                     If Not ret Then
                         If GST_Software = 1 Then
@@ -211,7 +211,7 @@ Partial Friend Class frmblankforms
                         ConMis.Close()
                         Exit Sub
                     End If
-                ElseIf InStr(1, dbname, "STATIC_MIS", CompareMethod.Text) > 0 Then
+                ElseIf isStaticMIS Then
                     ret = MISDataUpdate_FromDifferentDB(ImportTypeSQL, 1, ConMis, ConStaticMIS, MISPath, "")
                     If ret = False Then
                         IDfordisp = "2587"
@@ -222,6 +222,18 @@ Partial Friend Class frmblankforms
                         ConMis.Close()
                         Exit Sub
                     End If
+                Else
+                    If GST_Software = 1 Then
+                        IDfordisp = "1702"
+                    Else
+                        IDfordisp = "1474"
+                    End If
+                    appname = ""
+                    msg = ""
+                    STRMESSAGE = ""
+                    MsgWelrezo(IDfordisp, appname, msg, STRMESSAGE)
+                    ConMis.Close()
+                    Exit Sub
                 End If
 
                 If Not isStaticMIS Then
@@ -298,9 +310,9 @@ Partial Friend Class frmblankforms
                         ConMis.Close()
                         Exit Sub
                     End If
-                    ' The merge writes into a temporary copy in otherdata, not into the live file.
-                    ' The temporary file then replaces the live name and is copied to the Miscdb
-                    ' folder.
+                    ' The merge writes into the live file, which MakeCommonMISBusy renamed to the
+                    ' temporary name in otherdata. It gets the live name back, also after a failed
+                    ' merge, and is copied to the Miscdb folder.
                     ConMis_new = New ADODB.Connection
                     locationConcatenated = data_folder_path & "\otherdata\" & t_mismdb_name
                     OpenDBConnection_Common(ConMis_new, locationConcatenated, False, False, -1, True, 0, False, False, "cmdMerge_Click")
@@ -406,9 +418,8 @@ ErrHand:
 		CommonDialog1Open.CheckFileExists = True
 		CommonDialog1Open.CheckPathExists = True
 		CommonDialog1Open.RestoreDirectory = False
-		CommonDialog1Open.ShowDialog()
-		' The dialog result is not checked, so a non-blank FileName left from an earlier choice is
-		' taken again after a cancel.
+		If CommonDialog1Open.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+		' A cancelled dialog leaves the path as it is.
 		If Trim(CommonDialog1Open.FileName) <> "" Then
 			txtMISPath.Text = CommonDialog1Open.FileName
 			' &H80000008 is the OLE value of the system window-text color.
