@@ -137,9 +137,8 @@ PicUserBtns_err:
     End Sub
 
     ''' <summary>
-    ''' Items whose stored status in CHKListbox is "1" get their check state set back here. Setting
-    ''' Tag to "1" stops the nested ItemCheck raised by SetItemChecked from running this block
-    ''' again. An index with no entry keeps status -1 and changes freely.
+    ''' Items whose stored status in CHKListbox is "1" keep their current check state here. An
+    ''' index with no entry keeps status -1 and changes freely.
     ''' </summary>
     Private Sub Lstcmp_ItemCheck(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ItemCheckEventArgs) Handles Lstcmp.ItemCheck
         On Error GoTo Lstcmp_ItemCheck_Err
@@ -147,11 +146,7 @@ PicUserBtns_err:
         If (CHKListbox.ContainsKey(eventArgs.Index)) Then
             ChkStatus = CHKListbox(eventArgs.Index)
         End If
-        If Trim(Lstcmp.Tag) = "" And ChkStatus = 1 Then
-            Lstcmp.Tag = "1"
-            Lstcmp.SetItemChecked(eventArgs.Index, Not eventArgs.NewValue)
-            Lstcmp.Tag = ""
-        End If
+        If ChkStatus = 1 Then eventArgs.NewValue = eventArgs.CurrentValue
         Exit Sub
 Lstcmp_ItemCheck_Err:
         msglog(Err.Description & Space(10) & "Lstcmp_ItemCheck", False, True)
@@ -406,6 +401,9 @@ imall_err:
         End If
         importall = 0
         frmmain.Timer1.Enabled = True
+        MsfgComputationDet = Nothing
+        frmmain.Controls.Remove(frmmain.Controls.Item("Msfg3cdDet"))
+        If Not Me.IsDisposed AndAlso Not Me.Visible Then Me.Show()
         msglog(Err.Description & Space(10) & "cmdImportAll_Click", False, True)
         If b_main Then Me.form_closed_in_code = False
     End Sub
