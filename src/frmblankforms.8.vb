@@ -92,31 +92,31 @@ Partial Friend Class frmblankforms
                     ' The local connection is always updated. The shared one is updated only if
                     ' the table exists there, and ADOWithPass records that so a second log entry
                     ' is written for it.
-                    ConStaticMIS.Execute("update [LoginDetails] set [eway_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
+                    ConStaticMIS.Execute("update [LoginDetails] set [eway_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
                     If CheckTableExist(ConCommonMIS, "LoginDetails", atoz) = True Then
-                        ConCommonMIS.Execute("update [LoginDetails] set [eway_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
+                        ConCommonMIS.Execute("update [LoginDetails] set [eway_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
                         ADOWithPass = True
                     End If
                 Else
                     If impcon = 50 Then
-                        ConStaticMIS.Execute("update [LoginDetails] set [einvoice_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
+                        ConStaticMIS.Execute("update [LoginDetails] set [einvoice_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
                         If CheckTableExist(ConCommonMIS, "LoginDetails", atoz) = True Then
-                            ConCommonMIS.Execute("update [LoginDetails] set [einvoice_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
+                            ConCommonMIS.Execute("update [LoginDetails] set [einvoice_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
                             ADOWithPass = True
                         End If
                     Else
-                        ConStaticMIS.Execute("update [LoginDetails] set [Password]='',[password_enc]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
+                        ConStaticMIS.Execute("update [LoginDetails] set [Password]='',[password_enc]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
                         If CheckTableExist(ConCommonMIS, "LoginDetails", atoz) = True Then
-                            ConCommonMIS.Execute("update [LoginDetails] set [Password]='',[password_enc]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
+                            ConCommonMIS.Execute("update [LoginDetails] set [Password]='',[password_enc]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [GSTIN] in (" & PANstr & ")")
                             ADOWithPass = True
                         End If
                     End If
                 End If
             Else
-                ConStaticMIS.Execute("update [static_MIS] set [pass_word]='',[password_enc]='',[Date_Time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [PAN] in (" & PANstr & ")")
+                ConStaticMIS.Execute("update [static_MIS] set [pass_word]='',[password_enc]='',[Date_Time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [PAN] in (" & PANstr & ")")
 
                 If CheckTableExist(ConCommonMIS, "static_MIS", atoz) = True Then
-                    ConCommonMIS.Execute("update [static_MIS] set [pass_word]='',[password_enc]='',[Date_Time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [PAN] in (" & PANstr & ")")
+                    ConCommonMIS.Execute("update [static_MIS] set [pass_word]='',[password_enc]='',[Date_Time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [PAN] in (" & PANstr & ")")
                     ADOWithPass = True
 
                 End If
