@@ -631,7 +631,7 @@ Partial Friend Class frmblankforms
                 ' / 2.
                 lbltally3.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(txtxlpath.Top) + VB6.PixelsToTwipsY(txtxlpath.Height) / 2 - VB6.PixelsToTwipsY(lbltally3.Height) / 2)
                 imghelp.Top = lbltally3.Top
-                cmdbrwse.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(txtxlpath.Top) + VB6.PixelsToTwipsY(txtxlpath.Height) / 2 - VB6.PixelsToTwipsY(cmdbrowse.Height) / 2)
+                cmdbrwse.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(txtxlpath.Top) + VB6.PixelsToTwipsY(txtxlpath.Height) / 2 - VB6.PixelsToTwipsY(cmdbrwse.Height) / 2)
 
                 lbltally4.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(txtrw.Top) + VB6.PixelsToTwipsY(txtrw.Height) / 2 - VB6.PixelsToTwipsY(lbltally4.Height) / 2)
 
