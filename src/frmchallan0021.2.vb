@@ -155,13 +155,13 @@ ErrHandler:
         ' February 2024 it is 2024.
         mbox = IIf(Month(VB.DateAndTime.Today) > 3, Year(VB.DateAndTime.Today) + 1, Year(VB.DateAndTime.Today))
         ' Only the first four characters of the year combo are read, so "2025-26" is compared as
-        ' 2025. Text that does not start with digits makes CDbl raise, and the handler then
-        ' returns False, which lets the challan go ahead.
-        If mbox = CDbl(Mid(cmbastyear.Text, 1, 4)) Then
+        ' 2025. Text that does not start with digits reads as 0, so it never matches and the
+        ' warning below is shown.
+        If mbox = Val(Mid(cmbastyear.Text, 1, 4)) Then
             If Me.Text = "Advance Tax Challan" Or Me.Text = "FBT - Advance - Challan" Or Me.Text = "Dividend Tax Challan" Then
                 mbox = 0
             End If
-        ElseIf mbox = CDbl(Mid(cmbastyear.Text, 1, 4)) + 1 Then
+        ElseIf mbox = Val(Mid(cmbastyear.Text, 1, 4)) + 1 Then
             If Me.Text = "Self Assessment Tax Challan" Or Me.Text = "Dividend Tax Challan" Or Me.Text = "FBT Self Assessment Tax Challan" Or Me.Text = "Wealth Tax Self Assessment Tax Challan" Then
                 mbox = 0
             End If
@@ -202,6 +202,7 @@ ErrHandler:
     Sub showchallan(ByRef docnam As String)
 
         Dim i As Integer, j As Integer
+        Dim gridsaved As Boolean
         On Error GoTo ErrHandler
         Dim fs As New Scripting.FileSystemObject
         Call challantogrid()
@@ -223,6 +224,7 @@ ErrHandler:
 
             Next j
         Next i
+        gridsaved = True
         ' Clear empties the cells but keeps the row count. Only columns 1, 2 and 3 are copied
         ' across, and column 6 moves into column 5 of the seven-column layout.
         MDIItax.MSFGforms.Clear()
@@ -255,6 +257,16 @@ ErrHandler:
         fradetail.Enabled = True
         Me.Enabled = True
         Call msglog(Err.Description & Space(10) & "showchallan", False, True)
+        If gridsaved Then
+            MDIItax.MSFGforms.Clear()
+            MDIItax.MSFGforms.Cols = msfgtemp.Cols
+            MDIItax.MSFGforms.Rows = msfgtemp.Rows
+            For i = 0 To MDIItax.MSFGforms.Rows - 1
+                For j = 0 To MDIItax.MSFGforms.Cols - 1
+                    MDIItax.MSFGforms.set_TextMatrix(i, j, msfgtemp.get_TextMatrix(i, j))
+                Next j
+            Next i
+        End If
     End Sub
     Private Sub cmdclose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdclose.Click
         On Error GoTo ErrHandler
