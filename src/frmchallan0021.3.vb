@@ -241,7 +241,7 @@ DeAdCodeCln_txtinterest_KeyPress_Exit:
                 ' Down leaves only from the last line. For "ab" & vbNewLine & "cd", InStrRev gives
                 ' 3 and a caret in "cd" sits at 4 or 5, so 3 < 4 tabs forward. Text ending in a
                 ' line break also lets Down leave.
-                If InStrRev(txtname(Index).Text, vbNewLine) < txtname(Index).SelectionStart Or InStrRev(txtname(Index).Text, vbNewLine) = Len(txtname(Index).Text) Then
+                If InStrRev(txtname(Index).Text, vbNewLine) < txtname(Index).SelectionStart Or InStrRev(txtname(Index).Text, vbNewLine) = 0 Or InStrRev(txtname(Index).Text, vbNewLine) = Len(txtname(Index).Text) - 1 Then
                     SendKeysNew("{tab}")
                 End If
             End If
