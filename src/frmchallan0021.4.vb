@@ -18,8 +18,8 @@ Partial Friend Class frmchallan0021
             thisform.txtarea.Text = msfg1.get_TextMatrix(3, 28)
         End If
         thisform.txtname(2).Text = msfg1.get_TextMatrix(0, 7) 'street
-        thisform.txtname(3).Text = msfg1.get_TextMatrix(0, 21) ' pan number '
-        thisform.txtname(6).Text = msfg1.get_TextMatrix(0, 9) ' city '
+        thisform.txtname(3).Text = msfg1.get_TextMatrix(0, 21) ' pin code '
+        thisform.txtname(6).Text = msfg1.get_TextMatrix(0, 9) ' PAN '
         If ay_First_part < 2019 Then thisform.txtname(7).Text = msfg1.get_TextMatrix(0, 10)
         thisform.txtname(8).Text = frmmain.lblchangestatus.Text ' ward number
         thisform.txtname(5).Text = msfg1.get_TextMatrix(3, 2) 'bank name
@@ -142,8 +142,8 @@ errhandler:
         If ay_First_part < 2022 Then
             lbl_paychlln1.Visible = False
         Else
-            ' Widens the form by 100 twips to fit the note.
-            Me.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Width) + 100)
+            ' Widens the form by 100 twips to fit the note, on the first pass only.
+            If Me.Tag = "" Then Me.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Width) + 100)
             lbl_paychlln1.Text = "Note: This challan cannot be used for payment. Challan has to be generated in IT e-filing website. Go to 'Forms' menu --> 'e-Challans'."
             lbl_paychlln1.ForeColor = Color.Maroon
             lbl_paychlln1.Left = lblnote.Left
