@@ -77,16 +77,32 @@ errHandler:
         cmdok.Enabled = True
 
         ' The workbook reference is dropped on success as well as in the handler.
-        oExec = Nothing
+        release_book(oExec)
 
         Exit Sub
 
 errHandler:
         cmdok.Enabled = True
-        oExec = Nothing
+        release_book(oExec)
 
         Dim errstr As String = Err.Description & Space(10) & "set_list"
         msglog(errstr, False, True)
+    End Sub
+
+    ' Closes a workbook that was opened in a hidden Excel instance and releases the references.
+    Private Sub release_book(ByRef book As Object)
+        Try
+            If book Is Nothing Then Exit Sub
+            Dim app As Object = book.Application
+            If Not app.Visible Then
+                book.Close(False)
+                If app.Workbooks.Count = 0 Then app.Quit()
+            End If
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(book)
+        Catch
+        End Try
+        book = Nothing
     End Sub
 
     Private Sub Cmdok_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdok.Click
@@ -245,7 +261,7 @@ errHandler:
         CommonDialog1Open.CheckFileExists = True
         CommonDialog1Open.CheckPathExists = True
         CommonDialog1Open.RestoreDirectory = False
-        CommonDialog1Open.ShowDialog()
+        If CommonDialog1Open.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
         If Trim(CommonDialog1Open.FileName) <> "" Then
             txtpath.Text = CommonDialog1Open.FileName
