@@ -125,7 +125,7 @@ ErrHand:
             While rsmaster.EOF = False
                 ' A duplicate name is dropped by comparing it only with the last name added, which
                 ' is enough because the rows are sorted by Name.
-                If cmbnames.Items.Count = 0 OrElse (Not IsDBNull(rsmaster.Fields("Name").Value) AndAlso Not IsDBNull(cmbnames.Items(cmbnames.Items.Count() - 1)) AndAlso cmbnames.Items(cmbnames.Items.Count() - 1) <> rsmaster.Fields("Name").Value) Then
+                If cmbnames.Items.Count = 0 OrElse (Not IsDBNull(rsmaster.Fields("Name").Value) AndAlso (IsDBNull(cmbnames.Items(cmbnames.Items.Count() - 1)) OrElse cmbnames.Items(cmbnames.Items.Count() - 1) <> rsmaster.Fields("Name").Value)) Then
                     cmbnames.Items.Add(rsmaster.Fields("Name").Value)
                 End If
                 rsmaster.MoveNext()
@@ -248,6 +248,7 @@ ErrHand:
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "frmextra_Resize", False, True)
+        isexccute = False
     End Sub
     Private Sub frmextra_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         On Error GoTo ErrHand
