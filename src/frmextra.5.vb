@@ -105,7 +105,7 @@ e_handler:
                 If UCase(rsmaster.Fields(col).Name) = "DATE_TIME" And menuType = 1 Then
                     ' For menuType 1 the grid value of Date_Time is ignored and the current time
                     ' is stored.
-                    rsmaster.Fields("Date_Time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                    rsmaster.Fields("Date_Time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                 Else
                     If Trim(MSFGextra.get_TextMatrix(rw, col)) <> "" Then
                         rsmaster.Fields(col).Value = Trim(MSFGextra.get_TextMatrix(rw, col))
@@ -405,6 +405,7 @@ e_handler:
         Dim sttp, trll As Integer
         res = ""
         While InStr(1, code, "[MIS(", CompareMethod.Text) > 0
+            res = ""
             sttp = InStr(1, code, "[MIS(", CompareMethod.Text) + Len("[MIS(")
             Cod = Mid(code, sttp)
             Cod = Mid(Cod, 1, InStr(1, Cod, ")") - 1)
