@@ -204,6 +204,7 @@ msglog:
         Exit Sub
 msglog:
         msglog(Err.Description & Space(10) & "cmbFilter_Click", False, True)
+        MSFGextra.Redraw = bRedraw
         AvoidPicSet = temvar
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
