@@ -242,6 +242,7 @@ ErrHandler:
         End If
         SetMainCaption()
         FormHide = True
+        Me.Hide()
 
         ' The grid is stored in the MSFGsw slot of the current frmArrayIndex. This must happen
         ' before the index is switched back to prev_frmArrayIndex.
