@@ -66,16 +66,20 @@ Partial Friend Class frmfbt
         End If
         Dim tmpComarr As Integer
         Dim tmpcurarr As Integer
+        Dim indexSaved As Boolean
         tmpComarr = frmArrayIndex
         tmpcurarr = cur_frmArrayIndex
+        indexSaved = True
         checkforaddrow(msfg1)
         If Not subtomainisok(msfg1, txtinput, Me) Then Exit Sub
         makeinvisible()
         removeblankrow(msfg1)
         Dim tmpBool As Boolean
+        Dim redrawSaved As Boolean
         ' The earlier Redraw value is put back rather than True, so a caller that had drawing off
         ' keeps it off.
         tmpBool = msfg1.Redraw
+        redrawSaved = True
         msfg1.Redraw = False
         processformula(msfg1, rowsel)
         msfg1.Redraw = tmpBool
@@ -221,10 +225,15 @@ Partial Friend Class frmfbt
         End If
 
         Exit Sub
-' Only the grid flag is reset here. The array indices and GST_Ereturn_Offline keep whatever values
-' they had when the error was raised.
+' The grid flag is reset here, and the saved Redraw value and array indices are put back once they
+' were saved. GST_Ereturn_Offline keeps whatever value it had when the error was raised.
 errorhandler:
         GSTRreturnGridLoaded = 0
+        If redrawSaved Then msfg1.Redraw = tmpBool
+        If indexSaved Then
+            frmArrayIndex = tmpComarr
+            cur_frmArrayIndex = tmpcurarr
+        End If
         msglog(Err.Description & Space(10) & "formGenCommon")
     End Sub
     Public Sub ExportFormatToExcel_GST(Optional ByVal WithValues As Boolean = False, Optional ByVal GSTExportExcelcategory As String = "", Optional ByVal ShowMsg As Object = True, Optional ByRef grp_id As String = "", Optional ByVal from9aimport As Boolean = False, Optional ByVal for_3ceb As Boolean = False, Optional ByRef File_Path As String = "", Optional ByRef gstr2a_inv_case As Byte = 0)
