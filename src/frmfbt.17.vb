@@ -34,9 +34,9 @@ Partial Friend Class frmfbt
       End If
       k = InStr(k + 1, idamount, "»")
     Loop
-    ' If no "»" segment holds all of "â", "à" and "¥", nk is empty, Len - 1 is -1, and Mid raises
-    ' an error caught at EH.
-    nk = Mid(nk, 1, Len(nk) - 1)
+    ' If no "»" segment holds all of "â", "à" and "¥", nk stays empty and has no trailing
+    ' comma to remove.
+    If Len(nk) > 0 Then nk = Mid(nk, 1, Len(nk) - 1)
     
     ChapID = ""
     idfybtr_TallyOnline = Mid$(idamount, InStr(1, idamount, "â") + 1, InStr(1, idamount, "à") - InStr(1, idamount, "â") - 1)
