@@ -246,6 +246,8 @@ ErrHand:
         GetEnteredSubWindowsFromExcel = Mid(GetEnteredSubWindowsFromExcel, 2)
         Exit Function
 ErrHand:
-        msglog(Err.Description & Space(10) & "GetEnteredSubWindowsFromExcel", False, True)
+        FinalString = Err.Description
+        msglog(FinalString & Space(10) & "GetEnteredSubWindowsFromExcel", False, True)
+        Throw New Exception(FinalString)
     End Function
 End Class
