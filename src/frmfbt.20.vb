@@ -374,9 +374,9 @@ Partial Friend Class frmfbt
 
                 If Modify_Recipient = True Then
                     If glob = False Then
-                        ' This is a plain substring test. Granularity "3,4" counts as inside
+                        ' This is a comma-bounded substring test. Granularity "3,4" counts as inside
                         ' "3,4,9".
-                        If InStr(1, updt_Grn_ArrayColumns_str, granularity_cols, CompareMethod.Binary) > 0 Then
+                        If InStr(1, "," & updt_Grn_ArrayColumns_str & ",", "," & granularity_cols & ",", CompareMethod.Binary) > 0 Then
                             Call UpdateModifiedCol(msfgSrc, firstsrow, ParentRowEnd, StartRow, modColNum, TargetArr, PRCheckColTypeArr, msfg_err, targetcoltypearr, PRTypeArr, PRtargeUB, TargeUB, True, ExportPRGridOnly, PRCompareError, "", "", "")
                         Else
                             Call UpdateModifiedCol(msfgSrc, firstsrow, ParentRowEnd, StartRow, modColNum, TargetArr, PRCheckColTypeArr, msfg_err, targetcoltypearr, PRTypeArr, PRtargeUB, TargeUB, False, ExportPRGridOnly, PRCompareError, "", "", "")
@@ -761,9 +761,9 @@ Partial Friend Class frmfbt
                         End If
                     End If
                 Next PrsTartrow
-                ' The copy to MSFG_GST happens at most once, on the first category, and only if no
+                ' The copy to MSFG_GST happens at most once, on the last category, and only if no
                 ' error was found by then.
-                If Err_Occ = False And cntr = LBound(StringArr) Then
+                If Err_Occ = False And cntr = UBstringarr Then
                     CopyRowsFrmSrcToDestGrd(msfgSrc, MDIItax.MSFG_GST, StartRow, EndRow)
                 End If
             Next cntr
