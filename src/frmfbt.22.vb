@@ -14,7 +14,7 @@ Partial Friend Class frmfbt
         If AvoidIfAlreadyAdded And (msfg_err.Rows > 0) Then
             For InsRow = msfg_err.Rows - 1 To 0 Step -1
                 For j = LBound(PkArr) To IIf(PkArr_Ubound <> -2, PkArr_Ubound, UBound(PkArr))
-                    If Trim(msfg_err.TextMatrix(0, 0)) = RowStr And Trim(msfg_err.TextMatrix(InsRow, j + 2)) = Trim(MDIItax.MSFG_GSTOrg.TextMatrix(SrcRow, CInt(PkArr(j)))) Then
+                    If Trim(msfg_err.TextMatrix(InsRow, 0)) = RowStr And Trim(msfg_err.TextMatrix(InsRow, j + 2)) = Trim(MDIItax.MSFG_GSTOrg.TextMatrix(SrcRow, CInt(PkArr(j)))) Then
                         Exit Sub
                     End If
                 Next
@@ -106,7 +106,7 @@ ErrHand:
                 Else
                     VarInPKArr = CShort(PkArr(j))
                 End If
-                If Trim(msfg1.TextMatrix(SrcRow, CInt(PkArr(j)))) <> "" Or flgFormulaExists Then
+                If Trim(msfg1.TextMatrix(SrcRow, VarInPKArr)) <> "" Or flgFormulaExists Then
                     Return True
                 End If
             Next
