@@ -203,6 +203,7 @@ Partial Friend Class frmfbt
                                 If UCase(Trim(msfg.TextMatrix(strarr(h1), ActionCol))) = "REJECT" Or UCase(Trim(msfg.TextMatrix(strarr(h1), ActionCol))) = deleteActionStr Then
                                     msfg.RemoveItem(strarr(h1))
                                     EndRow = EndRow - 1 'wi
+                                    If h1 = 0 Then irow = irow - 1
 
                                 Else
                                     If ItemsFound Then
@@ -295,7 +296,7 @@ Partial Friend Class frmfbt
                     End If 'modify
                 Else   'changes
                     '41016 for Rawexcel file in case of a row match this action col was clear in case of childform
-                    If reconcileRow And (Not originCol = -1) And Not ActionCol = -1 Then
+                    If reconcileRow And (Not originCol = -1) And Not ActionCol = -1 And ChecksumCol <> -1 And UploadedCol <> -1 Then
                         ' Applies only to a row with no match that belongs to Reg_Id or has no
                         ' origin.
                         If UCase(Trim(msfg.TextMatrix(irow, originCol))) = UCase(Trim(Reg_Id)) Or Trim(msfg.TextMatrix(irow, originCol)) = "" Then
