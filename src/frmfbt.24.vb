@@ -160,5 +160,19 @@ ErrHandler:
         '================================================================================
         billaar_page2 = Nothing
         msglog((Err.Description) & Space(10) & "ExportErrorsToExcel")
+        RestoreExcelAfterError(sht, sh)
+    End Sub
+
+    ''' <summary>
+    ''' After a failed export, turns screen updating back on, puts back the user's
+    ''' sheets-per-new-workbook setting once it was read, and shows Excel. An Excel that fails here
+    ''' is not raised to the caller.
+    ''' </summary>
+    Private Sub RestoreExcelAfterError(ByVal xlApp As Object, ByVal SheetsInNewWorkbook As Integer)
+        On Error Resume Next
+        If xlApp Is Nothing Then Exit Sub
+        xlApp.ScreenUpdating = True
+        If SheetsInNewWorkbook > 0 Then xlApp.SheetsInNewWorkbook = SheetsInNewWorkbook
+        xlApp.Visible = True
     End Sub
 End Class
