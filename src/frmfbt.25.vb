@@ -18,14 +18,16 @@ Partial Friend Class frmfbt
         Dim NumberOfSheets As Integer
 
         caption = ""
+        rowselB4processformula = rowsel
+        rowselsubB4processformula = rowselsub
 
         CreateAndExportPRGrid = False
 
         CreateExcelappObject(excelapp)
 
         With excelapp
-            ' The user's sheets-per-new-workbook setting is kept here and put back once the export
-            ' succeeds. The new workbook starts with a single sheet.
+            ' The user's sheets-per-new-workbook setting is kept here and put back at the end, also
+            ' after an error. The new workbook starts with a single sheet.
             NumberOfSheets = .SheetsInNewWorkbook
             .ScreenUpdating = False
             .SheetsInNewWorkbook = 1
@@ -119,10 +121,13 @@ Partial Friend Class frmfbt
 
         Exit Function
 err_Renamed:
+        Dim errDesc As String = Err.Description
+        RestoreExcelAfterError(excelapp, NumberOfSheets)
+        pb1.Visible = False
         excelapp = Nothing : xlsheets = Nothing : xlsheet = Nothing
         rowsel = rowselB4processformula
         rowselsub = rowselsubB4processformula
-        msglog(Err.Description & Space(10) & "CreateAndExportPRGrid", 0, 1)
+        msglog(errDesc & Space(10) & "CreateAndExportPRGrid", 0, 1)
     End Function
 
 
@@ -215,7 +220,15 @@ err_Renamed:
 
         Exit Sub
 err_Renamed:
-        msglog(Err.Description & Space(10) & "ExportToExcelWithData", 0, 1)
+        Dim errDesc As String = Err.Description
+        RestoreExcelAfterError(excelapp, NumberOfSheets)
+        If IsFormLoaded("frmReport") Then
+            AvoidfrmActivated = 1
+            If Not frmReport.IsHandleCreated Then frmReport.Select()
+            AvoidfrmActivated = 0
+            frmReport.Close()
+        End If
+        msglog(errDesc & Space(10) & "ExportToExcelWithData", 0, 1)
     End Sub
 
 End Class
