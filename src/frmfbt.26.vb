@@ -116,6 +116,7 @@ Partial Friend Class frmfbt
                         If RemoveItems = False Then
                             fixUplcol = -1
                             fixModicol = -1
+                            fixChksum = -1
                             LockedCatStr = ""
                             Granular = ""
                             GranularN = ""
@@ -310,7 +311,7 @@ Partial Friend Class frmfbt
                                                                 End If
                                                             End If
 
-                                                            GetColTypesFormatchingCols(msfg1, strFormatEx, formatchingColTypes, lastrow, QuesNullableFlg)
+                                                            GetColTypesFormatchingCols(msfg1, strFormatEx, formatchingColTypes, Flxlast4rows, QuesNullableFlg)
 
                                                         End If
                                                     Else
@@ -465,7 +466,7 @@ Partial Friend Class frmfbt
                                                     ' pattern stops refno matching the tail of a longer
                                                     ' number.
                                                     If InStr(1, Trim(msfg1.TextMatrix(cidx, Uplcol)) & "//", "//" & refno & "//", vbTextCompare) > 0 Then
-                                                        If Not origincol = -1 Then tmpstr = UCase(Trim(msfg1.TextMatrix(cidx, origincol)))
+                                                        If Not origincol = -1 Then tmpstr = UCase(Trim(msfg1.TextMatrix(cidx, origincol))) Else tmpstr = ""
                                                         ' And binds tighter than Or here, so this reads as
                                                         ' three cases. A reconcile table moves a row of
                                                         ' another origin only on the delete value. A plain
