@@ -42,12 +42,12 @@ Partial Friend Class frmfbt
                 If VB.Trim(msfg1.TextMatrix(cnt, 14)) = VB.Trim(msfg1.TextMatrix(SrcRow, 14)) And InStr(1, msfg1.TextMatrix(cnt, 20), "±A±EMPTY±A±", CompareMethod.Text) = 0 Then
                     If CheckMatchedRowFound(GrnArr, SrcRow, cnt, msfg1, ColTypeArr, GrnArr_Ubound) = True Then
                         If GetB2BCount = True Then
+                            If cnt <> SrcRow AndAlso UCase(VB.Trim(msfg1.TextMatrix(cnt, iaction))) <> delstr Then
+                                btob_errcount = btob_errcount + 1
+                            End If
                             ' SrcRow is ByRef and moves to the last matched row, so the caller can
                             ' resume after the group.
                             If cnt > SrcRow Then SrcRow = cnt
-                            If UCase(VB.Trim(msfg1.TextMatrix(cnt, iaction))) <> delstr Then
-                                btob_errcount = btob_errcount + 1
-                            End If
                             If del = 0 Then
                                 If Not (UCase(VB.Trim(msfg1.TextMatrix(cnt, ModfCol))) <> "YES" AndAlso (VB.Trim(msfg1.TextMatrix(cnt, UpldCol)) <> "" OrElse VB.Trim(msfg1.TextMatrix(cnt, CheckSumCol)) <> "")) Then
                                     del = 1
@@ -226,14 +226,14 @@ SkipOthAction:
                                 End If
                             End If
                         Next
-                        ' One error is added per group when "Pending" is mixed with any other
-                        ' action. It is reported at row i, which may be the group's last row.
-                        If isPendngActionRowFound = True And isOthActionRowFound = True Then
-                            If ExportPRGridOnly = True Then
-                                PRCompareError = True
-                            Else
-                                AddRowsToErrGrid(i, PkArr, "", "As action 'Pending' is selected for one of the tax rate in this invoice, other actions cannot be selected for the same invoice.", msfg_err, StartRow_cat, PkArr_Ubound)
-                            End If
+                    End If
+                    ' One error is added per group when "Pending" is mixed with any other
+                    ' action. It is reported at row i, which may be the group's last row.
+                    If isPendngActionRowFound = True And isOthActionRowFound = True Then
+                        If ExportPRGridOnly = True Then
+                            PRCompareError = True
+                        Else
+                            AddRowsToErrGrid(i, PkArr, "", "As action 'Pending' is selected for one of the tax rate in this invoice, other actions cannot be selected for the same invoice.", msfg_err, StartRow_cat, PkArr_Ubound)
                         End If
                     End If
                 End If
