@@ -177,6 +177,7 @@ Partial Friend Class frmfbt
                     ' Every grid in the list is unloaded, including one with no rows.
                     frmmain.MsfgInter.Unload(CShort(ArrayColNos(ar)))
                 Next ar
+                If isGRrequired Then frmmain.MsfgInter.Unload(CShort(colWithPRSRNm))
                 ArrayColNos = Nothing
             End If
         Else
@@ -206,6 +207,7 @@ Partial Friend Class frmfbt
         If MsfgPRNew.Rows > 0 Then
             colno = wb.Worksheets.count
             ExportPRGridtoExcel(MsfgPR, MsfgIntergerForPPReg, xapp, wb, cols, colno, 0, False, -1)
+            sheetExported = True
         End If
         ' The help sheet is copied from the template and renamed, only when a comparison is
         ' required and the workbook has more than one sheet.
@@ -228,6 +230,10 @@ Partial Friend Class frmfbt
                 wb.Application.Visible = True
             End If
             xapp.SheetsInNewWorkbook = SheetsInNewWb
+            If Not sheetExported Then
+                ExcelWorkBookClose(wb, False)
+                xapp.Quit()
+            End If
             xapp = Nothing
             wb = Nothing
             xlSH = Nothing
