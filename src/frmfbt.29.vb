@@ -42,7 +42,7 @@ Partial Friend Class frmfbt
             End If
             ' The text before the first backslash is the hide value; the remaining parts are the
             ' column widths.
-            iHideVAL = Val(Trim(Mid(Trim(msfg.TextMatrix(1, 31)), 1, InStr(1, Trim(msfg.TextMatrix(1, 31)), "\") - 1)))
+            If InStr(1, Trim(msfg.TextMatrix(1, 31)), "\") > 0 Then iHideVAL = Val(Trim(Mid(Trim(msfg.TextMatrix(1, 31)), 1, InStr(1, Trim(msfg.TextMatrix(1, 31)), "\") - 1)))
         End If
         '-------------------- end added to copy the column width -----
 
