@@ -160,9 +160,9 @@ ErrHandler:
             For trow = MDIItax.MSFG_GST.Rows - 1 To 0 Step -1
                 If InStr(1, MDIItax.MSFG_GST.TextMatrix(trow, 0), "+") > 0 Then
                     frmfbtindex = searchforsubwindow(MDIItax.MSFG_GST, 17, MDIItax.MSFG_GST.TextMatrix(trow, 0), -1, -1, False)
-                    ' A name is skipped if it already appears anywhere in the list, so each name
-                    ' is added once.
-                    If InStr(1, eret_subwindows, MDIItax.MSFG_GST.TextMatrix(frmfbtindex, 8), CompareMethod.Text) = 0 Then
+                    ' A name is skipped if it already appears in the list as a whole entry, so
+                    ' each name is added once.
+                    If InStr(1, ";" & eret_subwindows & ";", ";" & MDIItax.MSFG_GST.TextMatrix(frmfbtindex, 8) & ";", CompareMethod.Text) = 0 Then
                         eret_subwindows = eret_subwindows & ";" & MDIItax.MSFG_GST.TextMatrix(frmfbtindex, 8)
                     End If
                 Else
