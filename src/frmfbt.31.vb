@@ -207,7 +207,7 @@ L0:
                 If mnuImportData.Available = True Then
                     mnuImportData.Visible = False
                     If ImportOptionAllowed = 1 Then
-                        mnuImportoverwriteSW.Enabled = True
+                        mnuImportoverwriteSW.Visible = True
                     End If
                     If ImportOptionAllowed = 2 Then mnuSWpasteaddex.Visible = True
                 End If
@@ -309,12 +309,14 @@ ErrHandler:
                                     End If
                                 End If
                             Else
-                                If ColToCheckNonempty = -1 Then
-                                    ResultVal = Trim(msfg.get_TextMatrix(rowIter, colnum))
-                                    Exit For
-                                ElseIf Trim(msfg.get_TextMatrix(rowIter, ColToCheckNonempty)) <> "" Then
-                                    ResultVal = Trim(msfg.get_TextMatrix(rowIter, colnum))
-                                    Exit For
+                                If Trim(msfg.get_TextMatrix(rowIter, colnum)) <> "" Then
+                                    If ColToCheckNonempty = -1 Then
+                                        ResultVal = Trim(msfg.get_TextMatrix(rowIter, colnum))
+                                        Exit For
+                                    ElseIf Trim(msfg.get_TextMatrix(rowIter, ColToCheckNonempty)) <> "" Then
+                                        ResultVal = Trim(msfg.get_TextMatrix(rowIter, colnum))
+                                        Exit For
+                                    End If
                                 End If
                             End If
                         End If
