@@ -82,14 +82,16 @@ prcsslblreconcl:
             optReconcile.Item(k).Text = "Others"
             optReconcile.Item(k).Visible = True
             Call setwidthfor_optbutton(k)
-            optReconcile.Item(k).Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(optReconcile.Item(k - 1).Left) + VB6.PixelsToTwipsX(optReconcile.Item(k - 1).Width) + 450)
+            If k > 0 Then
+                optReconcile.Item(k).Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(optReconcile.Item(k - 1).Left) + VB6.PixelsToTwipsX(optReconcile.Item(k - 1).Width) + 450)
+            End If
             optReconcile.Item(k).BackColor = fradummy.BackColor
         Else
             ' With no combo items the spare element is hidden, and the combo follows the last
-            ' matched option instead.
+            ' matched option instead, or element 0 when no option matched.
             optReconcile.Item(k).Visible = False
         End If
-        With optReconcile.Item(IIf(cmbreconcile.Items.Count > 0, k, k - 1))
+        With optReconcile.Item(IIf(cmbreconcile.Items.Count > 0 Or k = 0, k, k - 1))
             cmbreconcile.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(.Left) + VB6.PixelsToTwipsX(.Width))
         End With
 
