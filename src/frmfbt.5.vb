@@ -402,6 +402,9 @@ error_Renamed:
         End If
 
         msglog(Err.Description & Space(10) & "vc_pending_process", False, True)
+        If numoftimes > 0 Then
+            If frmmain.MsfgInter.UBound >= numoftimes Then frmmain.MsfgInter.Unload(numoftimes)
+        End If
         'Code Added oon 27 June 2016------------------------End-----------------------------
     End Sub
 
