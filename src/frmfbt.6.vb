@@ -263,6 +263,10 @@ Partial Friend Class frmfbt
             ' the icon, and GETFRMSUPLST picks the supplier tooltip. If an icon file is missing,
             ' FromFile throws and every later step of fraset is skipped.
             If VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 27)), "GETFRMSUPLST", 0))) = "YES" Or VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 27)), "GETCUSTMRLST", 0))) = "YES" Then
+                If Pic_Name.Image IsNot Nothing Then
+                    Pic_Name.Image.Dispose()
+                    Pic_Name.Image = Nothing
+                End If
                 If UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 35)), "NAMEBLNK", 0))) = "YES" Then
                     Pic_Name.Image = ImageFromFile(curdir1 & "\Icons\SupName_blank.ico")
                     If VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg_fbt.TextMatrix(0, 27)), "GETFRMSUPLST", 0))) = "YES" Then
@@ -394,9 +398,8 @@ err_handle:
             lfcoltoprow = msfg.LeftCol & "!" & msfg.TopRow & "^" & msfg.Row & "~" & msfg.Col
         End If
         ' Only the text before the first "\" in header column 31 is read; "12\x" gives 12. With no
-        ' backslash, Mid gets a negative length and throws, so the handler runs and the array
-        ' below is not cleared.
-        totalsubwindowcolumns = Val(Trim(Mid(Trim(msfg.TextMatrix(0, 31)), 1, InStr(1, Trim(msfg.TextMatrix(0, 31)), "\", CompareMethod.Binary) - 1)))
+        ' backslash, the whole text is read.
+        totalsubwindowcolumns = Val(Trim(Split(Trim(msfg.TextMatrix(0, 31)), "\")(0)))
         ' This resets every element and keeps the array's length.
         Array.Clear(IOCellRetainVal, 0, IOCellRetainVal.Length)
         '******************************************************************************************************
