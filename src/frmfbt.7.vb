@@ -215,7 +215,8 @@ label1:
         If GST_Software = 1 And importall = 8 Then Exit Sub
 
         ' Setting Width, Height and Left inside this handler raises Resize again, and ac makes
-        ' those nested calls return at once. It is cleared only at the end of the normal path.
+        ' those nested calls return at once. It is cleared at the end of the normal path and in
+        ' the error handler.
         If ac = True Then Exit Sub
         ac = True
 
@@ -340,6 +341,7 @@ label1:
 
 label2:
         msglog(Err.Description & Space(10) & "frmfbt_Resize")
+        ac = False
 
     End Sub
     Public Sub mnudelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnudelete.Click
