@@ -134,7 +134,7 @@ EventExitSub:
                 If iotype = "O" Or iotype = "" Then
                     If GST_Software = 1 Then
                         If msfg.Cols > 35 Then
-                            If VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg1.get_TextMatrix(rowsel, 35)), "FR", 0))) <> "1STRW" Then
+                            If VB.UCase(VB.Trim(getSpaceColSpecialStringValues(VB.Trim(msfg.get_TextMatrix(rowsel, 35)), "FR", 0))) <> "|1STRW|" Then
                                 formulat = get_formula(msfg, rowsel, 0)
                                 If VB.InStr(1, formulat, "GSTFLEX", CompareMethod.Text) > 0 Then
                                     ' Keeps the text after "GSTFLEX" and two more characters. The
