@@ -64,6 +64,7 @@ Partial Friend Class frmfbt
 
         Exit Sub
 err_Renamed:
+        If msfg1.Redraw = False Then msfg1.Redraw = a4
         Call msglog(Err.Description & Space(10) & "mnusave_Click", False, True)
     End Sub
     Private Sub msfg_fbt_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg_fbt.DblClick
