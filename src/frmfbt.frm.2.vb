@@ -74,7 +74,10 @@ Partial Friend Class frmfbt
                         Call Picexit_Click(Picexit, New System.EventArgs)
                         ' Picexit_Click may not close the form. If FRMFBT is still the active
                         ' form, stop so that new or open does not go ahead over it.
-                        If UCase(Trim(CurActiveForm)) = "FRMFBT" Then Exit Sub
+                        If UCase(Trim(CurActiveForm)) = "FRMFBT" Then
+                            Toolbar1.Items(tbbuttons.Owner.Items.IndexOf(tbbuttons)).Enabled = True
+                            Exit Sub
+                        End If
                     End If
                     Call frmmain.newselect(False, False)
                 End If
@@ -82,7 +85,10 @@ Partial Friend Class frmfbt
                 If GST_Software = 1 Then
                     If UCase(Trim(CurActiveForm)) = "FRMFBT" Then
                         Call Picexit_Click(Picexit, New System.EventArgs)
-                        If UCase(Trim(CurActiveForm)) = "FRMFBT" Then Exit Sub
+                        If UCase(Trim(CurActiveForm)) = "FRMFBT" Then
+                            Toolbar1.Items(tbbuttons.Owner.Items.IndexOf(tbbuttons)).Enabled = True
+                            Exit Sub
+                        End If
                     End If
                     frmmain.mnuopengrid_Click()
                 End If
@@ -251,7 +257,8 @@ Err_Renamed:
                 If GST_Software = 1 Then
                     MDIItax.mnuview.Tag = "" 'V351
                     ' Popup positions assume every button is as wide as the first. For example,
-                    ' index 3 is placed at Left + 3 × width.
+                    ' index 3 is placed at Left + 3 × width; outside GST mode the forms popup
+                    ' is placed after the visible buttons before it.
                     ShowPopupMenu(Toolbar2.Left + (1 * Toolbar2.Items(0).Width), Toolbar2.Top + Toolbar2.Height + 24, MDIItax, MDIItax.mnuview, False)
                     'V4.4.5
                     If MDIItax.mnuview.Tag <> "" Then
@@ -265,7 +272,7 @@ Err_Renamed:
                 If GST_Software = 1 Then
                     ShowPopupMenu(Toolbar2.Left + (2 * Toolbar2.Items(0).Width), Toolbar2.Top + Toolbar2.Height + 24, MDIItax, MDIItax.mnutools, False)
                 Else
-                    ShowPopupMenu(Toolbar2.Left + (Toolbar2.Left + (2 * Toolbar2.Items(0).Width)), Toolbar2.Top + Toolbar2.Height + 24, Me, Me.mnutools, False)
+                    ShowPopupMenu(Toolbar2.Left + (2 * Toolbar2.Items(0).Width), Toolbar2.Top + Toolbar2.Height + 24, Me, Me.mnutools, False)
                 End If
             Case 3
                 If GST_Software = 1 Then
@@ -273,7 +280,7 @@ Err_Renamed:
                     Call set_menusfor_quaterlypaymnt(Me)
                     ShowPopupMenu(Toolbar2.Left + (3 * Toolbar2.Items(0).Width), Toolbar2.Top + Toolbar2.Height + 24, frmmain, frmmain.mnuforms, False)
                 Else
-                    ShowPopupMenu(Toolbar2.Left + (1 * Toolbar2.Items(0).Width), Toolbar2.Top + Toolbar2.Height + 24, Me, mnuforms, False)
+                    ShowPopupMenu(Toolbar2.Left + setleftpos(Toolbar2, 3), Toolbar2.Top + Toolbar2.Height + 24, Me, mnuforms, False)
                 End If
             Case 4
                 ShowPopupMenu(Toolbar2.Left + (4 * Toolbar2.Items(0).Width), Toolbar2.Top + Toolbar2.Height + 24, MDIItax, MDIItax.mnuonline, False)
