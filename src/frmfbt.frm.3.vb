@@ -427,6 +427,7 @@ L0:
         End If
         ' On error the grids created here are unloaded so the control array does not keep them.
         UnloadInterGrids(targetgridindex)
+        If targetgridindex2 <> 0 Then UnloadInterGrids(targetgridindex2)
         Call msglog(Err.Description & Space(10) & "XportGSTreturnGrid", False, True)
     End Function
 End Class
