@@ -153,6 +153,7 @@ err_Renamed:
                             If Trim(indexString) = Trim(CByte(9)) & ".2" Then
                                 If IsTBvertical() And ay_First_part >= 2020 Then
                                     'force no dep/exp valur on the base of parent & & if even parent has val but child has no value, missing index will directly add to childream..
+                                    COAC_S = ""
                                 Else
                                     ' Zero rows are still passed on, with the value getActualValue
                                     ' returns for "0".
@@ -186,7 +187,7 @@ err_Renamed:
         Dim str_plus_del As String, col_name As String, row_name As String
         Dim int_toCell As Integer, int_IOCell As Integer, int_TololCell As Integer
         ' rowsel and colsel are shared selection state that processformula and
-        ' deletechildsubwindow use. They are saved here and restored before the normal exit.
+        ' deletechildsubwindow use. They are saved here and restored before either exit.
         Dim pre_row_sel As Integer = rowsel, pre_col_sel As Integer = colsel, x As Integer, temparr() As String, y As Integer
         Dim colle As String, lim As Integer, io_type As String, Exist_ToCellVal As Boolean, Exist_IOCellVal As Boolean, formName As String
         Dim new_row_num As Integer, old_row_num As Integer, E As Integer, totcell_num As Integer
@@ -339,6 +340,7 @@ err_Renamed:
         rowsel = pre_row_sel : colsel = pre_col_sel
         Exit Function
 err_Renamed:
+        rowsel = pre_row_sel : colsel = pre_col_sel
         msglog(Err.Description & Space(10) & "deleteOldValues", False, True)
     End Function
 End Class
