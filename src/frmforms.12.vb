@@ -60,7 +60,7 @@ Partial Friend Class frmforms
                                 'separate ^ from tmpArg
 440:                            tmpArg = Trim(Mid(tmpArg, 1, InStr(1, tmpArg, "^") - 1))
 450:                            If InStr(1, PstrArgValue, "[") = 0 Then
-460:                                colno = Val(Trim(Mid(tmpArg, InStr(1, tmpArg, "^") + 1)))
+460:                                colno = Val(Trim(PstrArgValue))
 470:                            End If
 480:                        Else
 490:                            PstrArgValue = ""
