@@ -23,7 +23,7 @@ Partial Friend Class frmforms
         Dim rowFieldTypeColNo As Byte
         Dim chkColNo As Byte
         Dim blnCaptured As Boolean
-        ' The loop overwrites the selection, so it is saved here and restored on success.
+        ' The loop overwrites the selection, so it is saved here and restored on success and on error.
         rowsel_orig = rowsel
         colsel_orig = colsel
         gridid_orig = gridid
@@ -182,9 +182,9 @@ Partial Friend Class frmforms
                                                 gridid = K
                                                 rowsel = j + pcInd
                                                 colsel = chkCol
-                                                GetOrPutStr(msfgform1.Item(K), "CHECKBOX," & chkCol & "," & j & "," & strarr(ctr), True, False)
+                                                GetOrPutStr(msfgform1.Item(K), "CHECKBOX," & chkCol & "," & rowsel & "," & strarr(ctr), True, False)
 
-                                                processformula(MSFGform1.Item(K), j, False, False, False, False, False, False, "", 0)
+                                                processformula(MSFGform1.Item(K), rowsel, False, False, False, False, False, False, "", 0)
                                                 pcInd = pcInd + 1
                                             Next
                                             Exit For
@@ -371,11 +371,15 @@ Partial Friend Class frmforms
         no_rwcl_chg = 0
         txtinput.MaxLength = dataLen
         Exit Function
-' The function returns False here. Only the two flags are reset; the selection and MaxLength keep
-' the values they had when the error occurred.
+' The function returns False here. The two flags are reset, and the selection and MaxLength are
+' restored to their saved values.
 errHandler:
+        rowsel = rowsel_orig
+        colsel = colsel_orig
+        gridid = gridid_orig
         bDontDisplayListBox = 0
         no_rwcl_chg = 0
+        txtinput.MaxLength = dataLen
         Call msglog(Err.Description & Space(10) & "ITRdetailsFromConvertor", False, True)
     End Function
 
