@@ -364,7 +364,7 @@ DiagnoseError:
         ' first. Answering No leaves the cell unconverted. Otherwise cell (1,16) of the main grid
         ' is cleared before converting.
         If TBimportedVal(required_grid, Me) = True Then
-            If InStr(1, required_grid.get_TextMatrix(rowsel, 27), "$%NO_TB_IMP$%", CompareMethod.Text) = 0 Then
+            If InStr(1, required_grid.get_TextMatrix(required_grid.Row, 27), "$%NO_TB_IMP$%", CompareMethod.Text) = 0 Then
                 L_Form1Textmatrix2 = "678"
                 msgstr1 = "msgStr"
                 L_Form1Textmatrix3 = ""
