@@ -431,6 +431,7 @@ ErrorHandler:
         Adjusting = False
         Exit Sub
 ErrorHandler:
+        Adjusting = False
         Dim sub_err As String = (err.Description & Space(10) & "frmforms_Resize")
 
         msglog(sub_err, False, True)
