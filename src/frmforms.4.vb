@@ -392,11 +392,12 @@ ErrHand:
 
         On Error GoTo ErrHand
         If Shift = 1 Then
-            If KeyCode = 40 Or KeyCode = 41 Then
+            If KeyCode = System.Windows.Forms.Keys.D9 Or KeyCode = System.Windows.Forms.Keys.D0 Then
                 txtinput.Focus()
                 txtinput.SelectionLength() = 0
-                ' The key code is sent as the character with that code, "(" or ")".
-                SendKeysNew(Chr(KeyCode), False)
+                ' Shift+9 is sent as "(" and Shift+0 as ")". The braces are SendKeys syntax for a
+                ' literal character.
+                SendKeysNew(If(KeyCode = System.Windows.Forms.Keys.D9, "{(}", "{)}"), False)
             End If
         End If
 
