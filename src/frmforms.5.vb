@@ -104,6 +104,12 @@ Partial Friend Class frmforms
             Call WorkBookHideSheets_Macro(objXL)
 
             If Save_Excel_File_As(CommonDialog1Save, Mid(objWorkbook.name, 1, Len(objWorkbook.name) - 2), objXL, objWorkbook, xlSheet, "xlsm", fGetSpecialFolder(0, Me), 52, Me) = False Then
+                On Error Resume Next
+                objXL.ScreenUpdating = True
+                objXL.EnableEvents = True
+                Call ExcelWorkBookClose(objWorkbook, False)
+                objXL.Quit()
+                On Error GoTo 0
                 objXL = Nothing
                 objWorkbook = Nothing
                 xlSheet = Nothing
