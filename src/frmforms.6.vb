@@ -252,13 +252,14 @@ err_handler:
         Dim totalheight As Integer
         On Error GoTo err_handler
         dontgolostfocus = False
-        ' At the largest reachable value the grids are not repositioned and previous_scroll_val is
-        ' left unchanged.
+        ' A jump of more than one step to the largest reachable value places the grids one step
+        ' above it. A single step there leaves the grids and previous_scroll_val unchanged.
         If newScrollValue = VScroll1.Maximum - VScroll1.LargeChange + 1 Then
             If newScrollValue - previous_scroll_val > 1 Then
                 newScrollValue = VScroll1.Maximum - VScroll1.LargeChange + 1 - 1
+            Else
+                Exit Sub
             End If
-            Exit Sub
         End If
         previous_scroll_val = newScrollValue
         Call makeinvisible()
@@ -358,6 +359,7 @@ EventExitSub:
         lstfbtleavestart = 0
         Exit Sub
 err_handler:
+        lstfbtleavestart = 0
         Call msglog(Err.Description & Space(10) & "Lstfbt_LostFocus")
     End Sub
 
