@@ -184,7 +184,8 @@ form_activate_event_Error:
                     If WHEEL_SCROLL_LINES = -1 Then
                         ' wp / Abs(wp) is the sign of wp, so a positive wp moves the top row up.
                         ' With -1, a notch moves 14 rows.
-                        mouVal = msfg.TopRow - (wp / System.Math.Abs(wp)) * 14
+                        curscrline = 14
+                        mouVal = msfg.TopRow - (wp / System.Math.Abs(wp)) * curscrline
                     Else
                         ' Lines per notch are capped at 14. E.g. with 3 lines, wp 120 and TopRow
                         ' 10 give 7.
@@ -451,5 +452,10 @@ sumheight_EH:
 Toolbar1_ButtonClick_Error:
         msglog(Err.Description & Space(10) & "Toolbar1_ButtonClick")
         If retflagvar = True Then form_closed_in_code = False
+        If IsFormLoaded("Frmforms") AndAlso Not Toolbar1.IsDisposed Then
+            If Button.Tag <> "UNDO" And Button.Tag <> "REDO" Then
+                Toolbar1.Items.Item(Button.Owner.Items.IndexOf(Button)).Enabled = True
+            End If
+        End If
     End Sub
 End Class
