@@ -17,6 +17,7 @@ Partial Friend Class frmmain
 		Exit Sub
 ERR_Renamed: 
         msglog(Err.Description & Space(10) & "mnuGSTR6ereturnArr_Click", False, True)
+        mnuGSTR6ereturnArr(Index).Enabled = True
     End Sub
 	
     Public Sub mnuGStRinstructions_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGStRinstructions.Click
@@ -286,6 +287,7 @@ ERR_Renamed:
 
 ERR_Renamed:
         msglog(Err.Description & Space(10) & "mnuITRMIS_Click", False, True)
+        ITRMISRecreation = False
     End Sub
 	
 End Class
