@@ -14,8 +14,8 @@ Partial Friend Class frmmain
     ''' layout and resizing are enabled only at the end.
     ''' </summary>
     Public Sub frmmain_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        ' Any runtime error jumps to the handler, which only logs and clears NWERR_reopen. Every
-        ' later step is skipped, including closing the splash and setting allowfrmmainresize.
+        ' Any runtime error jumps to the handler, which logs and clears NWERR_reopen. Every later
+        ' step is skipped, except closing the splash, the grid layout and allowfrmmainresize.
         On Error GoTo error_handler
         Dim objfs As Scripting.FileSystemObject
         Dim ff As Integer
@@ -589,6 +589,14 @@ Partial Friend Class frmmain
 error_handler:
         NWERR_reopen = False
         msglog(Err.Description & Space(10) & "frmmain_Shown")
+        On Error GoTo -1
+        On Error Resume Next
+        If frmSplash.IsHandleCreated = False Then frmSplash.Select()
+        frmSplash.Close()
+        msfg1.Top = (twipsToPixelsY(PixelsToTwipsY(Toolbar(1).Top) + PixelsToTwipsY(Toolbar(1).Height) + 30))
+        msfg1.Height = (twipsToPixelsY(PixelsToTwipsY(frapanel.Top) - PixelsToTwipsY(msfg1.Top) + _
+                    PixelsToTwipsY(frapanel.Height) + 20))
+        allowfrmmainresize = 1
 
         If ff Then
             FileClose(ff)
