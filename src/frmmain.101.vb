@@ -255,7 +255,7 @@ L0:
                         If TableRecCount > 0 Then
                             rsMIS.Open("select distinct [PAN] from efiling" _
                                            & Mid(AssesmentYear, 3, 2) & Mid(AssesmentYear, 8) _
-                                           & " where efilingStatus_checked<>'' or efilingStatus_checked is not null" & prowhereconditn _
+                                           & " where (efilingStatus_checked<>'' and efilingStatus_checked is not null)" & prowhereconditn _
                                    , filemodule.ConCommonMIS)
                             ProcessedPAN = rsMIS.RecordCount
                             rsMIS.Close()
