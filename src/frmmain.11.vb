@@ -53,6 +53,7 @@ Partial Friend Class frmmain
                     FORMGSTR3B_Ereturn = "FORM67_ONLINE"
                     ' The form is built only when compulsory() returns 1.
                     If compulsory() <> 1 Then
+                        FORMGSTR3B_Ereturn = ""
                     Else
                         ' Short year code, e.g. AssYear "2019-2020" gives "19" & "20" = "1920", so
                         ' formname becomes "FORM_67_1920".
