@@ -168,6 +168,7 @@ ER:
         mnuGST3B_Web(Index).Enabled = True
         Exit Sub
 ER:
+        mnuGST3B_Web(Index).Enabled = True
         Call msglog(Err.Description & Space(10) & "mnuGST3B_Web_Click", False, True)
     End Sub
 
@@ -354,6 +355,7 @@ ER:
         mnusubGSTR9C(Index).Enabled = True
         Exit Sub
 ER:
+        mnusubGSTR9C(Index).Enabled = True
         Call msglog(Err.Description & Space(10) & "mnusubGSTR9C_Click", False, True)
     End Sub
     Public Sub mnusubGstr9exp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnusubGstr9exp.Click
