@@ -78,6 +78,7 @@ ErrHandler:
 		Exit Sub
 ErrHandler:
 		msglog(Err.Description & Space(10) & "mnuform10bPaperReturn_Click", False, True)
+		mnuform10bPaperReturn.Enabled = True
 	End Sub
 
 	Public Sub mnuform10bbPaperReturn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuform10bbPaperReturn.Click
@@ -151,6 +152,7 @@ ErrHandler:
 		Exit Sub
 ErrHandler:
 		msglog(Err.Description & Space(10) & "mnuform3CDdetails_Click", False, True)
+		mnuform3CDdetails.Enabled = True
 	End Sub
 
 	Public Sub mnuform3CDshow_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuform3CDshow.Click
