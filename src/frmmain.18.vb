@@ -123,7 +123,7 @@ ErrHandler:
             Case "CALC"
                 mnucalculator_Click()
             Case "FIND_TEXT"
-                If GST_Software = 1 Then
+                If GST_Software = 1 And UCase(Trim(CurActiveForm)) = "FRMFBT" Then
                     FrmFind.fndshow(FrmFind, frmfbt.msfg1, 1)
                 Else
                     FrmFind.fndshow(FrmFind, msfg1, 20)
