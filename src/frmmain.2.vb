@@ -5,6 +5,7 @@ Partial Friend Class frmmain
     Inherits System.Windows.Forms.Form
 
     Public WithEvents TxtTooltip As System.Windows.Forms.TextBox
+    Private linkCursor As System.Windows.Forms.Cursor
 
     Private Sub fradetail_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles fradetail.MouseMove
         ' MouseButtons.Left is &H100000, so integer division gives the VB6 button codes: Left 1,
@@ -109,9 +110,10 @@ Err_Renamed:
         On Error GoTo Err_Renamed
         Select Case Index
             Case 32
-                ' The cursor is loaded from the icon file on every move over label 32. A missing
+                ' The cursor is loaded from the icon file once and then reused. A missing
                 ' file raises an error that only gets logged.
-                Label1(Index).Cursor = New System.Windows.Forms.Cursor(curdir1 & "\Icons\link.ico")
+                If linkCursor Is Nothing Then linkCursor = New System.Windows.Forms.Cursor(curdir1 & "\Icons\link.ico")
+                Label1(Index).Cursor = linkCursor
         End Select
         Exit Sub
 Err_Renamed:
