@@ -13,6 +13,7 @@ Partial Friend Class frmmain
         Me.Enabled = True
         Exit Sub
 errhand:
+        Me.Enabled = True
         Call msglog(Err.Description & Space(10) & "mnucolset_Click", False, True)
     End Sub
 
@@ -187,6 +188,7 @@ errhand:
         Me.Enabled = True
         Exit Sub
 errhand:
+        Me.Enabled = True
         Call msglog(Err.Description & Space(10) & "mnudefindtemp_Click", False, True)
     End Sub
 
@@ -264,6 +266,7 @@ errhand:
         End If
         Exit Sub
 errhand:
+        mnuform10E.Enabled = True
         Call msglog(Err.Description & Space(10) & "mnuform10E_Click", False, True)
     End Sub
 
@@ -324,6 +327,7 @@ errhand:
         mnuform30.Enabled = True
         Exit Sub
 errhand:
+        mnuform30.Enabled = True
         Call msglog(Err.Description & Space(10) & "mnuform30_Click", False, True)
     End Sub
 
