@@ -36,16 +36,19 @@ Partial Friend Class frmmain
 
         Exit Sub
 ErrHandler:
+        Dim errNum As Integer = Err.Number
+        Dim errDesc As String = Err.Description
+        On Error GoTo -1
         On Error Resume Next
         ' Errors 429 and 91 mean Word or the document was never created, so there is nothing
         ' to close. Any other error closes the document unsaved and quits Word, under Resume
         ' Next so cleanup failures don't re-enter the handler.
-        If Err.Number <> 429 And Err.Number <> 91 Then
+        If errNum <> 429 And errNum <> 91 Then
             s.Close(0)
             word.Quit(0)
         End If
         On Error GoTo 0
-        modFunction.msglog(Err.Description + Space(10) + "mnukeyboard_Click", False, True)
+        modFunction.msglog(errDesc + Space(10) + "mnukeyboard_Click", False, True)
     End Sub
 
     Private Sub mnulock_Click()
