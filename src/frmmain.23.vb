@@ -48,7 +48,6 @@ err_:
     End Sub
     Private Sub RunSlideShow(ByVal s As String)
         On Error GoTo err_
-        On Error Resume Next
         Dim objPowerPointApp As Object
         Dim objPowerPointpres As Object
         Dim objPowerPointSlShow As Object
@@ -72,6 +71,7 @@ err_:
         '// As long as MyPowerPoint.Application is available, the loop will
         '// continue. Begin loop by initializing objViewState to the View
         '// state.
+        On Error Resume Next
         objViewState = objPowerPointSlShow.View.State
         ' Once this line is passed, On Error Resume Next lets each failing call fall through and
         ' set Err. Clearing here means the loop always starts, and only a later failed read of the
