@@ -289,6 +289,7 @@ checkboxselect:
                                     txtinput.Text = ""
                                     placetxtflag = False
                                     txtinput.Visible = False
+                                    lstsalaryitems.Visible = False
                                     IORetainOutput = 1
                                     Exit Sub
                                 Else
