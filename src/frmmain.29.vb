@@ -19,6 +19,7 @@ Partial Friend Class frmmain
         Toolbar(2).Items(Button.Owner.Items.IndexOf(CType(Button, System.Windows.Forms.ToolStripItem))).Enabled = False
 
         If ProcessBeforeToolBarClick(2) = False Then
+            Toolbar(2).Items(Button.Owner.Items.IndexOf(CType(Button, System.Windows.Forms.ToolStripItem))).Enabled = True
             Exit Sub
         End If
         Toolbar(2).Refresh()
