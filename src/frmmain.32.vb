@@ -77,7 +77,7 @@ Partial Friend Class frmmain
 			
 			' Same month: the typed day is the text before the first ".", "/", "-" or space. If it
 			' is before today's day, the year moves forward too.
-			If ivr = Month(Today) And validstr = Year(Today) And Mid(txtfildate.Text, 1, achpres(txtfildate.Text, "./- ", 0) - 1) < VB6.Format(Today, "dd") Then
+			If ivr = Month(Today) And validstr = Year(Today) And Val(Mid(txtfildate.Text, 1, achpres(txtfildate.Text, "./- ", 0) - 1)) < DateAndTime.Day(Today) Then
 				validstr = validstr + 1
 			End If
 			
@@ -154,6 +154,7 @@ EventExitSub:
             txtfildate.Focus()
             txtfildate.SelectionStart = 0
             txtfildate.SelectionLength = Len(txtfildate.Text)
+            Exit Sub
         Else
             ' For "2025-26" the earliest accepted date is 1-Apr-2024.
             yr = Val(Mid(txtname(2).Text, 1, InStr(1, txtname(2).Text, "-") - 1)) - 1
