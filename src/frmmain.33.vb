@@ -49,10 +49,10 @@ Partial Friend Class frmmain
         End If
 
         'due to the following if two statements temporary fix done
-        If Not placetxtflag Then
-            ' Unless placetxtflag is set, only the text TXTINPUT (trimmed, any case) gets past
-            ' this point.
-            If Not UCase(Trim(txtinput.Text)) = "TXTINPUT" Then Exit Sub
+        If UCase(Trim(txtinput.Text)) = "TXTINPUT" Then Exit Sub
+        If placetxtflag Then
+            ' While placetxtflag is set (text placed by code), nothing further is processed.
+            Exit Sub
         End If
         ''TO AUTOMATICALLY CONVERT I AND O IN O PROCESSING
         'ADDED IN VERSION TELVANIX087 30 JULY 2015
@@ -86,7 +86,7 @@ Partial Friend Class frmmain
                         If MsgWelrezo("171", "", "", "") = 7 Then
 
                             ' Setting Text raises TextChanged again. placetxtflag is held True
-                            ' around it so that nested call is not stopped by the TXTINPUT check.
+                            ' around it so that nested call leaves at once.
                             placetxtflag = True
                             txtinput.Text = ""
                             placetxtflag = False
