@@ -35,6 +35,7 @@ Partial Friend Class frmmain
 			' dropped.
 			If Mid(Trim(checkforr), 1, 1) = "L" Or Mid(UCase(Trim(checkforr)), 1, 1) = "W" Then
 				KeyCode = 0
+				eventArgs.SuppressKeyPress = True
 				Exit Sub
 			End If
 			If KeyCode = System.Windows.Forms.Keys.Delete Then
@@ -45,6 +46,7 @@ Partial Friend Class frmmain
 					If Mid(txtinput.Text, 1, 1) = "=" Then
 						If txtinput.SelectionStart = 0 And Len(txtinput.Text) > 1 Then
 							KeyCode = 0
+							eventArgs.SuppressKeyPress = True
 							Exit Sub
 						End If
 					End If
