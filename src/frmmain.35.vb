@@ -463,7 +463,7 @@ deladdEIT:
 					If txtinput.SelectionStart = Len(txtinput.Text) Then
 						Select Case keyascii
 							Case 84
-								If ((txtinput.SelectionStart - InStr(1, txtinput.Text, "L", CompareMethod.Binary) > 2) And (txtinput.SelectionStart - InStr(1, txtinput.Text, "L", CompareMethod.Binary) < 0)) Or (InStr(1, txtinput.Text, "L", CompareMethod.Binary) = 0 And InStr(1, txtinput.Text, "C", CompareMethod.Binary) <> 0 And txtinput.SelectionStart > 3) Or (InStr(1, txtinput.Text, "L", CompareMethod.Binary) = 0 And InStr(1, txtinput.Text, "C", CompareMethod.Binary) = 0 And InStr(1, txtinput.Text, "-", CompareMethod.Binary) = 0 And txtinput.SelectionStart > 2) Then
+								If (InStr(1, txtinput.Text, "L", CompareMethod.Binary) > 0 And ((txtinput.SelectionStart - InStr(1, txtinput.Text, "L", CompareMethod.Binary) > 2) Or (txtinput.SelectionStart - InStr(1, txtinput.Text, "L", CompareMethod.Binary) < 0))) Or (InStr(1, txtinput.Text, "L", CompareMethod.Binary) = 0 And InStr(1, txtinput.Text, "C", CompareMethod.Binary) <> 0 And txtinput.SelectionStart > 3) Or (InStr(1, txtinput.Text, "L", CompareMethod.Binary) = 0 And InStr(1, txtinput.Text, "C", CompareMethod.Binary) = 0 And InStr(1, txtinput.Text, "-", CompareMethod.Binary) = 0 And txtinput.SelectionStart > 2) Then
 									keyascii = 0
 								Else
 									txtinput.MaxLength = Len(txtinput.Text) + 4
