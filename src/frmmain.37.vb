@@ -239,6 +239,7 @@ errHandler:
                         If filePath = "" Or UCase(Trim(filePath)) = UCase(Trim(filenamewopath)) Then
                             If oFSO.FileExists(filenamewopath) Then
                                 If OpenDBConnection_Common(oADOConnection, filenamewopath, False, False, -1, True, 0, False, False, "user_datesettings_update_to_db") = False Then
+                                    If oRs.State = ADODB.ObjectStateEnum.adStateOpen Then oRs.Close()
                                     Exit Sub
                                 End If
                                 oCmd = New ADODB.Command
