@@ -91,7 +91,7 @@ Partial Friend Class frmmain
 					' The cell is rebuilt as its leading spaces, the opening tag up to the first
 					' ">", the trimmed edit, and the text from "</" on. For example,
 					' "<Name>abc</Name>" edited to "xyz" becomes "<Name>xyz</Name>".
-					addspace = Len(Mid(str, 1, InStr(1, str, "<")))
+					addspace = Len(Mid(str, 1, InStr(1, str, "<") - 1))
 					str = Trim(str)
 					strbeg = Mid(str, 1, InStr(1, str, ">"))
 					strend = Mid(str, InStr(1, str, "</"))
