@@ -314,7 +314,7 @@ L0:
 				rst.Open("select * from " & tbl, condue, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
 				If Not rst.EOF And Not rst.BOF Then
 					rst.MoveFirst()
-					rst.Find("list='" & Trim(txtname(index).Text) & "'", 0, ADODB.SearchDirectionEnum.adSearchForward)
+					rst.Find("list='" & Replace(Trim(txtname(index).Text), "'", "''") & "'", 0, ADODB.SearchDirectionEnum.adSearchForward)
 					If rst.EOF Then
 						condue.Execute("insert into " & tbl & " values('" & Replace(txtname(index).Text, "'", "''") & "')")
 						If BigFirmLic <> 1 Then
