@@ -134,7 +134,7 @@ Partial Friend Class frmmain
         End If
 
 
-        Me.frapanel.Top = TwipsToPixelsY(PixelsToTwipsY(MDIItax.ClientRectangle.Height) - PixelsToTwipsY(frapanel.Height))
+        If X <> 800 Then Me.frapanel.Top = TwipsToPixelsY(PixelsToTwipsY(MDIItax.ClientRectangle.Height) - PixelsToTwipsY(frapanel.Height))
 
 
         If GST_Software = 0 Then
@@ -236,6 +236,8 @@ Partial Friend Class frmmain
 
 errHandler:
         msglog(Err.Description & Space(10) & "frmmain_Resize", False, True)
+        IsResizing = False
+        fradetail.Tag = ""
 
     End Sub
     ''' <summary>
