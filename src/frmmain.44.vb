@@ -609,6 +609,10 @@ err1:
                     End If
                 End If
             End If
+            If ChkFile <> 0 Then
+                FileClose(ChkFile)
+                ChkFile = 0
+            End If
             checkFileforOpen = False
             Exit Function
         End If
