@@ -93,6 +93,7 @@ err_Renamed:
                                 .MSFG_dele_Rows.set_TextMatrix(.MSFG_dele_Rows.Rows - 1, 1, "File has been corrupted")
                             End With
                         End If
+                        ShowPasswordForm = False
                         Exit Function
                     End If
                     ' Mode 8 never shows the dialog. The file is accepted only when the SAVE_MIS
