@@ -277,7 +277,14 @@ ErrHand:
 
                     Fileopening = 1
 
-                    getfromfile(msfg1, itmp, False, False, "")
+                    If Not getfromfile(msfg1, itmp, False, False, "") Then
+                        If bAvoid_Name_Address <> 2 Then bAvoid_Name_Address = 0
+                        Fileopening = 0
+                        autosavefile = ""
+                        openautorecover = False
+                        FSO = Nothing
+                        Exit Function
+                    End If
 
                     If bAvoid_Name_Address <> 2 Then bAvoid_Name_Address = 0
 
