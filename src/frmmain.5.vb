@@ -213,6 +213,7 @@ ErrHandler:
 
         On Error GoTo err_Renamed
         If Not caniE Or Not (Index = 11) Then Exit Sub
+        Label1_DblClick_event()
 
         Exit Sub
 err_Renamed:
