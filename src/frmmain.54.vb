@@ -202,13 +202,15 @@ Partial Friend Class frmmain
                             End If
                         End If
                     End If
-                    ' proxy_net_dummy is read after the check; when it is set, the case stops
-                    ' without falling through to the recordset close.
+                    ' proxy_net_dummy is read after the check; when it is set, the case closes
+                    ' the recordset and stops.
                     If ChromeVersionValid(1, False, proxy_net_dummy, False, "", False, False, False) Then
                         cmdline = CmdlineForNewUserRegChrome()
+                        rs1.Close() : rs1 = Nothing
                         LoginToIT_Chrom("PANREGISTRATION", cmdline, True, False, "", False, "", False)
                         Exit Sub
                     ElseIf proxy_net_dummy Then
+                        rs1.Close() : rs1 = Nothing
                         Exit Sub
                     End If
                 Else
