@@ -38,6 +38,7 @@ ErrHand:
             If InStr(1, Err.Description, "The Microsoft Jet database engine cannot find the input table or query") > 0 Or InStr(1, Err.Description, "Make sure it exists and that its name is spelled correctly.") > 0 Then
                 ' From here on, a failure while running the create statement goes to errHand1.
                 ' ReturnValue has not been set yet, so the caller gets an empty string.
+                On Error GoTo -1
                 On Error GoTo errHand1
                 If Trim(strTable_structure) <> "" Then
                     Conn.Execute(strTable_structure)
@@ -220,5 +221,6 @@ ErrHand:
         Exit Sub
 ErrHand:
         msglog((Err.Description & VB.Space(10) & "mnuformBA_Paperret_Click"), False, True)
+        mnuformBA.Enabled = True
     End Sub
 End Class
