@@ -99,29 +99,30 @@ Partial Friend Class frmmain
                 Next Cnt
                 If UCase(Trim(strtag)) = "E-REG-ASSTAX" Then
                     Const echallanfeature6 As String = "ECHALLAN_REG_ASSTAX"
-                    If BlockOnlineFeatures(echallanfeature6, "") Then Exit Sub
-                    LoginToIT_Chrom("ECHALLAN_REG_ASSTAX", cmdlinematter, False, False, "", False, "", False)
+                    If Not BlockOnlineFeatures(echallanfeature6, "") Then LoginToIT_Chrom("ECHALLAN_REG_ASSTAX", cmdlinematter, False, False, "", False, "", False)
                 ElseIf UCase(Trim(strtag)) = "E-SELF-ASSTAX" Then
                     Const echallanfeature7 As String = "ECHALLAN_SELF_ASSTAX"
-                    If BlockOnlineFeatures(echallanfeature7, "") Then Exit Sub
-                    If Trim(UCase(get_result_from_formula(msfg1, GetGlobalConstantValue("SURCHARGE_EXIST", "")))) = "Y" Then
-                        cmdlinematter = cmdlinematter & ChromeCmdlineformat("YES", "SHOW_SA_NOTE", "")
-                    Else
-                        cmdlinematter = cmdlinematter & ChromeCmdlineformat("NO", "SHOW_SA_NOTE", "")
+                    If Not BlockOnlineFeatures(echallanfeature7, "") Then
+                        If Trim(UCase(get_result_from_formula(msfg1, GetGlobalConstantValue("SURCHARGE_EXIST", "")))) = "Y" Then
+                            cmdlinematter = cmdlinematter & ChromeCmdlineformat("YES", "SHOW_SA_NOTE", "")
+                        Else
+                            cmdlinematter = cmdlinematter & ChromeCmdlineformat("NO", "SHOW_SA_NOTE", "")
+                        End If
+                        LoginToIT_Chrom("ECHALLAN_SELF_ASSTAX", cmdlinematter, False, False, "", False, "", False)
                     End If
-                    LoginToIT_Chrom("ECHALLAN_SELF_ASSTAX", cmdlinematter, False, False, "", False, "", False)
                 Else
                     Const echallanfeature3 As String = "ECHALLAN"
-                    If BlockOnlineFeatures(echallanfeature3, "") Then Exit Sub
-                    LoginToIT_Chrom("ECHALLAN", cmdlinematter, False, False, "", False, "", False)
+                    If Not BlockOnlineFeatures(echallanfeature3, "") Then LoginToIT_Chrom("ECHALLAN", cmdlinematter, False, False, "", False, "", False)
                 End If
                 ProgressBar2.Visible = False
                 fraprogress.Visible = False
+                Label4.Text = oldlbl
                 cleargrid(MDIItax.MSFGforms)
                 Exit Sub
             ElseIf chromeCancelled = True Then
                 ProgressBar2.Visible = False
                 fraprogress.Visible = False
+                Label4.Text = oldlbl
                 cleargrid(MDIItax.MSFGforms)
                 Exit Sub
             End If
@@ -215,13 +216,13 @@ ErrorHandler:
         scr = VB6.PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) - VB6.PixelsToTwipsY(Me.Fraerr.Height) - 1000
         ' Only the first control that is not Nothing is used. With none, topscr stays 0.
         If Not txtxmlerr Is Nothing Then
-            topscr = VB6.PixelsToTwipsY(txtxmlerr.Top) + VB6.PixelsToTwipsX(txtxmlerr.Width)
+            topscr = VB6.PixelsToTwipsY(txtxmlerr.Top) + VB6.PixelsToTwipsY(txtxmlerr.Height)
         ElseIf Not cmbxmlerr Is Nothing Then
-            topscr = VB6.PixelsToTwipsY(cmbxmlerr.Top) + VB6.PixelsToTwipsX(cmbxmlerr.Width)
+            topscr = VB6.PixelsToTwipsY(cmbxmlerr.Top) + VB6.PixelsToTwipsY(cmbxmlerr.Height)
         ElseIf Not lstxmlerr Is Nothing Then
-            topscr = VB6.PixelsToTwipsY(lstxmlerr.Top) + VB6.PixelsToTwipsX(lstxmlerr.Width)
+            topscr = VB6.PixelsToTwipsY(lstxmlerr.Top) + VB6.PixelsToTwipsY(lstxmlerr.Height)
         ElseIf Not chkxmlerr Is Nothing Then
-            topscr = VB6.PixelsToTwipsY(chkxmlerr.Top) + VB6.PixelsToTwipsX(chkxmlerr.Width)
+            topscr = VB6.PixelsToTwipsY(chkxmlerr.Top) + VB6.PixelsToTwipsY(chkxmlerr.Height)
         End If
         Me.Lblerr.Top = VB6.TwipsToPixelsY(50)
         If topscr > scr Then
