@@ -99,9 +99,10 @@ Partial Friend Class frmmain
                     End If
                 End If
             End If
-        Else
-            ' A lock file that already exists is never rewritten here, even a stale one, so its
-            ' name and date stay those of the first writer.
+        End If
+        If Not BillInfoOpenedByOtherUser Then
+            ' A missing lock file, or one from an earlier day, is written here with this PC's
+            ' name and the current date.
             If Not checkonly Then
                 xfilenum = FreeFile()
                 FileOpen(xfilenum, xpath1, OpenMode.Binary, OpenAccess.Write, OpenShare.Shared)
@@ -184,10 +185,10 @@ Err_Handler:
                 val2 = frmBill.MSFGViewbill.get_TextMatrix(coun1, coun)
                 ' Find searches forward from the current record, so each lookup starts again at
                 ' the first record. A header with no match leaves the recordset at EOF, and
-                ' reading Fields then raises an error that ends the whole fill.
+                ' that column is skipped.
                 rstbillform.MoveFirst()
                 rstbillform.Find("Colname='" & frmBill.MSFGViewbill.get_TextMatrix(0, coun) & "'")
-                If Not (IsDBNull(rstbillform.Fields("Index").Value) OrElse IsDBNull(rstbillform.Fields("ColNo").Value)) Then
+                If Not rstbillform.EOF AndAlso Not (IsDBNull(rstbillform.Fields("Index").Value) OrElse IsDBNull(rstbillform.Fields("ColNo").Value)) Then
                     amtindis = Trim(CStr(rstbillform.Fields("Index").Value))
                     ' A ColNo that is not numeric raises an error here, which ends the fill for
                     ' the remaining columns.
