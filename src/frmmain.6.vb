@@ -24,6 +24,7 @@ ERR1:
         On Error GoTo ERR1
         If KeyCode = 46 Then
             KeyCode = 0
+            eventArgs.Handled = True
         End If
         Exit Sub
 ERR1:
@@ -53,9 +54,9 @@ ERR1:
             ' The record length equals the size of backup_file_info, so each FileGet reads one
             ' whole record.
             FileOpen(FileNum, strfilename, OpenMode.Binary, OpenAccess.Read, OpenShare.LockWrite, Len(fbackup))
-            ' nextfreeindex is set only when this call closes the file itself. The error handler
-            ' therefore closes it only in that mode.
-            If flgCloseFile = True Then nextfreeindex = FileNum
+            ' nextfreeindex holds the open file number so the error handler can close it if reading
+            ' fails.
+            nextfreeindex = FileNum
 
             Do While Not EOF(FileNum)
                 FileGet(FileNum, fbackup)
@@ -309,6 +310,7 @@ ERR1:
         Dim kstring As String
         Dim rowindexcol As Integer
         Dim operationcol As Integer
+        Dim gridloaded As Boolean
 
         rowind = 1
         ' The value 2 is kept as it is. Otherwise the flag is 1 while the name and address fields
@@ -381,6 +383,7 @@ ERR1:
         ' is overwritten. It is unloaded after the template rows are applied.
         rowind = MsfgInter.UBound + 1
         MsfgInter.Load(rowind)
+        gridloaded = True
 
         MsfgInter.Item(rowind).Name = getArrayGridname(MsfgInter.Item(rowind).Name, rowind)
 
@@ -408,6 +411,9 @@ ERR1:
         Exit Sub
 ERR1:
         Gridfocus = gridfocuschk
+        If gridloaded = True Then
+            MsfgInter.Unload(rowind)
+        End If
         Dim xstring As String
         xstring = Err.Description & VB.Space(10) & "eraseassesseeinfo"
         msglog(xstring, False, True)
