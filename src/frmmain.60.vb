@@ -76,7 +76,7 @@ Partial Friend Class frmmain
 						Next index
 
 
-						If cforfield = 0 Then
+						If cforfield = 0 And IsDBNull(rsSrc.Fields(0).Value) = False Then
 							' Each first-column name from Bill_formula that the table lacks is
 							' collected, so all missing fields go in one ALTER TABLE as text(255).
 							fieldtypestring = fieldtypestring & Trim(rsSrc.Fields(0).Value.ToString) & " text(255),"
@@ -118,7 +118,7 @@ Partial Friend Class frmmain
 						End If
 					Next index
 
-					If cforfield = 0 Then
+					If cforfield = 0 And IsDBNull(rsSrc.Fields(0).Value) = False Then
 						fieldtypestring = fieldtypestring & Trim(rsSrc.Fields(0).Value.ToString) & " text(255),"
 
 					End If
