@@ -104,6 +104,7 @@ Partial Friend Class frmmain
 		MsfgInter.Item(k).set_TextMatrix(MsfgInter.Item(k).Rows - 1, 2, filemodule.batchno)
 		
 		If Not ModFilter.addGridControl(Me, "PyMassImprtGrd") Then
+			MsfgInter.Unload(k)
 			Exit Sub
 		End If
 		CObj(Me.Controls.Item("PyMassImprtGrd")).rows = 1
@@ -399,6 +400,12 @@ es:
 			frapanel.Visible = True
 		End If
 		modFunction.msglog(Err.Description & Space(10) & "PYFilesMassImport", False, True)
+		If Me.Controls.ContainsKey("PyMassImprtGrd") Then
+			Me.Controls.Remove(Me.Controls.Item("PyMassImprtGrd"))
+		End If
+		If k > 0 And MsfgInter.UBound >= k Then
+			MsfgInter.Unload(k)
+		End If
 		
 	End Sub
 End Class
