@@ -70,14 +70,14 @@ Partial Friend Class frmmain
 				filemodule.FileSameName = filemodule.FileSameName + 1
 
 				If PrevImprtDate <> "" Then
-					filedate = Format(FileDateTime(SavePath & "\" & File_noext & "." & filemodule.File_Extnsn), "dd-MMM-yyyy hh:mm:ss")
+					filedate = Format(FileDateTime(SavePath & "\" & File_noext & "." & filemodule.File_Extnsn), "dd-MMM-yyyy HH:mm:ss")
 
 					' A row already at the target stays in the grid only if that target is older
 					' than CurImprtDate and the source changed after PrevImprtDate. All other rows
 					' are dropped.
 					If (DateDiff(DateInterval.Second, CDate(filedate), CDate(CurImprtDate)) > 0) Then
 
-						srcfiledate = Format(FileDateTime(Source_Path), "dd-MMM-yyyy hh:mm:ss")
+						srcfiledate = Format(FileDateTime(Source_Path), "dd-MMM-yyyy HH:mm:ss")
 
 						If (DateDiff(DateInterval.Second, CDate(PrevImprtDate), CDate(srcfiledate)) > 0) Then
 							.TextMatrix(.Row, 1) = "File already imported on " & VB6.Format(PrevImprtDate, "dd-mmm-yyyy") & ". However, " & filemodule.ay_First_part - 1 & "-" & Mid(filemodule.AssYear, 3, 2) & " file has been modified after import."
