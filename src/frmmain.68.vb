@@ -89,7 +89,7 @@ Partial Friend Class frmmain
 
         ' Walks backwards from the bottom so that RemoveItem does not shift rows that are still to
         ' be checked. Row 0 is the heading row and is kept.
-        y = CObj(Controls.Item(sheet_name)).rows - 2
+        y = CObj(Controls.Item(sheet_name)).rows - 1
         While y >= 1
             If GST_Software = 1 Then
                 If UCase(Trim(CObj(Controls.Item(sheet_name)).get_TextMatrix(y, dirIdCodeindx))) <> UCase(Trim(("EFILINGGST"))) Then
@@ -295,7 +295,7 @@ Partial Friend Class frmmain
                         ExcelWorkBookClose(excelwb, False)
                         xlapp.Quit()
                         Cursor = Windows.Forms.Cursors.Arrow
-                        CObj(Controls.Item(sheet_name)).Remove()
+                        Controls.Remove(Controls.Item(sheet_name))
                         ackarr = Nothing : PRarray = Nothing
                         Exit Sub
                     End If
@@ -395,6 +395,13 @@ L0:
             Call msglog(Err.Description & Space(10) & "efilingStatusExporToExcel", False, True)
         End If
         close_recordsetcommon(objrs, 0, 0, False)
+        On Error GoTo -1
+        On Error Resume Next
+        If xlapp IsNot Nothing AndAlso xlapp.Visible = False Then
+            If excelwb IsNot Nothing Then ExcelWorkBookClose(excelwb, False)
+            xlapp.Quit()
+        End If
+        Controls.Remove(Controls.Item(sheet_name))
     End Sub
 
 
