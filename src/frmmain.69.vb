@@ -12,8 +12,8 @@ Partial Friend Class frmmain
 		Dim FirstFrom As Integer
 		Dim lastFrom As Integer
 		Dim sqlstr As String
-		Dim temp_ref_Table_name As String
-		Dim tempformname As String
+		Dim temp_ref_Table_name As String = ref_table_name
+		Dim tempformname As String = frmforms_form_name
 		Dim tempFormName3 As String
 
 		FirstFrom = 1
@@ -94,6 +94,8 @@ Partial Friend Class frmmain
 		UndoEventAvoidMassProcess = 0
 		Exit Sub
 ErrorHandler:
+		ref_table_name = temp_ref_Table_name
+		frmforms_form_name = tempformname
 		UndoEventAvoidMassProcess = 0
 		msglog(Err.Description & Space(10) & "Form1And3CDYearChangeEvent", False, True)
 	End Sub
@@ -373,6 +375,7 @@ PROC_ERR:
 		Exit Function
 
 PROC_ERR:
+		msfg1.Redraw = ReDrawBackup
 		msglog(Err.Description & Space(10) & "ProcessBeforeToolBarClick", False, True)
 
 	End Function
