@@ -207,8 +207,8 @@ ErrHand:
         ' back only if the panel was visible, so a repeated hide does not enlarge the grid.
         If fullmode Then
             If vis Then
+                If Not frapanel.Visible Then msfg1.Height = (VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(msfg1.Height) - (VB6.PixelsToTwipsY(frapanel.Height)))))
                 frapanel.Visible = True
-                msfg1.Height = (VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(msfg1.Height) - (VB6.PixelsToTwipsY(frapanel.Height)))))
             Else
                 If frapanel.Visible Then msfg1.Height = (VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(msfg1.Height) + (VB6.PixelsToTwipsY(frapanel.Height)))))
                 frapanel.Visible = False
