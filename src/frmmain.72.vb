@@ -13,6 +13,7 @@ Partial Friend Class frmmain
         Dim POS1 As Integer, updatechk As String, formula As String, TOGO1 As Integer, tmptag As String
         Dim firstcond_pos As Integer, CODE1 As String, ItrTy As String, firsterrblock As Integer
         Dim lasterrblock As Integer, backto_dtent As Byte, m As Byte
+        Dim frow_saved As Boolean, togo_saved As Boolean
 
         On Error GoTo errhand
         Me.pictooltip.Visible = False
@@ -46,6 +47,7 @@ Partial Friend Class frmmain
             ' the caller's value survives the evaluation.
             lasterrblock = frow
             frow = 0
+            frow_saved = True
 
             If xml_err_view \ 15 = 0 Then
                 modFunction4.ChkAndGet_LR_ErrLinkDet(msfgError_warning, .Row)
@@ -62,6 +64,7 @@ Partial Friend Class frmmain
             End If
             ErrWindowNme = .get_TextMatrix(.Row, firstcond_pos)
             frow = lasterrblock
+            frow_saved = False
 
 
             If Trim(ErrWindowNme) = "" Then
@@ -93,8 +96,9 @@ Partial Friend Class frmmain
 
             CODE1 = msfgError_warning.get_TextMatrix(msfgError_warning.Row, firsterrblock)
             ' BackTo_DataEntry is saved here and put back after the branch, so the branch cannot
-            ' change it. The error path returns before it is restored.
+            ' change it. The error path also puts it back.
             TOGO1 = BackTo_DataEntry
+            togo_saved = True
             Select Case ItrTy
                 Case "MAIN"
                     ' From year 2024, codes starting 0.04.00.00.00.00 also belong to MAIN. The
@@ -207,6 +211,7 @@ Partial Friend Class frmmain
                     End If
             End Select
             BackTo_DataEntry = TOGO1
+            togo_saved = False
         End With
 
         Exit Sub
@@ -214,6 +219,8 @@ Partial Friend Class frmmain
 errhand:
         ' Any runtime error is only logged, not shown, after marking the place as not found.
         xml_err_view = 15 * (xml_err_view \ 15)
+        If frow_saved Then frow = lasterrblock
+        If togo_saved Then BackTo_DataEntry = TOGO1
 
         msglog(Err.Description & Space(10) & "MsfgError_warning_DblClick_event", False, True)
     End Sub
