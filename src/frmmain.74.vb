@@ -210,7 +210,7 @@ OpenSwerr:
         If InStr(1, filePdfToBeopened, (data_folder_path & "\FormV\"), vbTextCompare) = 1 Then
             YY1 = Len(data_folder_path & "\FormV\") + 1
             YY2 = InStr(YY1, filePdfToBeopened, "\", vbBinaryCompare)
-            ay = Mid(filePdfToBeopened, YY1, YY2 - YY1)
+            If YY2 > 0 Then ay = Mid(filePdfToBeopened, YY1, YY2 - YY1)
             If InStr(1, ay, "-") > 0 Then
                 If Val(Mid(ay, 1, InStr(1, ay, "-") - 1)) > 0 Then
                     If checkAYformat(ay) = True Then
@@ -241,7 +241,7 @@ OpenSwerr:
                                         Rs.Fields("ITRVpdfFileName").Value = fll
 
 
-                                        Rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                                        Rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
 
                                         ' The flag is 1 only while Update runs, so the error
                                         ' handler can tell close_recordsetcommon the failure
@@ -292,6 +292,10 @@ OpenSwerr:
                     ' that name is there. The grid link is set only if it is empty and the return
                     ' is not RECTIFIED.
                     If fso.FileExists(fso_path_Ack & FiliName) = False Then
+                        If fso.FolderExists(data_folder_path & "\FormV\" & AssYear) = False Then
+                            If fso.FolderExists(data_folder_path & "\FormV") = False Then fso.CreateFolder(data_folder_path & "\FormV")
+                            fso.CreateFolder(data_folder_path & "\FormV\" & AssYear)
+                        End If
                         fso.CopyFile(filePdfToBeopened, fso_path_Ack, True)
                         If Trim(msfg1.TextMatrix(2, 19)) = ("") Then
                             If Trim(UCase(msfg1.TextMatrix(2, 4))) <> "RECTIFIED" Then
