@@ -249,9 +249,9 @@ ERR_Renamed:
         ref_yr = AssYear
 
         ImportDataFolder = fGetSpecialFolder(0, Me)
-        ' "hh" is the 12-hour clock, so runs twelve hours apart on one day produce the same folder
-        ' name.
-        ImportDataFolder = fsys.BuildPath(ImportDataFolder, "TDSXML_" & Format(Now, "dd-MMM-yyyy hh.mm.ss"))
+        ' "HH" is the 24-hour clock, so runs twelve hours apart on one day get different folder
+        ' names.
+        ImportDataFolder = fsys.BuildPath(ImportDataFolder, "TDSXML_" & Format(Now, "dd-MMM-yyyy HH.mm.ss"))
 
         ' Removes any same-named folder with its contents, so only files from this run end up in
         ' it.
@@ -434,6 +434,9 @@ ERR_Renamed:
         can_pro = False
         Timer1.Enabled = OldTimerFlag
         XMLSavePath = ""
+        Me.Controls.Remove(Me.Controls.Item(grd_name))
+        FraMassImport.Visible = False
+        PbarMassImport.Item(1).Visible = True
         msglog(Err.Description & Space(10) & "PrepareXMLFiles", False, True)
     End Sub
 
