@@ -148,6 +148,7 @@ Err_:
         MoWorksheet.Cells(7, 6).Font.Bold = True
         MoWorksheet.Cells(7, 7).Font.Bold = True
         MoWorksheet.Range("E8:G27").NumberFormat = "#,##0"
+        MoWorksheet.Range("E8:G27").Value = MoWorksheet.Range("E8:G27").Value
 
         excelObj.Visible = True
 

@@ -356,12 +356,18 @@ Namespace OfficeHosts
             End Set
         End Property
 
-        ''' <summary>The first cell's value; set, one value goes to every cell and a two-dimensional array fills the range from its first element (cells beyond the array get #N/A).</summary>
+        ''' <summary>One cell's value, or for more cells a two-dimensional array (from 1) of the first area's values; set, one value goes to every cell and a two-dimensional array fills the range from its first element (cells beyond the array get #N/A).</summary>
         Public Property Value As Object
             Get
-                Dim v As Object = Nothing
-                Sheet.Values.TryGetValue(Key(Row, Column), v)
-                Return v
+                Dim a As Integer() = Areas(0), v As Object = Nothing
+                If a(0) = a(2) AndAlso a(1) = a(3) Then Sheet.Values.TryGetValue(Key(Row, Column), v) : Return v
+                Dim grid As Array = Array.CreateInstance(GetType(Object), {a(2) - a(0) + 1, a(3) - a(1) + 1}, {1, 1})
+                For r As Integer = a(0) To a(2)
+                    For c As Integer = a(1) To a(3)
+                        If Sheet.Values.TryGetValue(Key(r, c), v) Then grid.SetValue(v, r - a(0) + 1, c - a(1) + 1)
+                    Next
+                Next
+                Return grid
             End Get
             Set(ByVal value As Object)
                 Dim grid As Array = TryCast(value, Array)
