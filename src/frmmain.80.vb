@@ -9,6 +9,7 @@ Partial Friend Class frmmain
     Private Sub mnuXmlImport_Click()
         On Error GoTo L
         Dim sData As String, sData1 As String, sData2 As String, sData3 As String
+        Dim bImportStarted As Boolean = False
 
         ' An unregistered copy shows message 250 and stops before any feature or file checks.
         If UnRegister = True Then
@@ -42,6 +43,7 @@ Partial Friend Class frmmain
 
         ' Category window show
         impcon = 16
+        bImportStarted = True
         ' impcon stays 16 through the dialog and the after-close processing, and is cleared
         ' only after both.
         frmblankforms.ShowDialog()
@@ -53,8 +55,8 @@ Partial Friend Class frmmain
 
         Call after_blankform_close_process()
         impcon = 0
-        ' Lock file 3 is closed and the import's temporary file deleted only on the normal
-        ' path, after the import has finished.
+        ' Lock file 3 is closed and the import's temporary file deleted after the import has
+        ' finished, and by the error handler once the import has started.
         If ifreeLockfile(3) Then FileClose(ifreeLockfile(3))
         DeleteFileNew(data_folder_path & "\OtherData\ConTDSxmlImpo.txt", "mnuXmlImport_Click", "")
 
@@ -63,6 +65,11 @@ Partial Friend Class frmmain
 L:
         sData3 = Err.Description & Space(10) & "mnuXmlImport_Click"
         msglog(sData3, False, True)
+        If bImportStarted Then
+            impcon = 0
+            If ifreeLockfile(3) Then FileClose(ifreeLockfile(3))
+            DeleteFileNew(data_folder_path & "\OtherData\ConTDSxmlImpo.txt", "mnuXmlImport_Click", "")
+        End If
     End Sub
 
     Public Sub mnuOnlineArray_Others_Click(ByRef Index As Integer)
@@ -221,5 +228,6 @@ L:
         Exit Sub
 L:
         msglog(Err.Description & Space(10) & "AutoDownloadMailProcess", False, True)
+        If n > 0 And n = MsfgInter.UBound Then MsfgInter.Unload(n)
     End Sub
 End Class
