@@ -103,6 +103,7 @@ errHandler:
         Exit Sub
 ErrorHandler:
         msglog(Err.Description & Space(10) & "mnuform10beReturn_Click", False, True)
+        mnuform10beReturn.Enabled = True
     End Sub
     Sub mnuform10bbeReturn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuform10bbeReturn.Click
         On Error GoTo ErrorHandler
@@ -122,6 +123,7 @@ ErrorHandler:
         Exit Sub
 ErrorHandler:
         msglog(Err.Description & Space(10) & "mnuform10bbeReturn_Click", False, True)
+        mnuform10bbeReturn.Enabled = True
     End Sub
     Sub mnuOnlineArray_Password_Click(ByRef Index As Integer)
         On Error GoTo errHandler
