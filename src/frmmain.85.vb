@@ -210,7 +210,10 @@ errhandler:
                 End If
                 If MsgAction = 1 Then
 
-                    rs1.Delete()
+                    Do While Not rs1.EOF
+                        rs1.Delete()
+                        rs1.MoveNext()
+                    Loop
                     rs.Requery()
                 Else
                     ' Once the user declines, MsgAction stays 2 and later calls exit here without
