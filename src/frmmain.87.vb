@@ -44,7 +44,7 @@ Partial Friend Class frmmain
         Else
             createfieldsmis((Miscdb_Folder_Path & "\MIS.mdb"), True, ConOldMIS)
         End If
-        If ConOldMIS.State = 0 Then
+        If ConOldMIS.State = 1 Then
             ConOldMIS.Close()
         End If
         Exit Sub
@@ -214,6 +214,7 @@ err_renamed:
         Exit Sub
 errhand:
         msglog(Err.Description & Space(10) & "mnuformBA_ereturn")
+        If GST_Software <> 1 Then mnuformBA_Wtx(menu_index(mnuformBA_Wtx, "ERETURN")).Enabled = True
     End Sub
     ''' <summary>
     ''' Returns True only when every started row in both the [RUN] and [DOWNLOADS] sections is
