@@ -375,8 +375,6 @@ Err_:
                 Do While RtnValue = 258
                     RtnValue = WaitForSingleObject(hProcess, 100)
                     Application.DoEvents()
-                    If Trim(custinforowid) <> "" Then Exit Do
-                    If Trim(Slnofrom_rep) <> "" Then Exit Do
                     If UCase(Trim(custinforowid)) = "ERROR" Then
                         custinforowid = ""
                         Exit Do
@@ -385,6 +383,8 @@ Err_:
                         Slnofrom_rep = ""
                         Exit Do
                     End If
+                    If Trim(custinforowid) <> "" Then Exit Do
+                    If Trim(Slnofrom_rep) <> "" Then Exit Do
                 Loop
                 CloseHandle(hProcess)
             End If
@@ -400,6 +400,7 @@ Err_:
         Dim retobj As Object
         Dim csha As String
         Dim csaa As String
+        Dim lockTaken As Boolean
 
         If Not ForAutoOpen Then
             If CheckFileLock(9, False, False, "") = True Then
@@ -411,6 +412,8 @@ Err_:
             End If
         End If
 
+
+        lockTaken = True
 
         ' The body runs at most once, and only when mnusubviews has items.
         For j = 0 To MDIItax.mnusubviews.Count() - 1
@@ -434,6 +437,12 @@ Err_:
         Exit Sub
 Err_:
         msglog(Err.Description & Space(10) + "Open_Permenentinfo" & Space(10), False, True)
+        If lockTaken Then
+            If ifreeLockfile(9) Then
+                FileClose(ifreeLockfile(9))
+            End If
+            Call DeleteFileNew(data_folder_path & "\OtherData\ConPermInfoLock.txt", "mnusubviews_Click_event", "")
+        End If
     End Sub
 
     Private Function RestructurSqlConnectionSetting(ByVal sqlconnectionstring As String) As Boolean
