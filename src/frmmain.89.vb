@@ -215,10 +215,10 @@ errhand:
 
         ' Both connection strings are tagged so the receiver can split them:
         ' "#CommonMIS$<common>|#StaticMIS$<static>|".
-        conStr = "#CommonMIS$" & conStr & "|#StaticMIS$" & GetSQLConstrFrmSettingValues("", False, Nothing, True) & "|"
         If Trim(conStr) = "" Then
             Exit Sub
         Else
+            conStr = "#CommonMIS$" & conStr & "|#StaticMIS$" & GetSQLConstrFrmSettingValues("", False, Nothing, True) & "|"
             Dim tmp_caniE As Boolean = caniE
             caniE = False
             conStr = ModFilter.Encrypt(conStr, 0)
