@@ -151,9 +151,16 @@ ErrorHandler:
         ' The handler turns Excel events and screen updating back on. Otherwise a failure during
         ' the fill would leave the Excel instance frozen.
         Call close_recordsetcommon(oRs, 0, 0, False)
+        On Error GoTo -1
+        On Error Resume Next
         If Not xlApp Is Nothing Then
             xlApp.EnableEvents = True
             xlApp.ScreenUpdating = True
+            If xlApp.Visible = False Then
+                xlApp.DisplayAlerts = False
+                If Not xlWb Is Nothing Then xlWb.Close(False)
+                xlApp.Quit()
+            End If
         End If
         xlApp = Nothing
         xlWb = Nothing
