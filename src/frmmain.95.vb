@@ -273,8 +273,8 @@ InStr(1, "," & FilingMonthList & ",", "12") > 0 And InStr(1, "," & FilingMonthLi
             MsgWelrezo("2145", msgstr1, msgstr2, msgstr3)
             Exit Sub
         ElseIf ChkArray(10).CheckState = System.Windows.Forms.CheckState.Unchecked And _
-                    (ay_First_part >= 2021 And InStr(1, "," & sresult & ",", "06") > 0 Or InStr(1, "," & sresult & ",", "09") > 0 Or _
-                InStr(1, "," & sresult & ",", "12") > 0 Or InStr(1, "," & sresult & ",", "03") > 0 Or _
+                    (ay_First_part >= 2021 And (InStr(1, "," & sresult & ",", "06") > 0 Or InStr(1, "," & sresult & ",", "09") > 0 Or _
+                InStr(1, "," & sresult & ",", "12") > 0 Or InStr(1, "," & sresult & ",", "03") > 0) Or _
                     (ay_First_part = 2020 And InStr(1, "," & sresult & ",", "03") > 0)) Then
 
             ' Unchecking is reversed with message 2148 when sresult holds the quarter-end month
@@ -444,6 +444,9 @@ ErrHandler:
         msglog(Errormessage, False, True)
         If th <> 0 Then
             FileClose(th)
+        End If
+        If Controls.ContainsKey("MSFGDplist") Then
+            Controls.Remove(Controls("MSFGDplist"))
         End If
     End Sub
 
