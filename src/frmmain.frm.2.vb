@@ -219,8 +219,11 @@ ErrHandler:
         ' Example: for the text "<a>5</a>" and key "a", first is 1 + 3 = 4 and last is 5, so Mid
         ' returns the 1 character "5". The closing tag is searched for only after the opening tag,
         ' and only the first pair of tags is read.
-        first = InStr(str_Renamed, "<" & keyval & ">") + Len("<" & keyval & ">")
-        last = InStr(first, str_Renamed, "</" & keyval & ">")
+        first = InStr(str_Renamed, "<" & keyval & ">")
+        If first > 0 Then
+            first = first + Len("<" & keyval & ">")
+            last = InStr(first, str_Renamed, "</" & keyval & ">")
+        End If
         If (first > 0) And (last > 0) Then
             key_value = Mid(str_Renamed, first, last - first)
         End If
