@@ -96,7 +96,7 @@ Partial Friend Class frmmain
                     ' CellLeft, in twips. Every piece is followed by a space, so a word too wide
                     ' for that room becomes several space-separated pieces the label can break
                     ' between.
-                    If txtsettings(Mid(tooltip2, 1, wordlen), pictooltip, False, True) < VB6.PixelsToTwipsX(msfgxmlerr.Width) - (VB6.PixelsToTwipsX(msfgxmlerr.Left) + msfgxmlerr.CellLeft) Then
+                    If wordlen <= 1 OrElse txtsettings(Mid(tooltip2, 1, wordlen), pictooltip, False, True) < VB6.PixelsToTwipsX(msfgxmlerr.Width) - (VB6.PixelsToTwipsX(msfgxmlerr.Left) + msfgxmlerr.CellLeft) Then
                         tooltipline = tooltipline & Mid(tooltip2, 1, wordlen) & Space(1)
                         tooltip2 = Mid(tooltip2, wordlen + 1)
                         If Len(tooltip2) = 0 Then Exit Do
@@ -129,7 +129,7 @@ Partial Friend Class frmmain
                 lbltooltip.TextAlign = chkxmlerr.CheckAlign
             End If
 
-            pictooltip.Dock = lbltooltip.TextAlign
+            pictooltip.Dock = System.Windows.Forms.DockStyle.None
             pictooltip.Font = VB6.FontChangeBold(pictooltip.Font, lbltooltip.Font.Bold)
             pictooltip.Font = VB6.FontChangeItalic(pictooltip.Font, lbltooltip.Font.Italic)
 
@@ -210,13 +210,13 @@ ErrHandler:
                 End If
                 pictooltip.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(txt.Left))
             ElseIf cmbxmlerr IsNot Nothing Then
-                pictooltip.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(cmbxmlerr.Top) + VB6.PixelsToTwipsX(cmbxmlerr.Width) + 10)
+                pictooltip.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(cmbxmlerr.Top) + VB6.PixelsToTwipsY(cmbxmlerr.Height) + 10)
                 pictooltip.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(cmbxmlerr.Left))
             ElseIf lstxmlerr IsNot Nothing Then
-                pictooltip.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(lstxmlerr.Top) + VB6.PixelsToTwipsX(lstxmlerr.Width) + 10)
+                pictooltip.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(lstxmlerr.Top) + VB6.PixelsToTwipsY(lstxmlerr.Height) + 10)
                 pictooltip.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(lstxmlerr.Left))
             ElseIf chkxmlerr IsNot Nothing Then
-                pictooltip.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(chkxmlerr.Top) + VB6.PixelsToTwipsX(chkxmlerr.Width) + 10)
+                pictooltip.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(chkxmlerr.Top) + VB6.PixelsToTwipsY(chkxmlerr.Height) + 10)
                 pictooltip.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(chkxmlerr.Left))
             End If
             lbltooltip.AutoSize = True
