@@ -527,7 +527,7 @@ Imports Microsoft.VisualBasic.Compatibility
         Me.cmdyes.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.cmdyes.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.cmdyes.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.cmdyes.Location = New System.Drawing.Point(120, 184)
+        Me.cmdyes.Location = New System.Drawing.Point(120, 171)
         Me.cmdyes.Name = "cmdyes"
         Me.cmdyes.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.cmdyes.Size = New System.Drawing.Size(90, 30)
