@@ -72,8 +72,8 @@ Err_:
             Exit Sub
         End If
 
-        ' The extension is compared exactly as returned, with no case folding.
-        If fso.GetExtensionName(Trim(txt_ais_json.Text)) <> "json" Then
+        ' The extension is compared without regard to case.
+        If UCase(fso.GetExtensionName(Trim(txt_ais_json.Text))) <> "JSON" Then
             MsgWelrezo((2581), "", "", "")
             fso = Nothing
             Exit Sub
@@ -593,6 +593,7 @@ Err_:
             cmdeverify_cancel.Visible = True
             cmdeverify_continue.Visible = True
             fra_everification.Height = 300
+            lblereturnnote2.Visible = False
             lblselectverification.Text = "Select a Verification method:"
             ' For an Updated Return, only immediate verification methods are offered.
             If Trim(frmmain.msfg1.TextMatrix(2, 3)) <> "Updated Return" Then
