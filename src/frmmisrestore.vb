@@ -213,6 +213,8 @@ cmdrestore_Click_Error:
         If errflag = 1 Then
             If Me.IsHandleCreated = False Then Me.Select()
             Me.Close()
+        Else
+            cmdrestore.Enabled = True
         End If
     End Sub
 
@@ -308,10 +310,14 @@ cmdrestore_Click_Error:
 
         rst_form.Close()
         ' For example, "PAN,Name," becomes "AssesseeKey,PAN,Name".
-        col_names = "AssesseeKey" & "," & Mid(col_names, 1, Len(col_names) - 1)
+        If col_names <> "" Then
+            col_names = "AssesseeKey" & "," & Mid(col_names, 1, Len(col_names) - 1)
+        Else
+            col_names = "AssesseeKey"
+        End If
         ' The leading comma leaves element 0 empty, so arr_field_width(j) lines up with recordset
         ' field j. For example, "17,25," becomes ",17,25", which splits to {"", "17", "25"}.
-        field_width = "," & Mid(field_width, 1, Len(field_width) - 1)
+        If field_width <> "" Then field_width = "," & Mid(field_width, 1, Len(field_width) - 1)
         arr_field_width = Split(field_width, ",")
         If field_width = "" Then
             arr_ubound = -1
@@ -455,6 +461,7 @@ cmdrestore_Click_Error:
         Exit Sub
 exporttoxl_Error:
         msglog(Err.Description & Space(10) & "exporttoxl", False, True)
+        If Not _objWb Is Nothing Then Call ExcelWorkBookClose(_objWb, False)
         Call close_adodbconnection_common(curobjOLEDB, True)
         Call close_recordsetcommon(RECORDST, 0, 0, True)
         Call close_recordsetcommon(rst_form, 0, 0, True)
