@@ -853,6 +853,8 @@ Err_Renamed:
                     Call FilesToGrid(txtpath.Text, msfg1, File_Extnsn, schtyp)
                     If msfg1.Rows > 0 Then
                         file_fld_found = True
+                        hfile1 = -1
+                        k = New String() {}
                     End If
                     grid_filled = True
                 End If
