@@ -56,7 +56,7 @@ Partial Friend Class frmOptions
             For FromYr = 2003 To ToYr - 1
                 Str_to_sub = Str_to_sub & FromYr & "-" & (FromYr + 1) & ","
             Next FromYr
-            Str_to_sub = Str_to_sub & "FormV,Template,XML,OtherData,INVOICE,Intimations,OtherMailDownloads,3CD_XML,29B_XML,MailDownloads,10B_XML,3CEB_XML,BB_XML,10BB_XML,ServiceTaxData,29C_XML,GstData,JSON,3CD_JSON,29B_JSON,10B_JSON,3CEB_JSON,BB_JSON,10BB_JSON,29C_JSON"
+            Str_to_sub = Str_to_sub & "FormV,Template,XML,OtherData,INVOICE,Intimations,OtherMailDownloads,3CD_XML,29B_XML,MailDownloads,10B_XML,3CEB_XML,BB_XML,10BB_XML,ServiceTaxData,29C_XML,GstData,JSON,3CD_JSON,29B_JSON,10B_JSON,3CEB_JSON,BB_JSON,10BB_JSON,29C_JSON,"
         Else
             If fs.FolderExists(Old_Data_Path) Then
                 str_list = ",Ref,"
