@@ -58,11 +58,11 @@ Partial Friend Class frmpinlist
 		rs.open("select * from " & ssql, condue, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 		If rs.EOF = False And rs.BOF = False Then
 			rs.MoveFirst()
-			' A typed value already in the list is blanked in both box and cell before sendtodb
-			' runs.
+			' A new entry typed that is already in the list is blanked in both box and cell before
+			' sendtodb runs.
 			rs.Find("list=" & Chr(39) & Replace(Trim(txtmove.Text), "'", "''") & Chr(39))
 			
-			If rs.EOF = False Then
+			If rs.EOF = False And Trim(oldval) = "" Then
 				txtmove.Text = ""
 				MSFlexGrid1.set_TextMatrix(lrow, lcol, "")
 			End If
@@ -136,7 +136,7 @@ hand:
 		
 		' Delete opens the box first so that oldval and lcol name the current cell before
 		' deletelist runs. The shared user list is updated only when BigFirmLic is not 1.
-		If eventArgs.keyCode = Keys.Delete And eventArgs.shift = 0 Then
+		If eventArgs.keyCode = Keys.Delete And eventArgs.shift = 0 And MSFlexGrid1.Col <> 1 And MSFlexGrid1.Col <> 3 Then
 			Call placebox()
 			If Me.deletelist() = True Then
 				If BigFirmLic <> 1 Then
@@ -332,6 +332,8 @@ hand:
 		' Esc hides the box without saving. change_enter keeps Leave from reformatting the text.
 		If KeyAscii = 27 Then
 			change_enter = True
+			MSFlexGrid1.set_TextMatrix(lrow, lcol, oldval)
+			ch = False
 			txtmove.Visible = False
 			change_enter = False
 			MSFlexGrid1.Focus()
@@ -381,11 +383,11 @@ skip:
 
         If change_enter = True Then Exit Sub
         change_enter = True
-        ' City and PIN text go through makestartupper; ward text has all spaces removed.
+        ' City and PIN text go through makestartupper; ward text is trimmed.
         If lcol = 0 Or lcol = 2 Then
             txtmove.Text = makestartupper((txtmove.Text))
         Else
-            txtmove.Text = Replace(txtmove.Text, " ", "")
+            txtmove.Text = Trim(txtmove.Text)
         End If
         change_enter = False
         If lcol = 2 Then
