@@ -93,7 +93,7 @@ Err_Renamed:
                 ' A "+" in column 17 marks a row with a child window. A value in column 11 other
                 ' than blank or "-" marks an input row. The erase prompt is shown only when one of
                 ' these rows holds data.
-                If InStr(1, msfg1.get_TextMatrix(temp_index, 17), "+") > 1 Then 
+                If InStr(1, msfg1.get_TextMatrix(temp_index, 17), "+") > 0 Then 
 					insmsg = "Data entered in the head will be lost! Do you want to continue?"
 					Exit For
 				Else
@@ -282,6 +282,7 @@ Err_Renamed:
         End If
         ' The flag is reset so a failure does not leave grid change handling suppressed.
         no_rwcl_chg = 0
+        msfg1.Visible = True
         msglog(insmsg & Space(10) & "cmdNew_Click", False, True)
         close_recordsetcommon(rsh, 0, 0, True)
     End Sub
