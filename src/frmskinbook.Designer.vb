@@ -70,7 +70,7 @@
 		Me.ShapeContainer1.Location = New System.Drawing.Point(0, 0)
 		Me.ShapeContainer1.Margin = New System.Windows.Forms.Padding(0)
 		Me.ShapeContainer1.Name = "ShapeContainer1"
-		Me.ShapeContainer1.Shapes.AddRange(New Microsoft.VisualBasic.PowerPacks.Shape() {Me._Line2_1, Me._Line2_0, Me._Line1_1, Me._Line1_0})
+		Me.ShapeContainer2.Shapes.AddRange(New Microsoft.VisualBasic.PowerPacks.Shape() {Me._Line2_1, Me._Line2_0, Me._Line1_1, Me._Line1_0})
 		Me.ShapeContainer1.Size = New System.Drawing.Size(150, 150)
 		Me.ShapeContainer1.TabIndex = 0
 		Me.ShapeContainer1.TabStop = False
