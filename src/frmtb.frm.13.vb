@@ -325,7 +325,7 @@ err_Renamed:
         For i = 0 To msfgTally.Rows - 1
             ' Wrapping both sides in commas makes the search match whole entries only: port "80"
             ' is not found inside "8080,".
-            If InStr(1, "," & UsedPorts & ",", "," & Trim(msfgTally.get_TextMatrix(i, 3)) & ",") = 0 Then
+            If InStr(1, "," & UsedPorts & "," & strporst, "," & Trim(msfgTally.get_TextMatrix(i, 3)) & ",") = 0 Then
                 strporst = strporst & Trim(msfgTally.get_TextMatrix(i, 3)) & ","
             End If
         Next i
