@@ -247,7 +247,7 @@ Err_Renamed:
                 arfilescount = arfilescount + 1
             End If
         Next
-        For i = 0 To UBound(arfiles)
+        For i = 0 To arfilescount - 1
             If pBar.Value < pBar.Maximum Then pBar.Value += 1
             ' Only the last extension is replaced. For example, docs\a.b.kts becomes docs\a.b.tmp.
             Dim tmpFileName As String = fso.GetParentFolderName(arfiles(i)) & "\" & Mid(arfiles(i), InStrRev(arfiles(i), "\") + 1, InStrRev(arfiles(i), ".") - InStrRev(arfiles(i), "\") - 1) & ".tmp"
