@@ -20,7 +20,7 @@ Partial Module ModFilter
         Dim flag As Byte
         Dim dbtype_temp As Byte
         ' dbtype_temp is 1 only on SQL Server with a positive AYstr. With AYstr of 0, the
-        ' existence check and the default column types use the Access form.
+        ' existence check uses the Access form.
         If (DatabaseType And 1) = 1 And AYstr > 0 Then
             dbtype_temp = 1
         Else
@@ -80,9 +80,9 @@ Partial Module ModFilter
 
                     Else
                         ' A null or empty type falls back to a 255-character text column, in the
-                        ' form chosen by dbtype_temp.
+                        ' form of the database type.
                         If IsDBNull(RsFormula.Fields(i).Value) = False Then ColumnDef = RsFormula.Fields(i).Value
-                        If dbtype_temp = 1 Then
+                        If (DatabaseType And 1) = 1 Then
 
 
                             If ColumnDef = "" Then
@@ -189,6 +189,7 @@ ERR1:
             ' "Invalid object name" when IsSqlTable is set. A matching error number with another
             ' message returns an empty string.
             If (InStr(1, Err.Description, "The Microsoft Jet database engine cannot find the input table or query") > 0 Or InStr(1, Err.Description, "Make sure it exists and that its name is spelled correctly.") Or (InStr(1, UCase(Err.Description), "INVALID OBJECT NAME", CompareMethod.Text) > 0 And IsSqlTable)) Then
+                On Error GoTo -1
                 On Error GoTo Err2
 
                 ' Without a structure, a single-column table with a 60-character list field is
