@@ -196,7 +196,7 @@ es:
         FileClose(filenumber)
         filenumber = 0
         '========================================================================
-        Call Shell(BatFile, AppWinStyle.Hide, False)
+        Call Shell(BatFile, AppWinStyle.Hide, True, 10000)
         Dim cTmr As Integer
         ' This is a fixed wait of 21 × 100 ms before polling starts. cTmr then continues from 21,
         ' so polling gives up after about eight more seconds.
