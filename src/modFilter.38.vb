@@ -40,7 +40,7 @@ Partial Module ModFilter
 						Call MsgWelrezo("1594", "", "", "")
 						' Focus goes to the first visible row of the range rather than the failing
 						' row. If every row is hidden, Row stays where it was.
-						For j As Integer = CatStartRow To CatEndRow - 1
+						For j As Integer = CatStartRow To CatEndRow
 							If msfg1.RowHeight(j) > 0 Then
 								msfg1.Row = j
 								Exit For
