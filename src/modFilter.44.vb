@@ -63,10 +63,10 @@ Partial Module ModFilter
         Dim dwBuildNumber As Integer
         Dim dwPlatformId As Integer
         <VBFixedString(128), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValArray, sizeconst:=128)> Dim szCSDVersion() As Char
-        Dim wServicePackMajor As Integer
-        Dim wServicePackMinor As Integer
+        Dim wServicePackMajor As Short
+        Dim wServicePackMinor As Short
 
-        Dim wSuiteMask As Integer
+        Dim wSuiteMask As Short
 
         Dim wProductType As Byte
         Dim wReserved As Byte
