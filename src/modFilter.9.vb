@@ -291,9 +291,9 @@ errdesc:
         End If
         MSFG_child.Tag = strsubwinname
         Dim noofcol, noofcol1 As Integer
-        noofcol = MSFG_sub.Cols
+        If MSFG_sub IsNot Nothing Then noofcol = MSFG_sub.Cols
         noofcol1 = MSFG_child.Cols
-        If AvoidStoreToMW = False Then
+        If AvoidStoreToMW = False AndAlso MSFG_sub IsNot Nothing Then
             ' The rows are already in MSFG_child, so the recordset is not needed for the copy.
             If rssub.State = 1 Then rssub.Close()
             ' The child's last row is not copied. Rows are inserted from rw, pushing the existing
