@@ -109,9 +109,9 @@ Partial Module ModFilter
                 MsfgPR_New.Cols -= 1
             Else
                 ReDim Preserve arrcolsnewgrid(CNTLN)
-                ' The width list starts at column 1, and columns from 30 on are read one place
-                ' further back. A stored width of 3000 becomes 28.43. Widths are collected last
-                ' column first.
+                ' The width list starts at column 1, and columns from 30 on are read 31 places
+                ' back, as everywhere this list is read. A stored width of 3000 becomes 28.43.
+                ' Widths are collected last column first.
                 arrcolsnewgrid(CNTLN) = Val(arr_range(IIf(Cntcol >= 30, Cntcol - 31, Cntcol - 1))) * 28.43 / 3000
                 CNTLN += 1
             End If
@@ -398,6 +398,11 @@ nextarstm_ln:
 ' Restores rowsel and logs the error with the procedure name.
 L0:
         rowsel = rowselsave
+        frmmain.Controls.Remove(frmmain.Controls("GST_PRGRIDSCOMPR_DIFF"))
+        frmmain.Controls.Remove(frmmain.Controls("GST_PRGRIDSCOMPR_MATCH"))
+        If ay_First_part >= 2020 Then
+            MSFGsw.set_TextMatrix(0, 27, Replace(MSFGsw.get_TextMatrix(0, 27), "$%FULLVIEW$%YES$%FULLVIEW$%", ""))
+        End If
         errorstr = Err.Description & Space(10) & "GST_PRgrids_compare"
         logitwt = False
         msglog(errorstr, logitwt, True)
