@@ -45,6 +45,7 @@ Partial Module modFunction
 
 		' Set pointer at the beginning of recordset
 		If rs1.EOF Or rs1.BOF = True Then
+			Exit Sub
 		Else
 			' Sorting by index puts rows in definition order, and the column count above is taken
 			' from the lowest index.
@@ -364,6 +365,7 @@ err_:
 
 		SpecialErrorMsgLog(errMsg, "subformdetails", "child=" & inchildwindow & ", FRM1YRCH=" & FRM1YRCH & ", TBMap=" & TrialBalMap & ", auto=" & autoCreateSW & ",Active=" & filemodule.main_already_activated, msfg1)
 		If close_and_open_con_again("subformdetails", errMsg, 0, get_tm2, conn_err) Then Resume
+		If Not msfg1.Redraw Then msfg1.Redraw = status
 
 	End Sub
 
