@@ -201,6 +201,7 @@ Partial Module modFunction
                     filemodule.cntHouse = filemodule.cntHouse - 1
                     filemodule.headsselected = filemodule.headsselected - 1
                     If filemodule.cntHouse = 0 Then
+                        intCnt1 = msfg1.Rows - 1
                         InstFound = -1
                         oldcaption1 = "2"
                         For m = 20 To msfg1.Rows - 1
@@ -226,6 +227,7 @@ Partial Module modFunction
                     filemodule.cntHouse = filemodule.cntHouse - 1
                     filemodule.headsselected = filemodule.headsselected - 1
                     If filemodule.cntHouse = 0 Then
+                        intCnt1 = msfg1.Rows - 1
                         InstFound = -1
                         oldcaption1 = "2"
                         For m = 20 To msfg1.Rows - 1
@@ -251,6 +253,7 @@ Partial Module modFunction
                     filemodule.cntBusiness = filemodule.cntBusiness - 1
                     filemodule.headsselected = filemodule.headsselected - 1
                     If filemodule.cntBusiness = 0 Then
+                        intCnt1 = msfg1.Rows - 1
                         InstFound = -1
                         oldcaption1 = "3"
                         For m = 20 To msfg1.Rows - 1
@@ -297,6 +300,7 @@ Partial Module modFunction
                         Processformula_calledproc = ""
                     End If
                     If filemodule.cntBusiness = 0 Then
+                        intCnt1 = msfg1.Rows - 1
                         InstFound = -1
                         oldcaption1 = "3"
                         For m = 20 To msfg1.Rows - 1
@@ -336,6 +340,7 @@ Partial Module modFunction
                         Processformula_calledproc = ""
                     End If
                     If filemodule.cntBusiness = 0 Then
+                        intCnt1 = msfg1.Rows - 1
                         InstFound = -1
                         oldcaption1 = "3"
                         For m = 20 To msfg1.Rows - 1
@@ -368,6 +373,7 @@ Partial Module modFunction
                     filemodule.cntCapitalgain = filemodule.cntCapitalgain - 1
                     filemodule.headsselected = filemodule.headsselected - 1
                     If filemodule.cntCapitalgain = 0 Then
+                        intCnt1 = msfg1.Rows - 1
                         oldcaption1 = "5"
                         InstFound = -1
                         For m = 20 To msfg1.Rows - 1
@@ -393,6 +399,7 @@ Partial Module modFunction
                     filemodule.cntCapitalgain = filemodule.cntCapitalgain - 1
                     filemodule.headsselected = filemodule.headsselected - 1
                     If filemodule.cntCapitalgain = 0 Then
+                        intCnt1 = msfg1.Rows - 1
                         InstFound = -1
                         oldcaption1 = "5"
                         For m = 20 To msfg1.Rows - 1
@@ -418,9 +425,11 @@ Partial Module modFunction
                     filemodule.cntOtherincome = filemodule.cntOtherincome - 1
                     filemodule.headsselected = filemodule.headsselected - 1
             End Select
-            ' After removehead, the row at InstFound is whatever now follows the removed block.
+            ' After removehead, the row at InstFound is whatever now follows the removed block, or
+            ' the last row if nothing follows it.
             ' Its first digit is taken as the group. The loop below walks back to the first row of
             ' that group, and the next loop walks forward to the row that gets recalculated.
+            If InstFound > msfg1.Rows - 1 Then InstFound = msfg1.Rows - 1
             alreadysel = CStr(Val(Mid(Trim(msfg1.TextMatrix(InstFound, 8)), 1, 1)))
             For m = InstFound To 0 Step -1
                 If Val(Trim(Mid(Trim(msfg1.TextMatrix(m, 8)), 1, 1))) <> alreadysel Then
