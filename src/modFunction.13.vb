@@ -237,7 +237,7 @@ geterrs:
                             msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                             msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\GST_SUM.ico", 0, 0, 0, 0)
                         End If
-                        If UCase(msfg1.FindForm.Name) = "FRMFBT" And UCase((Trim(getSpaceColSpecialStringValues(msfg1.TextMatrix(i, 27), "JSONGRPID", 0)) <> "") And getSpaceColSpecialStringValues(msfg1.TextMatrix(i, 27), "JSONICON", 0)) = "YES" Then
+                        If UCase(msfg1.FindForm.Name) = "FRMFBT" And (Trim(getSpaceColSpecialStringValues(msfg1.TextMatrix(i, 27), "JSONGRPID", 0)) <> "") And UCase(Trim(getSpaceColSpecialStringValues(msfg1.TextMatrix(i, 27), "JSONICON", 0))) = "YES" Then
                             msfg1.Col = 3
                             msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                             msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\json.bmp", 0, 0, 0, 0)
