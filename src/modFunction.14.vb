@@ -218,9 +218,9 @@ gridkeydown_err: 'error trap added on 26 jun 08
         ' Copy and paste keystrokes are handled first and consume the key.
         If KeyPress_Copypaste(KeyAscii, frm, msfg1, txtinput, False, (msfg1.Row), (msfg1.Col)) = True Then Exit Sub
 
-        ' Below 48 only '-' (45) and space (32) go on; every other low code ends here.
+        ' Below 48 only '-' (45), space (32) and Escape (27) go on; every other low code ends here.
         If KeyAscii < 48 Then 'code added on 26-jun-2006 to enter in spaces or other characters only on a numeric control
-            If KeyAscii <> 45 And KeyAscii <> 32 Then
+            If KeyAscii <> 45 And KeyAscii <> 32 And KeyAscii <> 27 Then
                 Exit Sub
             End If
         End If
