@@ -181,8 +181,8 @@ Partial Module modFunction
 		
 		''' hierarchy
 		Dim hierarchy As String = Trim(msfg1.TextMatrix(RR, 11))
-		' The row is left untouched when the text of column 11 does not contain RC.
-		If InStr(1, hierarchy, CStr(RC)) = 0 Then
+		' The row is left untouched when column 11 has no entry equal to RC.
+		If InStr(1, "," & hierarchy & ",", "," & CStr(RC) & ",") = 0 Then
 			exit sub
 		End If
 		
@@ -341,7 +341,7 @@ Partial Module modFunction
 		Dim temp_gridfocus As Boolean = gridfocus
 		msfg1.Row = row
 				
-		rowvalue = MID(msfg1.TextMatrix(msfg1.Row,19),inStr(1,trim(msfg1.TextMatrix(msfg1.Row,19)),"\")+1)
+		rowvalue = MID(msfg1.TextMatrix(msfg1.Row,19),inStr(1,msfg1.TextMatrix(msfg1.Row,19),"\")+1)
 		For i=msfg1.Row+1 to msfg1.Rows-1
 			if MID(msfg1.TextMatrix(i,19),inStr(1,msfg1.TextMatrix(i,19),"\")+1)=rowvalue then
 				loc=loc+1
@@ -355,7 +355,7 @@ Partial Module modFunction
 		msfg1.Col = 0
 		msfg1.ColSel = msfg1.Cols - 1
 		msfg1.RowSel = msfg1.Row + loc ''''hfg2464
-		gridfocus = False
+		gridfocus = temp_gridfocus
 		
 		exit sub
 10:     gridfocus = temp_gridfocus
