@@ -132,7 +132,7 @@ Partial Module modFunction
           End If
         ElseIf (sform <> 1 And sform <> 2) And InStr(1, Trim(remove_imported_sw_identity(msfg1.TextMatrix(msfg1.Row, 20))), "±E±") > 0 And (msfg1.Col = 1) Then
           If msfg1.CellPicture <> "" Then
-            If X > msfg1.CellLeft And X < msfg1.CellPictureWidth * Microsoft.VisualBasic.Compatibility.VB6.Support.TwipsPerPixelX() And (Y > msfg1.CellTop And Y < msfg1.CellHeight) Then
+            If X > msfg1.CellLeft And X < msfg1.CellLeft + msfg1.CellPictureWidth * Microsoft.VisualBasic.Compatibility.VB6.Support.TwipsPerPixelX() And (Y > msfg1.CellTop And Y < msfg1.CellTop + msfg1.CellHeight) Then
               imenu = frm.mnuSwXlImport
               Call ShowPopupMenu(frm.MousePosition.X, frm.MousePosition.Y, frm, imenu, False)
             End If
