@@ -156,8 +156,10 @@ err_1:
 
         SpecialErrorMsgLog(ay_str_description, "showhead", "Row=" & rowcount & ",index=" & ay_str_model & ",Active=" & main_already_activated, msfg1, True, False, False, False, -1)
         ' Resume repeats the failing statement after a reconnect. Otherwise the sub ends with the
-        ' grid partly filled and rs1 left open.
+        ' grid partly filled and rs1 closed.
         If close_and_open_con_again("showhead", ay_str_description, 0, ay_byte_status, Nothing, False, False, True, "") = True Then Resume
+        If rs1.State = ADODB.ObjectStateEnum.adStateOpen Then rs1.Close()
+        LockWindowUpdate(-1)
 
     End Sub
 
