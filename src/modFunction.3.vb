@@ -193,17 +193,17 @@ Partial Module modFunction
         If samecolwidth Then
 
             For i = 2 To msfg1.Cols - 1
-                msfg1.Col = i
 
-                If i = 6 Then
+                If i = 7 Then
                     ' After column 6 the loop jumps to 36, so columns 7 to 35 are not visited.
-                    i = i + 30
+                    i = i + 29
                 End If
 
                 ' Stops the loop when the jump to 36 passes the last column.
                 If i >= msfg1.Cols Then
                     Exit For
                 End If
+                msfg1.Col = i
 
                 ll1 = Trim(msfg1.get_TextMatrix(rw, i))
 
