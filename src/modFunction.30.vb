@@ -40,7 +40,7 @@ Partial Module modFunction
                             ' Rows after a row whose column 9 is "0" are skipped while they also
                             ' have "0" and the same column 14 value. Changing r here makes the For
                             ' loop resume after the skipped rows.
-                            While frmmain.msfg1.get_TextMatrix(r + 1, 9) = "0" And frmmain.msfg1.get_TextMatrix(r, 14) = frmmain.msfg1.get_TextMatrix(r + 1, 14)
+                            While r < frmmain.msfg1.Rows - 1 AndAlso (frmmain.msfg1.get_TextMatrix(r + 1, 9) = "0" And frmmain.msfg1.get_TextMatrix(r, 14) = frmmain.msfg1.get_TextMatrix(r + 1, 14))
                                 r = r + 1
                                 If r = frmmain.msfg1.Rows - 1 Then Exit While
                             End While
