@@ -76,7 +76,7 @@ Partial Module modFunction
 							VersionCon_FileSave = 1
 							Processformula_calledproc = "Versionconversion_ProcessFormula2"
 							' Rows above 20 and column 12 are not recalculated.
-							If rowvc >= 20 And bkup_fileColumn <> 12 Then
+							If rowvc >= 20 And Val(bkup_fileColumn) <> 12 Then
 								processformula(frmmain.msfg1, rowvc, False, False, False, False, False, False, "", 0)
 							End If
 							Processformula_calledproc = ""
