@@ -43,8 +43,8 @@ Partial Module modFunction
                 rw = searchforcategory(frmmain.MSFGsw(frmarr), indexval)
                 If rw <> 0 Then
                     ' The loop goes on while the row below still carries this category in column
-                    ' 14.
-                    Do Until Not frmmain.MSFGsw(frmarr).TextMatrix(rw + 1, 14) = indexval
+                    ' 14, so the last row of the category is not recalculated.
+                    Do While rw + 1 < frmmain.MSFGsw(frmarr).Rows AndAlso frmmain.MSFGsw(frmarr).TextMatrix(rw + 1, 14) = indexval
                         VersionCon_FileSave = 1
                         rowsel = rw
                         processformula(frmmain.MSFGsw(frmarr), rowsel, False, False, False, False, False, False, , 0)
@@ -88,5 +88,9 @@ Partial Module modFunction
 ErrHand:
         ' The error is logged, not raised again. The result keeps the value already set.
         msglog(Err.Description + Space(10) + "VC_SW_ProcessFormulaAddtoArray", False, True)
+        If CallSWProcessFormula = True AndAlso VC_SW_ProcessFormulaAddtoArray = True Then
+            rowselmain = rwsmain
+            colselmain = clsmain
+        End If
     End Function
 End Module
