@@ -9,7 +9,7 @@ Partial Module modFunction
     ''' Loads the prior-year data file into MSFGYRCH, the subtable grids, msfgfocus and the
     ''' MSFGFRM1B4YRCH grids. Returns True only when the ENDOFFILE record is reached and
     ''' SubtableMatchedForPY accepts the subtables. Other outcomes clear the grids and return False,
-    ''' except a runtime error, which is only logged. SubtableErrFound is passed to
+    ''' except a runtime error, which is logged and returns False but leaves the grids. SubtableErrFound is passed to
     ''' SubtableMatchedForPY and not set here.
     ''' </summary>
     Function store_values_in_grid(ByRef filename As String, ByRef SubtableErrFound As Boolean) As Boolean
@@ -99,7 +99,7 @@ Partial Module modFunction
         Next index
         rowcount = 0
         comps = "ENDOFFILE"
-        ' Set before the loop; only the failure block below turns it back to False.
+        ' Set before the loop; the failure block and the error handler below turn it back to False.
         store_values_in_grid = True
         notavailable = False
 
@@ -740,6 +740,7 @@ getcerror:
         ' Logs the error and closes the file if it is open. The grids keep whatever rows were
         ' loaded before the error.
         Call msglog(Err.Description & Space(10) & "store_values_in_grid", False, True)
+        store_values_in_grid = False
         If fnumber <> 0 Then
             FileClose(fnumber)
         End If
