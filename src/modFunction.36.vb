@@ -279,9 +279,9 @@ errhand:
             ' Only rows with "0" in column 9 are cleared and removed; any other row only gets its
             ' undo grid cleared.
             If Trim(msfg1.TextMatrix(rowsel, 9)) = "0" Then
-                ' Only the first character of column 11 is read, so "3,5" gives column 3 and
-                ' "12,4" gives column 1.
-                colsel = CShort(Mid(Trim(msfg1.TextMatrix(rowsel, 11)), 1, 1))
+                ' Only the first entry of column 11 is read, so "3,5" gives column 3 and
+                ' "12,4" gives column 12.
+                colsel = CShort(Split(Trim(msfg1.TextMatrix(rowsel, 11)), ",")(0))
 
                 Call setflags_forfile_edit(False)
 
@@ -486,7 +486,7 @@ errhand:
                         ' is "0".
                         If Trim(msfg1.TextMatrix(rowsel, 9)) = "0" Then
 
-                            colsel = CShort(Mid(Trim(msfg1.TextMatrix(rowsel, 11)), 1, 1))
+                            colsel = CShort(Split(Trim(msfg1.TextMatrix(rowsel, 11)), ",")(0))
                             msfg1.TextMatrix(rowsel, colsel) = ""
                             Call removeblankrow(msfg1, True, True, 0, False)
                             ' Removing a source row above the destination pulls the destination up
