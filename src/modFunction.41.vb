@@ -21,15 +21,15 @@ Partial Module modFunction
         If UCase(msfg1.FindForm.Name) = "FRMFBT" And special_sw_name = "FBR" Or UCase(msfg1.FindForm.Name) = "FRMSAL1" Then
             inputstr = Trim(msfg1.TextMatrix(rw, 11))
         Else
-            inputstr = Mid(msfg1.TextMatrix(rowsel, 11), InStrRev(msfg1.TextMatrix(rowsel, 11), ",") + 1)
+            inputstr = Mid(msfg1.TextMatrix(rw, 11), InStrRev(msfg1.TextMatrix(rw, 11), ",") + 1)
         End If
         ' The trailing comma lets the loop take the last entry too, e.g. "3,5" becomes "3,5," and
         ' columns 3 then 5 are checked.
         inputstr = inputstr & ","
         Do While InStr(1, inputstr, ",") > 0
             MPptr = Val(Trim(Mid(inputstr, 1, InStr(1, inputstr, ",") - 1)))
-            ' Column 1 never counts as input.
-            If MPptr = 1 Then GoTo NXT_row
+            ' Columns 0 and 1 never count as input.
+            If MPptr <= 1 Then GoTo NXT_row
             If Trim(msfg1.TextMatrix(rw, MPptr)) <> "" Then
                 isRowhasinput = True
                 Exit Function
