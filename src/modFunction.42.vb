@@ -138,8 +138,10 @@ Partial Module modFunction
             If Trim(msfg1.TextMatrix(3, 28)) <> "" Then
                 If UCase(Trim(msfg1.TextMatrix(3, 28))) <> UCase(Trim(msfg1.TextMatrix(0, 7))) Then
                     If UCase(Trim(Post)) <> UCase(Trim(msfg1.TextMatrix(3, 28))) Then
-                        If Trim(msfg1.TextMatrix(0, 7)) = "" Then
+                        If Trim(msfg1.TextMatrix(0, 7)) = "" And UCase(Trim(msfg1.TextMatrix(0, 10))) <> STATE_OUTSIDE_INDIA And Trim(msfg1.TextMatrix(0, 21)) <> "" Then
                             addressfoot = Trim(msfg1.TextMatrix(3, 28)) + " - " + Trim(msfg1.TextMatrix(0, 21))
+                        ElseIf Trim(addressfoot) = "" Then
+                            addressfoot = Trim(msfg1.TextMatrix(3, 28))
                         Else
                             addressfoot = Trim(msfg1.TextMatrix(3, 28)) + " , " + addressfoot
                         End If
