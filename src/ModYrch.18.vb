@@ -55,7 +55,7 @@ Partial Module ModYrch
                             ' The query also takes generic "FRM" rows whose comma-separated Forms
                             ' column lists this form's suffix, e.g. "3CD" for FORM3CD.
                             querystr = "select * from yearchange where (instr(1,Status,'" & CurStatus_Char & "')<=0 or isnull(status) = true) and (ucase(trim(oldwindowname))='" & form_name & "' or (" & _
-                                       "ucase(trim(oldwindowname))='FRM' and instr(1,',' & Forms & ',',','" & _
+                                       "ucase(trim(oldwindowname))='FRM' and instr(1,',' & Forms & ',','," & _
                                        Replace(frmforms_form_name, "FORM", "", , , CompareMethod.Text) & ",')>0)) order by oldindex,oldcolumn"
                             table_name = "FRM" & Replace(UCase(ref_table_name), "FORM", "FRM")
                             TmpMsfg = MDIItax.MSFGYRCH
