@@ -444,4 +444,17 @@ Public Class JobTests
             End Sub)
         Assert.Equal({"Contact us", "Customer care:", "True"}, shown)
     End Sub
+
+    <Fact>
+    Public Sub GroupMembers_TheRecordedMembersStayChecked()
+        Using dlg As New frmblankforms()
+            dlg.Lstcmp.Items.AddRange({"Group Co", "Member Co", "Other Co"})
+            dlg.Lstcmp.SetItemChecked(0, True)
+            dlg.Lstcmp.SetItemChecked(1, True)
+            dlg.CHKListbox = New Dictionary(Of String, String) From {{"0", "1"}, {"1", "1"}}
+            dlg.Lstcmp.SetItemChecked(1, False)
+            dlg.Lstcmp.SetItemChecked(2, True)
+            Assert.Equal({True, True, True}, {dlg.Lstcmp.GetItemChecked(0), dlg.Lstcmp.GetItemChecked(1), dlg.Lstcmp.GetItemChecked(2)})
+        End Using
+    End Sub
 End Class
