@@ -457,4 +457,19 @@ Public Class JobTests
             Assert.Equal({True, True, True}, {dlg.Lstcmp.GetItemChecked(0), dlg.Lstcmp.GetItemChecked(1), dlg.Lstcmp.GetItemChecked(2)})
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CALogin_ShowsTheNumberOfTheCAPickedWhateverTheCaseOfItsName()
+        Using dlg As New frmblankforms()
+            dlg.MSF_CADestailsFromFile.Cols = 26
+            dlg.MSF_CADestailsFromFile.Rows = 2
+            dlg.MSF_CADestailsFromFile.set_TextMatrix(0, 0, "111111")
+            dlg.MSF_CADestailsFromFile.set_TextMatrix(0, 5, "Asha Rao")
+            dlg.MSF_CADestailsFromFile.set_TextMatrix(1, 0, "222222")
+            dlg.MSF_CADestailsFromFile.set_TextMatrix(1, 5, "Ravi Iyer")
+            dlg.cmbCAName.Items.AddRange({"Asha Rao", "Ravi Iyer"})
+            dlg.cmbCAName.SelectedIndex = 1
+            Assert.Equal("222222", dlg.LblCAmemnum.Text)
+        End Using
+    End Sub
 End Class
