@@ -121,7 +121,7 @@ ErrHandler:
         CommonDialog1Open.CheckFileExists = True
         CommonDialog1Open.CheckPathExists = True
         CommonDialog1Open.RestoreDirectory = False
-        CommonDialog1Open.ShowDialog()
+        If CommonDialog1Open.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
         If Trim(CommonDialog1Open.FileName) <> "" Then
             txtpfx.Text = CommonDialog1Open.FileName
             txtpfx.ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
