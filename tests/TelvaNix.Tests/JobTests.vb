@@ -445,9 +445,19 @@ Public Class JobTests
         Assert.Equal({"Contact us", "Customer care:", "True"}, shown)
     End Sub
 
+    ' The dialog without its load, which would set it up for the last job's impcon.
+    Private Shared Function BlankDialog() As frmblankforms
+        modFunction3.Avoidformloadforvarref = 1
+        Try
+            Return New frmblankforms()
+        Finally
+            modFunction3.Avoidformloadforvarref = 0
+        End Try
+    End Function
+
     <Fact>
     Public Sub GroupMembers_TheRecordedMembersStayChecked()
-        Using dlg As New frmblankforms()
+        Using dlg = BlankDialog()
             dlg.Lstcmp.Items.AddRange({"Group Co", "Member Co", "Other Co"})
             dlg.Lstcmp.SetItemChecked(0, True)
             dlg.Lstcmp.SetItemChecked(1, True)
@@ -460,7 +470,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub CALogin_ShowsTheNumberOfTheCAPickedWhateverTheCaseOfItsName()
-        Using dlg As New frmblankforms()
+        Using dlg = BlankDialog()
             dlg.MSF_CADestailsFromFile.Cols = 26
             dlg.MSF_CADestailsFromFile.Rows = 2
             dlg.MSF_CADestailsFromFile.set_TextMatrix(0, 0, "111111")
