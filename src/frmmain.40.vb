@@ -210,10 +210,10 @@ L0:
 		If KeyCode = System.Windows.Forms.Keys.Down Then 
 			
 			If index = 4 Then
-				' Down leaves field 4 only when the caret is past its last line break or the text
+				' Down leaves field 4 only when the caret is past its last line break, the text has none or
 				' ends with one. InStrRev is 1-based and SelectionStart 0-based, so for "ab" &
 				' vbCrLf & "cd" the break is at 3 and the caret must be 4 or more.
-				If InStrRev(txtname(index).Text, vbCrLf) < txtname(index).SelectionStart Or InStrRev(txtname(index).Text, vbCrLf) = Len(txtname(index).Text) Then
+				If InStrRev(txtname(index).Text, vbCrLf) < txtname(index).SelectionStart Or InStrRev(txtname(index).Text, vbCrLf) = 0 Or InStrRev(txtname(index).Text, vbCrLf) = Len(txtname(index).Text) - 1 Then
 					SendKeysNew("{tab}", False)
 				End If
 			ElseIf (index = 5 Or index = 8 Or index = 7 Or index = 19) And lstsalaryitems.Visible Then 
