@@ -194,7 +194,7 @@ ErrHand:
         End If
         rstExtr.Fields("NAME").Value = Name
         rstExtr.Fields("PAN").Value = PAN
-        rstExtr.Fields("Date_Time").Value = Format(Now(), "dd-MMM-yyyy hh:mm:ss")
+        rstExtr.Fields("Date_Time").Value = Format(Now(), "dd-MMM-yyyy HH:mm:ss")
         rstExtr.Update()
         rstExtr.Close()
         rstExtr = Nothing
