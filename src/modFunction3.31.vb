@@ -225,10 +225,10 @@ ErrHand:
                     End If
 
                     If can_delete_pass = True Then
-                        str_query = "update [static_MIS] set [pass_word]='',[password_enc]='',[Pswrd_prtcted_AY]='" & ay_First_part & "',[Date_Time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [PAN]='" & Trim(tmp_var_sql) & "'"
+                        str_query = "update [static_MIS] set [pass_word]='',[password_enc]='',[Pswrd_prtcted_AY]='" & ay_First_part & "',[Date_Time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [PAN]='" & Trim(tmp_var_sql) & "'"
                         updated_fld = "pass_word|password_enc|Pswrd_prtcted_AY"
                     Else
-                        str_query = "update [static_MIS] set [pass_word]='',[password_enc]='',[Date_Time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [PAN]='" & Trim(tmp_var_sql) & "'"
+                        str_query = "update [static_MIS] set [pass_word]='',[password_enc]='',[Date_Time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [PAN]='" & Trim(tmp_var_sql) & "'"
                         updated_fld = "pass_word|password_enc"
                     End If
                     ConStaticMIS.Execute(str_query)
@@ -243,7 +243,7 @@ ErrHand:
                 If CheckTableExist(ConCommonMIS, "static_MIS", db_type) Then
                     rs.Open("select * from [static_MIS] where [PAN]='" & tmp_var_sql & "' and ([pass_word]<>'' or [password_enc]<>'')", ConCommonMIS, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
                     If rs.EOF = False Then
-                        str_query = "update [static_MIS] set [pass_word]='',[password_enc]='',[Date_Time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [PAN]='" & Trim(tmp_var_sql) & "'"
+                        str_query = "update [static_MIS] set [pass_word]='',[password_enc]='',[Date_Time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [PAN]='" & Trim(tmp_var_sql) & "'"
                         ConCommonMIS.Execute(str_query)
                         Call SaveMisUpdationINUpdationLog("static_MIS", tmp_var, "Update", "pass_word|password_enc", True, False)
                     End If
@@ -251,7 +251,7 @@ ErrHand:
             Else
                 rs.Open("select * from [LoginDetails] where [GSTIN]='" & tmp_var_sql & "' and ([Password]<>'' or [password_enc]<>'' or [eway_password]<>'')", ConStaticMIS, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
                 If rs.EOF = False Then
-                    str_query = "update [LoginDetails] set [Password]='',[password_enc]='',[eway_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [GSTIN]='" & Trim(tmp_var_sql) & "'"
+                    str_query = "update [LoginDetails] set [Password]='',[password_enc]='',[eway_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [GSTIN]='" & Trim(tmp_var_sql) & "'"
                     ConStaticMIS.Execute(str_query)
                     Call SaveMisUpdationINUpdationLog("LoginDetails", tmp_var, "Update", "Password|password_enc|eway_password", False, False)
                 End If
@@ -261,7 +261,7 @@ ErrHand:
                 If CheckTableExist(ConCommonMIS, "LoginDetails", db_type) Then
                     rs.Open("select * from [LoginDetails] where [GSTIN]='" & tmp_var_sql & "' and ([Password]<>'' or [password_enc]<>'' or [eway_password]<>'')", ConCommonMIS, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
                     If rs.EOF = False Then
-                        str_query = "update [LoginDetails] set [Password]='',[password_enc]='',[eway_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "' where [GSTIN]='" & Trim(tmp_var_sql) & "'"
+                        str_query = "update [LoginDetails] set [Password]='',[password_enc]='',[eway_password]='',[Date_time]='" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "' where [GSTIN]='" & Trim(tmp_var_sql) & "'"
                         ConCommonMIS.Execute(str_query)
                         Call SaveMisUpdationINUpdationLog("LoginDetails", tmp_var, "Update", "Password|password_enc|eway_password", True, False)
                     End If
