@@ -70,7 +70,7 @@ Partial Module modFunction4
                 ' File_type exists only for years from 2014 on. It becomes part of the log key
                 ' below.
                 If Val(Mid(AssYear, 1, 4)) >= 2014 Then file_type = rs.Fields("File_type").Value
-                rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                 rs.Update()
                 If Val(Mid(AssYear, 1, 4)) < 2014 Then
                     ' Before 2014 the change is logged only when bit 1 of DatabaseType is clear.
@@ -90,7 +90,7 @@ Partial Module modFunction4
                 rs.Fields("CAName").Value = CAName
                 rs.Fields("WorkListApprove").Value = strDate
                 If Val(Mid(AssYear, 1, 4)) >= 2014 Then file_type = "Not available" : rs.Fields("File_type").Value = file_type
-                rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                 rs.Update()
                 If Val(Mid(AssYear, 1, 4)) < 2014 Then
                     If Not (DatabaseType And 1) = 1 Then
