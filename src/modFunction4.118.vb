@@ -150,7 +150,7 @@ ErrPFreqd_case:
 			' The password is stored only when avoid_password_save(False) returns False.
 			If avoid_password_save(False) = False Then rs.Fields("password_enc").Value = password_encryption(pass_wd, 0)
 			rs.Fields("PAN").Value = pan_str
-			rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+			rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
 			rs.Fields("Date_Birth").Value = DOB_str
 			rs.Fields("LINK_AADHAAR").Value = Aadhaar_str
 			rs.Update()
@@ -160,7 +160,7 @@ ErrPFreqd_case:
 			' An empty Aadhaar value keeps the stored one. The timestamp is still refreshed and
 			' the update is logged. Name and DOB are never changed here.
 			If Aadhaar_str <> "" Then rs.Fields("LINK_AADHAAR").Value = Aadhaar_str
-			rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+			rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
 			rs.Update()
 			If (DatabaseType And 1) <> 1 Then SaveMisUpdationINUpdationLog("static_MIS", pan_str, "UPDATE", "Link_Aadhaar", False, False)
 		End If
