@@ -112,7 +112,7 @@ Partial Module modFunction4
                     rs_Efiling11.Open("select * from  MIS" & Mid(AssYear, 4, 1) & Mid(AssYear, 9, 1) & " where MISefilingStatus_checked='1'", ConCommonMIS, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
                     Do While Not rs_Efiling11.EOF
                         rs_Efiling11.Fields("MISefilingStatus_checked").Value = DBNull.Value
-                        rs_Efiling11.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                        rs_Efiling11.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                         rs_Efiling11.Update()
 
 
