@@ -406,7 +406,7 @@ lineerror:
                 rs.Fields("password_enc").Value = password_encryption(pass_wd, 0)
                 inscr = "Assessee_Name|username|password_enc|GSTIN"
             End If
-            rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+            rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
             rs.Update()
             ' The updation log is written only for the file database.
             If ispasswd_encryption = 1 Then
@@ -442,7 +442,7 @@ lineerror:
                 End If
                 inscr = "Assessee_Name|username|password_enc"
             End If
-            rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+            rs.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
             rs.Update()
             If ispasswd_encryption = 1 Then
             Else
