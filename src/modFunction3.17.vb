@@ -118,7 +118,7 @@ Partial Module modFunction3
                         End If
                         RsEfiling.Fields("Last_Checked").Value = VB.Format(VB.Today, "dd-MMM-yyyy")
                     End If
-                    RsEfiling.Fields("Date_time").Value = VB.Format(VB.Now, "dd-MMM-yyyy hh:mm:ss")
+                    RsEfiling.Fields("Date_time").Value = VB.Format(VB.Now, "dd-MMM-yyyy HH:mm:ss")
                     RsEfiling.Update()
                     ' The add is logged only when closing the file and bit 1 of DatabaseType is
                     ' clear.
