@@ -175,7 +175,7 @@ Err_:
 					If Trim(wrklst_stat) <> "" Then
 						rsTemp.Fields("WorkListApprove").Value = Trim(wrklst_stat)
 					End If
-					rsTemp.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+					rsTemp.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
 					rsTemp.Update()
 				Else
 					If Trim(wrklst_stat) <> "" Then
@@ -183,7 +183,7 @@ Err_:
 							rsTemp.Fields("WorkListApprove").Value = Trim(wrklst_stat)
 						End If
 					End If
-					rsTemp.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+					rsTemp.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
 					rsTemp.Update()
 				End If
 				rsTemp.Close()
