@@ -158,7 +158,7 @@ Partial Module modFunction4
                 rs1.Open("select * from efiling" & Mid(AssYear, 3, 2) & Mid(AssYear, 8) & " where efilingStatus_checked='1'", ConCommonMIS, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
                 While Not rs1.EOF
                     rs1.Fields("efilingStatus_checked").Value = DBNull.Value
-                    rs1.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                    rs1.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                     rs1.Update()
                     If (DatabaseType And 1) <> 1 Then
                         SaveMisUpdationINUpdationLog("efiling" & Mid(AssYear, 3, 2) & Mid(AssYear, 8), Trim(rs1.Fields("ackNo").Value.ToString) & "|" & Trim(rs1.Fields("PAN").Value.ToString), "UPDATE", "efilingStatus_checked", False, False)
