@@ -117,7 +117,7 @@ Partial Module modFunction2
                     If UCase(Trim(MDIItax.MSFGrecreateOthers.TextMatrix(IsRecords, 4))) <> UCase(Trim(MDIItax.MSFGrecreateOthers.TextMatrix(RowLoopcnt, 4))) Then
                         If Not (Trim(LastVal) = "") And Not (Trim(tmpStr) = "") Then
                             If UCase(Trim(MDIItax.MSFGrecreateOthers.TextMatrix(IsRecords, 4))) = UCase(Trim("General Info")) Then
-                                assnamPanTmp = AssNamPAN & "\" + "[DATE_TIME]" & "#" & Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                                assnamPanTmp = AssNamPAN & "\" + "[DATE_TIME]" & "#" & Format(Now, "dd-MMM-yyyy HH:mm:ss")
                             Else
                                 assnamPanTmp = AssNamPAN
                             End If
@@ -335,7 +335,7 @@ Partial Module modFunction2
                             ' General Info records also carry the current date and time next to
                             ' AssNamPAN.
                             If UCase(Trim(MDIItax.MSFGrecreateOthers.TextMatrix(IsRecords, 4))) = UCase(Trim("General Info")) Then
-                                assnamPanTmp = AssNamPAN & "\" + "[DATE_TIME]" & "#" & Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                                assnamPanTmp = AssNamPAN & "\" + "[DATE_TIME]" & "#" & Format(Now, "dd-MMM-yyyy HH:mm:ss")
                             Else
                                 assnamPanTmp = AssNamPAN
                             End If
@@ -369,7 +369,7 @@ Partial Module modFunction2
         If Not (LastVal = "") And Not (tmpStr = "") Then
 
             If UCase(Trim(MDIItax.MSFGrecreateOthers.TextMatrix(IsRecords, 4))) = UCase(Trim("General Info")) Then
-                assnamPanTmp = AssNamPAN & "\" + "[DATE_TIME]" & "#" & Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                assnamPanTmp = AssNamPAN & "\" + "[DATE_TIME]" & "#" & Format(Now, "dd-MMM-yyyy HH:mm:ss")
             Else
                 assnamPanTmp = AssNamPAN
             End If
