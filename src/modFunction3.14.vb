@@ -95,7 +95,7 @@ Partial Module modFunction3
                 Next
 13:
                 ' Set after the column loop, so any Date_time value from the grid is replaced.
-                rsEfiling.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                rsEfiling.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
 14:
                 rsEfiling.Update()
 15:
