@@ -275,7 +275,7 @@ err_:
                     ' nothing differs.
                     If (Not Trim(UpdtCtngmnth) = "" Or ADD_UPDATE = "ADDNEW") Then
 
-                        Rs_s.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                        Rs_s.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
 
                         Rs_s.Update()
                         ' The update log is skipped when bit 1 of DatabaseType is set.
