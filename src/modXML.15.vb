@@ -164,7 +164,7 @@ LblError:
                 Else
                     rsefiling("ITRVpdfFileName").Value = filenamebase
                 End If
-                rsefiling("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                rsefiling("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                 ' The record is saved even when the file name was too long to store.
                 rsefiling.Update()
                 rsefiling.Close()
@@ -179,7 +179,7 @@ LblError:
                     If rsefiling.EOF Then
                         rsefiling.AddNew()
                         rsefiling("PAN").Value = PAN
-                        rsefiling("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                        rsefiling("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                         ' Needs frmmain and its first name box.
                         rsefiling("Name").Value = Trim(My.Forms.frmmain.txtname(0).Text)
                         rsefiling.Update()
@@ -242,7 +242,7 @@ LblError:
                         rsMIS("DOB__DOI__DOF").Value = DOB
                         ' Only years from 2012 onward get Date_time set and the change logged.
                         If Val(Mid(sSEARCHaY, 1, 4)) >= 2012 Then
-                            rsMIS("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                            rsMIS("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                         End If
                         rsMIS.Update()
                         If Val(Mid(sSEARCHaY, 1, 4)) >= 2012 And (DatabaseType And 1) <> 1 Then
