@@ -367,7 +367,7 @@ err_handler:
                 If Trim(dest) <> "" Then
                     rsEfiling.Fields("Status").Value = dest
                 End If
-                rsEfiling.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                rsEfiling.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                 rsEfiling.Update()
             End If
             rsEfiling.Close()
