@@ -329,9 +329,10 @@ ErrHandler:
                 If msfg.LeftCol > 1 And filemodule.lfcol + 1 < msfg.Cols - 1 Then
                     filemodule.lfcol = filemodule.lfcol + 1
                     ' Columns 5 to 35 are skipped as a block. When lfcol goes from 4 to 5, it
-                    ' becomes 35 and column 36 is narrowed.
+                    ' becomes 35 and column 36 is narrowed. A grid without column 36 keeps lfcol
+                    ' at 4.
                     If filemodule.lfcol > 4 And filemodule.lfcol <= 35 Then
-                        filemodule.lfcol = 35
+                        If 36 < msfg.Cols Then filemodule.lfcol = 35 Else filemodule.lfcol = 4
                     End If
                     msfg.ColWidth(filemodule.lfcol + 1) = 45
                     msfg.LeftCol = 1
