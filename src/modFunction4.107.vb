@@ -77,10 +77,10 @@ Partial Module modFunction4
             ' From 2021 onward, closed rows are left out unless everything is to be downloaded
             ' again.
             If Redownloadall = False And ay_First_part >= 2021 Then
-                condition = " (efilingStatus_checked<>'' or efilingStatus_checked is not null) and (RowClosed='' or RowClosed is null)"
+                condition = " (efilingStatus_checked<>'' and efilingStatus_checked is not null) and (RowClosed='' or RowClosed is null)"
                 condition1 = " PAN<>'' and PAN is not null  and (RowClosed='' or RowClosed is null)"
             Else
-                condition = " efilingStatus_checked<>'' or efilingStatus_checked is not null"
+                condition = " efilingStatus_checked<>'' and efilingStatus_checked is not null"
                 condition1 = " PAN<>'' and PAN is not null "
             End If
 
