@@ -55,7 +55,7 @@ Partial Module modFunction4
                 rs_Efiling11.CursorLocation = ADODB.CursorLocationEnum.adUseClient
                 ' j counts unfiled PANs that were already status-checked, out of the i unfiled
                 ' PANs. Comparing the two decides which prompt is shown.
-                rs_Efiling11.Open("SELECT distinct [PAN],name,[date_time] from MIS" & Mid(AssYear, 4, 1) & Mid(AssYear, 9, 1) & " where PAN not in (select PAN from Efiling" & Mid(AssYear, 3, 2) & Mid(AssYear, 8) & " where FilingDate <> '' or FilingDate is not null) and (MISefilingStatus_checked<>'' or MISefilingStatus_checked is not null)", ConCommonMIS, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
+                rs_Efiling11.Open("SELECT distinct [PAN],name,[date_time] from MIS" & Mid(AssYear, 4, 1) & Mid(AssYear, 9, 1) & " where PAN not in (select PAN from Efiling" & Mid(AssYear, 3, 2) & Mid(AssYear, 8) & " where FilingDate <> '' or FilingDate is not null) and (MISefilingStatus_checked<>'' and MISefilingStatus_checked is not null)", ConCommonMIS, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
                 j = rs_Efiling11.RecordCount
                 rs_Efiling11.Close()
 
