@@ -377,6 +377,7 @@ ERR_Renamed:
         Exit Sub
 ERR_Renamed:
         msglog(VB.Err.Description & Space(10) & "mnuGSTR3ereturnArr_Click")
+        Me.mnuGSTR3ereturnArr(Index).Enabled = True
     End Sub
     Public Sub mnuGSTR4ereturnArr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTR4ereturnArr.Click
         Dim Index As Integer = mnuGSTR4ereturnArr.GetIndex(eventSender)
