@@ -35,4 +35,36 @@ Public Class FormsWindowTests
             con.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SpecialIndex_MapTermWithCaretColumn_WritesThatColumn()
+        InstallFolder.Prepare()
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), "Others.mdb")
+        File.WriteAllBytes(db, New Byte() {})
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        con.Execute("create table frmforms (form_name text, DATA text)")
+        con.Execute("insert into frmforms values ('FORM10E', 'Form10E_Data')")
+        con.Execute("create table Form10E_Data (fieldname text, [index] integer)")
+        Dim saved As Object() = {TelvaNix.filemodule.ConOtherAY, TelvaNix.filemodule.frmforms_form_name, TelvaNix.filemodule.ay_First_part}
+        TelvaNix.filemodule.ConOtherAY = con
+        TelvaNix.filemodule.frmforms_form_name = "FORM10E"
+        TelvaNix.filemodule.ay_First_part = 2023
+        Dim forms As New TelvaNix.frmforms
+        Try
+            Dim g = forms.MSFGform1(0)
+            g.Rows = 3 : g.Cols = 31
+            ' The row's MAP argument puts the current value into column 5.
+            g.set_TextMatrix(1, 8, "9.2.1")
+            g.set_TextMatrix(1, 30, "#MAP$CURVAL()^5|")
+            GetType(TelvaNix.frmforms).GetMethod("SpecalIndexProcessing_TLY", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(forms, New Object() {"9.2.1", "123"})
+            Assert.Equal(123, Val(Replace(g.get_TextMatrix(1, 5), ",", "")))
+        Finally
+            InstallFolder.Unload(forms)
+            TelvaNix.filemodule.ConOtherAY = CType(saved(0), ADODB.Connection)
+            TelvaNix.filemodule.frmforms_form_name = CStr(saved(1))
+            TelvaNix.filemodule.ay_First_part = CInt(saved(2))
+            con.Close()
+        End Try
+    End Sub
 End Class
