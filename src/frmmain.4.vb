@@ -99,7 +99,7 @@ Partial Friend Class frmmain
 					msfgxml.TextMatrix(RowFOund, 7) = Space(addspace) & strbeg & Trim(msfgxml.TextMatrix(RowFOund, msfgxml.Cols - 1)) & strend
 					If XmlBehaviour = 1 Then
 						str = msfgxml.TextMatrix(RowFOund, 24)
-						addspace = Len(Mid(str, 1, InStr(1, str, Chr(34))))
+						addspace = Len(Mid(str, 1, InStr(1, str, Chr(34)) - 1))
 						str = Trim(str)
 						
 						' Integer, number and boolean values carry no quotes. The cell keeps the
