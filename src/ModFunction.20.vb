@@ -726,7 +726,7 @@ L3:
                 If txtinput.SelectionStart = Len(txtinput.Text) Then
                     Select Case KeyAscii
                         Case Keys.T
-                            If (txtinput.SelectionStart - InStr(1, txtinput.Text, "L")) > 2 And ((txtinput.SelectionStart - InStr(1, txtinput.Text, "L")) < 0) Or _
+                            If InStr(1, txtinput.Text, "L") > 0 And ((txtinput.SelectionStart - InStr(1, txtinput.Text, "L")) > 2 Or (txtinput.SelectionStart - InStr(1, txtinput.Text, "L")) < 0) Or _
                             InStr(1, txtinput.Text, "L") = 0 And InStr(1, txtinput.Text, "C") <> 0 And txtinput.SelectionStart > 3 Or _
                             InStr(1, txtinput.Text, "L") = 0 And InStr(1, txtinput.Text, "C") = 0 And InStr(1, txtinput.Text, "-") = 0 And txtinput.SelectionStart > 2 Then
                                 KeyAscii = 0
