@@ -588,7 +588,7 @@ innererrorhandle:
                 If txtinput.SelectionStart = Len(txtinput.Text) Then
                     Select Case KeyAscii
                         Case 84
-                            If (txtinput.SelectionStart - InStr(1, txtinput.Text, "L") > 2 And txtinput.SelectionStart - InStr(1, txtinput.Text, "L") < 0) Or InStr(1, txtinput.Text, "L") = 0 And InStr(1, txtinput.Text, "C") <> 0 And txtinput.SelectionStart > 3 Or InStr(1, txtinput.Text, "L") = 0 And InStr(1, txtinput.Text, "C") = 0 And InStr(1, txtinput.Text, "-") = 0 And txtinput.SelectionStart > 2 Then
+                            If InStr(1, txtinput.Text, "L") > 0 And (txtinput.SelectionStart - InStr(1, txtinput.Text, "L") > 2 Or txtinput.SelectionStart - InStr(1, txtinput.Text, "L") < 0) Or InStr(1, txtinput.Text, "L") = 0 And InStr(1, txtinput.Text, "C") <> 0 And txtinput.SelectionStart > 3 Or InStr(1, txtinput.Text, "L") = 0 And InStr(1, txtinput.Text, "C") = 0 And InStr(1, txtinput.Text, "-") = 0 And txtinput.SelectionStart > 2 Then
                                 KeyAscii = 0
                             Else
                                 txtinput.MaxLength = Len(txtinput.Text) + 4
