@@ -11,6 +11,7 @@ Imports TelvaNix.modFilter
 Imports TelvaNix.modFunction4
 Partial Friend Class frmblankforms
     Inherits System.Windows.Forms.Form
+    Private linkCursor As Cursor
 
     Private Sub FraPYMassImport_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles FraPYMassImport.MouseMove
         Dim Button As Integer = eventArgs.Button \ &H100000
@@ -173,9 +174,10 @@ PROC_ERR:
 
         On Error GoTo PROC_ERR
 
-        ' The cursor file is read on every mouse move. If Icons\link.ico is missing under curdir1,
+        ' The cursor file is read once and then reused. If Icons\link.ico is missing under curdir1,
         ' the error is logged and the cursor is left as it was.
-        PcOpen(Index).Cursor = New Cursor(curdir1 & "\Icons\link.ico")
+        If linkCursor Is Nothing Then linkCursor = New Cursor(curdir1 & "\Icons\link.ico")
+        PcOpen(Index).Cursor = linkCursor
 
 PROC_EXIT:
         Exit Sub
