@@ -100,7 +100,7 @@ Partial Friend Class frmmain
 		' ImportFilesAndSave call below, so it must be set before the loops run.
 		MsfgInter.Item(k).AddItem("")
 		MsfgInter.Item(k).set_TextMatrix(MsfgInter.Item(k).Rows - 1, 0, filePaths)
-		MsfgInter.Item(k).set_TextMatrix(MsfgInter.Item(k).Rows - 1, 1, Format(VB.Now, "dd-MMM-yyyy hh:mm:ss"))
+		MsfgInter.Item(k).set_TextMatrix(MsfgInter.Item(k).Rows - 1, 1, Format(VB.Now, "dd-MMM-yyyy HH:mm:ss"))
 		MsfgInter.Item(k).set_TextMatrix(MsfgInter.Item(k).Rows - 1, 2, filemodule.batchno)
 		
 		If Not ModFilter.addGridControl(Me, "PyMassImprtGrd") Then
