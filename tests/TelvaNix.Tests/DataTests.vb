@@ -62,6 +62,27 @@ Public Class DataTests
         Assert.False(TelvaNix.modTB.CheckTableExist(con, "NoSuchTable"))
         con.Close()
     End Sub
+
+    <Fact>
+    Public Sub BillInfoOpenedByOtherUser_TakesOverALockLeftFromAnEarlierDay()
+        InstallFolder.Prepare()
+        Dim keep As String = TelvaNix.filemodule.data_folder_path
+        TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("data")
+        Directory.CreateDirectory(Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData"))
+        ' A lock another PC left yesterday, e.g. after a crash, as the program writes it: kind,
+        ' PC, time, folder.
+        Dim lock() As String = {"Billinfo", "OTHERPC", Format(Now.AddDays(-1), "dd-MMM-yyyy hh.mm.ss tt"), "C:\App", "", "", "", "", "", ""}
+        Dim f As Integer = FreeFile()
+        FileOpen(f, Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData", "ConBillInfo.txt"), OpenMode.Binary)
+        FilePut(f, lock)
+        FileClose(f)
+        Dim main As TelvaNix.frmmain = TelvaNix.My.MyProject.Forms.frmmain
+
+        ' Stale, so free: this opener's lock is written in its place, and the next opener is told.
+        Assert.False(main.BillInfoOpenedByOtherUser(False, "", False, True))
+        Assert.True(main.BillInfoOpenedByOtherUser(True, "", False, True))
+        TelvaNix.filemodule.data_folder_path = keep
+    End Sub
 End Class
 
 ''' <summary>Changing the assessment year opens that year's databases (the start and Tools → Change AY).</summary>
