@@ -130,6 +130,7 @@ errhandler:
         Exit Sub
 errhandler:
         msglog(Err.Description & Space(10) & "mnuForm3CEB_eReturn", False, True)
+        mnuForm3CEB(menu_index(mnuForm3CEB, "3CEB_ERETURN")).Enabled = True
     End Sub
 
     Sub WinWebMsg_Emergency_Check(ByRef max_chk_count As Integer)
