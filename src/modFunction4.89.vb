@@ -175,9 +175,12 @@ ErrHand:
                     End If
                 End If
                 If MsgAction = MsgReturn._Yes Then
-                    ' Only the current row of rstExtr2 is deleted. rstExtr is requeried so the
-                    ' later field writes and Update run against fresh data.
-                    rstExtr2.Delete()
+                    ' Every row of rstExtr2 is deleted. rstExtr is requeried so the later field
+                    ' writes and Update run against fresh data.
+                    Do While Not rstExtr2.EOF
+                        rstExtr2.Delete()
+                        rstExtr2.MoveNext()
+                    Loop
                     rstExtr.Requery()
                 Else
                     MsgAction = MsgReturn._No
