@@ -83,6 +83,33 @@ Public Class DataTests
         Assert.True(main.BillInfoOpenedByOtherUser(True, "", False, True))
         TelvaNix.filemodule.data_folder_path = keep
     End Sub
+
+    <Fact>
+    Public Sub UpdateEachMisExtraTable_OnYes_DeletesEveryRowOfThePanUnderAnotherKey()
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("misx"), "CommonMIS.mdb")
+        File.WriteAllBytes(db, New Byte() {})
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        con.Execute("create table MISAddlData2425 (AssesseeKey text(20), PAN text(10), NAME text(50), Date_Time text(30))")
+        con.Execute("insert into MISAddlData2425 values ('K1', 'AAAPA1111A', 'Asha', '')")
+        con.Execute("insert into MISAddlData2425 values ('K2', 'AAAPA1111A', 'Asha', '')")
+        con.Execute("insert into MISAddlData2425 values ('K3', 'AAAPA1111A', 'Asha', '')")
+        Dim saved As ADODB.Connection = TelvaNix.filemodule.ConCommonMIS
+        TelvaNix.filemodule.ConCommonMIS = con
+        Try
+            ' MsgAction 1: the user has already chosen to delete the conflicting rows.
+            TelvaNix.modFunction4.Update_Each_MISExtraTables("[MISAddlData2425]", "Asha", "AAAPA1111A", "K1", True, 1)
+        Finally
+            TelvaNix.filemodule.ConCommonMIS = saved
+        End Try
+        Dim rs As New ADODB.Recordset
+        rs.Open("select AssesseeKey from MISAddlData2425", con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Assert.Equal("K1", CStr(rs.Fields("AssesseeKey").Value))
+        rs.MoveNext()
+        Assert.True(rs.EOF)
+        rs.Close()
+        con.Close()
+    End Sub
 End Class
 
 ''' <summary>Changing the assessment year opens that year's databases (the start and Tools → Change AY).</summary>
