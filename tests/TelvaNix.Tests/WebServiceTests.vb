@@ -51,4 +51,10 @@ Public Class WebServiceTests
             TelvaNix.My.MyProject.Forms.MDIItax.msfgGlobalConstants = installed
         End Try
     End Sub
+
+    <Fact>
+    Public Sub GetXmlKeyVal_ReadsTheTaggedValue_NothingWithoutItsOpeningTag()
+        Assert.Equal("OK", TelvaNix.modFunction4.GetXmlKeyVal("<a>1</a><RETURNVAL>OK</RETURNVAL>", "RETURNVAL"))
+        Assert.Equal("", TelvaNix.modFunction4.GetXmlKeyVal("<a>1</a><RETURNVAL xmlns=""x"">OK</RETURNVAL>", "RETURNVAL"))
+    End Sub
 End Class
