@@ -310,10 +310,6 @@ eh:
         splHTMLstr = splHTMLstr + "$&quot;"
         splnHTMLstr = splnHTMLstr + "$" + """"
 
-        ' &amp; is replaced before &lt; and &gt;, so "&amp;lt;" ends up as "<", not "&lt;".
-        splHTMLstr = splHTMLstr + "$&amp;"
-        splnHTMLstr = splnHTMLstr + "$" + "&"
-
         splHTMLstr = splHTMLstr + "$&lt;"
         splnHTMLstr = splnHTMLstr + "$" + "<"
 
@@ -352,6 +348,10 @@ eh:
 
         splHTMLstr = splHTMLstr + "$</U>"
         splnHTMLstr = splnHTMLstr + "$"
+
+        ' &amp; is replaced last, so "&amp;lt;" ends up as "&lt;", not "<".
+        splHTMLstr = splHTMLstr + "$&amp;"
+        splnHTMLstr = splnHTMLstr + "$" + "&"
 
         Ptr2 = Split(splHTMLstr, "$")
         If splHTMLstr = "" Then
