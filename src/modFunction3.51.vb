@@ -133,10 +133,9 @@ LabelErrHandler:
 					If msfg1.TextMatrix(rowsel, 14) = msfg1.TextMatrix(rowsel + 1, 14) And msfg1.TextMatrix(rowsel + 1, 9) = "0" Then
                         If CheckDelCopyRCMenuEnabled(msfg1, rowsel, True) = True Then
                             If Trim(msfg1.TextMatrix(rowsel, 9)) = "0" Then
-                                ' Only the first character of column 11 is used, so "3,4" gives
-                                ' column 3. The first listed column must therefore be a single
-                                ' digit.
-                                colsel = CShort(Mid(Trim(msfg1.TextMatrix(rowsel, 11)), 1, 1))
+                                ' Only the first entry of column 11 is used, so "3,4" gives column 3 and
+                                ' "12,4" gives column 12.
+                                colsel = CShort(Split(Trim(msfg1.TextMatrix(rowsel, 11)), ",")(0))
                                 setflags_forfile_edit(False)
                                 msfg1.TextMatrix(rowsel, colsel) = ""
                                 ' rowselh is set at most once, when a row flagged F in column 19
