@@ -96,4 +96,26 @@ Public Class CommonHelperTests
         Assert.Equal(2, TelvaNix.modFunction.searchforindex(grid, " 3.2 ", 0, 1))
         Assert.Equal(0, TelvaNix.modFunction.searchforindex(grid, "3.9", 0, 1))
     End Sub
+
+    <Fact>
+    Public Sub isRowhasinput_ReadsTheInputColumnsOfTheRowAskedFor()
+        ' As the Forms list asks before it erases a head's rows: row 2 has an amount in its input
+        ' column 3 while the selected row 1 lists column 4.
+        Dim frm As New System.Windows.Forms.Form With {.Name = "frmforms"}
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        frm.Controls.Add(grid)
+        grid.Rows = 3
+        grid.Cols = 12
+        grid.set_TextMatrix(1, 11, "4")
+        grid.set_TextMatrix(2, 11, "3")
+        grid.set_TextMatrix(2, 3, "500")
+        Dim saved As Integer = TelvaNix.filemodule.rowsel
+        TelvaNix.filemodule.rowsel = 1
+        Try
+            Assert.True(TelvaNix.modFunction.isRowhasinput(grid, 2))
+        Finally
+            TelvaNix.filemodule.rowsel = saved
+            frm.Dispose()
+        End Try
+    End Sub
 End Class
