@@ -202,7 +202,9 @@ Namespace ADODB
                             t(nx).Text = ""
                         End If
                     Case "p"c
-                        If tk.Text = "&" Then tk.Text = "||"
+                        ' Jet's + joins text as & does, as in ',' + trim(x) + ','.
+                        Dim pv As Integer = PrevSig(t, k), nx As Integer = NextSig(t, k)
+                        If tk.Text = "&" OrElse (tk.Text = "+" AndAlso ((pv >= 0 AndAlso t(pv).Kind = "s"c) OrElse (nx < t.Count AndAlso t(nx).Kind = "s"c))) Then tk.Text = "||"
                     Case "s"c, "?"c, "d"c
                         tk.NoCase = Not ddl
                     Case "n"c
