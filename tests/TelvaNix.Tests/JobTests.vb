@@ -308,6 +308,26 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub MisMerge_AFailedMergeLeavesTheMisUnderItsName()
+        Dim mdi = MainWindow.Open()
+        Dim source As String = InstallFolder.NewFolder("merge2") & "/" & MISMDBname
+        File.WriteAllBytes(source, New Byte() {})
+        ' No AssesseeKey column, so the merge of this table fails.
+        MainWindow.Execute(source, "create table MIS2324 (PAN text(20), Name text(50))")
+        MainWindow.Execute(source, "insert into MIS2324 values ('BBBPB2222B', 'Ravi')")
+        MainWindow.Execute(Miscdb_Folder_Path & "\" & MISMDBname, "create table MIS2324 (AssesseeKey text(20), Name text(50))")
+        MainWindow.Execute(Miscdb_Folder_Path & "\" & MISMDBname, "insert into MIS2324 values ('AAAPA1111A', 'Asha')")
+        MainWindow.MessagesAskedBy(
+            Sub() MainWindow.WithDialog(Of frmblankforms)(
+                Sub() mdi.mnuToolsOthers(modTB.menu_index(mdi.mnuToolsOthers, "MERGEDB")).PerformClick(),
+                Sub(dlg)
+                    dlg.txtMISPath.Text = source
+                    MainWindow.Click(dlg.cmdMerge)
+                End Sub))
+        Assert.Equal({"AAAPA1111A:Asha"}, MainWindow.Column(data_folder_path & "\OtherData\" & MISMDBname, "select AssesseeKey & ':' & Name from MIS2324"))
+    End Sub
+
+    <Fact>
     Public Sub PeriodicBackup_SavesTheFolderAndFrequency_RefusesAnEmptyFolder()
         Dim mdi = MainWindow.Open()
         Dim folder As String = InstallFolder.NewFolder("backup")
