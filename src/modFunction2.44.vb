@@ -175,7 +175,7 @@ Error_Part:
                 colnames = colnames & ",'Not available'"
             End If
             colname = colname & ",Date_Time"
-            colnames = colnames & ",'" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "'"
+            colnames = colnames & ",'" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "'"
             ConCommonMIS.Execute("Insert into " & table & "(" & colname & ") values(" & colnames & ")")
             SaveMisUpdationINUpdationLog(table, CurFilePAN & "|" & FormCode & "|" & FileType, "ADDNEW", "", False, False)
         End If
