@@ -91,11 +91,11 @@ EXITPROC:
             ' FilingMethod is written only when ay_First_part is 2022 or later.
             If ay_First_part >= 2022 Then
                 fields = "[legalname],[taxpayer_type],[GSTIN],[month],[form_name],[returnType],[ReturnPeriod],[filingDate],[ackNo],[Date_time],[FilingMethod]"
-                values = "'" + Replace(legalname, "'", "''") + "','" + Replace(mstr, "'", "''") + "','" + Replace(GSTIN, "'", "''") + "','" + Replace(Return_month, "'", "''") + "','" + Replace(Form, "'", "''") + "','" & Replace(returnType, "'", "''") & "','" & Replace(return_period, "'", "''") & "','" & Format(Today, FullDateFormat) & "','" & Replace(acknumber, "'", "''") & "','" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "','" & Replace(upload_method, "'", "''") & "'"
+                values = "'" + Replace(legalname, "'", "''") + "','" + Replace(mstr, "'", "''") + "','" + Replace(GSTIN, "'", "''") + "','" + Replace(Return_month, "'", "''") + "','" + Replace(Form, "'", "''") + "','" & Replace(returnType, "'", "''") & "','" & Replace(return_period, "'", "''") & "','" & Format(Today, FullDateFormat) & "','" & Replace(acknumber, "'", "''") & "','" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "','" & Replace(upload_method, "'", "''") & "'"
 
             Else
                 fields = "[legalname],[taxpayer_type],[GSTIN],[month],[form_name],[returnType],[ReturnPeriod],[filingDate],[ackNo],[Date_time]"
-                values = "'" + Replace(legalname, "'", "''") + "','" + Replace(mstr, "'", "''") + "','" + Replace(GSTIN, "'", "''") + "','" + Replace(Return_month, "'", "''") + "','" + Replace(Form, "'", "''") + "','" & Replace(returnType, "'", "''") & "','" & Replace(return_period, "'", "''") & "','" & Format(Today, FullDateFormat) & "','" & Replace(acknumber, "'", "''") & "','" & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "'"
+                values = "'" + Replace(legalname, "'", "''") + "','" + Replace(mstr, "'", "''") + "','" + Replace(GSTIN, "'", "''") + "','" + Replace(Return_month, "'", "''") + "','" + Replace(Form, "'", "''") + "','" & Replace(returnType, "'", "''") & "','" & Replace(return_period, "'", "''") & "','" & Format(Today, FullDateFormat) & "','" & Replace(acknumber, "'", "''") & "','" & Format(Now, "dd-MMM-yyyy HH:mm:ss") & "'"
 
             End If
 
