@@ -24,7 +24,7 @@ Partial Module modFunction2
         Dim can_pri As Boolean
         ' The start time is taken before any file is read, and this is the value stored at the
         ' end.
-        UpdateStartTime = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+        UpdateStartTime = Format(Now, "dd-MMM-yyyy HH:mm:ss")
         val_asskey = ""
         ''Make the missing grid used for the recreation of ITR MIS empty
         frmmisrestore.msfg_files.Cols = 3
