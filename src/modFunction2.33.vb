@@ -386,10 +386,10 @@ Partial Module modFunction2
 
 
                                     curr_payment_cat = Mid(frmfbt.msfg1.TextMatrix(rowselsub, 17), 1, InStr(1, frmfbt.msfg1.TextMatrix(rowselsub, 17), "+") - 1)
-                                    ' The removal is case-insensitive and removes every
-                                    ' occurrence. The next line collapses the gap it leaves, for
-                                    ' example "A;B;C" becomes "A;;C" and then "A;C".
-                                    frmfbt.msfg1.TextMatrix(2, 44) = Replace(frmfbt.msfg1.TextMatrix(2, 44), frmfbt.msfg1.TextMatrix(rowselsub, 8), "", 1, -1, CompareMethod.Text)
+                                    ' The removal is case-insensitive and takes out only whole
+                                    ' entries, so removing "B" turns "A;B;BA" into "A;BA". The
+                                    ' next line collapses any double ";" left in the list.
+                                    frmfbt.msfg1.TextMatrix(2, 44) = Replace(";" & frmfbt.msfg1.TextMatrix(2, 44) & ";", ";" & frmfbt.msfg1.TextMatrix(rowselsub, 8) & ";", ";", 1, -1, CompareMethod.Text).Trim(";"c)
                                     frmfbt.msfg1.TextMatrix(2, 44) = Replace(frmfbt.msfg1.TextMatrix(2, 44), ";;", ";", 1, -1, CompareMethod.Binary)
 
                                 Else
@@ -440,7 +440,7 @@ Partial Module modFunction2
 
 
                                     curr_payment_cat = Mid(frmfbt.msfg1.TextMatrix(rowselsub, 17), 1, InStr(1, frmfbt.msfg1.TextMatrix(rowselsub, 17), "+") - 1)
-                                    frmfbt.msfg1.TextMatrix(2, 44) = Replace(frmfbt.msfg1.TextMatrix(2, 44), frmfbt.msfg1.TextMatrix(rowselsub, 8), "", 1, -1, CompareMethod.Text)
+                                    frmfbt.msfg1.TextMatrix(2, 44) = Replace(";" & frmfbt.msfg1.TextMatrix(2, 44) & ";", ";" & frmfbt.msfg1.TextMatrix(rowselsub, 8) & ";", ";", 1, -1, CompareMethod.Text).Trim(";"c)
                                     frmfbt.msfg1.TextMatrix(2, 44) = Replace(frmfbt.msfg1.TextMatrix(2, 44), ";;", ";", 1, -1, CompareMethod.Binary)
                                 Else
                                     If InStr(1, tmp_str, "CHK(") > 0 Then
