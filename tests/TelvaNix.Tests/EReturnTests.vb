@@ -18,6 +18,24 @@ Public Class EReturnTests
     End Function
 
     <Fact>
+    Public Sub Granularity_ActionColChanges_SettlesTheInvoiceAfterOneWhollyRemoved()
+        InstallFolder.Prepare()
+        ' Column 1 is the invoice and column 2 the action. Invoices 1 and 2 each mix REJECT and
+        ' DELETE, so all their rows go; invoice 3 stays.
+        Dim grid As TelvaNix.winhidegrid = TemplateGrid(5)
+        Dim rows() As String = {"1|REJECT", "1|DELETE", "2|REJECT", "2|DELETE", "3|MODIFY"}
+        For r As Integer = 0 To 4
+            grid.TextMatrix(r, 1) = Split(rows(r), "|")(0)
+            grid.TextMatrix(r, 2) = Split(rows(r), "|")(1)
+        Next
+        Dim frm As New TelvaNix.frmfbt
+        frm.Granularity_ActionColChanges(grid, 0, 4, 2, 0, False, {"1"}, False, {"N"}, {"1"}, 0, 0)
+        frm.Dispose()
+        Assert.Equal(1, grid.Rows)
+        Assert.Equal("3", grid.TextMatrix(0, 1))
+    End Sub
+
+    <Fact>
     Public Sub Get_Info_From_XML_ReadsTheOrganisationNameOfAJsonReturn()
         InstallFolder.Prepare()
         Dim file As String = Path.Combine(InstallFolder.NewFolder("ret"), "ITR6.json")
