@@ -53,8 +53,9 @@ err_Renamed:
 				If msfg1.LeftCol > 1 And lfcol + 1 < msfg1.Cols - 1 Then
 					lfcol = lfcol + 1
 					' Columns 6 to 35 are skipped as a block. For example, lfcol 4 becomes 5 and
-					' then jumps to 35, so column 36 is the one narrowed to 45.
-					If lfcol > 4 And lfcol <= 35 Then lfcol = 35
+					' then jumps to 35, so column 36 is the one narrowed to 45. A grid without column
+					' 36 keeps lfcol at 4.
+					If lfcol > 4 And lfcol <= 35 Then lfcol = IIf(36 < msfg1.Cols, 35, 4)
 					msfg1.set_ColWidth(lfcol + 1, 45)
 					' Resetting LeftCol to 1 keeps the view anchored, so a scroll narrows a column
 					' instead of moving the view.
