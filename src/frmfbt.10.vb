@@ -218,9 +218,9 @@ err_Renamed:
 						lfcol = lfcol + 1
 						' After the increment, values 5 to 35 become 35, so columns 6 to 35 are
 						' never collapsed here. For example, lfcol 4 becomes 5, then 35, and
-						' column 36 is shrunk.
+						' column 36 is shrunk. A grid without column 36 keeps lfcol at 4.
 						If lfcol > 4 And lfcol <= 35 Then
-							lfcol = 35
+							If 36 < msfg.Cols Then lfcol = 35 Else lfcol = 4
 						End If
 						msfg.ColWidth(lfcol + 1) = 45
 						msfg.LeftCol = 1
