@@ -604,6 +604,7 @@ LocalErr:
         resizing_form = False
         Exit Sub
 LocalErr:
+        resizing_form = False
         msglog((Err.Description & Space(10) & "FrmBill_Resize"), False, True)
     End Sub
 
