@@ -349,6 +349,7 @@ Err_Renamed:
 		inresoresizeform = False
 		Exit Sub
 Err_Renamed:
+        inresoresizeform = False
         Call msglog(Err.Description & Space(10) & "frmopengrid_Resize", False, True)
     End Sub
 	
