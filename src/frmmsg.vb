@@ -375,6 +375,7 @@ err_Renamed:
         ResizingNow = False
         Exit Sub
 err_Renamed:
+        ResizingNow = False
         msglog(Err.Description & Space(10) & "frmmsg_Resize", False, True)
     End Sub
 	
