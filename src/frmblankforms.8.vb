@@ -236,6 +236,7 @@ UpperLevelErrorHandler:
         AlreadyGoing = False
         Exit Sub
 UpperLevelErrorHandler:
+        AlreadyGoing = False
         msglog(Err.Description & Space(10) & "Form_Resize", False, True)
     End Sub
 
