@@ -156,6 +156,7 @@ Err_Renamed:
 		inside_resize = False
 		Exit Sub
 Err_Renamed: 
+		inside_resize = False
 		
 		msglog(Err.Description & Space(10) & "frmsaralnote_Resize")
 	End Sub
