@@ -407,8 +407,8 @@ EventExitSub:
                                 txtinput.Text = ""
                                 placetxtflag = False
                                 txtinput.Visible = False
-                                ' Unlike the key path, the list stays visible here and
-                                ' IORetainOutput is set before leaving.
+                                lstsalaryitems.Visible = False
+                                ' Unlike the key path, IORetainOutput is set before leaving.
                                 IORetainOutput = 1
                                 Exit Sub
                             Else
