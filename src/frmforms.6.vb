@@ -430,6 +430,7 @@ err_handler:
                                 txtinput.Text = ""
                                 placetxtflag = False
                                 txtinput.Visible = False
+                                lstsalaryitems.Visible = False
                                 IORetainOutput = 1
                                 Exit Sub
                             Else
