@@ -99,4 +99,27 @@ Public Class HomePageTests
             headsselected = counts(0) : cntSalary = counts(1) : cntSalarycombo = counts(2) : oldvalueSalary = counts(3)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub GridEntry_TextTypedInTheEditorGoesIntoTheCell()
+        MainWindow.Open()
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Dim saved() As Integer = {fm.msfg1.Rows, fm.msfg1.Cols, rowsel, colsel}
+        ' A first-column row of the worksheet (its input column list is "1"), the editor on it.
+        If fm.msfg1.Rows < 21 Then fm.msfg1.Rows = 21
+        If fm.msfg1.Cols < 28 Then fm.msfg1.Cols = 28
+        rowsel = 20 : colsel = 1
+        fm.msfg1.set_TextMatrix(20, 11, "1")
+        Try
+            fm.txtinput.Text = "ravi kumar"
+            Assert.Equal("Ravi kumar", fm.msfg1.get_TextMatrix(20, 1))
+        Finally
+            placetxtflag = True
+            fm.txtinput.Text = ""
+            placetxtflag = False
+            fm.msfg1.set_TextMatrix(20, 1, "")
+            fm.msfg1.set_TextMatrix(20, 11, "")
+            fm.msfg1.Rows = saved(0) : fm.msfg1.Cols = saved(1) : rowsel = saved(2) : colsel = saved(3)
+        End Try
+    End Sub
 End Class
