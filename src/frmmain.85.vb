@@ -117,6 +117,7 @@ ErrHandler:
         Exit Sub
 errhandler:
         msglog(Err.Description & Space(10) & "mnuForm3CEB_Paperreturn", False, True)
+        mnuForm3CEB(menu_index(mnuForm3CEB, "3CEB_PAPERRET")).Enabled = True
     End Sub
 
     Sub mnuForm3CEB_eReturn()
