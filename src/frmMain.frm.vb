@@ -27,6 +27,7 @@ Partial Friend Class frmmain
 		Exit Sub
 ErrHandler: 
         msglog(Err.Description & Space(10) & "mnuform3CDeR_Click_Event", False, True)
+        mnuform3CDeR.Enabled = True
 	End Sub
 	
 	Public Sub mnuform3CDshow_Click_Event(Optional ByVal from3cddataentry As Boolean = False, Optional ByRef RefTblName As String = "", Optional ByRef frm3cdunloaddone As Byte = 0, Optional ByRef AvoidDepreciationPF As Byte = 0)
@@ -38,6 +39,7 @@ ErrHandler:
 		Exit Sub
 ErrHandler: 
         msglog(Err.Description & Space(10) & "mnuform3CDshow_Click_Event", False, True)
+        mnuform3CDshow.Enabled = True
 	End Sub
 	
 	Public Sub GSP_response_txt_load()
