@@ -23,7 +23,7 @@ Partial Module modFunction4
 
         ' Characters not allowed in Windows file names, plus brackets, are removed from the client
         ' name. The time uses dots instead of colons.
-        DestSourcefolderpath = ITR_asstyr_CommonfolderPath & "\" & findall_and_replace(frmmain.txtname(0).Text, ("/\:?*""<>|[]"), "") & "_" & FormName & "_" & VB.Format(Now, "dd-mmm-yyyy hh.mm.ss AMPM") & ".pdf"
+        DestSourcefolderpath = ITR_asstyr_CommonfolderPath & "\" & findall_and_replace(frmmain.txtname(0).Text, ("/\:?*""<>|[]"), "") & "_" & FormName & "_" & VB.Format(Now, "dd-MMM-yyyy hh.mm.ss tt") & ".pdf"
         result = modTB.CopyFileNew(filename, DestSourcefolderpath,, "MoveFileToOrgPath_ITRPDF")
 
         result = ModFilter.DeleteFileNew(filename, "MoveFileToOrgPath_XMLorPDF")
