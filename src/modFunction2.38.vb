@@ -374,9 +374,9 @@ Partial Module modFunction2
                                 datapathsetting(data_folder_path, AssYear, True)
                             End If
                             If deductorname <> "" Then ' a new folder is created to save the files in,
-                                ffname = ffname & "\" & deductorname & "_" & Format(Now, "dd-MMM-yy hh.mm.ss")
+                                ffname = ffname & "\" & deductorname & "_" & Format(Now, "dd-MMM-yy HH.mm.ss")
                             Else
-                                ffname = ffname & "\TDSImport_" & Format(Now, "dd-MMM-yy hh.mm.ss")   '<-folder's name
+                                ffname = ffname & "\TDSImport_" & Format(Now, "dd-MMM-yy HH.mm.ss")   '<-folder's name
                             End If
 
                             If fs.FolderExists(ffname) = False Then  '-- if following condition is true then the folder doesn't exists else setting the path for the imported to the saving direc
