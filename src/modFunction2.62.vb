@@ -43,10 +43,10 @@ Partial Module modFunction2
         GetCompInfoFromGrid(MDIItax.Msfg_AppInfo, "URLCHANGECHECK", lasttime, "01-JAN-1901")
         ' With no stored time, 1901 is used so the first call always refreshes the list.
         If Trim(lasttime) = "" Then lasttime = "01-JAN-1901"
-        If DateDiff(DateInterval.Hour, CDate(Trim(lasttime)), CDate(Format(Now, "dd-MMM-yyyy hh:mm:ss"))) >= 2 Then
+        If DateDiff(DateInterval.Hour, CDate(Trim(lasttime)), CDate(Format(Now, "dd-MMM-yyyy HH:mm:ss"))) >= 2 Then
             ' The time is saved before the download starts, so another download is not started for
             ' 2 hours even if this one fails.
-            SaveCompInfoToGrid(MDIItax.Msfg_AppInfo, "URLCHANGECHECK", Format(Now, "dd-MMM-yyyy hh:mm:ss"), "")
+            SaveCompInfoToGrid(MDIItax.Msfg_AppInfo, "URLCHANGECHECK", Format(Now, "dd-MMM-yyyy HH:mm:ss"), "")
             If fs.FileExists(filePath) Then
                 ' The old list is deleted first, so a list that cannot be downloaded again is not
                 ' checked at all.
