@@ -79,7 +79,7 @@ Partial Module modFunction4
             If Is_xl_dwnld Then
                 ' This time is what GST_CheckAllInvoice_Dwnlod compares against to retry an Excel
                 ' download after 20 minutes.
-                Call readwrite_GSTcomp("W", GroupRow, 35, "WEB_REQ_XL_DT", Format(Now, "dd-MMM-yyyy hh:mm:ss"), "", 0, Nothing, FormName)
+                Call readwrite_GSTcomp("W", GroupRow, 35, "WEB_REQ_XL_DT", Format(Now, "dd-MMM-yyyy HH:mm:ss"), "", 0, Nothing, FormName)
                 ' For GSTR9 from 2021, answering 7 defers to the timer, with the Excel flag in the
                 ' tag.
                 If ay_First_part >= 2021 AndAlso UCase(FormName) = "GSTR9" Then
@@ -109,7 +109,7 @@ Partial Module modFunction4
                 End If
                 ' The stamp is written before the prompt, so deferring also restarts the 20-minute
                 ' wait.
-                Call readwrite_GSTcomp("W", CShort(GroupRow), 35, "WEB_REQ_DT", Format(Now, "dd-MMM-yyyy hh:mm:ss"), "", 0, Nothing, FormName)
+                Call readwrite_GSTcomp("W", CShort(GroupRow), 35, "WEB_REQ_DT", Format(Now, "dd-MMM-yyyy HH:mm:ss"), "", 0, Nothing, FormName)
                 If ShowInPaperReturn Then
                     Call readwrite_GSTcomp("W", CShort(GroupRow), 35, "SHOWINPAPERRETURN", "YES", "", 0, Nothing, FormName)
                     If Get2APR Then
@@ -304,7 +304,7 @@ err_:
                     alignstr = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, ""), "SHOWINPAPERRETURN", modvalue))
                     If Trim(Past_Time) <> "" Then
                         ' The limit is strict: exactly 20 minutes does not retry.
-                        If DateDiff(DateInterval.Minute, CDate(Format(CDate(Past_Time), "dd-MMM-yyyy hh:mm:ss")), CDate(Format(Now, "dd-MMM-yyyy hh:mm:ss"))) > 20 Then
+                        If DateDiff(DateInterval.Minute, CDate(Format(CDate(Past_Time), "dd-MMM-yyyy HH:mm:ss")), CDate(Format(Now, "dd-MMM-yyyy HH:mm:ss"))) > 20 Then
                             If UCase(Trim(alignstr)) = "YES" Then
                                 If UCase(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, ""), "GET2APR", modvalue))) = "YES" Then
                                     Call GSTR_Invoice_Dwnlod_Web("TAXFILEOPEN", FormName, shwrgnum, True, "", True, False, False, False)
@@ -327,7 +327,7 @@ err_:
                         Past_Time = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, ""), "WEB_REQ_XL_DT", modvalue))
                         If Trim(Past_Time) <> "" Then
 
-                            If DateDiff("n", Format(CDate(Past_Time), "dd-MMM-yyyy hh:mm:ss"), Format(Now, "dd-MMM-yyyy hh:mm:ss")) > 20 Then
+                            If DateDiff("n", Format(CDate(Past_Time), "dd-MMM-yyyy HH:mm:ss"), Format(Now, "dd-MMM-yyyy HH:mm:ss")) > 20 Then
                                 Call GSTR_Invoice_Dwnlod_Web("TAXFILEOPEN", FormName, shwrgnum, False, "", False, False, False, True)
                             End If
 
@@ -355,7 +355,7 @@ lbl1:
                 Past_Time = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, "GSTR2"), "WEB_REQ_DT", 0))
                 alignstr = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, "GSTR2"), "SHOWINPAPERRETURN", 0))
                 If Trim(Past_Time) <> "" Then
-                    If DateDiff(DateInterval.Minute, CDate(Format(CDate(Past_Time), "dd-MMM-yyyy hh:mm:ss")), CDate(Format(Now, "dd-MMM-yyyy hh:mm:ss"))) > 20 Then
+                    If DateDiff(DateInterval.Minute, CDate(Format(CDate(Past_Time), "dd-MMM-yyyy HH:mm:ss")), CDate(Format(Now, "dd-MMM-yyyy HH:mm:ss"))) > 20 Then
                         If UCase(Trim(alignstr)) = "YES" Then
                             If UCase(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", shwrgnum, 35, "", "", "", 0, Nothing, ""), "GET2APR", 0))) = "YES" Then
                                 Call GSTR_Invoice_Dwnlod_Web("TAXFILEOPEN", FormName, shwrgnum, True, "", True, False, False, False)
