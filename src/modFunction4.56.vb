@@ -487,7 +487,7 @@ Partial Module modFunction4
                             act_groupnum = GETRowNum_Group(UCase(Trim(getArgColVal("GST_FORMNAME", DDEstring))))
                             If act_groupnum <> -1 Then
                                 GroupFrm = UCase(Trim(getArgColVal("GST_FORMNAME", DDEstring)))
-                                readwrite_GSTcomp("W", act_groupnum, 35, "WEB_REQ_DT", Format(Now(), "dd-MMM-yyyy hh:mm:ss"), , , , GroupFrm)
+                                readwrite_GSTcomp("W", act_groupnum, 35, "WEB_REQ_DT", Format(Now(), "dd-MMM-yyyy HH:mm:ss"), , , , GroupFrm)
                                 readwrite_GSTcomp("W", act_groupnum, 35, "WEB_REQ_DT_ORG", Format(Now(), "dd-MMM-yyyy hh:mm:ss"), , , , GroupFrm)
                                 If UCase(Trim(getArgColVal("SHOWINPAPERRETURN", DDEstring))) = "YES" Then
                                     readwrite_GSTcomp("W", act_groupnum, 35, "SHOWINPAPERRETURN", "YES", , , , GroupFrm)
@@ -658,7 +658,7 @@ Partial Module modFunction4
                         curCell = frmmain.msfg1.get_TextMatrix(7, 31)
                         curCell = getSpaceColSpecialStringValues(curCell, UCase(Trim(getArgColVal("GST_FORMNAME", DDEstring))) & "GETALL", 0)
                         If UCase(Trim(getArgColVal("GST_INVOICE_REQUEST_ALL", DDEstring))) = "YES" Then
-                            curCell = GetOrSetArgValue(curCell, "#" & Trim(getArgColVal("GST_MONTH", DDEstring)) & "$", "|", "", True, "REQUESTED," & Format(Now, "dd-MMM-yyyy hh:mm:ss"))
+                            curCell = GetOrSetArgValue(curCell, "#" & Trim(getArgColVal("GST_MONTH", DDEstring)) & "$", "|", "", True, "REQUESTED," & Format(Now, "dd-MMM-yyyy HH:mm:ss"))
                         ElseIf UCase(Trim(getArgColVal("GST_INVOICE_DWNLOD_ALL", DDEstring))) = "YES" Then
                             curCell = GetOrSetArgValue(curCell, "#" & Trim(getArgColVal("GST_MONTH", DDEstring)) & "$", "|", "", True, "DOWNLOADED," & Format(Now, "dd-MMM-yyyy hh:mm:ss") & "," & Trim(getArgColVal("GST_JSONFILEPATH", DDEstring)))
                         ElseIf UCase(Trim(getArgColVal("GST_INVOICE_REQUEST_MONTH_NOT_AVAILABLE", DDEstring))) = "YES" Then
