@@ -198,7 +198,7 @@ Partial Module modFunction3
 								' to the download prompt further down. Requested at 10:00 and
 								' opened at 10:21 gives 21, which sets the flag.
 								If UCase(Trim(k_values_arr(0))) = "REQUESTED" And UCase(Trim(calledfrom)) = "DATAENTRYOPEN" And imm_data_entry = False Then
-									If DateDiff(DateInterval.Minute, CDate(VB.Format(CDate(k_values_arr(1)), "dd-MMM-yyyy hh:mm:ss")), CDate(VB.Format(Now, "dd-MMM-yyyy hh:mm:ss"))) > 20 Then
+									If DateDiff(DateInterval.Minute, CDate(VB.Format(CDate(k_values_arr(1)), "dd-MMM-yyyy HH:mm:ss")), CDate(VB.Format(Now, "dd-MMM-yyyy HH:mm:ss"))) > 20 Then
 										imm_data_entry = True
 									End If
 								End If
