@@ -204,7 +204,7 @@ Partial Module modFunction3
                 If UCase(form_name) = "GSTR2B" And UCase(Trim(special_sw_name)) = "GSTANNUAL" Then
                     fileimported = GetOrSetArgValue(CStr(fileimported), "#" & FnFileAry(t1) & "$", "|", "", True, "NOTDOWNLOADED," & Format(VB.Now, "dd-MMM-yyyy hh:mm:ss"))
                 Else
-                    fileimported = GetOrSetArgValue(CStr(fileimported), "#" & FnFileAry(t1) & "$", "|", "", True, "REQUESTED," & Format(VB.Now, "dd-MMM-yyyy hh:mm:ss"))
+                    fileimported = GetOrSetArgValue(CStr(fileimported), "#" & FnFileAry(t1) & "$", "|", "", True, "REQUESTED," & Format(VB.Now, "dd-MMM-yyyy HH:mm:ss"))
                 End If
                 frmmain.msfg1.TextMatrix(7, 31) = SetSpaceColSpecialStringValues(frmmain.msfg1.TextMatrix(7, 31), UCase(Trim(form_name)) & "GETALL", CStr(fileimported), 0)
                 notimported = True
@@ -267,7 +267,7 @@ Partial Module modFunction3
                     If UCase(form_name) = "GSTR2B" And UCase(Trim(special_sw_name)) = "GSTANNUAL" Then
                         fileimported = GetOrSetArgValue(CStr(fileimported), "#" & FnFileAry(t1) & "$", "|", "", True, "NOTDOWNLOADED," & Format(VB.Now, "dd-MMM-yyyy hh:mm:ss"))
                     Else
-                        fileimported = GetOrSetArgValue(CStr(fileimported), "#" & FnFileAry(t1) & "$", "|", "", True, "REQUESTED," & Format(VB.Now, "dd-MMM-yyyy hh:mm:ss"))
+                        fileimported = GetOrSetArgValue(CStr(fileimported), "#" & FnFileAry(t1) & "$", "|", "", True, "REQUESTED," & Format(VB.Now, "dd-MMM-yyyy HH:mm:ss"))
                     End If
                     frmmain.msfg1.TextMatrix(7, 31) = SetSpaceColSpecialStringValues(frmmain.msfg1.TextMatrix(7, 31), UCase(Trim(form_name)) & "GETALL", CStr(fileimported), 0)
                     GSTSave()
