@@ -187,7 +187,7 @@ ErrHandler:
                     sts_dt_tm = getSpaceColSpecialStringValues(indexstr, "STS_CK_DT_TM", 0)
                     ' Less than 15 minutes since the last recorded status check ends the whole
                     ' routine, so later returns in the list are not checked on this call either.
-                    If DateDiff("n", CDate(Format(sts_dt_tm, "dd-MMM-yyyy hh:mm:ss")), CDate(Format(Now, "dd-MMM-yyyy hh:mm:ss"))) < 15 Then
+                    If DateDiff("n", CDate(Format(sts_dt_tm, "dd-MMM-yyyy HH:mm:ss")), CDate(Format(Now, "dd-MMM-yyyy HH:mm:ss"))) < 15 Then
                         Exit Sub
                     End If
                 End If
