@@ -178,7 +178,7 @@ Partial Module modFunction4
             Call SetAndGetGST_EreturnStatus("W", FormName, "JSONSTATUS", SimplfyJsonstatus(web_status))
             If UCase(Trim(upload_method)) = "WEB" Then
                 ' The status check time is stored only for WEB uploads.
-                Call SetAndGetGST_EreturnStatus("W", FormName, "STS_CK_DT_TM", Format(Now, "dd-MMM-yyyy hh:mm:ss"))
+                Call SetAndGetGST_EreturnStatus("W", FormName, "STS_CK_DT_TM", Format(Now, "dd-MMM-yyyy HH:mm:ss"))
             End If
             Call GSTSave()
             Call setflags_forfile_edit(False)
