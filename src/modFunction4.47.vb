@@ -40,7 +40,7 @@ Partial Module modFunction4
                 If Not (UCase(Trim(SetAndGetGST_EreturnStatus("R", FormName, "JSONSTATUS", "", -1, "", Nothing, 0, False))) = "") And Not (UCase(Trim(SetAndGetGST_EreturnStatus("R", FormName, "JSONSTATUS", "", -1, "", Nothing, 0, False))) = "P") And Not (UCase(Trim(SetAndGetGST_EreturnStatus("R", FormName, "JSONSTATUS", "", -1, "", Nothing, 0, False))) = "PE") And Not (UCase(Trim(SetAndGetGST_EreturnStatus("R", FormName, "JSONSTATUS", "", -1, "", Nothing, 0, False))) = "ER") And Not (UCase(Trim(SetAndGetGST_EreturnStatus("R", FormName, "JSONSTATUS", "", -1, "", Nothing, 0, False))) = "SE") And UCase(Trim(SetAndGetGST_EreturnStatus("R", FormName, "METHOD", "", -1, "", Nothing, 0, False))) = "WEB" Then
                     ' The check time is stored and saved before asking, so it is kept even if the
                     ' user declines.
-                    Call SetAndGetGST_EreturnStatus("W", FormName, "STS_CK_DT_TM", Format(Now, "dd-MMM-yyyy hh:mm:ss"), -1, "", Nothing, 0, False)
+                    Call SetAndGetGST_EreturnStatus("W", FormName, "STS_CK_DT_TM", Format(Now, "dd-MMM-yyyy HH:mm:ss"), -1, "", Nothing, 0, False)
                     Call GSTSave()
                     ' On No the timer is re-armed and nothing is checked now. On Yes the caller is
                     ' told through the ByRef flag to skip its next step, and the timer is re-armed
