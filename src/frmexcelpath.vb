@@ -76,7 +76,8 @@ errHandler:
 
         cmdok.Enabled = True
 
-        ' The workbook reference is dropped on success as well as in the handler.
+        ' A workbook opened in a hidden Excel is closed and released on success as well as in the
+        ' handler.
         release_book(oExec)
 
         Exit Sub

@@ -395,7 +395,8 @@ nextarstm_ln:
         arrayold = Nothing
         'entry of error in the error log file
         Exit Sub
-' Restores rowsel and logs the error with the procedure name.
+' Restores rowsel, takes the temporary grids off frmmain, clears the full-view marker (from
+' 2020) and logs the error with the procedure name.
 L0:
         rowsel = rowselsave
         frmmain.Controls.Remove(frmmain.Controls("GST_PRGRIDSCOMPR_DIFF"))
