@@ -107,7 +107,7 @@ tooltiphelpselect_Error:
 			lbltooltip.AutoSize = True
 			lbltooltip.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(lbltooltip.Width) + 200) 'Padding
 			If (VB6.PixelsToTwipsX(lbltooltip.Left) + VB6.PixelsToTwipsX(lbltooltip.Width)) > (VB6.PixelsToTwipsX(msfg1.Left) + VB6.PixelsToTwipsX(msfg1.Width)) Then
-				lbltooltip.Left = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(msfg1.Width) - VB6.PixelsToTwipsX(lbltooltip.Width)))
+				lbltooltip.Left = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(msfg1.Left) + VB6.PixelsToTwipsX(msfg1.Width) - VB6.PixelsToTwipsX(lbltooltip.Width)))
 			End If
 			lbltooltip.Height = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(lbltooltip.Height) + 50))
 			If Not fAvoidTooltip Then
