@@ -162,9 +162,9 @@ fin:
         strVariableName = Mid(RowColStr, 2, InStr(1, RowColStr, "(") - 2)
         Select Case UCase(strVariableName)
             Case "PUT"
-                rowStr = Mid(strTemp, 1, InStr(1, strTemp, "IN") - 1)
+                rowStr = Mid(strTemp, 1, InStrRev(strTemp, "IN") - 1)
                 If InStr(1, rowStr, "@") > 0 Then reqRow = searchforindex(frmmain.msfg1, Mid(rowStr, 2), 0, 0, False, 0, "")
-                reqcol = CShort(Mid(strTemp, InStr(1, strTemp, "IN") + 2))
+                reqcol = CShort(Mid(strTemp, InStrRev(strTemp, "IN") + 2))
                 ' Without an "@" row key, or when the search returns 0, nothing is written.
                 If reqRow Then frmmain.msfg1.TextMatrix(reqRow, reqcol) = gridVal
         End Select
