@@ -42,7 +42,7 @@ Partial Module modFunction
         End If
 
 
-        ModFilter.cleargrid(MDIItax.MSFGforms)
+        ModFilter.cleargrid(MSFGforms)
         ' Row 0 is the header, so 20 records give 21 rows and data starts at row 1.
         MSFGforms.Rows = rsForm.RecordCount + 1    ' + 1 because Starts 1
         ctr = 1
