@@ -306,6 +306,7 @@ Errlabel:
 			End If
 			i = i - 1
 		End While
+		If i < 20 Then i = 20
 		For i = i To msfg1.Rows - 1
 			If msfg1.TextMatrix(i, 14) <> search_value Then Exit Sub
 			If InStr(1, msfg1.TextMatrix(i, 16), "C\") > 0 Or InStr(1, msfg1.TextMatrix(i, 16), "E\") > 0 Then
