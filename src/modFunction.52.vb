@@ -3,6 +3,7 @@ Imports Microsoft.VisualBasic.Compatibility
 Imports adodb
 Imports System.Runtime.InteropServices
 Partial Module modFunction
+    Private Declare Function RegQueryValueExLong Lib "advapi32.dll" Alias "RegQueryValueExA" (ByVal hKey As Integer, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As Integer, ByRef lpData As Integer, ByRef lpcbData As Integer) As Integer
     Private Sub txtbox_width_set(ByRef msfg1 As Axwingrid, ByRef dtype As String, ByRef KeyAscii As Integer, ByRef frm As Object)
         On Error GoTo ErrHandler
         ' The tooltip picture copies the editor's font so txtsettings measures text as the editor
@@ -278,7 +279,8 @@ ErrHandler:
                     End If
                 End If
             Case 4
-                m_lngRetVal = RegQueryValueEx(lngKeyHandle, strRegSubKey, 0, lngDataType, CStr(lngKeyValue), 4)
+                lngDataLength = 4
+                m_lngRetVal = RegQueryValueExLong(lngKeyHandle, strRegSubKey, 0, lngDataType, lngKeyValue, lngDataLength)
                 If m_lngRetVal <> 0 Then
                     regQuery_A_Key = ""
                 Else
