@@ -30,7 +30,7 @@ Partial Module modFunction
 
             ' A disabled window, such as one behind its own modal dialog, is not sent WM_CLOSE,
             ' yet the function still returns True below.
-            If Not (iWindState And WS_DISABLED) Then
+            If (iWindState And WS_DISABLED) = 0 Then
                 ' PostMessage queues the close and returns at once, so True from this function
                 ' means the window was found and valid, not that it has closed.
                 iRetVal = PostMessage(iHwnd, WM_CLOSE, 0, 0) 'Close the window
@@ -500,9 +500,9 @@ L0:
                 End Select
 
                 'Set Help button's width same as the other buttons' width, if they are resized
-                If Trim(HlpCmdLn) <> "" Then
+                If Trim(HlpCmdLn) <> "" AndAlso frmHeight > 0 Then
                     ' frmHeight is set only when three captions were laid out. Otherwise it is 0,
-                    ' and the Help button becomes 400 twips wide.
+                    ' and the Help button keeps its own width.
                     frmmsg.cmdHelp.Width = VB6.TwipsToPixelsX(frmHeight + 400)
                 End If
 
