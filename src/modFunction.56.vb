@@ -200,10 +200,10 @@ localerr:
 
 
             If ExeRunningInHiddenMode <> 7 Then
-                ' SVRNAME is read as machine\instance. The text before the backslash decides
-                ' whether this PC is the server and can create the folders through the file
-                ' system.
-                If UCase(pcname()) = UCase(Mid(registrypath, 1, InStr(1, registrypath, "\") - 1)) Then
+                ' SVRNAME is read as machine\instance. The text before the backslash (or the whole
+                ' name when there is none) decides whether this PC is the server and can create
+                ' the folders through the file system.
+                If UCase(pcname()) = UCase(Mid(registrypath, 1, IIf(InStr(1, registrypath, "\") > 0, InStr(1, registrypath, "\") - 1, Len(registrypath)))) Then
                     If fo.FolderExists(destpath) = False Then
                         If CreateFolderRecursive(destpath) = False Then
                             DettachandAttachDB = False
@@ -224,10 +224,9 @@ localerr:
                     End If
                 Else
                     ' When the server is on another machine, SQL Server creates the folders
-                    ' itself, so the paths are made on the server's disk. The variable holds at
-                    ' most 100 characters, so a longer path is cut short.
-                    con.Execute("declare @FilePath varchar(100)" & vbNewLine & "set @FilePath = '" & Replace(destpath, "'", "''") & "'" & vbNewLine & "EXEC master.dbo.xp_create_subdir @FilePath")
-                    con.Execute("declare @FilePath varchar(100)" & vbNewLine & "set @FilePath = '" & Replace(destpath_log, "'", "''") & "'" & vbNewLine & "EXEC master.dbo.xp_create_subdir @FilePath")
+                    ' itself, so the paths are made on the server's disk.
+                    con.Execute("declare @FilePath nvarchar(4000)" & vbNewLine & "set @FilePath = '" & Replace(destpath, "'", "''") & "'" & vbNewLine & "EXEC master.dbo.xp_create_subdir @FilePath")
+                    con.Execute("declare @FilePath nvarchar(4000)" & vbNewLine & "set @FilePath = '" & Replace(destpath_log, "'", "''") & "'" & vbNewLine & "EXEC master.dbo.xp_create_subdir @FilePath")
                 End If
 
             End If
@@ -282,6 +281,7 @@ localerr:
         Exit Function
 
 LOCAL_ErrHandler:
+        DettachandAttachDB = False
         msglog(Err.Description & Space(10) & "DettachandAttachDB", False, True)
         Call close_adodbconnection_common(con, True)
         Exit Function
@@ -376,6 +376,7 @@ LOCAL_ErrHandler:
 
 LOCAL_ErrHandler:
         fso = Nothing
+        SQLTOACCESSConversion = False
         refErr = Err.Description & Space(10) & "SQLTOACCESSConversion"
         msglog(refErr, False, True)
         Exit Function
