@@ -252,7 +252,7 @@ Partial Module modFunction
     End Function
     Public Sub ExcelClearComment(ByVal xlobj As Object)
         Try
-            xlobj.ClearFormats()
+            xlobj.ClearComments()
         Catch ex As Exception
             Call msglog(Err.Description & " ," & Get_Procedure_Fromstacktrace(System.Environment.StackTrace) & Space(10) & "ExcelClearComment", False, True)
         End Try
