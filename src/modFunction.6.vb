@@ -335,7 +335,7 @@ err_Renamed:
         filemodule.dontgolostfocus = False
 
         If procname = "FRMFORMS" And Not filemodule.inchildwindow Then
-            f1_nextibox(msfg1, txtinput, False)
+            f1_nextibox(msfg1, txtinput, bFrmformsGridChange)
         Else
             focusinputcell(msfg1, txtinput, filemodule.rowsel, filemodule.colsel, False)
         End If
