@@ -130,8 +130,8 @@ Partial Module modFunction
         ' colon.
         If InStr(1, txtContent, ":") > 0 And InStr(1, msfg1.TextMatrix(rowsel, 19), "USER") = 0 Then
             txtinput.Text = Trim(Mid(Trim(msfg1.TextMatrix(rowsel, colsel)), InStr(1, txtContent, ":") + 1))
-            leftmrgn = frmmain.contentwidth((Trim(Mid(Trim(msfg1.TextMatrix(rowsel, colsel)), 1, InStr(1, txtContent, ":") + 1))), msfg1) + frmmain.contentwidth(" ", msfg1)
-            msfg1.TextMatrix(rowsel, colsel) = Trim(Mid(Trim(msfg1.TextMatrix(rowsel, colsel)), 1, InStr(1, txtContent, ":") + 1)) & " " & Trim(txtinput.Text)
+            leftmrgn = frmmain.contentwidth((Trim(Mid(Trim(msfg1.TextMatrix(rowsel, colsel)), 1, InStr(1, txtContent, ":")))), msfg1) + frmmain.contentwidth(" ", msfg1)
+            msfg1.TextMatrix(rowsel, colsel) = Trim(Mid(Trim(msfg1.TextMatrix(rowsel, colsel)), 1, InStr(1, txtContent, ":"))) & " " & Trim(txtinput.Text)
         Else
             ' Cells with a picture keep the full text and use a fixed 45-twip offset that ignores
             ' the label margin.
