@@ -42,8 +42,8 @@ Partial Module modFunction
         End If
 
         ' Scans down from the row after fixrow and stops at the first row whose column 14 differs
-        ' from the category.
-        Do While fixcatgry = msfg1.TextMatrix(row1, 14)
+        ' from the category, or at the end of the grid.
+        Do While row1 < msfg1.Rows AndAlso fixcatgry = msfg1.TextMatrix(row1, 14)
             If UCase(Trim(DefaultListCheck(msfg1, row1, col, 0))) = "LIST" Then
                 Itm2 = UCase(msfg1.TextMatrix(row1, col))
                 'Get Alias name
