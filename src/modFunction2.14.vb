@@ -33,7 +33,7 @@ Partial Module modFunction2
 		With MoreChallanSheet
 			' Sorting by day, ascending, keeps the scan below in day order.
 			If .Rows > row + 1 Then
-				.Row = row - 1
+				.Row = row
 				.Col = colofday
 				.RowSel = .Rows - 1
 				.ColSel = colofday
@@ -44,7 +44,7 @@ Partial Module modFunction2
 		For loop_index = 0 To MDIItax.MSFGforms.Rows - 1
 			System.Windows.Forms.Application.DoEvents()
 			If can_pro = True Then
-				MDIItax.MSFGforms.Cols = MDIItax.MSFGforms.Cols - 1
+				MDIItax.MSFGforms.Cols = MDIItax.MSFGforms.Cols - 2 - CInt(IIf(ServicesSelected <> -1, ServicesSelected, 0))
 				xml_err_view = 0
 				can_pro = False
 				Exit Function
