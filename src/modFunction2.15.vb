@@ -416,6 +416,8 @@ Partial Module modFunction2
                                     oXL = Nothing
                                     oWb = Nothing
                                     selExcelSheet = Nothing
+                                    totalsubwindowcolumns = tempTotSubWinCols
+                                    frmmain.Controls.Remove(frmmain.Controls("MsfgDummy2"))
                                     Exit Sub
                                 End If
 
