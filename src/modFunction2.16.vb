@@ -146,7 +146,7 @@ ErrPart:
             ' Sorting on the key column keeps equal keys together. The match loop relies on this
             ' to stop at the first non-matching row after a run of matches.
             If .Rows > clickedrow + 1 Then
-                .Row = clickedrow - 1
+                .Row = clickedrow
                 .Col = schargecol
                 .RowSel = .Rows - 1
                 .ColSel = schargecol
