@@ -34,8 +34,8 @@ Partial Module modFunction2
 		' right after Add so the user's own default is kept. Two sheets are needed so that
 		' Worksheets(2) exists for the landscape schedule.
 		sheets_count = xlApp.SheetsInNewWorkbook
-		' A child print under GST_Software = 1 gets a single sheet. The schedule can then only go
-		' to the first worksheet.
+		' A child print under GST_Software = 1 gets a single sheet. A second sheet is added later
+		' only if the schedule needs one.
 		If GST_Software = 1 And rchild Then
 			xlApp.SheetsInNewWorkbook = 1
 		Else
@@ -47,6 +47,8 @@ Partial Module modFunction2
 		' A grid holding only its header row ends the export here with nothing written.
 		If msfg.Rows <= 1 Then
 			Rset = Nothing
+			ExcelWorkBookClose(xlWbook, False)
+			xlApp.Quit()
 			Exit Sub
 		End If
 		' Allows one step per grid row plus 20 for the header and footer steps.
@@ -68,6 +70,8 @@ Partial Module modFunction2
 		If Rset.EOF Or Rset.BOF Then
 			Rset.Close()
 			Rset = Nothing
+			ExcelWorkBookClose(xlWbook, False)
+			xlApp.Quit()
 			Exit Sub
 		End If
 		pBar.Value = pBar.Value + 1
@@ -100,7 +104,7 @@ Partial Module modFunction2
 			pBar.Value = pBar.Value + 1
 			xlwsheet.Cells(cellrow + 2, 2) = "Address : "
 			'' code for address written below name on next line
-			address = Trim(Rset.Fields("address").Value)
+			address = Trim(Rset.Fields("address").Value.ToString())
 			rownum = 1
 			rowlen = Len(address)
 			Ri = 1
@@ -353,8 +357,8 @@ Partial Module modFunction2
 			On Error GoTo messagehandler
 			' The footer starts three rows below the last statement row.
 			hcellrow = hcellrow + 3
-			xlwsheet.Cells(hcellrow).Font.Size = 12
-			xlwsheet.Cells(hcellrow + 1).Font.Size = 12
+			xlwsheet.rows(hcellrow).Font.Size = 12
+			xlwsheet.rows(hcellrow + 1).Font.Size = 12
 			pBar.Value = pBar.Value + 1
 			xlwsheet.Cells(hcellrow, 2).value = "Date :  " & Rset.Fields("filingreturn").Value.ToString()
 			xlwsheet.Cells(hcellrow + 1, 2).value = "Place : " & frmmain.txtname(5).Text
@@ -397,10 +401,11 @@ Partial Module modFunction2
 			End If
 		End If
 		' The schedule is built always for a normal print, on worksheet 2. For a child print it is
-		' built only when wide rows exist, and it is then written to the same first worksheet
-		' starting at row 1.
+		' built only when wide rows exist. It goes to worksheet 2 when the portrait sheet also holds
+		' rows, and otherwise to the first worksheet starting at row 1.
 		If Not rchild Or noinfo Then
-			If Not rchild Then
+			If Not rchild Or chdstatus Then
+				If xlWbook.Worksheets.Count < 2 Then xlWbook.Worksheets.Add(After:=xlWbook.Worksheets(1))
 				xlwsheet = xlWbook.Worksheets(2)
 				xlwsheet.Name = "Sch.(Landscape)"
 			End If
