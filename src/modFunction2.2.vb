@@ -133,9 +133,9 @@ PROC_ERR:
 
         local_inbounds = False
         xx = lp And &HFFFF%
-        ' xx takes the low 16 bits of lp, and yy is lp integer-divided by 65535. For lp =
+        ' xx takes the low 16 bits of lp, and yy is lp integer-divided by 65536. For lp =
         ' &H00C80064 (13107300), xx = 100 and yy = 200.
-        yy = lp \ &HFFFF
+        yy = lp \ &H10000
 
         'allow for the titlebar
         titlebarheight = PixelsToTwipsY(frmname.Height) - PixelsToTwipsY(frmname.ClientRectangle.Height)
@@ -249,7 +249,7 @@ PROC_ERR:
         Dim iLAddr As Integer
         Dim sData As String
         Dim lAddr As Integer
-        Dim iStatus As Integer
+        Dim iStatus As Integer = -1
 
         sData = "hello"
         ' This is passed to IcmpSendEcho as the reply timeout in milliseconds.
@@ -274,7 +274,7 @@ PROC_ERR:
         Return iStatus
 
 PROC_ERR:
-        ' Returns whatever iStatus holds, which is 0 if the error came before Reply.Status was
+        ' Returns whatever iStatus holds, which is -1 if the error came before Reply.Status was
         ' read.
         Call msglog(Err.Description & Space(10) & "ping", False, True)
         Return iStatus
