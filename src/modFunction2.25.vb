@@ -57,9 +57,10 @@ Partial Module modFunction2
             ' Removed again at the end of each pass, so the next row can add its own value.
             If ay_First_part >= 2022 Then globvar_Dicnry.Add("Mdiitax_MsfgForms_CurrRow", CStr(currRow))
             System.Windows.Forms.Application.DoEvents()
-            ' A cancel drops the value column added above and leaves the function returning False.
+            ' A cancel drops the value columns added above and leaves the function returning False.
             If can_pro = True Then
                 get_msfgForms_Grid.Cols = get_msfgForms_Grid.Cols - 1
+                If (GST_Software = 1 And UCase(Trim(Form_E_or_Paper)) = "DOC") Then get_msfgForms_Grid.Cols = get_msfgForms_Grid.Cols - 1
                 xml_err_view = 0
                 If ExportDataToTDS = 0 Then can_pro = False
                 If GST_Software = 1 Then frmmain.MsfgInter.Unload(MsfgInter_ubound)
@@ -172,6 +173,7 @@ Partial Module modFunction2
         Exit Function
 ErrorHandler:
         msglog(Err.Description & Space(10) & "grid_values_formatting", False, True)
+        If GST_Software = 1 And MsfgInter_ubound > 0 Then frmmain.MsfgInter.Unload(MsfgInter_ubound)
     End Function
     Private Sub GSTB2B_LabelBasedRecCount(ByVal mdiitax_msfgForms As AxwingridCAERPV1.Axwingrid, Optional ByVal formfilename As String = "")
         ''To find the count of Records at Form level
