@@ -806,7 +806,7 @@ Partial Module modFunction2
                                     frow = rw
                                 End If
                                 str3 = "0," & setunderline_for_report(MsfgSub, rw, Strsch_subtotal)
-                                strPrevGroup = MsfgSub.get_TextMatrix(rw, 14)
+                                strPrevGroup = Trim(MsfgSub.get_TextMatrix(rw, 14))
                             Else
 
                                 frow = rw
