@@ -7,8 +7,8 @@ Partial Module modFunction2
 
     ''' <summary>
     ''' Exports the detail rows behind summary row mainRow into worksheets of mainCell's workbook.
-    ''' Rows are first copied into a grid added to a control array, which is unloaded before a
-    ''' normal exit. Any error jumps to SW, where it is logged.
+    ''' Rows are first copied into a grid added to a control array, which is unloaded on every
+    ''' exit. Any error jumps to SW, where it is logged.
     ''' </summary>
     Public Sub ExportDataEntrySWToExcel(ByRef Maingrid As AxwingridCAERPV1.Axwingrid, ByRef mainCell As Object, ByRef mainRow As Integer, ByRef clxnHyperLinks As Collection, Optional ByVal gstallmonthexport As Boolean = False, Optional ByVal Gstcurmonth As String = "", Optional ByVal pb As System.Windows.Forms.ProgressBar = Nothing, Optional ByVal amendmentsexport As Boolean = False, Optional ByVal OnlyHeaderExport As Boolean = False, Optional ByVal Smonth As Integer = 0)
         On Error GoTo SW
@@ -213,6 +213,7 @@ Partial Module modFunction2
                     ExcelSheetCount = UBound(shtNamesplit)
                 End If
                 For AddRows = LBound(shtNamesplit) To ExcelSheetCount
+                    shtNM = ""
                     ' Walks upward from the row above the category to the nearest ±X± header.
                     ' Every row index visited is appended to gstfilterstr, and the string keeps
                     ' growing across categories.
@@ -276,6 +277,17 @@ SW:
         RowNodeValue = Err.Description & Space(10) & "ExportDataEntrySWToExcel"
         xy = False
         msglog(RowNodeValue, xy)
+        If Not gridobj Is Nothing Then
+            If GST_Software = 1 Then
+                If gstallmonthexport Then
+                    My.Forms.frmmain.MsfgInter.Unload(CShort(GetGridIndex(gridobj)))
+                Else
+                    My.Forms.frmfbt.MsfgInter.Unload(CShort(GetGridIndex(gridobj)))
+                End If
+            Else
+                My.Forms.frmmain.MsfgInter.Unload(CShort(GetGridIndex(gridobj)))
+            End If
+        End If
     End Sub
 
 End Module
