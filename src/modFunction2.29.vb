@@ -221,7 +221,7 @@ err_Renamed:
                 endstring = Trim(Mid(str_Renamed, wich_part))
                 ' Skipped when "!!" stands two characters before the "@", so such references keep
                 ' their index.
-                If (Mid(frontstring, Len(frontstring) - 3, 2) <> "!!") Then
+                If Len(frontstring) < 4 OrElse (Mid(frontstring, Len(frontstring) - 3, 2) <> "!!") Then
                     If (InStr(1, UCase(temp_t), "~") > 0 Or InStr(1, UCase(temp_t), "L") > 0) Then
                         ' With "~" or "L" in the reference, the two replaced characters sit one
                         ' place later. Example: "~1234", empchangepos 2, in_dex "09" gives "~1" &
