@@ -134,6 +134,9 @@ Partial Module modFunction2
         Exit Function
 debugerror:
         Call msglog(VB.Err.Description & Space(10) & "createFilesForEfilingProcessingStatusCheck", False, True)
+        If frmmain.Controls.ContainsKey(dtEfilingDetail) Then
+            frmmain.Controls.Remove(frmmain.Controls(dtEfilingDetail))
+        End If
     End Function
     Public Sub MyWeb_FileDownloadEx_Event(ByRef shellExecFileName As String, ByRef cmnDialog As Object, ByVal wbUID As Integer, ByVal FileDlUID As Integer, ByVal sURL As String, ByVal sFilename As String, ByVal sExt As String, ByVal sExtraHeaders As String, ByVal sRedirURL As String, ByRef SendProgressEvents As Boolean, ByRef bStopDownload As Boolean, ByRef sPathToSave As String, Optional ByVal AvoidDialogBoxFor26AS As Byte = 0)
         Dim p As Integer
@@ -176,7 +179,7 @@ debugerror:
         cmnDialog.filename = sFilename
         ret = cmnDialog.ShowDialog()
 
-        If Err.Number Then
+        If Err.Number <> 0 Or ret <> System.Windows.Forms.DialogResult.OK Then
             bStopDownload = True
             Exit Sub
         Else
