@@ -115,7 +115,7 @@ ERR1:
             Dim strLoc As String
             Dim chk As String
             On Error GoTo errHandler
-            chk = sFullAddress
+            chk = LTrim(sFullAddress)
 
             If InStr(chk, vbCrLf) > 0 Then
                 ' Line breaks become a backtick, which is then preferred over commas as the split
