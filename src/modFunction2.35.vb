@@ -43,17 +43,17 @@ Partial Module modFunction2
                     If UCase(Trim(validationRec.Fields("alias" & j).Value)) = UCase(Trim(str_Renamed)) Then
 
                         'Add support of response status...
-                        str_Renamed = validationRec.Fields("convertto").Value
                         If UCase(Trim(key)) = "RS" Or UCase(Trim(key)) = "SC" Or UCase(Trim(key)) = "SX" Then
                             ' An empty Statusstr counts as contained, because InStr returns the
                             ' start position for a zero-length search string. A null resapply lets
                             ' the alias apply for any status.
                             If IsDBNull(validationRec.Fields("resapply").Value) = False AndAlso InStr(1, UCase(Trim(validationRec.Fields("resapply").Value)), UCase(Trim(Statusstr)), CompareMethod.Binary) = 0 Then
-                                ' Leaving here keeps the converted text in str_Renamed but goes on
-                                ' to the "#D#" default search with match still False.
-                                Exit While
+                                ' Leaving here moves on to the next row, and then to the "#D#"
+                                ' default search with match still False.
+                                Exit For
                             End If
                         End If
+                        str_Renamed = validationRec.Fields("convertto").Value
                         str_validation_result = True
                         match = True
                         If validationRec.State = 1 Then
@@ -169,7 +169,7 @@ Partial Module modFunction2
                         Return str_validation_result
                     End If
                 Next
-                If Not IsNumeric(Mid(str_Renamed, 6, 4)) Or (AscW(UCase(Mid(str_Renamed, 10, 1))) < 65) And (AscW(UCase(Mid(str_Renamed, 10, 1))) <= 90) Then
+                If Not IsNumeric(Mid(str_Renamed, 6, 4)) Or Not ((AscW(UCase(Mid(str_Renamed, 10, 1))) >= 65) And (AscW(UCase(Mid(str_Renamed, 10, 1))) <= 90)) Then
                     str_Renamed = ""
                     close_recordsetcommon(validationRec, 0, 0, True)
                     Return str_validation_result
