@@ -362,6 +362,7 @@ Err_Renamed:
         Return ItemFound
 Err_Renamed:
         msglog(Err.Description & Space(10) & "CheckAndSelectFromList")
+        Return ComplusorlyList = 1
     End Function
 
 
