@@ -215,7 +215,7 @@ errHandler:
 										' The pipe-delimited list, compared without case, makes
 										' clear_CreateHead run once per head even when many rows
 										' share it.
-										If InStr(1, ArrFWSHandled, lf_xmlValuecol1 & "|", VB.CompareMethod.Text) = 0 Then
+										If InStr(1, "|" & ArrFWSHandled, "|" & lf_xmlValuecol1 & "|", VB.CompareMethod.Text) = 0 Then
 											clear_CreateHead(lf_xmlValuecol1, IsNewFile, res1, 0)
 											ArrFWSHandled = ArrFWSHandled & lf_xmlValuecol1 & "|"
 										End If
