@@ -337,6 +337,7 @@ Partial Module modFunction2
                             If filemodule.ay_First_part >= 2019 And InStr(1, line_str, "$%ABR$%", CompareMethod.Text) > 0 Then
                                 repeat_header_col_begin = True
                                 line_str = Replace(line_str, "$%ABR$%", "", 1, -1, CompareMethod.Text)
+                                El(total_x) = line_str
                             End If
 
                             Do
@@ -838,7 +839,7 @@ Partial Module modFunction2
                                     repeat_header_col_end_chek = False
                                 Else
                                     If Mid$(line_str, 1, 6) = "\trowd" Then
-                                        If InStr(1, next_line_read_str, "\trowd") <= 0 And Mid$(next_line_read_str, Len(next_line_read_str) - 5) = "\row }" Then
+                                        If InStr(1, next_line_read_str, "\trowd") <= 0 AndAlso Len(next_line_read_str) > 5 AndAlso Mid$(next_line_read_str, Len(next_line_read_str) - 5) = "\row }" Then
                                             line_str = Mid$(line_str, 1, InStr(1, line_str, "\pard") - 1)
                                             last_footer_str = last_footer_str & line_str
                                         End If
@@ -867,9 +868,9 @@ Partial Module modFunction2
                 If InStr(1, last_header_str, "{\header") <= 0 And Not land_portrain_land_str = "" Then
                     last_header_str = last_header_str & header_str
                 End If
-                PrintLine(file_out, last_header_str & line_str & next_line_read_str)
+                PrintLine(file_out, last_header_str & next_line_read_str)
             Else
-                PrintLine(file_out, line_str & next_line_read_str)
+                PrintLine(file_out, next_line_read_str)
             End If
         End If
         FileClose(file_in)
