@@ -148,7 +148,7 @@ Partial Module modFunction2
                                 Else
                                     ' Reuses the target row saved at 132 by a count-1 row whose
                                     ' column 0 equals this row's column 12.
-                                    For k = row_cnt - 1 To MsfgComputationDet.Rows - 1
+                                    For k = row_cnt - 1 To 0 Step -1
                                         If MsfgComputationDet.TextMatrix(k, 3) = 1 And UCase(Trim(MsfgComputationDet.TextMatrix(k, 0))) = UCase(Trim(MsfgComputationDet.TextMatrix(row_cnt, 12))) Then
                                             row_sel = CInt(MsfgComputationDet.TextMatrix(k, convfml_col))
                                             Exit For
