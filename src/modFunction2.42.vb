@@ -87,8 +87,9 @@ Partial Module modFunction2
                         End If
                     End If
                     ' Pops the innermost segment. For tag "<a>\<b>" and closing "<b>", w is 5 and
-                    ' tag becomes "<a>". When w is 2 or less, the path is left unchanged.
-                    w = InStrRev(tag, tem_str)
+                    ' tag becomes "<a>"; a segment with attributes, "<b x='1'>", is popped too.
+                    ' When w is 2 or less, the path is left unchanged.
+                    w = Math.Max(InStrRev(tag, tem_str), InStrRev(tag, Mid(tem_str, 1, Len(tem_str) - 1) & " "))
                     If w > 2 Then
                         tag = Mid(tag, 1, w - 2)
                     End If
@@ -368,7 +369,7 @@ L1:
     ''' <summary>
     ''' Finds the block of contiguous "R" rows around presentRow that share its parent path. It
     ''' returns the block's first row, that row's parent path and its last row through the ByRef
-    ''' arguments. An output keeps its incoming value when its scan meets no boundary.
+    ''' arguments. When a scan meets no boundary, the block runs to start_row or End_row.
     ''' </summary>
     Private Sub XMLrLabelStartEnd(ByVal presentRow As Integer, ByVal start_row As Integer, ByVal End_row As Integer, ByRef rStartRow As Integer, ByRef RlabelTag As String, ByRef RendRow As Integer, ByRef msfg As AxwingridCAERPV1.Axwingrid, ByRef PbConv As System.Windows.Forms.ProgressBar)
 
@@ -398,9 +399,14 @@ L1:
                 Exit For
             End If
         Next
+        If Rlcounter < start_row Then
+            rStartRow = start_row
+            RlabelTag = Mid(msfg.get_TextMatrix(start_row, 0), 1, InStrRev(msfg.get_TextMatrix(start_row, 0), "\") - 1)
+        End If
 
         ' The scan starts at presentRow itself, and that first row never stops it, because its own
         ' parent path is always contained in tempTag.
+        RendRow = End_row
         For Rlcounter = presentRow To End_row
             If InStr(1, msfg.get_TextMatrix(Rlcounter, 4), "R", vbTextCompare) > 0 Then
                 If InStr(1, tempTag, Mid(msfg.get_TextMatrix(Rlcounter, 0), 1, InStrRev(msfg.get_TextMatrix(Rlcounter, 0), "\") - 1), vbTextCompare) = 0 _
