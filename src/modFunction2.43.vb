@@ -141,7 +141,7 @@ L0:
         ElseIf UCase(Trim(frmmain.FrmXML.Tag)) = "FORMBA" Or UCase(Trim(frmmain.FrmXML.Tag)) = "FORMBB" Or (GST_Software = 1 And InStr(1, frmmain.FrmXML.Tag, "FORMGSTR", vbTextCompare) > 0) Then
             If frmmain.ProcessBeforeToolBarClick(2) = True Then
                 frmmain.fbtflag = 0
-                If GST_Software = 1 Then
+                If GST_Software = 1 And InStr(1, frmmain.FrmXML.Tag, "FORMGSTR", vbTextCompare) > 0 Then
                     If InStr(1, frmmain.FrmXML.Tag, "FORMGSTR", vbTextCompare) > 0 Then
                         Call frmfbt.formGenCommon(0, UCase(Trim(frmmain.FrmXML.Tag)), -1, 0, True)
                     End If
