@@ -340,7 +340,12 @@ Partial Module modFunction2
                                 ' While stepping through several rows, the navigation value is
                                 ' kept in s and zeroed. It is restored on the last row, and
                                 ' next-link navigation is suppressed until then.
-                                If k = total_rows - 1 Then modFunction3.Frm3cdnavigation = s : modFunction3.AvoidNav_NextLink = False Else s = Frm3cdnavigation : Frm3cdnavigation = 0 : modFunction3.AvoidNav_NextLink = True
+                                If k = total_rows - 1 Then
+                                    modFunction3.Frm3cdnavigation = s : modFunction3.AvoidNav_NextLink = False
+                                Else
+                                    If k = 0 Then s = Frm3cdnavigation
+                                    Frm3cdnavigation = 0 : modFunction3.AvoidNav_NextLink = True
+                                End If
                             End If
                         End If
                         Call HidelinkedSTFrame(frmmain.fraprogress, frmmain.ProgressBar2, frmmain.Label4, frmmain._Label2_2)
