@@ -373,10 +373,21 @@ Partial Module modFunction2
 
         Exit Sub
 ErrHandler:
-        ' The handler turns Excel events and screen updating back on and restores repaint before
-        ' logging the error. Grid selection is not restored here.
-        objxlApp.EnableEvents = True
-        objxlApp.ScreenUpdating = True
+        ' If Excel is still hidden, the handler closes the workbook and quits Excel. Otherwise it
+        ' turns Excel events and screen updating back on. It restores repaint before logging the
+        ' error. Grid selection is not restored here.
+        If Not objxlApp Is Nothing Then
+            If Not objxlApp.Visible Then
+                If Not wb Is Nothing Then
+                    wb.Close(False)
+                End If
+                objxlApp.Quit()
+                objxlApp = Nothing
+            Else
+                objxlApp.EnableEvents = True
+                objxlApp.ScreenUpdating = True
+            End If
+        End If
 
         fso = Nothing
 
