@@ -243,9 +243,9 @@ Partial Module modFunction2
                                     ' The formula block covers the template row plus one row per
                                     ' data row of the formula sheet. Example: formula sheet rows 5
                                     ' to 14 and keycol 8 give rows 7 to 17.
-                                    aformular = opentable.Range("A" & (keycol - 1), opentable.Cells(keycol + (firstcolitr - firstcolcharahn), formularc))
+                                    If formularc <> -1 Then aformular = opentable.Range("A" & (keycol - 1), opentable.Cells(keycol + (firstcolitr - firstcolcharahn), formularc))
                                 End If
-                                aformular.formula = aformula.formula
+                                If formularc <> -1 Then aformular.formula = aformula.formula
                             End If
                         End If
 
@@ -310,6 +310,8 @@ Partial Module modFunction2
                                             ' A failed paste ends the method at once, without the
                                             ' closing messages.
                                             If PasteSpecial_Retry(opentable1, opentable1.Range("A" & keycol), Nothing, -4163, -4122, "") = False Then
+                                                ErrOcc = True
+                                                Prg1.Visible = False
                                                 xlapp.EnableEvents = True
                                                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                                                 Exit Sub
@@ -333,9 +335,9 @@ Partial Module modFunction2
                                                                 ' The header row is found from the import sheet's
                                                                 ' own C1 here, because keycol now holds the error
                                                                 ' sheet's data start row.
-                                                                If UCase(Trim(opentable.Cells(Val(Trim(opentable.Cells(1, 3))) - 2, ii).value)) = "ORIGIN" Then
+                                                                If UCase(Trim(opentable.Cells(Val(Trim(opentable.Cells(1, 3).value)) - 2, ii).value)) = "ORIGIN" Then
                                                                     originsrc = ii
-                                                                ElseIf UCase(Trim(opentable.Cells(Val(Trim(opentable.Cells(1, 3))) - 2, ii).value)) = "REMARKS" Then
+                                                                ElseIf UCase(Trim(opentable.Cells(Val(Trim(opentable.Cells(1, 3).value)) - 2, ii).value)) = "REMARKS" Then
                                                                     remarksrc = ii
                                                                 End If
                                                                 If originsrc <> -1 And remarksrc <> -1 Then Exit For
@@ -555,7 +557,7 @@ Partial Module modFunction2
             Prg1.Refresh()
         Loop
         xlapp.EnableEvents = True
-        ' ErrOcc is only ever set to True here, so a caller's earlier True is kept. Within this
+        ' ErrOcc is only ever set to True, never cleared, so a caller's True is kept. Within this
         ' method blnerrcrtd is passed only to the PasteExcel_Click calls and assigned nowhere
         ' else.
         If blnerrcrtd Then
