@@ -72,10 +72,10 @@ Partial Module modFunction2
                         tmp = Replace(tmp, "NIL", "")
                         tmp = Replace(tmp, "NA", "")
                         tmp = Replace(tmp, " ", "")
-                        tmp = Replace(tmp, "0", "")
                         If GST_Software = 1 Then
                             tmp = Replace(tmp, "0.00", "")
                         End If
+                        tmp = Replace(tmp, "0", "")
                         If tmp <> "" And tblstrt = True Then
                             tblLblReplace = True
                         End If
@@ -86,7 +86,7 @@ Partial Module modFunction2
                         If GST_Software = 1 And PaperReturn_Auto = 2 Then
                             cur_val_str = ""
                         Else
-                            cur_val_str = Mid(fld_cap, 1, instr_curval - 1)
+                            cur_val_str = fld_cap
                         End If
                     Else
                         cur_val_str = Mid(fld_cap, 1, instr_curval - 1)
@@ -95,10 +95,10 @@ Partial Module modFunction2
                         tmp = Replace(cur_val_str, "NIL", "")
                         tmp = Replace(tmp, "NA", "")
                         tmp = Replace(tmp, " ", "")
-                        tmp = Replace(tmp, "0", "")
                         If GST_Software = 1 Then
                             tmp = Replace(tmp, "0.00", "")
                         End If
+                        tmp = Replace(tmp, "0", "")
                         If tmp <> "" Then
                             good_flag = True
                             If avoid_empty_table_repeat = True Then
@@ -111,10 +111,10 @@ Partial Module modFunction2
                             tmp = Replace(cur_val_str, "NIL", "")
                             tmp = Replace(tmp, "NA", "")
                             tmp = Replace(tmp, " ", "")
-                            tmp = Replace(tmp, "0", "")
                             If GST_Software = 1 Then
                                 tmp = Replace(tmp, "0.00", "")
                             End If
+                            tmp = Replace(tmp, "0", "")
                             If tmp <> "" Then
                                 value_exists_in_table = True
                             End If
@@ -177,10 +177,10 @@ Partial Module modFunction2
                     tmp = Replace(tmp, "NIL", "")
                     tmp = Replace(tmp, "NA", "")
                     tmp = Replace(tmp, " ", "")
-                    tmp = Replace(tmp, "0", "")
                     If GST_Software = 1 Then
                         tmp = Replace(tmp, "0.00", "")
                     End If
+                    tmp = Replace(tmp, "0", "")
                     If tmp <> "" And tblstrt = True Then
                         tblLblReplace = True
                     End If
@@ -199,10 +199,10 @@ Partial Module modFunction2
                     tmp = Replace(cur_val_str, "NIL", "")
                     tmp = Replace(tmp, "NA", "")
                     tmp = Replace(tmp, " ", "")
-                    tmp = Replace(tmp, "0", "")
                     If GST_Software = 1 Then
                         tmp = Replace(tmp, "0.00", "")
                     End If
+                    tmp = Replace(tmp, "0", "")
                     If tmp <> "" Then
                         good_flag = True
                         If avoid_empty_table_repeat = True Then
@@ -215,10 +215,10 @@ Partial Module modFunction2
                         tmp = Replace(cur_val_str, "NIL", "")
                         tmp = Replace(tmp, "NA", "")
                         tmp = Replace(tmp, " ", "")
-                        tmp = Replace(tmp, "0", "")
                         If GST_Software = 1 Then
                             tmp = Replace(tmp, "0.00", "")
                         End If
+                        tmp = Replace(tmp, "0", "")
                         If tmp <> "" Then
                             value_exists_in_table = True
                         End If
