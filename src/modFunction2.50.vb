@@ -48,8 +48,8 @@ Partial Module modFunction2
         End If
 
         If lTypeOfAmemdentCol <> -1 And lMonthOfAmendCol <> -1 Then
-            xlSH.columns(lTypeOfAmemdentCol).delete()
-            xlSH.columns(lMonthOfAmendCol).delete()
+            xlSH.columns(Math.Max(lTypeOfAmemdentCol, lMonthOfAmendCol)).delete()
+            xlSH.columns(Math.Min(lTypeOfAmemdentCol, lMonthOfAmendCol)).delete()
             ' These minus-two shifts hold only when both deleted columns lie left of Origin,
             ' Remarks and the INTER origin column.
             lOriginCol = lOriginCol - 2
@@ -85,7 +85,7 @@ Partial Module modFunction2
                 ' Cutting Remarks and inserting at Origin puts Remarks in Origin's place and
                 ' pushes Origin right.
                 xlSH.columns(lRemarksCol).cut() : xlSH.columns(lOriginCol).Insert()
-                J = lRemarksCol : lRemarksCol = lOriginCol : lOriginCol = J
+                J = lOriginCol : lOriginCol = lOriginCol + 1 : lRemarksCol = J
             End If
 
             xlSH.columns(lOriginCol + 1).Insert()
