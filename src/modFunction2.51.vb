@@ -139,7 +139,7 @@ Partial Module modFunction2
                                 End If
 
                                 For int_outstr = LBound(arr_tempsplit) To int_uboutstr
-                                    ' Each entry is "key|column" and is stored under its key; a
+                                    ' Each entry "column|key" stores its column under its key; a
                                     ' duplicate key or an entry without "|" raises an error and
                                     ' goes to ErrHandler.
                                     coll.Add(Split(arr_tempsplit(int_outstr), "|")(0), Split(arr_tempsplit(int_outstr), "|")(1))
@@ -303,7 +303,9 @@ ErrHandler:
         bDontDisplayListBox = 0
         no_rwcl_chg = ErrOccSht
         Cursor.Current = System.Windows.Forms.Cursors.Default
+        ErrOcc = True
         msglog(Err.Description & Space(10) & "ImportFromExcel_Fxd", False, True)
+        If Not arrMsg Is Nothing Then Call SelectChkBoxesForXlImport(msfg1, arrMsg, True)
     End Sub
     
 End Module
