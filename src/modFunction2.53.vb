@@ -12,7 +12,6 @@ Partial Module modFunction2
         ' Only the first call of an export sets up the workbook, sheet and header row. Later calls
         ' just append row Rownum, so the caller must keep passing back the same ByRef state.
         If (fileCreated = False) Then
-            fileCreated = True
             lNG_ = Rownum
 
             ' Skip up past rows whose column 9 is "0". If row 0 is passed without finding another
@@ -138,6 +137,7 @@ Partial Module modFunction2
             Next
 
             xlrow = xlrow + 1
+            fileCreated = True
         End If
 
         c_column = 1
@@ -156,6 +156,7 @@ Partial Module modFunction2
         Exit Sub
 Err_Renamerecordelete_Click:
         mystring = Err.Description & Space(10) & "ExprtDelrowsToxlt_Jsonimport"
+        If fileCreated = False And Not xlapp Is Nothing Then xlapp.Quit() : xlapp = Nothing
         msglog(mystring, False, True)
     End Sub
 
