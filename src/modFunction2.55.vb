@@ -43,6 +43,8 @@ Partial Module modFunction2
         Dim xlInterSheet As Object
         ab = -1
         Dim saveGridfocus As Boolean = Gridfocus
+        Dim chkSelected As Boolean = False
+        Dim fullviewApplied As Boolean = False
         OldFcol = -1
         ReDim colid(msfg.Cols - 1)
         ReDim Values(msfg.Cols - 1)
@@ -65,6 +67,7 @@ Partial Module modFunction2
         If GST_Software = 1 And ay_First_part < 2020 Then
             If InStr(1, msfg.TextMatrix(0, 13), "$%FULLVIEW$%", vbTextCompare) > 0 Then
                 msfg.TextMatrix(1, 6) = "$%FULLVIEW$%"
+                fullviewApplied = True
                 SaveFrow = rowsel
                 rowsel = 0
                 processformula(msfg, rowsel, True, False, False, False, False, False, "", 0)
@@ -77,6 +80,7 @@ Partial Module modFunction2
             'fullview
             If InStr(1, msfg.TextMatrix(0, 27), "$%ApplyFullView$%", vbTextCompare) > 0 Then
                 msfg.TextMatrix(0, 27) = msfg.TextMatrix(0, 27) & "$%FULLVIEW$%YES$%FULLVIEW$%"
+                fullviewApplied = True
                 ' The Mid strips the leading and trailing "$%" (17 characters, 13 taken from
                 ' position 3), leaving the bare key ApplyFullView.
                 CurRowCaptions = CShort(getSpaceColSpecialStringValues(msfg.TextMatrix(0, 27), Mid("$%ApplyFullView$%", 3, Len("$%ApplyFullView$%") - 4), 0))
@@ -140,6 +144,7 @@ Partial Module modFunction2
         Gridfocus = True
         ' Called with False here and True after the export. The two calls must stay paired.
         SelectChkBoxesForXlImport(msfg, ary, False)
+        chkSelected = True
         'with subwindow name given in column of masterwindow Check if column exist and any subform is attached to it.
 
         If fromDataEntryMain Then
@@ -415,7 +420,7 @@ Partial Module modFunction2
         Cursor.Current = System.Windows.Forms.Cursors.Arrow
 
         no_rwcl_chg = focusborderhide
-        Gridfocus = False
+        Gridfocus = saveGridfocus
         If Not fromGroupExport Then SetBackFocus(msfg)
 
         SelectChkBoxesForXlImport(msfg, ary, True)
@@ -485,5 +490,23 @@ ProcErr:
         Gridfocus = saveGridfocus
         Dim myerror = Err.Description & Space(10) & "ExportGridDesign_Fxd"
         msglog(myerror, False, True)
+        If chkSelected Then SelectChkBoxesForXlImport(msfg, ary, True)
+        If fullviewApplied Then
+            If (GST_Software = 1 And ay_First_part < 2020) Then
+                msfg.TextMatrix(1, 6) = ""
+                SaveFrow = rowsel
+                rowsel = 0
+                processformula(msfg, rowsel, True, False, False, False, False, False, "", 0)
+                rowsel = SaveFrow
+            ElseIf Not show Then
+                msfg.TextMatrix(0, 27) = Replace(msfg.TextMatrix(0, 27), "$%FULLVIEW$%YES$%FULLVIEW$%", "")
+                If Not ab = -1 Then
+                    SaveFrow = rowsel
+                    rowsel = ab
+                    processformula(msfg, rowsel, True, False, False, False, False, False, "", 0)
+                    rowsel = SaveFrow
+                End If
+            End If
+        End If
     End Sub
 End Module
