@@ -22,6 +22,8 @@ Partial Module modFunction2
 		Dim enableEvents As Boolean
 		Dim k_up As Integer
 		Dim ii As Integer
+		Dim errEx As Exception
+		enableEvents = SwSheet.Application.EnableEvents
 		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Unprotect. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Unprotect(db_password)
 		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells.value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -124,7 +126,12 @@ Partial Module modFunction2
 		SwSheet.Protect(db_password, DrawingObjects:=True, contents:=True, Scenarios:=True)
 		Exit Sub
 Err_Handler: 
-		' The error is only logged with the procedure name, and the caller is not told.
+		' The error is logged with the procedure name, events and sheet protection are restored,
+		' and the error is passed to the caller.
+		errEx = Err.GetException()
 		msglog(Err.Description & Space(10) & "ITRSWXlSheetCreateAmtCols")
+		SwSheet.Application.EnableEvents = enableEvents
+		SwSheet.Protect(db_password, DrawingObjects:=True, contents:=True, Scenarios:=True)
+		Throw errEx
 	End Sub
 End Module
