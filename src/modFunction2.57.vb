@@ -36,6 +36,8 @@ Partial Module modFunction2
         ' Any error jumps to L1, which restores only the shared state listed there. State changed
         ' below must also be reset in L1.
         On Error GoTo L1
+        savedRowsel = filemodule.rowsel
+        savedColsel = filemodule.colsel
         ExcelImporting = Nothing
         firstColState = 0
         str1 = ""
@@ -68,8 +70,6 @@ Partial Module modFunction2
                 End If
             End If
         End If
-        savedRowsel = filemodule.rowsel
-        savedColsel = filemodule.colsel
         keyCols = Nothing
         keyIdxStr = ""
         keyValues = ""
@@ -391,6 +391,9 @@ Partial Module modFunction2
                 ' Builds one ExcelImporting descriptor per mapped id. Ids containing "*" get no
                 ' descriptor. Non-numeric ids still take a slot whose fields are left at their
                 ' defaults.
+                If arr_col_ids Is Nothing Then
+                    arr_col_ids = Split(Split(str_col_ids, vbCrLf)(0), vbTab)
+                End If
                 For ctr = LBound(arr_col_ids) To CInt(IIf(colIdCount <> -2, colIdCount, UBound(arr_col_ids)))
                     If InStr(1, arr_col_ids(ctr), "*") = 0 Then
                         ReDim Preserve ExcelImporting(impIdx)
@@ -1148,7 +1151,7 @@ Partial Module modFunction2
             ' moved to the bottom and cut off with the Rows reduction below. For non-GST 92E the
             ' loop also stops once the moved count reaches the end of the grid.
             If filemodule.GST_Software = 1 Or filemodule.GST_Software = 0 And ctr < msfg1.Rows - 1 Then
-                Do While Not ctr > msfg1.Rows - 1
+                Do While Not ctr + ctr2 > msfg1.Rows - 1
                     If msfg1.get_TextMatrix(ctr, 14) = "" Or msfg1.get_TextMatrix(ctr, 14) = msfg1.get_TextMatrix(ImportStartRow, 14) Then
                         msfg1.set_RowPosition(ctr, msfg1.Rows - 1)
                         ctr2 = ctr2 + 1
@@ -1207,7 +1210,7 @@ Partial Module modFunction2
                     Next
                     arrColIds = Nothing
                     formulaParts = Nothing
-                    For ctr = importStartPos To msfg1.Rows - 1
+                    For ctr = importStartPos To msfg1.Rows - 2
                         If msfg1.get_TextMatrix(ctr, 14) <> msfg1.get_TextMatrix(ctr + 1, 14) Then
                             Exit For
                         End If
@@ -1237,6 +1240,8 @@ Partial Module modFunction2
                     End If
                     If IsNumeric(flexParts(1)) Then
                         flexCols(flexIdx) = CInt(Val(flexParts(1)))
+                    Else
+                        flexCols(flexIdx) = -1
                     End If
                 Next
                 flexParts = Nothing
@@ -1502,7 +1507,7 @@ Partial Module modFunction2
                 End If
                 If unionRange IsNot Nothing Then
                     For Each dupRow In unionRange.rows
-                        xlSheet.Cells(CShort(dupRow.row), 1).AddComment(text:="Duplicate row")
+                        xlSheet.Cells(CInt(dupRow.row), 1).AddComment(text:="Duplicate row")
                     Next
                 End If
                 xlSheet.Select()
@@ -1534,6 +1539,14 @@ Partial Module modFunction2
         Exit Sub
 L1:
         filemodule.swLoading = savedSwLoading
+        filemodule.rowsel = savedRowsel
+        filemodule.colsel = savedColsel
+        Cursor.Current = Cursors.Arrow
+        If filemodule.GST_Software = 1 And filemodule.ay_First_part < 2020 Then
+            If InStr(1, msfg1.get_TextMatrix(0, 13), "$%FULLVIEW$%", CompareMethod.Text) > 0 Then msfg1.set_TextMatrix(1, 6, "")
+        Else
+            msfg1.set_TextMatrix(0, 27, Replace(msfg1.get_TextMatrix(0, 27), "$%FULLVIEW$%YES$%FULLVIEW$%", ""))
+        End If
         avoid_processformula_xlimport = ""
         filemodule.no_rwcl_chg = savedNoRwclChg
         filemodule.flg_avoid_list = False
