@@ -291,6 +291,7 @@ Partial Module modFunction2
                                 msfg1.CellBackColor = ColorTranslator.FromOle(15000063)
                             End If
                             txtctrl.Text = ""
+                            tstr2 = ""
                             ErrOcc = True
                             If GST_Software = 1 And err_desc = "" Then
                                 err_desc = "Invalid Data!"
@@ -432,7 +433,7 @@ Partial Module modFunction2
                 ' list in column 12. For example, "3R" with "2,3" and colsel 3 reruns it.
                 If InStr(1, Replace(tstr, "USER", ""), "R") > 0 Then
                     tmp = Replace(tstr, "USER", "")
-                    If Val(Mid(tmp, InStr(1, tmp, "R") - 1, 1)) = colsel Then
+                    If InStr(1, tmp, "R") > 1 AndAlso Val(Mid(tmp, InStr(1, tmp, "R") - 1, 1)) = colsel Then
                         If InStr(1, "," & msfg1.TextMatrix(rowsel, 12) & ",", "," & CStr(colsel) & ",") > 0 Then
                             processformula(msfg1, rowsel, True)
                         End If
@@ -469,7 +470,7 @@ Partial Module modFunction2
                             colsel = Val(Mid(oObj(l).outputcol, 5))
                         End If
                     End If
-                    If Val(Mid(tmp, InStr(1, tmp, "R") - 1, 1)) = colsel Then
+                    If InStr(1, tmp, "R") > 1 AndAlso Val(Mid(tmp, InStr(1, tmp, "R") - 1, 1)) = colsel Then
                         If InStr(1, "," & msfg1.TextMatrix(rowsel, 12) & ",", "," & CStr(colsel) & ",") > 0 Then
                             processformula(msfg1, rowsel, True)
                         End If
