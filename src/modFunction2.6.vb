@@ -274,7 +274,7 @@ Partial Module modFunction2
 					If IsNumeric(rig) And IsNumeric(two) Then
 						If Math.Abs(val_clear_coma(rig)) = Math.Abs(val_clear_coma(two)) Then
 							rig = ""
-							If ay_First_part < 2016 Then
+							If ay_First_part < 2016 AndAlso InStr(1, curr, "2") > 0 Then
 								If (InStr(InStr(1, curr, "2"), curr, ",")) > 0 Then
 									' Cuts the "2" entry together with the comma before it. For
 									' example "0,1,2,3" becomes "0,1" & ",3", which is "0,1,3".
@@ -287,10 +287,12 @@ Partial Module modFunction2
 					ElseIf IsNumeric(two) And IsNumeric(one) Then
 						If Math.Abs(val_clear_coma(two)) = Math.Abs(val_clear_coma(one)) Then
 							two = ""
-							If (InStr(InStr(1, curr, "3"), curr, ",")) > 0 Then
-								curr = Mid(curr, 1, InStr(1, curr, "3") - 2) & Mid(curr, InStr(InStr(1, curr, "3"), curr, ","))
-							Else
-								curr = Mid(curr, 1, InStr(1, curr, "3") - 2)
+							If (InStr(1, curr, "3")) > 0 Then
+								If (InStr(InStr(1, curr, "3"), curr, ",")) > 0 Then
+									curr = Mid(curr, 1, InStr(1, curr, "3") - 2) & Mid(curr, InStr(InStr(1, curr, "3"), curr, ","))
+								Else
+									curr = Mid(curr, 1, InStr(1, curr, "3") - 2)
+								End If
 							End If
 						End If
 					ElseIf IsNumeric(one) And IsNumeric(strtitle) Then
@@ -321,6 +323,7 @@ Partial Module modFunction2
 					
 					If InStr(1, "," & StrLFIELD & ",", "," & darr(0) & ",") > 0 Then
 						lef = IIf(GetOrPutStr(msfg1, "CHECKBOX," & darr(0) & "," & CStr(cntform), False, False) = "Y", "Yes", "No")
+						tovalue = lef
 					End If
 					If InStr(1, "," & StrLFIELD & ",", "," & darr(1) & ",") > 0 Then
 						rig = IIf(GetOrPutStr(msfg1, "CHECKBOX," & darr(1) & "," & CStr(cntform), False, False) = "Y", "Yes", "No")
@@ -549,7 +552,7 @@ Partial Module modFunction2
 			' A blank H12 spacer row is added when a kept row above the statichead level is
 			' followed by a change of level, and the next two rows share a level.
 			If Val(Mid(Trim(msfg1.get_TextMatrix(cntform, 8)), 1, 1)) < Val(statichead.Value) Then
-				If cntform < msfg1.Rows - 1 Then
+				If cntform < msfg1.Rows - 2 Then
 					If Left(Trim(msfg1.get_TextMatrix(cntform + 1, 8)), 1) = Left(Trim(msfg1.get_TextMatrix(cntform + 2, 8)), 1) Then
 						If retrival And Mid(Trim(msfg1.get_TextMatrix(cntform, 8)), 1, 1) <> Mid(Trim(msfg1.get_TextMatrix(cntform + 1, 8)), 1, 1) Then
 							schrow = schrow + 1
@@ -589,9 +592,9 @@ Partial Module modFunction2
 						
 						' In print mode the schedule is loaded into a temporary MsfgInter grid,
 						' which is unloaded after use.
-						retval = 2
 						newindex = frmmain.MsfgInter.UBound + 1
 						frmmain.MsfgInter.Load(CShort(newindex))
+						retval = 2
 						frmmain.MsfgInter(newindex).Name = getArrayGridname(frmmain.MsfgInter(newindex).Name, newindex)
 						Call LoadSubtableTogrid(frmmain.MsfgInter(newindex), ControlType2MsfgValue)
 						
@@ -648,7 +651,10 @@ Partial Module modFunction2
 					' The first schedule tags the row tnr points to after the call with SCH_START.
 					If cntrow = 1 Then MSFG_report.set_TextMatrix(tnr, (MSFG_report.Cols - 3), "SCH_START")
 					
-					If retval = 2 Then frmmain.MsfgInter.Unload(CShort(newindex))
+					If retval = 2 Then
+						frmmain.MsfgInter.Unload(CShort(newindex))
+						retval = 0
+					End If
 					
 				End If
 				
@@ -695,6 +701,7 @@ Partial Module modFunction2
 		Exit Sub
 L8:
 		Call msglog(Err.Description & " gridtodatabase ", False, True)
+		If retval = 2 Then frmmain.MsfgInter.Unload(CShort(newindex))
 		printflag = 2
 		
 	End Sub
