@@ -48,6 +48,8 @@ Partial Module modFunction2
                         tmpval = tmpval & lbValuesArr(i)
                     End If
                 Next i
+			Else
+				tmpval = Trim(msfg1.get_TextMatrix(Rownum, 15))
 			End If
 		Else
             For i = 0 To tmpUbound
