@@ -463,7 +463,7 @@ Partial Module modFunction2
                                 frmmisrestore.msfg_files.TextMatrix(recnt1, 3) = frmmisrestore.MSFG_dele_Rows.TextMatrix(frmmisrestore.MSFG_dele_Rows.Rows - 1, 1)
                             End If
 
-                            If ((DatabaseType And 1) = 1) Then
+                            If ((DatabaseType And 1) = 1) Or IsCommonmdb <> 1 Then
                                 add_details_to_efilingtable(ConCommonMIS)
                                 add_details_to_othersefilingtable(ConCommonMIS)
                             Else
@@ -495,6 +495,8 @@ Partial Module modFunction2
                             frmmisrestore.msfg_files.TextMatrix(recnt1, 2) = "1"
                             IncrmtProgressBar(frmmain.PbarMassImport(0), 10)
                             frmmain.PbarMassImport(0).Refresh()
+                        End If
+                    End If
                             ' Batch end when more than 200 files remain. The list is saved with
                             ' AVOIDMSG TRUE and the results are committed. The recreation SQL
                             ' database is kept for the next batch, and the program is closed
@@ -533,8 +535,6 @@ Partial Module modFunction2
                                     Exit Sub
                                 End If
                             End If
-                        End If
-                    End If
                 End If
             End If
         Next
@@ -552,7 +552,7 @@ Partial Module modFunction2
         mispath = data_folder_path + "\otherdata\" + frmmisrestore.msfg_files.TextMatrix(0, 2)
 
         frmmisrestore.MSFG_dele_Rows.Rows = 1
-        For recnt1 = 1 To frmmisrestore.msfg_files.Rows - 3
+        For recnt1 = 1 To frmmisrestore.msfg_files.Rows - 1
             If Not Trim(frmmisrestore.msfg_files.TextMatrix(recnt1, 3)) = "" Then
                 frmmisrestore.MSFG_dele_Rows.AddItem("")
                 frmmisrestore.MSFG_dele_Rows.TextMatrix(frmmisrestore.MSFG_dele_Rows.Rows - 1, 0) = data_folder_path + frmmisrestore.msfg_files.TextMatrix(recnt1, 0)
