@@ -308,6 +308,7 @@ DriveNotFound:
                     'Added Following Lines
                     If col = 0 Then
                         ReDim Preserve xml_strng(start_index)
+                        xmlid = Val(Cellval)
                         xml_strng(start_index) = "<Row>"
                         start_index = start_index + 1
                     End If
@@ -333,7 +334,7 @@ ErrHand:
     ''' <summary>
     ''' Renames the MIS database or the year's ITR_MIS database to its Temp name, or back when
     ''' renameBack is True. Returns "" on success, "CANCEL" if the user declines a retry of the
-    ''' forward rename, and "FAILED" if the rename back fails.
+    ''' forward rename, and "FAILED" on any other failure.
     ''' </summary>
     Private Function renameDb(ByRef dbname As String, ByRef recreateAssyr As String, Optional ByRef renameBack As Boolean = False) As String
         Dim Retrystatus As Boolean
@@ -363,7 +364,7 @@ ErrHand:
                     mysqlConstr = modFunction4.GetConStr("TempITR_MIS" & Mid(recreateAssyr, 3, 2) & Mid(recreateAssyr, 8, 2))
                 End If
         End Select
-        If frmmain.openSqlConnection(mysqlConstr, ftConnection, "renameDb", False) = False Then Exit Function
+        If frmmain.openSqlConnection(mysqlConstr, ftConnection, "renameDb", False) = False Then renameDb = "FAILED" : Exit Function
         If renameBack = False Then
             mystr = "ALTER DATABASE [" & Replace(dbname, "]", "]]") & "] MODIFY NAME = [" & Replace(NewDbname, "]", "]]") & "]"
             ' SINGLE_USER WITH ROLLBACK IMMEDIATE disconnects other sessions first, because the
@@ -389,7 +390,7 @@ ErrHand:
                     Exit Function
                 Else
                     ftConnection.Close()
-                    renameDb(dbname, recreateAssyr, renameBack)
+                    renameDb = renameDb(dbname, recreateAssyr, renameBack)
                 End If
             Else
                 renameDb = "FAILED"
@@ -400,6 +401,7 @@ ErrHand:
         Exit Function
 ErrHand:
         msglog(Err.Description & Space(10) & "RenameDb", False, True)
+        renameDb = "FAILED"
         close_adodbconnection_common(ftConnection, True)
     End Function
 
