@@ -156,7 +156,7 @@ ErrHandler:    'Error Handling
                     Else
                         sFieldnameOrdList = "[AssesseeKey],[Name],[PAN],[ITR Num]," & "[" & MSFGAdvRecreate.get_TextMatrix(nLoop1, 5) & "]"
                     End If
-                    If InStr(1, tablefields, "[" & MSFGAdvRecreate.get_TextMatrix(nLoop1, 5) & "]", CompareMethod.Binary) = 0 Then
+                    If InStr(1, tablefields, "[" & MSFGAdvRecreate.get_TextMatrix(nLoop1, 5) & "]", CompareMethod.Text) = 0 Then
                         NewSystemTable = True
                         If Trim(MSFGAdvRecreate.get_TextMatrix(nLoop1, 6)) = "" Then
                             sFielddata = "[" & MSFGAdvRecreate.get_TextMatrix(nLoop1, 5) & "]" & GETDataType(MSFGAdvRecreate.get_TextMatrix(nLoop1, 7))
@@ -355,7 +355,7 @@ ErrHandler:    'Error Handling
         ' "varchar(20)", N or B gives bigint, D gives Date, Z gives decimal(20, 2), and anything
         ' else gives varchar(MAX).
         If InStr(1, DataTypestr, "A(", CompareMethod.Text) = 1 Then
-            GETDataType = Replace(DataTypestr, "A(", "varchar(")
+            GETDataType = Replace(DataTypestr, "A(", "varchar(", 1, -1, CompareMethod.Text)
         ElseIf InStr(1, DataTypestr, "N", CompareMethod.Text) = 1 OrElse InStr(1, DataTypestr, "B", CompareMethod.Text) = 1 Then
             GETDataType = "bigint"
         ElseIf InStr(1, DataTypestr, "D", CompareMethod.Text) = 1 Then
@@ -406,6 +406,8 @@ ErrHandler:    'Error Handling
         End If
     End Function
 
+    Private Declare Function ShareInfoBufferFree Lib "netapi32.dll" Alias "NetApiBufferFree" (ByVal Buffer As IntPtr) As Integer
+
     ' Conversion des noms de lecteur
     Public Function GetLocalPath(ByVal sUNCPath As String, Optional bNwPathReqd As Byte = 0) As String
         Dim sServer As String
@@ -455,6 +457,7 @@ ErrHandler:    'Error Handling
                 Dim Size As Integer = iPtr.ToInt32                  'pointer(address) to memory
                 Dim ptr As New IntPtr(Size)                         'convertion of pointer to new type
                 Dim s2 As SHARE_INFO_2 = CType(Marshal.PtrToStructure(ptr, typ), SHARE_INFO_2)  'To retrieve the values from memory and fills it into a structure.
+                ShareInfoBufferFree(iPtr)
                 sPath = s2.path                                     'pick the sharepath from the string
                 ' Worked example: for "\\PC1\Data\Sub\a.txt", where share Data maps to "D:\Data\",
                 ' the trailing "\" is dropped before "\Sub\a.txt" is appended, giving
