@@ -32,6 +32,10 @@ Partial Module modFunction2
         ' deleted, the file stays behind, and every later call returns "" early without querying
         ' the workstation.
         lRes = NetWkstaGetInfo(0, 101, lBufPtr)
+        If lRes <> 0 Then
+            FSO = Nothing
+            Return (sReturn)
+        End If
         FSO.CreateTextFile(TraceFileName, Not False).Close()
         RtlMoveMemory(udtInfo, lBufPtr, Len(udtInfo))
         DeleteFileNew(TraceFileName, "GetWorkgroup", "")
@@ -49,6 +53,7 @@ Partial Module modFunction2
         FSO = Nothing
         Return (sReturn)
 ErrHand:
+        If lBufPtr <> 0 Then NetApiBufferFree(lBufPtr)
         msglog(Err.Description & Space(10) & "GetWorkgroup", False, True)
         Return (sReturn)
     End Function
@@ -299,11 +304,13 @@ ErrHand:
             Dim memoryImage As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(screengrab)
 
             memoryImage.CopyFromScreen(Screen.PrimaryScreen.Bounds.X, Screen.PrimaryScreen.Bounds.Y, 0, 0, Screen.PrimaryScreen.Bounds.Size, System.Drawing.CopyPixelOperation.SourceCopy)
+            memoryImage.Dispose()
             Return (screengrab)
         Else
             Dim screengrab As New System.Drawing.Bitmap(frm.Width, frm.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
             Dim memoryImage As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(screengrab)
             memoryImage.CopyFromScreen(Screen.PrimaryScreen.Bounds.X, Screen.PrimaryScreen.Bounds.Y, 0, 0, Screen.PrimaryScreen.Bounds.Size, System.Drawing.CopyPixelOperation.SourceCopy)
+            memoryImage.Dispose()
             Return (screengrab)
         End If
 ErrHand:
