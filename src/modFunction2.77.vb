@@ -74,6 +74,7 @@ Partial Module modFunction2
                                     ' Under Option Strict Off this text is converted to Integer;
                                     ' text that does not convert jumps to err_Renamed.
                                     chrombrowserprocessid = Trim(msfgtemp_grid.TextMatrix(j, 5))
+                                    chromeDriverProcessId = 0
 
                                     If chrombrowserprocessid > 0 Then
 
@@ -148,7 +149,7 @@ Partial Module modFunction2
                                 If check_condition_cdbl(cur_processid, Trim(msfgtemp_grid.TextMatrix(j, 6)), "EQUAL") Then
                                     For i = 0 To msfgtemp_grid.Rows - 1
                                         If Trim(msfgtemp_grid.TextMatrix(i, 6)) = Trim(msfgtemp_grid.TextMatrix(j, 5)) Then
-                                            If Trim(msfgtemp_grid.TextMatrix(i, 4)) = "CHROMBROWSER.EXE" Then
+                                            If UCase(Trim(msfgtemp_grid.TextMatrix(i, 4))) = "CHROMBROWSER.EXE" Then
                                                 IsChromeBrowserExeRunning = True
                                                 ChromeExeProcessID = Trim(msfgtemp_grid.TextMatrix(j, 5))
                                                 PCNamestr = Trim(msfgtemp_grid.TextMatrix(j, 1))
@@ -271,7 +272,7 @@ Partial Module modFunction2
                         End If
                     End If
 
-
+                    frmmain.Controls.Remove(frmmain.Controls("msfgtemp"))
                 End If
             End If
         End If
