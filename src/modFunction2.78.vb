@@ -33,6 +33,7 @@ Partial Module modFunction2
         Dim stmpHotList As String
         Dim oldProgressBarVisible As Boolean
         Dim gridfocussave As Boolean
+        Dim chkBoxesCleared As Boolean
 
 
         slistarray = Nothing
@@ -44,6 +45,7 @@ Partial Module modFunction2
         ' it to False.
         oldnorwcl_chg = no_rwcl_chg
         gridfocussave = Gridfocus
+        oldProgressBarVisible = PBExportDesign.Visible
         Dim TempColSel As String
         TempColSel = colsel
 
@@ -83,6 +85,7 @@ Partial Module modFunction2
 
         'desellect the check box
         SelectChkBoxesForXlImport(msfg, slistarray, False)
+        chkBoxesCleared = True
 
         If (Trim(msfg.TextMatrix(1, 31)) <> "-") And (Trim(msfg.TextMatrix(1, 31)) <> "") Then
             advancecollistformas = Split(Trim(msfg.TextMatrix(1, 31)), "\")
@@ -423,7 +426,10 @@ LABELERR:
         no_rwcl_chg = oldnorwcl_chg
         xlcurrentsheet = Nothing
         Gridfocus = gridfocussave
+        PBExportDesign.Visible = oldProgressBarVisible
+        colsel = CShort(TempColSel)
         msglog(Err.Description & Space(10) & "ExportGridDesign_XtraDetXl", False, True)
+        If chkBoxesCleared Then SelectChkBoxesForXlImport(msfg, slistarray, True)
 
     End Sub
   
