@@ -388,7 +388,7 @@ NOT_ROW_CHECK_GRID2_VS_GRID1:
                             ' select exactly those keys. With "5;9", columns 5 and 9 move to 0
                             ' and 1.
                             For c_c = LBound(Sort_cols_arr) To Noofsort_cols
-                                MWINGrid.set_ColPosition(Sort_cols_arr(c_c), c_c)
+                                MWINGrid.set_ColPosition(LRSortColSource(Sort_cols_arr, c_c), c_c)
                             Next c_c
 
                             MWINGrid.Col = LBound(Sort_cols_arr)
@@ -402,7 +402,7 @@ NOT_ROW_CHECK_GRID2_VS_GRID1:
                             ' Runs in reverse so each move undoes the matching forward move.
                             ' Running it forward would leave the columns out of place.
                             For c_c = Noofsort_cols To LBound(Sort_cols_arr) Step -1
-                                MWINGrid.set_ColPosition(c_c, Sort_cols_arr(c_c))
+                                MWINGrid.set_ColPosition(c_c, LRSortColSource(Sort_cols_arr, c_c))
                             Next c_c
 
                             For record = Temprw To rowfound
@@ -419,7 +419,7 @@ NOT_ROW_CHECK_GRID2_VS_GRID1:
 
                 End If
 
-            Else
+            ElseIf MWINGrid IsNot Nothing Then
                 For record = 0 To MWINGrid.Rows - 1
                     If StrComp(Trim(MWINGrid.get_TextMatrix(record, 8)), Trim(CornerHarvesterVal), vbTextCompare) = 0 Then
                         If InStr(1, MWINGrid.get_TextMatrix(record, 17), "+") > 0 Then
@@ -542,7 +542,7 @@ NOTROWCHECK_GRID2_VS_GRID1:
                     ' For example, with start 4 and UBound 7, parts 3 and 5 are columns, and
                     ' parts 4 and 6 are values. The last value is cut at its first comma only
                     ' when it is the final element.
-                    If varUBound1 > 2 Then
+                    If varUBound1 > 3 Then
                         If InStr(1, col1Arr(4), "`LR`", vbTextCompare) = 0 Then
                             da3 = 4
                         Else
@@ -617,7 +617,7 @@ NOTROWCHECK_GRID2_VS_GRID1:
             End If
 
             rownew = rownew + 1
-            da = MSFGforms.get_TextMatrix(rownew, 1)
+            da = If(rownew < MSFGforms.Rows, MSFGforms.get_TextMatrix(rownew, 1), "")
         Loop While InStr(1, da, LRRef, vbBinaryCompare)
 
         premsd = ""
@@ -660,7 +660,7 @@ Nextmsdwingrid1Index:
 Nextsearchds:
                         Next DS_loop
 
-                        If DS_loop = 0 And Not StrComp(MSFgLRGST.get_TextMatrix(0, 14), "2", vbBinaryCompare) = 0 Then
+                        If DS_loop = -1 Then
                             modFunction.msglog(Err.Description & Space(10) & "LR2 not found", False, True)
                         End If
                         premsd = arr
@@ -676,7 +676,7 @@ CONTPROC:
 
             ' Each data row from rn on, while column 14 still matches gridvalueInput, is
             ' applied to every template row. Rows marked ±A±EMPTY±A± are skipped.
-            While StrComp(Trim(MWINGrid.get_TextMatrix(Temprw, 14)), Trim(gridvalueInput), vbTextCompare) = 0
+            While Temprw < MWINGrid.Rows AndAlso StrComp(Trim(MWINGrid.get_TextMatrix(Temprw, 14)), Trim(gridvalueInput), vbTextCompare) = 0
 
                 If InStr(1, MWINGrid.get_TextMatrix(Temprw, 20), "±A±EMPTY±A±", vbTextCompare) = 0 Then
 
@@ -894,11 +894,11 @@ CONTPROC:
                                             ' plus 50 gives "Tot^150".
                                             ysm1 = Mid(MSFgLRGST.get_TextMatrix(rn, 0), 1, InStrRev(MSFgLRGST.get_TextMatrix(rn, 0), "^"))
                                             ISSM = Mid(MSFgLRGST.get_TextMatrix(rn, 0), InStrRev(MSFgLRGST.get_TextMatrix(rn, 0), "^") + 1)
-                                            gridresultgst = Val(ISSM) + Val(gridresultgst)
+                                            gridresultgst = Val(Replace(ISSM, ",", "")) + Val(gridresultgst)
 
                                         Else
                                             ISSM = MSFgLRGST.get_TextMatrix(rn, 0)
-                                            gridresultgst = Val(ISSM) + Val(gridresultgst)
+                                            gridresultgst = Val(Replace(ISSM, ",", "")) + Val(gridresultgst)
 
 
                                         End If
@@ -909,7 +909,7 @@ CONTPROC:
                                         End If
 
                                         If Trim(ysm1) <> "" Then
-                                            gridresultgst = ysm1 & Val(gridresultgst)
+                                            gridresultgst = ysm1 & Val(Replace(gridresultgst, ",", ""))
 
                                         End If
 
@@ -1054,9 +1054,21 @@ CONTPROC:
         Exit Sub
 L3:
         modFunction.msglog(Err.Description & Space(10) & "LRGST", False, True)
+        If Not rw1 = -1 Then
+            frmmain.MsfgInter.Unload(rw1)
+        End If
 
 
     End Sub
+
+    ' Current position of sort column c_c after the earlier list entries were moved to the front.
+    Private Function LRSortColSource(ByVal Sort_cols_arr() As String, ByVal c_c As Integer) As Integer
+        Dim i As Integer
+        LRSortColSource = CInt(Val(Sort_cols_arr(c_c)))
+        For i = LBound(Sort_cols_arr) To c_c - 1
+            If Val(Sort_cols_arr(i)) > Val(Sort_cols_arr(c_c)) Then LRSortColSource = LRSortColSource + 1
+        Next i
+    End Function
 
 
 End Module
