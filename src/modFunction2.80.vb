@@ -133,7 +133,10 @@ ErrHand:
         xmlDoc.async = False
         ' The body goes through the DOM, so the text sent is the parsed document's xml rather than
         ' XmlBody verbatim.
-        xmlDoc.loadXML(XmlBody)
+        If Not xmlDoc.loadXML(XmlBody) Then
+            err_occured = True
+            Exit Function
+        End If
 
         ' The request is synchronous, so the response is read straight after send.
         xmlHttp.open("POST", AsmxUrl, False)
@@ -218,7 +221,7 @@ ErrHand:
                         ' Strips two characters from each end, so "$#SHSALES$#" becomes "SHSALES".
                         ' It is then rewritten with the new sheet's code name.
                         currentval = Mid(Trim(xlsheet.Cells(1, 11).value), 3, Len(Trim(xlsheet.Cells(1, 11).value)) - 4)
-                        If UCase(currentval) = "SHSALES" Then
+                        If UCase(currentval) = "SHSALES" And SHDATA <> "" Then
                             xlsheet.Cells(1, 11) = "$#" & SHDATA & "$#"
                         End If
                     End If
