@@ -208,6 +208,7 @@ L0:
                         ' with a grid already loaded in the control array.
                         sMsfg1 = frmmain.MsfgInter.UBound + 1
                         frmmain.MsfgInter.Load(sMsfg1)
+                        Try
                         frmmain.MsfgInter.Item(sMsfg1).Name = getArrayGridname(frmmain.MsfgInter.Item(sMsfg1).Name, sMsfg1)
                         frmmain.MsfgInter.Item(sMsfg1).Rows = 0
                         frmmain.MsfgInter.Item(sMsfg1).Cols = 4
@@ -234,8 +235,10 @@ L0:
                         End If
 
                         ' The temporary grid is unloaded after the supplier rows have been read
-                        ' from it.
-                        frmmain.MsfgInter.Unload(sMsfg1)
+                        ' from it, or when the import stops with an error.
+                        Finally
+                            frmmain.MsfgInter.Unload(sMsfg1)
+                        End Try
                     End If
             End Select
         Catch ex As Exception
@@ -261,6 +264,7 @@ L0:
                 If Not addGridControl(frmmain, "msfgtemp") Then
                     Exit Sub
                 End If
+                Try
                 MSFG1 = frmmain.Controls("msfgtemp")
                 MSFG1.Cols = 7
                 If Get_Exe_pathWMI(exeName, ".exe", MSFG1, True, False) Then
@@ -288,9 +292,11 @@ L0:
                         End If
                     End If
                 End If
-                ' The temporary grid is removed once the scan finishes, whether or not a process
-                ' was terminated.
-                frmmain.Controls.Remove(frmmain.Controls("msfgtemp"))
+                ' The temporary grid is removed once the scan finishes or fails, whether or not a
+                ' process was terminated.
+                Finally
+                    frmmain.Controls.Remove(frmmain.Controls("msfgtemp"))
+                End Try
             End If
         Catch ex As Exception
             msglog(Err.Description & Space(10) & "CheckandKillExe", False, True)
