@@ -230,7 +230,7 @@ UpperCursor:
                     str = "ErrSws=" & temp_sws & ",Last100Events=" & Last100EventsGrid & ",rowsel=" & rowsel & _
                         ",colsel=" & colsel & ",rowselmain=" & rowselmain & _
                         ",colselmain=" & colselmain & ",rowselsub=" & rowselsub & _
-                        ",colselsub=" & colselsub & "gridid=" & gridid
+                        ",colselsub=" & colselsub & ",gridid=" & gridid
 
                     Update_To_SW2MW_Diff_Log(str)
                     If flderr Then
