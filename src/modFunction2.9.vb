@@ -65,8 +65,8 @@ Partial Module modFunction2
             tmp5 = -1
             tmp2 = -1
             ' Finds the block of template rows whose key column equals the form's key in row 0.
-            ' tmp5 becomes the first match. tmp2 becomes the first row with a different key, or
-            ' the last row when the block runs to the end. The scans below run from tmp5 to tmp2
+            ' tmp5 becomes the first match. tmp2 becomes the block's last row, which is the
+            ' last grid row when the block runs to the end. The scans below run from tmp5 to tmp2
             ' inclusive.
             For Count1 = 0 To msfgtemp.Rows - 1
                 If tmp5 = -1 Then
@@ -75,7 +75,7 @@ Partial Module modFunction2
                     End If
                 Else
                     If UCase(Trim(msfgtemp.get_TextMatrix(Count1, KEY_NOTIFY))) <> tempvar Then
-                        tmp2 = Count1
+                        tmp2 = Count1 - 1
                         Exit For
                     End If
                 End If
@@ -85,7 +85,7 @@ Partial Module modFunction2
             If tmp2 = -1 Then tmp2 = msfgtemp.Rows - 1
             ' Copies the column 0 value into row 1 only when the row after the first match holds 1
             ' there.
-            If Val(Trim(msfgtemp.get_TextMatrix(tmp5 + 1, 0))) = 1 Then msfg1.set_TextMatrix(1, 0, msfgtemp.get_TextMatrix(tmp5 + 1, 0))
+            If tmp5 < msfgtemp.Rows - 1 AndAlso Val(Trim(msfgtemp.get_TextMatrix(tmp5 + 1, 0))) = 1 Then msfg1.set_TextMatrix(1, 0, msfgtemp.get_TextMatrix(tmp5 + 1, 0))
         Else
             ' With perm_info the whole template grid is searched.
             tmp5 = 0
@@ -138,11 +138,11 @@ Partial Module modFunction2
                         If InStr(1, idno, "+") = 0 Or Trim(msfgtemp.get_TextMatrix(Count1, 0)) = Trim(idno) Then
                             chkrowid = False
                             ' chkrowid marks a template row that closes its repeating group: the
-                            ' next row has another column 14 value, or Count1 + 1 is the last row
-                            ' index. Such a row copies nothing and only runs the pending formula
-                            ' check.
+                            ' next row has another column 14 value, or Count1 + 1 is at or past the
+                            ' last row index. Such a row copies nothing and only runs the pending
+                            ' formula check.
                             If msfgtemp.get_TextMatrix(Count1, 9) = "0" Then
-                                If msfgtemp.Rows - 1 <> Count1 + 1 Then
+                                If Count1 + 1 < msfgtemp.Rows - 1 Then
                                     If Trim(msfgtemp.get_TextMatrix(Count1, 14)) <> Trim(msfgtemp.get_TextMatrix(Count1 + 1, 14)) Then
                                         chkrowid = True
                                     End If
