@@ -130,7 +130,7 @@ Partial Module modFunction
         RetryCount = 0
         If fs.FileExists(filevariable) Then
             If ay_First_part < 2015 Then fs.GetFile(filevariable).attributes = 0
-            On Error GoTo KillErrHand
+            On Error Resume Next
             Kill(filevariable)
 ' The normal path also falls through this label with Err.Number 0, so it only increments
 ' RetryCount. After a delete failure, RetryCount selects an alternate temp name.
@@ -145,8 +145,9 @@ KillErrHand: RetryCount = RetryCount + 1
                     filevariable = filename & "_" & RetryCount & ".tmp"
                     If fs.FileExists(filevariable) Then
                         If ay_First_part < 2015 Then fs.GetFile(filevariable).attributes = 0
-                        On Error GoTo KillErrHand
+                        On Error Resume Next
                         Kill(filevariable)
+                        If Err.Number <> 0 Then GoTo KillErrHand
                         Exit While
                     Else
                         Exit While
