@@ -114,6 +114,7 @@ Partial Module modFunction3
 								If Not fromchrome Then
 									Avoidformloadforvarref = 1
 									frmEreturnSubmit.usr_name = rs.Fields("PAN").Value
+									Avoidformloadforvarref = 0
 									frmEreturnSubmit.txtname.Text = Replace(rs.Fields("PAN").Value, " ", "")
 								End If
 							End If
@@ -210,6 +211,19 @@ checkerror:
 		rs.Open(cmd, , ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
 	End Sub
 	
+	Friend Sub CloseServiceClient(ByVal client As System.ServiceModel.ICommunicationObject)
+		If client Is Nothing Then Exit Sub
+		Try
+			If client.State = System.ServiceModel.CommunicationState.Faulted Then
+				client.Abort()
+			Else
+				client.Close()
+			End If
+		Catch ex As Exception
+			client.Abort()
+		End Try
+	End Sub
+	
 	Public Function RenameFile(ByVal SourcePath As String, ByVal newnamewithfullpath As String, ByVal Proc_name As String, Optional ByVal max_retry_cnt As Byte = 2) As Boolean
 		On Error GoTo checkerror
 		Dim fso As New Scripting.FileSystemObject
@@ -257,6 +271,7 @@ checkerror:
 			' through webservice_dotnet with the same arguments.
 			MyWebURL = getURL(True, blnGotError, False, 5000, schema_error)
 			
+			Call CloseServiceClient(wsServ)
 			If Trim(MyWebURL) <> "" Then
 				Try
 					' If the URL cannot form an endpoint, the default configured client is kept.
@@ -268,6 +283,7 @@ checkerror:
 				wsServ = New winInSecondary.ReturnUploadCountSoapClient()
 			End If
 			
+			Try
 			' Gives "#BATCHNO$b|#SLNO$s|#SERVRTYPE$t|", e.g. batch 7 and serial 12 with type 0
 			' give "#BATCHNO$7|#SLNO$12|#SERVRTYPE$0|".
 			ipadd = "#BATCHNO$" & batchno & "|" & "#SLNO$" & frmmain.Label1.Item(13).Text & "|" & "#SERVRTYPE$" & IsServerLic & "|"
@@ -278,6 +294,9 @@ checkerror:
 				
 				retval = result.RETURNVAL
 			End If
+			Finally
+				Call CloseServiceClient(wsServ)
+			End Try
 			
 			
 			If blnGotError Then
@@ -345,7 +364,7 @@ checkerror:
 				If BigFirmLic Then
 					If fso.FileExists(CurUserAPPpath & "\ErrReport.log") Then
 						If fso.FileExists(CurUserAPPpath & "\OLDErrReport.log") Then
-							Call DeleteFileNew(CurUserAPPpath & "\ErrReport.log", "Tax_Error_ReportToWeb", "")
+							Call DeleteFileNew(CurUserAPPpath & "\OLDErrReport.log", "Tax_Error_ReportToWeb", "")
 						End If
 						Call RenameFile(CurUserAPPpath & "\ErrReport.log", CurUserAPPpath & "\OLDErrReport.log", "Tax_Error_ReportToWeb", 2)
 					End If
