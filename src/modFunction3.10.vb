@@ -86,6 +86,7 @@ Partial Module modFunction3
         Exit Function
 Err_Renamed:
         Call msglog(Err.Description & Space(10) & "FilePathTaxErrorReporToweb", False, True)
+        If gridIndex > 0 AndAlso frmmain.MsfgInter.UBound >= gridIndex Then Call UnloadInterGrids(gridIndex)
     End Function
     Public Function BigFirm_ReportToWeb(ByVal HD_Errolog_path As String, Optional ByRef avoid_reporttocol As Boolean = False) As String
         Dim key As String
@@ -266,8 +267,12 @@ Err_Renamed:
                 End Try
                 ' The call is capped at 10 seconds. A timeout or any other failure is logged and
                 ' leaves the result as "".
-                client.InnerChannel.OperationTimeout = New TimeSpan(0, 0, 10)
-                CheckPaystatus = client.CheckPayStatus(tmppankey, "YES")
+                Try
+                    client.InnerChannel.OperationTimeout = New TimeSpan(0, 0, 10)
+                    CheckPaystatus = client.CheckPayStatus(tmppankey, "YES")
+                Finally
+                    CloseServiceClient(client)
+                End Try
             End If
         Catch ex As Exception
             Call msglog(Err.Description & Space(10) & "CheckPaystatus", False, True)
