@@ -147,6 +147,7 @@ Partial Module modFunction3
         ' The report needs the current register and at least one of the two Efiling tables.
         If h1 = False Or (GstTable = False And TCSTable = False) Then
             MsgWelrezo("1839", "AY", Mid(FYString, 1, 4) & "-" & Mid(FYString, 8, 2), "")
+            UnloadInterGrids(tmpstr)
             Exit Sub
         Else
             If GstTable = False Then
@@ -496,6 +497,7 @@ Partial Module modFunction3
             If fx.FileExists(strfilename) = False Then
                 msglog("GenerateReportinXl Report Excel Template Not Found - FileName: " & strfilename, False, True)
                 fx = Nothing
+                UnloadInterGrids(tmpstr)
                 Exit Sub
             End If
 
