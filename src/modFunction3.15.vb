@@ -144,9 +144,17 @@ ERR_Renamed:
 2:		rs_efiling.Find("[ACKNO]= '" & ackNo & "'")
 3:		If rs_efiling.EOF Then
 			'checks if the ack no is repeated; if not is added into the msfgprocessingstatus1 msh grid at the end
-4:			msfgprocessingstatus1.AddItem("")
-			status = "ADDNEW"
-			rowIndx = msfgprocessingstatus1.Rows - 1
+			For cur_row = 1 To msfgprocessingstatus1.Rows - 1
+				If Trim(msfgprocessingstatus1.get_TextMatrix(cur_row, getcolnum("AckNo", msfgprocessingstatus1, 0, "", False))) = Trim(ackNo) Then
+					rowIndx = cur_row
+					Exit For
+				End If
+			Next 
+			If rowIndx = - 1 Then
+4:				msfgprocessingstatus1.AddItem("")
+				status = "ADDNEW"
+				rowIndx = msfgprocessingstatus1.Rows - 1
+			End If
 		Else
 			status = "UPDATE"
 			For cur_row = 1 To msfgprocessingstatus1.Rows - 1
@@ -167,11 +175,13 @@ ERR_Renamed:
 				If UCase(Trim(columnNames(indx))) = UCase(Trim("Status")) Then
 					' prevAckNoStr collects ack numbers seen in this run: the first status
 					' replaces, later ones append to the stored value after a comma and line feed.
-					If prevAckNoStr = "" Or InStr(1, prevAckNoStr, ackNo, CompareMethod.Binary) = 0 Then
+					If prevAckNoStr = "" Or InStr(1, prevAckNoStr & ",", "," & ackNo & ",", CompareMethod.Binary) = 0 Then
 						prevAckNoStr = prevAckNoStr & "," & ackNo
 						tempVal = columnValues(indx)
 					Else
-						If Not IsDbNull(rs_efiling.Fields(columnNames(indx)).Value) Then
+						If rs_efiling.EOF Then
+							tempVal = msfgprocessingstatus1.get_TextMatrix(rowIndx, getcolnum(columnNames(indx), msfgprocessingstatus1, 0, "", False))
+						ElseIf Not IsDbNull(rs_efiling.Fields(columnNames(indx)).Value) Then
 							tempVal = rs_efiling.Fields(columnNames(indx)).Value
 						End If
 						
