@@ -151,7 +151,7 @@ Partial Module modFunction3
                 If argcolVal = "" Then fontIdx = -1 Else fontIdx = UBound(arr_fontCol)
 
                 For i1 = 0 To fontIdx
-                    msfGrid.TextMatrix(i, getcolnum(argcolVal, msfGrid, signdate_idx, "", False)) = removeHTMLAttributes(msfGrid.TextMatrix(i, getcolnum(argcolVal, msfGrid, signdate_idx, "", False)), "FONT")
+                    msfGrid.TextMatrix(i, getcolnum(arr_fontCol(i1), msfGrid, signdate_idx, "", False)) = removeHTMLAttributes(msfGrid.TextMatrix(i, getcolnum(arr_fontCol(i1), msfGrid, signdate_idx, "", False)), "FONT")
                 Next
             End If
 
