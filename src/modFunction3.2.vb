@@ -231,8 +231,9 @@ Public Processformula_calledproc As String
         getURL = ""
         Dim URL As String
         Dim http As String = ""
+        Dim client As TelvaNix.winInSecondary.ReturnUploadCountSoapClient = Nothing
         Try
-            Dim client As New TelvaNix.winInSecondary.ReturnUploadCountSoapClient
+            client = New TelvaNix.winInSecondary.ReturnUploadCountSoapClient
             Dim xtype As Object = Nothing
             ' A result of 2 only aborts when dotnet_methd_check is set. Then the function returns
             ' "" with err_occured True. Other callers go on to the service call.
@@ -301,6 +302,8 @@ Public Processformula_calledproc As String
 
             URL = Err.Description & Space(TokenStatistics) & "getURL"
             Call msglog(URL, False)
+        Finally
+            CloseServiceClient(client)
         End Try
     End Function
 
