@@ -323,7 +323,7 @@ err_handler:
                                     ' For GSTR1, a NOTAVAILABLE month is reported only if
                                     ' Gstgetmonthpriority places it no later than the month in
                                     ' MonNumber. For other forms every such month is reported.
-                                    If Gstgetmonthpriority(RetrunMonthNumber(GSTRMonth_str)) <= Gstgetmonthpriority(MonthName(MonNumber)) Then
+                                    If Gstgetmonthpriority(GSTRMonth_str) <= Gstgetmonthpriority(MonthName(MonNumber)) Then
                                         is_month_greater_FY = True
                                     End If
                                 Else
