@@ -35,7 +35,7 @@ Partial Module modFunction3
             ' With no stored status, every month of the year is saved as NOTDOWNLOADED and then
             ' listed for download.
             If Trim(XDWNLD) = "" Then
-                frms_dwnlod_yes = True
+                frms_dwnlod_yes = False
                 ' For 2017 the month list starts at July.
                 If ay_First_part = 2017 Then
                     imp_formslist = "July,August,September,October,November,December,January,February,March"
