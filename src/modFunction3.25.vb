@@ -10,7 +10,7 @@ Partial Module modFunction3
     Public Sub export_gst_allmonths(Optional ByVal amendmentsexport As Boolean = False, Optional ByRef wkbk As Object = Nothing)
 
         ' Any runtime error jumps to the handler, which shows message 1908 and logs the error; the
-        ' progress form is not closed there.
+        ' progress form is closed there.
         On Error GoTo ErrHandler
         Dim rowindex As Integer, wssindex As Integer, monstr As String
         Dim i As Integer, newrowindex As Integer, wsindex As Integer
@@ -281,6 +281,20 @@ ErrHandler:
             AppXls.SheetsInNewWorkbook = oldaplcnt
         End If
         Call msglog(Err.Description & Space(10) & "export_gst_allmonths", False, True)
+        If Not AppXls Is Nothing And amendmentsexport = False Then
+            If Not wkbk Is Nothing Then
+                AppXls.EnableEvents = False
+                Call ExcelWorkBookClose(wkbk, False)
+                AppXls.EnableEvents = True
+            End If
+            If AppXls.Workbooks.count = 0 Then AppXls.Quit()
+            wks = Nothing
+            wkbk = Nothing
+            AppXls = Nothing
+        End If
+        If IsFormLoaded("frmReport", "") Then
+            frmReport.Close()
+        End If
     End Sub
     '======================================================================================
 End Module
