@@ -121,7 +121,7 @@ Err_Handler:
         Else
             msg3 = "1960" : msg2 = "" : msg1 = "" : msg_code = ""
             Call MsgWelrezo(msg3, msg2, msg1, msg_code)
-            Exit Sub
+            GoTo CLEAR_RES
         End If
 CLEAR_RES:
         frmmain.MsfgInter.Unload(arr1)
@@ -132,6 +132,7 @@ CLEAR_RES:
         Exit Sub
 Err_Handler:
         Call msglog(Err.Description & Space(TokenStatistics) & "generate_modified_users_report", False, True)
+        If Not msfgInter_New Is Nothing Then frmmain.MsfgInter.Unload(arr1)
     End Sub
     Sub updatefilecount(ByVal form_name As String, ByRef UploadFormName As String, ByRef svalue As String)
         Dim str_month As String
