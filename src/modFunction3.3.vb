@@ -56,9 +56,9 @@ Partial Module modFunction3
                                 Pr = Mid(Pr, 1, InStr(1, Pr, "-")) & j
                                 msfg1.set_TextMatrix(ifind, 1, Pr & ":" & Mid(msfg1.get_TextMatrix(ifind, 1), InStr(1, msfg1.get_TextMatrix(ifind, 1), ":") + 1))
                             Else
-                                Pr = Trim(Mid(msfg1.get_TextMatrix(ifind, 1), 1, Len(Trim(msfg1.get_TextMatrix(ifind, 1)))))
+                                Pr = Trim(msfg1.get_TextMatrix(ifind, 1))
                                 Pr = Mid(Pr, 1, InStr(1, Pr, "-")) & j
-                                msfg1.set_TextMatrix(ifind, 1, Pr & Mid(msfg1.get_TextMatrix(ifind, 1), Len(Trim(msfg1.get_TextMatrix(ifind, 1))) + 1))
+                                msfg1.set_TextMatrix(ifind, 1, Pr)
                             End If
                         End If
                         ' Worked example: token "\8\1$#252" with j = 1 gives StartPos 2 and EndPos
