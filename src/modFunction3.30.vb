@@ -301,7 +301,7 @@ ErrHandler:
                 Dim GSTR_Filing_3B_STATUS As String = getSpaceColSpecialStringValues(frmmain.msfg1.get_TextMatrix(7, 31), UCase(Trim(gst_form_name)) & "_RETURN_STATUSES")
                 If GetOrSetArgValue(GSTR_Filing_3B_STATUS, "#" & UCase(Trim(gst_get_monthname_or_annual())) & "$", "|") = "COMPLETED" Then
                     If IsFormLoaded("frmfbt") Then
-                        frmfbt.msfg1.set_TextMatrix(sRow, 4, "Completed")
+                        If sRow >= 0 Then frmfbt.msfg1.set_TextMatrix(sRow, 4, "Completed")
                         SetAndGetGST_EreturnStatus("W", gst_form_name, "FILESTS", "P")
                         SetAndGetGST_EreturnStatus("W", gst_form_name, "METHOD", "WEB")
                         SetAndGetGST_EreturnStatus("W", gst_form_name, "F_DT_TM", Format(Now, "dd-MMM-yyyy hh:mm:ss"))
@@ -438,6 +438,10 @@ ErrHandler:
 
 ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "gst_delete_all_subtables")
+        If msfg1.Visible = False Then
+            msfg1.Visible = True
+            If save_row <> frmfbt.msfg1.Row Then frmfbt.msfg1.Row = save_row
+        End If
     End Sub
 
 
