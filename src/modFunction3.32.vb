@@ -300,13 +300,14 @@ LABEL_PROC_END:
                 ElseIf Trim(msfg1.get_TextMatrix(2 + sw_start_rw, 8)) = resp_Row Then
                     incase_not_found_sp_row = 2 + sw_start_rw
                 Else
+                    incase_not_found_sp_row = -1
                     For rw_cntr = row - 1 To 0 Step -1
                         If Trim(msfg1.get_TextMatrix(rw_cntr, 8)) = resp_Row Then
                             incase_not_found_sp_row = rw_cntr
                             Exit For
                         End If
                     Next
-                    If incase_not_found_sp_row = Nothing Then
+                    If incase_not_found_sp_row = -1 Then
                         rw_msgstr = "Index not found for %G% formula"
                         rw_var = "get_formula-1"
                         ReDim rw_str(7)
