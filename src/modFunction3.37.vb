@@ -18,9 +18,9 @@ Partial Module modFunction3
         ' "$X,FB3,$FB5$,", so ",FB3," targets column 3 data and "$FB5$" column 5's header.
         apply_array = "$" & sheet.Cells(1, unionCol).value & ","
 
-        ' "#" matches one digit, so the routine continues only when some code is this style
-        ' followed by a single-digit column and a comma.
-        If Not apply_array Like "*," & apply & "#,*" Then Exit Sub
+        ' "#" matches one digit, so the routine continues only when some data or header code is
+        ' this style followed by a column number.
+        If Not apply_array Like "*[,$]" & apply & "#*" Then Exit Sub
 
 
         'First celllula
@@ -59,6 +59,7 @@ Partial Module modFunction3
                 f = sheet.Range(sheet.Cells(2, aa), sheet.Cells(st1, aa))
 
 
+                On Error Resume Next
                 Select Case UCase(Trim(apply))
                     Case "OC", "IOC", "LCK"
                         ' -1 means no value was passed, so the effect is skipped.
@@ -84,6 +85,7 @@ Partial Module modFunction3
                             If Not newRange1 Is Nothing Then rowh(2) = -1
                         End If
                 End Select
+                On Error GoTo err_Renamed
 
                 'restore columns that was visible
                 If sheet.columns(aa).Hidden <> isHidden Then sheet.columns(aa).Hidden = isHidden
