@@ -144,7 +144,7 @@ Lay1Loop1End:
 						' This overwrites whatever row 2 held in this column with the form names
 						' found in row 5.
 						.set_TextMatrix(irow1, 1, "|" & frmInstr)
-						.set_TextMatrix(irow2, 1, Replace(Row1Item, frmInstr, "", 1, -1, CompareMethod.Text))
+						.set_TextMatrix(irow2, 1, Replace(Replace(Row1Item, "GSTR9A|", "", 1, -1, CompareMethod.Text), "GSTR9|", "", 1, -1, CompareMethod.Text))
 						' This is set only when something actually moved, so the caller can tell
 						' the file needs saving.
 						VersionCon_FileSave = 1
@@ -158,7 +158,7 @@ Lay1Loop1End:
 					frmInstr = VC_getFormnames(Row1Item)
 					If frmInstr <> "" Then
 						.set_TextMatrix(irow1, 3, "|" & frmInstr)
-						.set_TextMatrix(irow2, 3, Replace(Row1Item, frmInstr, "", 1, -1, CompareMethod.Text))
+						.set_TextMatrix(irow2, 3, Replace(Replace(Row1Item, "GSTR9A|", "", 1, -1, CompareMethod.Text), "GSTR9|", "", 1, -1, CompareMethod.Text))
 						VersionCon_FileSave = 1
 					End If
 				End If
