@@ -69,7 +69,7 @@ Partial Module modFunction3
                 End If
             End If
             CrcFile = path & "\miscdb\CRC.txt" & fileext
-            MatchCRC = True
+            If cntr2 = 0 Then MatchCRC = True
             If fso.FileExists(CrcFile) Then
                 Filenum = FreeFile
                 FileOpen(Filenum, CrcFile, OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.Shared)
@@ -178,6 +178,7 @@ Partial Module modFunction3
         ' one row follows it.
         If NSISRplc_Line <> "" Then
             If InStr(1, NSISRplc_Line, vbCrLf) > 0 Then
+                If fso.FileExists(MismatchCRCFile) Then DeleteFileNew(MismatchCRCFile, "MatchCRC", "")
                 Filenum = FreeFile
                 FileOpen(Filenum, MismatchCRCFile, OpenMode.Binary, OpenAccess.Write, OpenShare.LockWrite)
                 cntr = Filenum
@@ -228,6 +229,7 @@ Partial Module modFunction3
         fso = Nothing
         Exit Function
 L0:
+        MatchCRC = False
         msglog(Err.Description & Space(10) & "MatchCRC", False, True)
         ' cntr holds the open file number, or 0 once closed, so the handler closes only a file
         ' left open.
