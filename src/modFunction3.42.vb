@@ -139,7 +139,7 @@ errHandler:
                                     Dim administratorsGroupName = administratorGroupName(0)
                                     Dim administratorsDomainName = administratorGroupName(1)
                                     Dim sid As IntPtr
-                                    Dim PtrSAA = 4
+                                    Dim PtrSAA = IntPtr.Size
                                     Dim saaSize As Int32 = Marshal.SizeOf(GetType(SID_AND_ATTRIBUTES))
 
                                     For i As Int32 = 0 To groupCount - 1
