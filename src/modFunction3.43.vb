@@ -131,7 +131,10 @@ Err_Renamed:
                 If createfolderIn_appdata(errstr) Then
                     ' The old pointer file is replaced so it holds the newly created folder path.
                     DeleteFileNew(randomaccesstxtpath, "Checkwhthr_CopyDBmainToAppdata", "")
-                    FsoObj1.CreateTextFile(randomaccesstxtpath, True, False).Write(LocalAppdataFolderPath)
+                    With FsoObj1.CreateTextFile(randomaccesstxtpath, True, False)
+                        .Write(LocalAppdataFolderPath)
+                        .Close()
+                    End With
                     Checkwhthr_CopyDBmainToAppdata = True
                 End If
 
@@ -139,14 +142,20 @@ Err_Renamed:
 
         Else
             If createfolderIn_appdata(errstr) Then
-                FsoObj1.CreateTextFile(randomaccesstxtpath, True, False).Write(LocalAppdataFolderPath)
+                With FsoObj1.CreateTextFile(randomaccesstxtpath, True, False)
+                    .Write(LocalAppdataFolderPath)
+                    .Close()
+                End With
                 Checkwhthr_CopyDBmainToAppdata = True
             End If
         End If
 
         If Checkwhthr_CopyDBmainToAppdata = True Then
             ' Written only on success, and only into the folder now in LocalAppdataFolderPath.
-            FsoObj1.CreateTextFile(LocalAppdataFolderPath & "\randomaccessdate.txt", True, False).Write(Format(Now, "dd-MMM-yyyy hh:mm:ss tt"))
+            With FsoObj1.CreateTextFile(LocalAppdataFolderPath & "\randomaccessdate.txt", True, False)
+                .Write(Format(Now, "dd-MMM-yyyy hh:mm:ss tt"))
+                .Close()
+            End With
         End If
         FsoObj1 = Nothing
         Exit Function
