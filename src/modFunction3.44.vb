@@ -107,6 +107,17 @@ Partial Module modFunction3
 ErrHandler:
 		findHeaderRow = 0
 		modFunction.msglog(Err.Description & Space(TokenStatistics) & "findHeaderRow", False, True)
+		On Error GoTo -1
+		On Error Resume Next
+		If Not alreadyOpen AndAlso xlBook IsNot Nothing AndAlso xlApp IsNot Nothing Then
+			ModFilter.ExcelWorkBookClose(xlBook, False)
+			If xlApp.Workbooks.count = 0 Then
+				xlApp.Quit()
+			End If
+		End If
+		xlSheet = Nothing
+		xlBook = Nothing
+		xlApp = Nothing
 	End Function
 
 	Public Sub getTallyCols(ByVal header_Rw As Integer, ByVal xlpath As String)
@@ -151,6 +162,17 @@ ErrHandler:
 		Exit Sub
 ErrHandler:
 		modFunction.msglog(Err.Description & Space(TokenStatistics) & "getTallyCols", False, True)
+		On Error GoTo -1
+		On Error Resume Next
+		If Not alreadyOpen AndAlso xlBook IsNot Nothing AndAlso xlApp IsNot Nothing Then
+			ModFilter.ExcelWorkBookClose(xlBook, False)
+			If xlApp.Workbooks.count = 0 Then
+				xlApp.Quit()
+			End If
+		End If
+		xlSheet = Nothing
+		xlBook = Nothing
+		xlApp = Nothing
 	End Sub
 
 	Public Function validatexln_rtnheader(ByVal filePath As String, Optional ByRef proceed_flag As Boolean = False, Optional ByVal rowindx As String = "", Optional ByVal monthstr As String = "", Optional ByVal importType As Byte = 0) As String
