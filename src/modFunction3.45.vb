@@ -85,5 +85,11 @@ Partial Module modFunction3
 lstt:
         tempMsfg = Err.Description + Space(TokenStatistics) + "whetherMappingchanged"
         msglog(tempMsfg, False, True)
+        If MsfgInterIndex > 0 Then Resume lsttUnload
+        Exit Function
+lsttUnload:
+        On Error Resume Next
+        frmmain.MsfgInter.Unload(MsfgInterIndex)
+        frmmain.MsfgInter.Unload(sessionindx)
     End Function
 End Module
