@@ -72,6 +72,7 @@ Partial Module modFunction3
                     swa = frm.msfg1.Redraw
                     frm.msfg1.Redraw = False
                 End If
+                j = f + 1
                 ' m is still 0 here, so the loop starts at the first name.
                 While Not m > frmmain.MsfgInter(rowtocheck).Rows - 1
                     breaknow = False
