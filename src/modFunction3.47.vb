@@ -89,6 +89,8 @@ Partial Module modFunction3
         Dim No_IntraState As Boolean
         Dim InvoiceVal_Tmpstr As String
         Dim val1 As Integer
+        Dim cess_lookup_done As Boolean
+        Dim grid_loaded As Boolean
         Dim xlApp As Object = Nothing
         Dim con As String
         Dim xlsWorkSheet As Object
@@ -245,11 +247,13 @@ Partial Module modFunction3
         totrow_cnt = frmmain.MsfgInter.UBound + 1
 
         frmmain.MsfgInter.Load(totrow_cnt)
+        grid_loaded = True
         frmmain.MsfgInter(totrow_cnt).Name = getArrayGridname(frmmain.MsfgInter(totrow_cnt).Name, totrow_cnt)
 
         frmmain.MsfgInter(totrow_cnt).Rows = 0
         frmmain.MsfgInter(totrow_cnt).Cols = 0
         frmmain.MsfgInter(totrow_cnt).Rows = frmmain.MsfgInter(totrow_cnt).Rows + 1
+        taxval_indx = -1
         IGST_Col_Index = -1
         CGST_Col_Index = -1
         SGST_State_Tax_Col_Index = -1
@@ -395,7 +399,7 @@ Partial Module modFunction3
                     End If
 
                     calc_strval = False
-                    If line_index = 0 Then
+                    If Not cess_lookup_done Then
                         CessColIndex_paramvalue = Split(CessColIndex, "!!")
                         If CessColIndex = "" Then
                             CessColIndex_paramvaluecnt = -1
@@ -404,7 +408,7 @@ Partial Module modFunction3
                         End If
                         CessColIndex_paramvaluecnt_val = CessColIndex_paramvaluecnt
                     End If
-                    If line_index = 0 Then
+                    If Not cess_lookup_done Then
                         For val1 = LBound(CessColIndex_paramvalue) To CessColIndex_paramvaluecnt
                             If Not CessColIndex_paramvalue(val1) = "" Then
                                 If Trim(select_colstr_ext) = "" Then
@@ -417,6 +421,7 @@ Partial Module modFunction3
                                 End If
                             End If
                         Next
+                        cess_lookup_done = True
                     End If
 
                     If ((tot_cell_cnt > 0 And Not Trim(CessColIndex) = "") Or (CessColIndex_paramvaluecnt_val > 0)) Then
@@ -552,15 +557,15 @@ Partial Module modFunction3
                                 InvoiceVal_Actualval = Replace(RoundOff_Tmpstr, ",", "", 1, -1)
                                 If InStr(1, RoundOff_Tmpstr, "Dr", vbTextCompare) > 0 Then
                                     If IsTallyImport = 1 Then
-                                        TaxableVal_Actualval = Val(TaxableVal_Actualval) - Val(RoundOff_Tmpstr)
+                                        TaxableVal_Actualval = Val(TaxableVal_Actualval) - Val(InvoiceVal_Actualval)
                                     ElseIf (IsTallyImport = 2) Or (IsTallyImport = 3) Then
-                                        TaxableVal_Actualval = Val(TaxableVal_Actualval) + Val(RoundOff_Tmpstr)
+                                        TaxableVal_Actualval = Val(TaxableVal_Actualval) + Val(InvoiceVal_Actualval)
                                     End If
                                 ElseIf InStr(1, RoundOff_Tmpstr, "Cr", vbTextCompare) > 0 Then
                                     If IsTallyImport = 1 Then
-                                        TaxableVal_Actualval = Val(TaxableVal_Actualval) + Val(RoundOff_Tmpstr)
+                                        TaxableVal_Actualval = Val(TaxableVal_Actualval) + Val(InvoiceVal_Actualval)
                                     ElseIf (IsTallyImport = 2) Or (IsTallyImport = 3) Then
-                                        TaxableVal_Actualval = Val(TaxableVal_Actualval) - Val(RoundOff_Tmpstr)
+                                        TaxableVal_Actualval = Val(TaxableVal_Actualval) - Val(InvoiceVal_Actualval)
                                     End If
                                 End If
                             End If
@@ -658,6 +663,20 @@ ErrHandler:
         useoRsGlob = 0
         msglog(Err.Description & Space(TokenStatistics) & "export_tally_inwmformat", False, True)
         export_tally_inwmformat = False
+        Resume ErrCleanup
+ErrCleanup:
+        On Error Resume Next
+        If Not xlWorkBook Is Nothing Then
+            If xl_file_exists = False Then
+                ExcelWorkBookClose(xlWorkBook, False)
+                If xlApp.Workbooks.count = 0 Then
+                    xlApp.Quit()
+                End If
+            End If
+        End If
+        If grid_loaded Then
+            frmmain.MsfgInter.Unload(totrow_cnt)
+        End If
     End Function
 
 End Module
