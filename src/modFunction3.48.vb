@@ -221,6 +221,7 @@ Errhand:
         Dim loopcnt As Integer
         'back up for Tally_Excel
         Dim ExlRngval As String
+        Dim gridloaded As Boolean = False
         copystr = ""
         ' C1 holds the first data row, and the header row is two rows above it. For example, C1 =
         ' 8 gives headers on row 6 and pasting at A8.
@@ -230,10 +231,11 @@ Errhand:
         xx = GSTsheet.Range(GSTsheet.Cells(invcolindex, 1), GSTsheet.Cells(invcolindex, datecolindex))
         i = frmmain.MsfgInter.UBound + 1
         frmmain.MsfgInter.Load(i)
+        gridloaded = True
         frmmain.MsfgInter(i).Name = getArrayGridname(frmmain.MsfgInter(i).Name, i)
         frmmain.MsfgInter(i).Rows = frmmain.MsfgInter(Gridindex).Rows
-        ' SpecialCells(12) takes only the visible header cells.
-        frmmain.MsfgInter(i).Cols = xx.SpecialCells(CByte(12)).columns.count
+        ' The count spans every header column up to the last non-empty one.
+        frmmain.MsfgInter(i).Cols = xx.columns.count
         'grid working tally copy to Tallymsfg
         For j = 0 To frmmain.MsfgInter(i).Cols - 1
             ExlRngval = GSTsheet.Cells(invcolindex, j + 1).value
@@ -287,19 +289,21 @@ Errhand:
         Next
         If Not Trim(copystr) = "" Then datestr = datestr & copystr
         If Not datestr = "" Then
-            If CommonObj.SetClipboardText(datestr) = False Then Exit Sub
+            If CommonObj.SetClipboardText(datestr) = False Then frmmain.MsfgInter.Unload(i) : Exit Sub
             GSTsheet.Activate()
             'Tally_Excel (paste based inv row into document)
-            If PasteSpecial_Retry(GSTsheet, GSTsheet.Range("A" & GSTsheet.Cells(1, 3).value), Nothing, 0, 0, "") = False Then Exit Sub
+            If PasteSpecial_Retry(GSTsheet, GSTsheet.Range("A" & GSTsheet.Cells(1, 3).value), Nothing, 0, 0, "") = False Then frmmain.MsfgInter.Unload(i) : Exit Sub
         End If
         datestr = ""
         My.Computer.Clipboard.Clear()
-        ' The temporary grid is removed after a successful paste. The early exits above leave it
-        ' loaded.
+        ' The temporary grid is removed after a successful paste. The early exits above also
+        ' remove it.
+        gridloaded = False
         frmmain.MsfgInter.Unload(i)
         Exit Sub
 Errhand:
         msglog(Err.Description & Space(TokenStatistics) & "Tallygrid_to_GSTexcel", False, True)
+        If gridloaded Then frmmain.MsfgInter.Unload(i)
     End Sub
 
     ''' <summary>
