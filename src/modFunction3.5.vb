@@ -151,7 +151,7 @@ errorhandler:
                                     ' Column TokenSessionReference holds the category. The insert
                                     ' point moves past every following row of the same category
                                     ' whose column 9 is "0".
-                                    Do While msfg1.TextMatrix(rowPos, TokenSessionReference) = category_input And msfg1.TextMatrix(rowPos, 9) = "0"
+                                    Do While rowPos < msfg1.Rows AndAlso (msfg1.TextMatrix(rowPos, TokenSessionReference) = category_input And msfg1.TextMatrix(rowPos, 9) = "0")
                                         rowPos = rowPos + 1
                                     Loop
                                 End If
@@ -299,6 +299,7 @@ errorhandler:
                         ' Column 17 controls the sub-window marker picture in column 1. A value
                         ' other than empty or "-" shows it, and anything else clears it.
                         If colnum = 17 Then
+                            frmmain.msfg1.Row = rw
                             frmmain.msfg1.Col = 1
                             If Not Trim(val1) = "-" And Not Trim(val1) = "" Then
                                 frmmain.msfg1.CellPictureAlignment = 7
