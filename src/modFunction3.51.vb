@@ -76,17 +76,17 @@ LabelErrHandler:
 			For i = LBound(sub_ipclnS) To ub
 				' With make_empty the cells are cleared and the function always returns True.
 				If make_empty = True Then
-					msfg1.TextMatrix(row, i) = ""
+					msfg1.TextMatrix(row, CInt(Val(sub_ipclnS(i)))) = ""
 				Else
 					If fromyrchng = False Then
-						If Trim(msfg1.TextMatrix(row, i)) <> "" Then
+						If Trim(msfg1.TextMatrix(row, CInt(Val(sub_ipclnS(i))))) <> "" Then
 							ipcol_empty = False
 							Exit Function
 						End If
 					Else
 						' Year-change callers read values through clintreturn instead of the grid
 						' text.
-						If Trim(clintreturn(i, row, msfg1, "")) <> "" Then
+						If Trim(clintreturn(CInt(Val(sub_ipclnS(i))), row, msfg1, "")) <> "" Then
 							ipcol_empty = False
 							Exit Function
 						End If
