@@ -185,6 +185,7 @@ Partial Module modFunction3
                                     ' here.
                                     YearChangePro = 0
                                     UndoEventAvoidMassProcess = 0
+                                    PYfileVersion = ""
                                     Exit Sub
                                 End If
                             End If
