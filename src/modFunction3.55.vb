@@ -327,7 +327,7 @@ ErrHand:
                     End If
                     ' Fields are pipe-separated in this order: name, status, filing date, form,
                     ' return type, e-verified flag, itr_alreadyentered, timestamp.
-                    newcluster = clientnameStr & "|Return uploaded|" & filingdate_str & "|" & verunderformstr & "|" & ackNoStr & "|" & flagEverificationDone_str & "|" & itr_alreadyentered & "|" & Format(Now, "dd-MMM-yyyy hh.mm.ss")
+                    newcluster = clientnameStr & "|Return uploaded|" & filingdate_str & "|" & verunderformstr & "|" & ackNoStr & "|" & flagEverificationDone_str & "|" & itr_alreadyentered & "|" & Format(Now, "dd-MMM-yyyy HH.mm.ss")
 
                     frmmain.msfg1.set_TextMatrix(8, 14, SetSpaceColSpecialStringValues(frmmain.msfg1.get_TextMatrix(8, 14), ack_no_str, newcluster, 0))
                     setflags_forfile_edit(False)
