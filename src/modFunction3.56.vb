@@ -252,7 +252,7 @@ errhandler:
             Dim msgno As String
             msgno = "2121"
             MsgWelrezo(msgno, "", "", resp)
-            If MsgBoxvb6(resp, MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, "Welrezo") = MsgBoxResult.Yes Then
+            If MsgBoxvb6(resp, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, "Welrezo") = MsgBoxResult.Yes Then
                 do_install = True
             End If
         End If
