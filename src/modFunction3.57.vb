@@ -32,12 +32,12 @@ Partial Module modFunction3
         modTB.GetCompInfoFromGrid(MDIItax.Msfg_ServerSetting, "EXTRNL_BKP_PATH", exclusivebkup_path, "", Nothing)
 
 		' Drops one trailing backslash so the paths join cleanly with the separators below.
-		If VB.InStrRev(exclusivebkup_path, "\") = VB.Len(exclusivebkup_path) Then
+		If VB.Len(exclusivebkup_path) > 0 AndAlso VB.InStrRev(exclusivebkup_path, "\") = VB.Len(exclusivebkup_path) Then
 			exclusivebkup_path = VB.Mid(exclusivebkup_path, 1, Len(exclusivebkup_path) - 1)
 		End If
 		
 		
-		If VB.InStrRev(Org_periodic_bkp_path, "\") = VB.Len(Org_periodic_bkp_path) Then
+		If VB.Len(Org_periodic_bkp_path) > 0 AndAlso VB.InStrRev(Org_periodic_bkp_path, "\") = VB.Len(Org_periodic_bkp_path) Then
 			Org_periodic_bkp_path = VB.Mid(Org_periodic_bkp_path, 1, Len(Org_periodic_bkp_path) - 1)
 		End If
 		
@@ -63,9 +63,9 @@ Partial Module modFunction3
                 Else
                     Dp_path = 4
                 End If
-                ' A path is added only if its text does not already appear anywhere in the comma
+                ' A path is added only if it is not already a whole entry in the comma
                 ' list, so repeated DP rows add nothing.
-                If InStr(1, DB_path, MDIItax.MSFG_DPList.TextMatrix(i, Dp_path)) = 0 Then
+                If InStr(1, "," & DB_path & ",", "," & MDIItax.MSFG_DPList.TextMatrix(i, Dp_path) & ",") = 0 Then
                     DB_path = DB_path & "," & MDIItax.MSFG_DPList.TextMatrix(i, Dp_path)
                 End If
             End If
@@ -100,7 +100,7 @@ Partial Module modFunction3
 					' For example, "abc_24-25.tax" gives "24-25", which becomes "2024-2025".
 					' Characters 4-5 are read as the end year, so a one-character separator is
 					' expected at position 3.
-					Highest_year = VB.Mid(filename, 1, InStrRev(filename, ".tax") - 1)
+					Highest_year = VB.Mid(filename, 1, InStrRev(filename, ".tax", , VB.CompareMethod.Text) - 1)
 					If InStr(Highest_year, "_") > 0 Then
 						Highest_year = VB.Mid(Highest_year, InStrRev(Highest_year, "_", , VB.CompareMethod.Text) + 1)
 						' The year filter is added only when the suffix starts with two digits.
