@@ -43,6 +43,7 @@ Partial Module modFunction3
         Dim lobjFrmLoadOherPrgComp As Object
         Dim lstrModuleName As String
         Dim lblnIsSilent As Boolean
+        Dim lblnLockTaken As Boolean
 
         ' If the framework check returns below 2, the download is offered and the function exits
         ' without launching the selector.
@@ -64,6 +65,7 @@ Partial Module modFunction3
             If CheckFileLock(TokenSessionReference, False, False, "") Then
                 Exit Function
             End If
+            lblnLockTaken = True
             ' A leftover result file from an earlier run is removed first, so it cannot be read as
             ' this run's answer.
             If fso.FileExists(TxtFilePath) Then
@@ -119,7 +121,7 @@ Partial Module modFunction3
 
             ' This cuts the path at "\tax data", ignoring case. For example, "D:\App\Tax
             ' Data\2021" becomes "D:\App".
-            If InStr(1, locallocation, "tax data", CompareMethod.Text) > 0 Then
+            If InStr(1, locallocation, "\tax data", CompareMethod.Text) > 0 Then
                 locallocation = Mid(locallocation, 1, InStr(1, locallocation, "\tax data", CompareMethod.Text) - 1)
             End If
 
@@ -285,7 +287,7 @@ Partial Module modFunction3
                                 End If
                             End If
                         End If
-                        If InStr(1, ldpath, "tax data", CompareMethod.Text) > 0 Then
+                        If InStr(1, ldpath, "\tax data", CompareMethod.Text) > 0 Then
                             ldpath = Mid(ldpath, 1, InStr(1, ldpath, "\tax data", CompareMethod.Text) - 1)
                         End If
                         ' Both folders are created before their paths are written to the grid.
@@ -326,6 +328,10 @@ Partial Module modFunction3
 Err_:
         ' On an error, the message is logged and the function returns False.
         msglog(Err().Description & Space(TokenStatistics) & "database_settings", False, True)
+        If lblnLockTaken Then
+            If ifreeLockfile(TokenSessionReference) <> 0 Then FileClose(ifreeLockfile(TokenSessionReference))
+            DeleteFileNew((data_folder_path & "\" & "OtherData\" & "SQLintegrationLock.txt"), "database_settings", "")
+        End If
     End Function
 
     ''' <summary>
