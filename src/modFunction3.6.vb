@@ -118,6 +118,7 @@ Errhand:
             ' Only the first line is read, and MACaddress is taken from its "MAC" argument.
             s = LineInput(FileNo)
             FileClose(FileNo)
+            FileNo = 0
             ExisChance = 0
             If Not (Trim(s) = "") Then
                 MACaddress = getArgColVal("MAC", s)
@@ -127,6 +128,7 @@ Errhand:
 
 Errhand:
         msglog(Err.Description & Space(TokenStatistics) & "getcurpcmacaddress", False, True)
+        If FileNo <> 0 Then FileClose(FileNo)
     End Sub
 
     Public Function ReturnToolTipText_Spacescolumn(ByVal msfg1 As Object, Optional ByRef ColNo As Integer = -1, Optional ByRef RowNo As Integer = -1) As String
