@@ -205,7 +205,6 @@ ERR_Renamed:
 		End If
 		Exit Sub
 Err_Handler: 
-		ErrWhileMinorVerConv = 1
 		' Resume re-runs the failing statement, with up to three retries one second apart. After
 		' that the recordset is dropped and versionopenflag is cleared.
 		If ErrRetryCount < 3 Then
