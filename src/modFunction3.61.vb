@@ -42,6 +42,16 @@ Partial Module modFunction3
             '   8 - PinCode
 
 
+            ' The per-item keys listed in column 19 by the previous lookup are cleared first.
+            arl = VB.Split(frmmain.msfg1.TextMatrix(8, 19), "ß")
+            For iiii = LBound(arl) To UBound(arl)
+                If Trim(arl(iiii)) <> "" Then
+                    ubarl = "DC_" + UCase(Replace(arl(iiii), " ", ""))
+                    If Not Trim(ModProcessFormula.GetOrSetArgValue(frmmain.msfg1.TextMatrix(8, 17), "%S%" + ubarl + "%M%", "%E%")) = "" Then
+                        frmmain.msfg1.TextMatrix(8, 17) = ModProcessFormula.GetOrSetArgValue(frmmain.msfg1.TextMatrix(8, 17), "%S%" + ubarl + "%M%", "%E%", , True, "")
+                    End If
+                End If
+            Next
             ubarl = ""
             ' Codes are looked up only when pincode, post office and locality are all filled in.
             ' Otherwise stale codes are cleared in the Else branch.
@@ -66,6 +76,13 @@ Partial Module modFunction3
                     frmmain.msfg1.TextMatrix(8, 17) = ModProcessFormula.GetOrSetArgValue(frmmain.msfg1.TextMatrix(8, 17), "%S%STATE_NAME%M%", "%E%", , True, arl(4))
                     frmmain.msfg1.TextMatrix(8, 17) = ModProcessFormula.GetOrSetArgValue(frmmain.msfg1.TextMatrix(8, 17), "%S%DISTRICT_NAME%M%", "%E%", , True, arl(5))
 
+                Else
+                    For Each ubarl In New String() {"DISTRICT_CD", "STATE_CD", "LOCALITY_CD", "POST_CD", "STATE_NAME", "DISTRICT_NAME"}
+                        If Not Trim(ModProcessFormula.GetOrSetArgValue(frmmain.msfg1.TextMatrix(8, 17), "%S%" + ubarl + "%M%", "%E%")) = "" Then
+                            frmmain.msfg1.TextMatrix(8, 17) = ModProcessFormula.GetOrSetArgValue(frmmain.msfg1.TextMatrix(8, 17), "%S%" + ubarl + "%M%", "%E%", , True, "")
+                        End If
+                    Next
+                    ubarl = ""
                 End If
 
                 frmmain.msfg1.TextMatrix(8, 19) = br_fee
