@@ -111,7 +111,7 @@ Partial Module modFunction3
         End If
 
 
-        If rst.State = ADODB.ObjectStateEnum.adStateOpen Then rst.Close()
+        If rst IsNot Nothing AndAlso rst.State = ADODB.ObjectStateEnum.adStateOpen Then rst.Close()
         rst = Nothing
         Exit Sub
 chkerror:
