@@ -7,8 +7,9 @@ Partial Module modFunction3
     Public Function send_gstr3berror_gstinlist_str_from_web() As String
         Dim FirmVerified As Boolean
         Dim valuestr As String = ""
+        Dim mdnobj As winInSecondary.ReturnUploadCountSoapClient = Nothing
         Try
-            Dim mdnobj As New winInSecondary.ReturnUploadCountSoapClient
+            mdnobj = New winInSecondary.ReturnUploadCountSoapClient
 
             Dim url1 As String
             url1 = getURL(True, FirmVerified, False, 10000, "")
@@ -40,6 +41,8 @@ Partial Module modFunction3
             Dim isbatchprocess As Boolean
             isbatchprocess = False
             msglog(logmsg, isbatchprocess, True)
+        Finally
+            CloseServiceClient(mdnobj)
         End Try
         ' Returns an empty string when the call fails.
         Return valuestr
@@ -48,7 +51,7 @@ Partial Module modFunction3
     Public Function CheckWebfeatureBlocked(URL As String, eventstr As String) As Boolean
         On Error GoTo ErrorHandler
 
-        ' Guards against re-entry while a check is running; the flag is cleared before each normal
+        ' Guards against re-entry while a check is running; the flag is cleared before every
         ' exit.
         If Proccheckstrted Then Exit Function
         Proccheckstrted = True
@@ -122,16 +125,16 @@ Partial Module modFunction3
 
                         ' The placeholder tokens are replaced whatever their case.
                         If InStr(1, BlockTyp, "$QN$", CompareMethod.Text) > 0 Then
-                            BlockTyp = Replace(BlockTyp, "$QN$", "?")
+                            BlockTyp = Replace(BlockTyp, "$QN$", "?", 1, -1, CompareMethod.Text)
                         End If
                         If InStr(1, BlockTyp, "$HASH$", CompareMethod.Text) > 0 Then
-                            BlockTyp = Replace(BlockTyp, "$HASH$", "#")
+                            BlockTyp = Replace(BlockTyp, "$HASH$", "#", 1, -1, CompareMethod.Text)
                         End If
                         If InStr(1, BlockTyp, "$FWSLASH$", CompareMethod.Text) > 0 Then
-                            BlockTyp = Replace(BlockTyp, "$FWSLASH$", "/")
+                            BlockTyp = Replace(BlockTyp, "$FWSLASH$", "/", 1, -1, CompareMethod.Text)
                         End If
                         If InStr(1, BlockTyp, "$GREATER$", CompareMethod.Text) > 0 Then
-                            BlockTyp = Replace(BlockTyp, "$GREATER$", ">")
+                            BlockTyp = Replace(BlockTyp, "$GREATER$", ">", 1, -1, CompareMethod.Text)
                         End If
 
                         ' The first matching row ends the scan, but only a BLOCK row shows the
@@ -149,6 +152,7 @@ Partial Module modFunction3
         Proccheckstrted = False
         Exit Function
 ErrorHandler:
+        Proccheckstrted = False
         Dim logmsg As String = Err.Description & Space(TokenStatistics) & "CheckWebfeatureBlocked"
         Dim isbatchprocess As Boolean
         isbatchprocess = False
