@@ -104,7 +104,7 @@ Partial Module modFunction3
                 ' The grid text uses ">", "#" and "/" as separators, so message text carries them
                 ' as $GREATER$, $HASH$ and $FWSLASH$ and they are put back before display.
                 Call StringToGrid(MDIItax.Msfg_webblock, msgstr, ">", "#", "/", True)
-                MDIItax.Msfg_webblock.AddItem(Format(Now, "dd-MMM-yyyy hh:mm:ss tt"))
+                MDIItax.Msfg_webblock.AddItem(Format(Now, "dd-MMM-yyyy hh:mm:ss tt"), 0)
                 ' Walks upward because RemoveItem shifts the rows below; row 0 is never filtered
                 ' and keeps the refresh time in column 0 and the interval in column 1.
                 For i = MDIItax.Msfg_webblock.Rows - 1 To 1 Step -1
