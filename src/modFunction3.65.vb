@@ -109,6 +109,8 @@ Partial Module modFunction3
         frmmain.ProgressBar2.Left = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(frmmain.fraprogress.Width) - VB6.PixelsToTwipsX(frmmain.ProgressBar2.Width)) / 2)
         frmmain.ProgressBar2.Top = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(frmmain.fraprogress.Height) - VB6.PixelsToTwipsY(frmmain.ProgressBar2.Height)) / 2)
         labeltext = frmmain.Label4.Text
+        Dim swprgsta As Byte
+        swprgsta = 1
         frmmain.Label4.Text = "Comparing taxes u/s 115BAC and normal rates..."
         frmmain.Label2(2).Visible = False
         frmmain.ProgressBar2.Value = 0
@@ -175,9 +177,28 @@ Partial Module modFunction3
         Exit Sub
 Err_handler:
         frmmain.fraprogress.Visible = False
+        Processformula_calledproc = ""
+        If swprgsta = 1 Then
+            frmmain.fraprogress.Width = VB6.TwipsToPixelsX(Frm_prg_curtop)
+            frmmain.fraprogress.Height = VB6.TwipsToPixelsY(frmprogresstop)
+            frmmain.ProgressBar2.Value = 0
+            frmmain.ProgressBar2.Left = VB6.TwipsToPixelsX(Prg_curtop)
+            frmmain.ProgressBar2.Top = VB6.TwipsToPixelsY(ProgressLeft)
+            frmmain.Label4.Text = labeltext
+            frmmain.Label2(2).Visible = True
+            frmmain.Lines(12).X2 = VB6.TwipsToPixelsX(Lin4X1)
+            frmmain.Lines(13).X2 = VB6.TwipsToPixelsX(Lin4X2)
+            frmmain.Lines(13).Y1 = VB6.TwipsToPixelsY(Lin1y1)
+            frmmain.Lines(13).Y2 = VB6.TwipsToPixelsY(Lin1y2)
+            frmmain.Lines(1).Y2 = VB6.TwipsToPixelsY(Lin6y2)
+            frmmain.Lines(2).X1 = VB6.TwipsToPixelsX(Lin6x1)
+            frmmain.Lines(2).X2 = VB6.TwipsToPixelsX(Lin6x2)
+            frmmain.Lines(2).Y2 = VB6.TwipsToPixelsY(ldl3X2)
+        End If
 
         ' Globals are restored only if they were saved before the error.
         If tmp_sw_2024_25 = 1 Then
+            msfg.TextMatrix(row_no, colinsub) = colvalueformu
             swLoading = swloadstatic
             rowsel = rowsel_static
             colsel = colsel_static
@@ -306,6 +327,15 @@ Err_handler:
         Exit Sub
 Err_handler:
         If swdepresta = 1 Then swLoading = swloadstatic : rowsel = rowsel_depre
+        If swdepresta = 1 Then
+            frmmain.fraprogress.Visible = False
+            Prg1.Value = 0
+            Prg1.Left = VB6.TwipsToPixelsX(Prg_curtop)
+            Prg1.Top = VB6.TwipsToPixelsY(ProgressLeft)
+            frmmain.Label4.Text = labeltext
+            frmmain.Label4.Left = VB6.TwipsToPixelsX(labeltext_left)
+            frmmain.Label2(2).Visible = True
+        End If
 
 
         msglog(Err.Description & Space(10) & "DepreciationPF_3cd_papereret", False, True)
