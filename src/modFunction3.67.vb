@@ -175,6 +175,7 @@ Partial Module modFunction3
 
         Exit Function
 ErrHand:
+        Allow_return = False
         Newfileonmenuclick = 0
 
         Dim ell As String
