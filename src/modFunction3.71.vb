@@ -78,6 +78,11 @@ Partial Module modFunction3
 Err_Handler:
         ' Any failure in the export ends here.
         MsgBoxvb6(Err.Description & Err.Number & "ModMainControlProperties", MsgBoxStyle.OkOnly, Nothing)
+        If Not objXLApp Is Nothing Then
+            objXLApp.DisplayAlerts = False
+            objXLApp.Quit()
+            objXLApp = Nothing
+        End If
 
     End Sub
 End Module
