@@ -198,7 +198,8 @@ ErrHandler:
             If Trim(loadedforms_list) <> "" Then
                 If Left(loadedforms_list, 1) = "," Then
                     loadedforms_list = Mid(loadedforms_list, 2)
-                ElseIf Right(loadedforms_list, 1) = "," Then
+                End If
+                If Right(loadedforms_list, 1) = "," Then
                     loadedforms_list = Mid(loadedforms_list, 1, Len(loadedforms_list) - 1)
                 End If
                 loadedforms_list = Replace(loadedforms_list, ",,", ",")
@@ -401,11 +402,6 @@ ErrHandler:
                                                     DP_ID = Ref_line
                                                     DP_Path = refDPtxtPath(i)
                                                     skipfile = False
-                                                    If DeleteFile Then
-                                                        If DeleteFileNew(refDPtxtPath(i), "Merge_DP_Detail_FIles", "") Then
-                                                            Write_DP_ID_Log = True
-                                                        End If
-                                                    End If
                                                     Exit For
                                                 End If
                                             End If
@@ -465,6 +461,10 @@ ErrHandler:
                         open_filenum = 0
                         If skipfile Then
                             DeleteFileNew(refDPtxtPath(i), "Merge_DP_Detail_FIles", "")
+                        ElseIf DeleteFile Then
+                            If DeleteFileNew(refDPtxtPath(i), "Merge_DP_Detail_FIles", "") Then
+                                Write_DP_ID_Log = True
+                            End If
                         End If
                     End If
 
@@ -476,7 +476,7 @@ ErrHandler:
         If DP_Path = "" Then
 
             DP_Path = data_folder_path & "\OtherData\DP_Details_" & Format(Now, "ddMMyyyyhhmmsstt") & ".txt"
-            DP_ID = "#ID$" & Format(Now, "ddMMyyyyhhmmss") & "|#DP$" & DP_Sharedpath & "|#PCNAME$" & BasePCName & "|"
+            DP_ID = "#ID$" & Format(Now, "ddMMyyyyHHmmss") & "|#DP$" & DP_Sharedpath & "|#PCNAME$" & BasePCName & "|"
             Write_DP_ID_Log = True
         Else
             ' A matched file is rewritten when lines were gathered from other files, so they are
