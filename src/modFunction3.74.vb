@@ -21,6 +21,7 @@ Partial Module modFunction3
         strgroups(0) = "Twenty" : strgroups(1) = "Thirty" : strgroups(2) = "Forty" : strgroups(3) = "Fifty" : strgroups(4) = "Sixty" : strgroups(5) = "Seventy" : strgroups(6) = "Eighty" : strgroups(7) = "Ninety"
         no = 0
         convert = ""
+        num = Int(num)
         ' Zero or negative input skips the loop, so the result is just the two trailing Zero
         ' lines.
         Do While num > 0
@@ -78,6 +79,7 @@ err_Renamed:
         Dim valueLen As Integer
         ' The digit count alone chooses the split. A result of ten or more characters matches no
         ' branch and returns an empty string.
+        num = Int(num)
         valueLen = Len(CStr(num))
         NumToWord = ""
         If valueLen > 0 And valueLen < 3 Then
@@ -296,7 +298,7 @@ err_Renamed:
             End If
             rsconvert.Fields("formula").Value = formulacond
 
-            If Not IsDBNull(Trim(rsconvert.Fields("rowhide").Value)) Then
+            If Not IsDBNull(rsconvert.Fields("rowhide").Value) Then
                 t = Trim(rsconvert.Fields("rowhide").Value)
                 If t = Encrypt("-", 0) Then
                     t = ""
@@ -312,7 +314,7 @@ err_Renamed:
             exchgcond = ""
             formulacond = ""
 
-            If Not IsDBNull(Trim(rsconvert.Fields("value").Value)) Then
+            If Not IsDBNull(rsconvert.Fields("value").Value) Then
                 cond = Trim(rsconvert.Fields("value").Value)
                 If cond = Encrypt("-", 0) Then
                     cond = ""
@@ -339,7 +341,7 @@ err_Renamed:
                 rsconvert.Fields("rowhide").Value = formulacond
             End If
 
-            If Not IsDBNull(Trim(rsconvert.Fields("input").Value)) Then
+            If Not IsDBNull(rsconvert.Fields("input").Value) Then
                 cond = Trim(rsconvert.Fields("input").Value)
                 If cond = Encrypt("-", 0) Then
                     cond = ""
@@ -356,7 +358,7 @@ err_Renamed:
                 rsconvert.Fields("input").Value = rsconvert.Fields("input").Value & Encrypt(",", 0) & outputcol
             End If
 
-            If Not IsDBNull(Trim(rsconvert.Fields("inputvalidation").Value)) Then
+            If Not IsDBNull(rsconvert.Fields("inputvalidation").Value) Then
                 cond = Trim(rsconvert.Fields("inputvalidation").Value)
                 If cond = Encrypt("-", 0) Then
                     cond = ""
