@@ -41,7 +41,7 @@ Partial Module modFunction3
 
             ' The column is not in the input list, so nothing changes and the function returns
             ' False.
-            If InStr(1, arr_val, inpcol) = 0 Then
+            If Array.IndexOf(Split(arr_val, Encrypt(",", 0)), inpcol) < 0 Then
                 RecConvert.Close()
 
                 RecConvert = Nothing
@@ -67,12 +67,14 @@ Partial Module modFunction3
             arr_valid = str_cut(strvalid_arr, arr_val, -1)
 
             Dim incx As Integer
+            Dim removedidx As Integer = -1
             For incx = 0 To upperlimit
                 ' The same index is used for both lists, so the validation list must hold at least
                 ' as many entries as the input list.
                 If inpcol = arr_inp(incx) Then
                     arr_inp(incx) = dlimit_inpcol
                     arr_valid(incx) = dlimit_inpcol
+                    removedidx = incx
                 End If
             Next incx
 
@@ -89,10 +91,10 @@ Partial Module modFunction3
             RecConvert.Fields("input").Value = convertfield
 
             strvalidtemp = Join(arr_valid, delimit)
-            If InStr(1, strvalidtemp, dlimit_inpcol & delimit) > 0 Then
-                strvalidtemp = Replace(strvalidtemp, dlimit_inpcol & delimit, "")
-            ElseIf InStr(1, strvalidtemp, delimit & dlimit_inpcol) > 0 Then
-                strvalidtemp = Replace(strvalidtemp, delimit & dlimit_inpcol, "")
+            If removedidx >= 0 And UBound(arr_valid) > 0 Then
+                Dim lstvalid As New System.Collections.Generic.List(Of String)(arr_valid)
+                lstvalid.RemoveAt(removedidx)
+                strvalidtemp = Join(lstvalid.ToArray(), delimit)
             End If
             RecConvert.Fields("inputvalidation").Value = strvalidtemp
 
@@ -146,14 +148,14 @@ Partial Module modFunction3
             End If
 
             ' The output list is either started with this column or extended with ",column".
-            If IsDBNull(Trim(RecConvert.Fields("output").Value)) = True OrElse Trim(RecConvert.Fields("output").Value) = Encrypt("-", 0) Then
+            If IsDBNull(RecConvert.Fields("output").Value) = True OrElse Trim(RecConvert.Fields("output").Value) = Encrypt("-", 0) Then
                 RecConvert.Fields("output").Value = inpcol
             Else
                 RecConvert.Fields("output").Value = RecConvert.Fields("output").Value & Encrypt(",", 0) & inpcol
             End If
 
             ' Formula segments from successive moves are joined with '\'.
-            If IsDBNull(Trim(RecConvert.Fields("formula").Value)) = True OrElse Trim(RecConvert.Fields("formula").Value) = Encrypt("-", 0) Then
+            If IsDBNull(RecConvert.Fields("formula").Value) = True OrElse Trim(RecConvert.Fields("formula").Value) = Encrypt("-", 0) Then
                 If strvalidtemp = "" Then
                     RecConvert.Fields("formula").Value = Encrypt("-", 0)
                 Else
@@ -328,6 +330,7 @@ ErrHand:
                 End If
             End If
             recwind.Close()
+            If RsStatus.State = 1 Then RsStatus.Close()
 
             ' Both lists advance together, keeping each index paired with its column.
             indexarr = Mid(indexarr, InStr(1, indexarr, ",") + 1)
