@@ -149,6 +149,7 @@ err_Renamed:
         End If
 err_Renamed:
         SpecialErrorMsgLog(Err.Description, "AddXMLConverterCodeToDictnry2", "Oledb", Nothing, True, False, False, False, -1)
+        If ConOtherAY2 IsNot Nothing Then ConOtherAY2.Close()
         AddXMLConverterCodeToDictnry()
     End Sub
 
