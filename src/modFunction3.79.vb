@@ -157,9 +157,9 @@ ErrHand:
                 If Values(1) <> "" Then
                     strarray = Split(Values(1), ",")
                     For j = LBound(strarray) To UBound(strarray)
-                        ' A suffix at least two characters longer than str makes Mid start below 1
-                        ' and raise; the Catch leaves the result False.
-                        If strarray(j) = Mid(str, Len(str) - Len(strarray(j)) + 1) Then
+                        ' A suffix longer than str cannot match and is skipped, since Mid would
+                        ' start below 1 and raise.
+                        If Len(strarray(j)) <= Len(str) AndAlso strarray(j) = Mid(str, Len(str) - Len(strarray(j)) + 1) Then
                             Getvaluefromconfig = True
                             Exit Function
                         End If
