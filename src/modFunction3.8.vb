@@ -229,9 +229,10 @@ ErrHandler:
 				
 				get_password_from_db = rs.Fields(ColumnName).Value
 				rs.Fields("password_enc").Value = password_encryption(rs.Fields(ColumnName).Value, 0)
+				If Trim("" & rs.Fields("password_enc").Value) <> "" Then rs.Fields(ColumnName).Value = ""
 				rs.Update()
 				If Not (DatabaseType And 1) = 1 Then
-					SaveMisUpdationINUpdationLog(tablename, Trim(Replace(primarycolvalue, " ", "")), "UPDATE", "password_enc", False, False)
+					SaveMisUpdationINUpdationLog(tablename, Trim(Replace(primarycolvalue, " ", "")), "UPDATE", ColumnName & "|password_enc", False, False)
 				End If
 			End If
 		End If
