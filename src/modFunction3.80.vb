@@ -52,6 +52,7 @@ Partial Module modFunction3
                     Else
                         args = data_folder_path + "\OtherData\StaticMIS.mdb"
                         Call OpenMdbConnection(tempconmis, args, True, False, False)
+                        Try
                         args = "static_MIS"
                         If CheckTableExist(tempconmis, args, 0) Then
                             If Trim(Panstrinbracket) <> "" Then
@@ -61,6 +62,9 @@ Partial Module modFunction3
                                 Call ExecuteLinkAadhaarUpdate(tempconmis, "", Panstrinbracket_notfound)
                             End If
                         End If
+                        Finally
+                            If tempconmis.State <> ADODB.ObjectStateEnum.adStateClosed Then tempconmis.Close()
+                        End Try
                     End If
                     ' "YES" is saved even when the mdb table was missing, so no update is tried on
                     ' a later run.
@@ -275,7 +279,7 @@ Partial Module modFunction3
                         ' Each list entry is matched against the end of the client code. With code
                         ' "100245" and entry "245", Mid starts at 6-3+1=4 and yields "245". An
                         ' entry longer than the code makes Mid fail, and the catch leaves False.
-                        If arr(ct) = Mid(clientcode, Len(clientcode) - Len(arr(ct)) + 1) Then
+                        If arr(ct) <> "" AndAlso arr(ct) = Mid(clientcode, Len(clientcode) - Len(arr(ct)) + 1) Then
                             Getconfigvalue_viewAdhaarPanLinkReport = True
                             Exit For
                         End If
@@ -322,7 +326,7 @@ Partial Module modFunction3
                         Call MsgWelrezo("3067", "ADHAAR_PAN_REPORT", fileadhaar_path, "")
                     Else
                         Call MsgWelrezo("3064", "ADHAAR_PAN_REPORT", fileadhaar_path, "")
-                        Call GetCompInfoFromGrid(MDIItax.Msfg_ServerSetting, "PANLINKMSG", "", res, Nothing)
+                        Call GetCompInfoFromGrid(MDIItax.Msfg_ServerSetting, "PANLINKMSG", res, "", Nothing)
                         ' The message file is deleted only after an automatic showing and only
                         ' when PANLINKMSG is "1". This stops it from reappearing on the next
                         ' start.
