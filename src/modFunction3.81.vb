@@ -362,7 +362,7 @@ Retry:
                 Else
                     ' An entry whose folder lacks the executable is removed from the path list,
                     ' and the file is rewritten and copied.
-                    DM_Grid.set_TextMatrix(0, 1, Replace(AppPath, line_arr(k) & "|", ""))
+                    DM_Grid.set_TextMatrix(0, 1, Replace(DM_Grid.get_TextMatrix(0, 1), line_arr(k) & "|", ""))
                     FileReadWrite(dm_path_file, False, 10, "", "WA", line_arr, "", DM_Grid, "", "", False, False, "CheckIf_DM_Installed", False, Nothing)
                     CopyModifiedDMPathTxt()
                 End If
