@@ -93,10 +93,13 @@ Partial Module modFunction3
                                     If j > 0 Then
                                         j = j + Len(str)
                                         ' The password runs from just after "Password=" or "pwd="
-                                        ' up to the next ";". If no ";" follows it, the length is
-                                        ' negative and Mid raises. The catch below then clears
-                                        ' ConStr, so no #CONNECTION$ entry is written.
-                                        MyPassPhrase = Mid(ConStr, j, InStr(j, ConStr, ";", CompareMethod.Text) - j)
+                                        ' up to the next ";". If no ";" follows it, the password
+                                        ' runs to the end of ConStr.
+                                        If InStr(j, ConStr, ";", CompareMethod.Text) > 0 Then
+                                            MyPassPhrase = Mid(ConStr, j, InStr(j, ConStr, ";", CompareMethod.Text) - j)
+                                        Else
+                                            MyPassPhrase = Mid(ConStr, j)
+                                        End If
                                         Exit For
                                     End If
                                 Next
