@@ -336,6 +336,8 @@ err_:
         Exit Sub
 err_:
         objFSO = Nothing
+        If Not rs_pin Is Nothing AndAlso rs_pin.State = 1 Then rs_pin.Close()
+        If Not con_pin Is Nothing AndAlso con_pin.State <> 0 Then con_pin.Close()
         msglog(Err.Description & Space(10) & "RecopyMDB_ToAppdata", False, True)
     End Sub
 
