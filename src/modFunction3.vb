@@ -322,6 +322,7 @@ err_handler:
 err_handler:
         Dim errlog As String = Err.Description + Space(10) & "Save_Details_for_MIS"
         msglog(errlog, False, True)
+        MDIItax.msfgMISData.Rows = 0
         close_recordsetcommon(frs, 0, 0, True)
     End Sub
 End Module
