@@ -93,6 +93,8 @@ Partial Module modFunction4
 
         If icol_gstin_no = -1 Or icol_name = -1 Then
             'Dont proceed because colname were not found  so exit
+            Call frmmain.MsfgInter.Unload(index)
+            Call frmmain.MsfgInter.Unload(index1)
             Exit Sub
         End If
         ' The loop moves filemodule.rowsel to each row it handles, so the user's selection is
@@ -329,6 +331,8 @@ Partial Module modFunction4
         '' Set synchroniz grid after processing
         Call frmmain.MsfgInter.Unload(index)
         synchgridColname = Nothing
+        Call frmmain.MsfgInter.Unload(index1)
+        synchgrid = Nothing
         Exit Sub
 err_Renamed:
         ' Errors are logged with the routine name, and the sub then ends without showing a prompt.
