@@ -178,6 +178,7 @@ Partial Module modFunction4
 
         My.Forms.frmmain.Controls.Remove(My.Forms.frmmain.Controls(msfGridNamecopy4))
         My.Forms.frmmain.Controls.Remove(MsfGrid1)
+        My.Forms.frmmain.Controls.Remove(msfgb2bcopy)
 
 
         Exit Function
@@ -187,6 +188,9 @@ Err_:
 
         XlApp4.EnableEvents = True
         XlApp4.ScreenUpdating = True
+
+        If Not Xlbook4 Is Nothing Then Xlbook4.Close(False)
+        If XlApp4.Workbooks.Count = 0 Then XlApp4.Quit()
 
         XlApp4 = Nothing
         Xlbook4 = Nothing
