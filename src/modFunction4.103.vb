@@ -72,8 +72,9 @@ Partial Module modFunction4
                                         ' merged.
                                         ActFLToken = Trim(ReadJsonFile_TagValue(resp_id, """token"":", False, False, False))
                                         If ActFLToken <> "" Then
+                                            strGenMessage = Trim(ReadJsonFile_TagValue(resp_id, """est"":", False, False, False))
                                             Call MoveToImportedFldr(resp_id, False, False)
-                                            If Trim(ReadJsonFile_TagValue(resp_id, """est"":", False, False, False)) <> "" Then
+                                            If strGenMessage <> "" Then
                                                 Call readwrite_GSTcomp("W", i, 35, "FLTOKEN", ActFLToken, "", 0, , GrpID)
                                                 ' No new request is sent while the button tag is
                                                 ' "FLTOKEN3".
@@ -308,7 +309,7 @@ ErrHand:
     ''' <summary>
     ''' Copies one response file into the open file dest_fn. The last line is never written, and the
     ''' line before it must end in "}", which is removed. If it does not, "ERROR" is returned. A
-    ''' runtime error is logged and "" is returned. A one-line file writes nothing apart from the
+    ''' runtime error is logged and gives "ERROR". A one-line file writes nothing apart from the
     ''' leading comma.
     ''' </summary>
     Function get_json_resp_str_write(ByVal filePath As String, ByVal dest_fn As Integer, ByVal dest_filepath As String, Optional ByVal reqheader As Boolean = False) As String
@@ -387,5 +388,6 @@ ErrHand:
         Dim strErrorValueMatchString As String
         strErrorValueMatchString = Err.Description & Space(10) & "get_json_resp_str_write"
         Call msglog(strErrorValueMatchString, False, True)
+        get_json_resp_str_write = "ERROR"
     End Function
 End Module
