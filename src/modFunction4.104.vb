@@ -93,7 +93,7 @@ ErrHandler:
         CreateFolderRecursive(gstbpath)
         ' The name is stamped to the second, so two exports within the same second get the same
         ' name.
-        gstbpath = gstbpath & "GSTR" & gstrform & "_" & Format(Now, "dd-MMM-yy hh.mm.ss")
+        gstbpath = gstbpath & "GSTR" & gstrform & "_" & Format(Now, "dd-MMM-yy HH.mm.ss")
         ret_parameter = getSpaceColSpecialStringValues(frmfbt.msfg1.get_TextMatrix(GroupRow, 27), "SHOWXLXPORT", 0)
         frmfbt.ExportFormatToExcel_GST(True, ret_parameter, False, "", False, False, gstbpath, 0)
 
