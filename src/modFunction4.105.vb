@@ -192,8 +192,9 @@ ehand:
                             ' Only rows whose column 17 contains "+" are opened and cleared.
                             If InStr(1, frmfbt.msfg1.get_TextMatrix(frmfbt.msfg1.Row, 17), "+") > 0 Then
                                 grid_keydown_event(122, 0, frmfbt, frmfbt.msfg1, frmfbt.txtinput)
-                                ' delchk is not reset inside the loop, so once set it stays True
-                                ' for the later rows.
+                                ' delchk is reset for each row, so it reflects only the current
+                                ' subtable.
+                                delchk = False
                                 If InStr(1, frmfbt.msfg_fbt.get_TextMatrix(0, 27), "$%DONT_DEL_OTHERS$%", vbTextCompare) > 0 Then
                                     delchk = True
                                 End If
