@@ -346,7 +346,7 @@ ERR1:
                     ' is sent after the save below.
                     Call SetAndGetGST_EreturnStatus("W", FormName, "PROCDFILE_REFID", Trim(retRef_id))
                     Call SetAndGetGST_EreturnStatus("W", FormName, "METHOD", "GSP")
-                    Call SetAndGetGST_EreturnStatus("W", FormName, "DT_TM", Format(Now(), "dd-MMM-yyyy hh:mm:ss"))
+                    Call SetAndGetGST_EreturnStatus("W", FormName, "DT_TM", Format(Now(), "dd-MMM-yyyy HH:mm:ss"))
                 Else
                     Call SetAndGetGST_EreturnStatus("W", FormName, "JSONUPLOAD")
                     Call SetAndGetGST_EreturnStatus("W", FormName, "JSONREQUNQKEY")
