@@ -53,7 +53,7 @@ Partial Module modFunction4
                 GSTEreturnLog(GSTIN, ReqID, "Proceed to file Get Return Status is " & Trim(StatusCd), "gsp_proceedtofile_returnstaus_recived", "-")
                 SetAndGetGST_EreturnStatus("W", FormName, "PROCDFILE_STATUS", SimplfyJsonstatus(StatusCd))
                 SetAndGetGST_EreturnStatus("W", FormName, "METHOD", "GSP")
-                SetAndGetGST_EreturnStatus("W", FormName, "DT_TM", Format(Now, "dd-MMM-yyyy hh:mm:ss"))
+                SetAndGetGST_EreturnStatus("W", FormName, "DT_TM", Format(Now, "dd-MMM-yyyy HH:mm:ss"))
             Else
                 SetAndGetGST_EreturnStatus("W", FormName, "JSONUPLOAD", "")
                 SetAndGetGST_EreturnStatus("W", FormName, "JSONREQUNQKEY", "")
