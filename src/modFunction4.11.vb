@@ -293,9 +293,10 @@ ErrLbl:
 
     Public Function SendOTPtoWebservice(ByVal argVal As String, ProcessType As String) As String
         SendOTPtoWebservice = ""
+        Dim ws As TelvaNix.WinGSPSecondary.GSTWebServiceSoapClient = Nothing
 
         Try
-            Dim ws As New TelvaNix.WinGSPSecondary.GSTWebServiceSoapClient
+            ws = New TelvaNix.WinGSPSecondary.GSTWebServiceSoapClient
             Dim ServerPrimaryWebName As String = ""
             ws.InnerChannel.OperationTimeout = New TimeSpan(0, 0, 10)
             Dim ReqResult As TelvaNix.WinGSPSecondary.ReqResult
@@ -334,10 +335,12 @@ ErrLbl:
                 Catch ex As Exception
                     ' The replacement client uses its configured endpoint and timeout, not the
                     ' 10-second timeout set above.
+                    CloseServiceClient(ws)
                     ws = New TelvaNix.WinGSPSecondary.GSTWebServiceSoapClient
                 End Try
 
             Else
+                CloseServiceClient(ws)
                 ws = New TelvaNix.WinGSPSecondary.GSTWebServiceSoapClient
             End If
 
@@ -349,6 +352,8 @@ ErrLbl:
             msg = Err().Description & Space(10) & "SendOTPtoWebservice"
             msglog(msg, False, True)
 
+        Finally
+            CloseServiceClient(ws)
         End Try
     End Function
     Sub CheckGSPverificationvalid()
