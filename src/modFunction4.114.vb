@@ -75,7 +75,11 @@ Partial Module modFunction4
         frmmain.MsfgInter(e).Rows = 0
         frmmain.MsfgInter(e).Cols = 0
 
-        If Not addGridControl(frmmain, "rulesGrid") Then Exit Sub
+        If Not addGridControl(frmmain, "rulesGrid") Then
+            frmmain.MsfgInter.Unload(j)
+            frmmain.MsfgInter.Unload(e)
+            Exit Sub
+        End If
         If Not addGridControl(frmmain, "form26ASgrid") Then
             frmmain.MsfgInter.Unload(j)
             frmmain.MsfgInter.Unload(e)
@@ -86,6 +90,10 @@ Partial Module modFunction4
         FileReadWrite(ftext_, False, 25, "", "RA", arr, "", frmmain.Controls.Item("form26ASgrid"), "", "", False, True, "Ais_proc", False, Nothing)
         If Trim(UCase(cur_task)) = "ENCRYPTED_AIS_JSON_TO_GRID" Then
             Call grid2Excel(frmmain.Controls.Item("form26ASgrid"))
+            frmmain.MsfgInter.Unload(j)
+            frmmain.MsfgInter.Unload(e)
+            frmmain.Controls.Remove(frmmain.Controls.Item("form26ASgrid"))
+            frmmain.Controls.Remove(frmmain.Controls.Item("rulesGrid"))
             Exit Sub
         End If
         ' Format validation runs unless the web config value AVOID_AIS_FORMAT_CHCKING is YES.
@@ -340,12 +348,12 @@ Partial Module modFunction4
                 End If
                 If ReValidate = True OrElse isdataImportedonce = True Then
                     If Trim(found_stackcat) <> "" Then
-                        found_stackcat = "vbNewLine" & "vbNewLine" & "Note: " & "SA Tax paid in the FY " & found_stackcat & " are only imported. If paid in other FYs, please enter manually."
+                        found_stackcat = vbNewLine & vbNewLine & "Note: " & "SA Tax paid in the FY " & found_stackcat & " are only imported. If paid in other FYs, please enter manually."
                     End If
                     MsgWelrezo(3027, "FY", found_stackcat, "")
                 Else
                     If Trim(found_stackcat) <> "" Then
-                        found_stackcat = "vbNewLine" & "vbNewLine" & "Note: " & "AIS data of only FY " & found_stackcat & " are checked. If paid in other FYs, please enter manually."
+                        found_stackcat = vbNewLine & vbNewLine & "Note: " & "AIS data of only FY " & found_stackcat & " are checked. If paid in other FYs, please enter manually."
                     End If
                     MsgWelrezo(3028, "FY", found_stackcat, "")
                 End If
@@ -367,11 +375,19 @@ Ais_err:
         ais_json_download_date = ""
         SwRowNumLoopIndx = 0
         msglog(Err.Description + Space(10) + "Ais_proc", False, True)
+        If e > 0 AndAlso e <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(e)
+        If j > 0 AndAlso j <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(j)
+        If frmmain.Controls.ContainsKey("form26ASgrid") Then frmmain.Controls.Remove(frmmain.Controls.Item("form26ASgrid"))
+        If frmmain.Controls.ContainsKey("rulesGrid") Then frmmain.Controls.Remove(frmmain.Controls.Item("rulesGrid"))
         If ExportSWtoExcel = 1 Then
             rowsel = lastrowsel : colsel = lastcolsel : ExportSWtoExcel = 0
         End If
         ' Excel is left with events and screen updating on, even after a failure.
         If Not xlapp Is Nothing Then xlapp.EnableEvents = True : xlapp.ScreenUpdating = True
+        If Not xlapp Is Nothing AndAlso xlapp.Visible = False Then
+            If Not xlWorkBookObj Is Nothing Then ExcelWorkBookClose(xlWorkBookObj, False)
+            If xlapp.Workbooks.count = 0 Then xlapp.Quit()
+        End If
         xlapp = Nothing : xlWorkBookObj = Nothing : xlwSheet = Nothing
 
     End Sub
