@@ -147,6 +147,7 @@ Partial Module modFunction4
                 End If
             End If
         Next
+        Add_Form26as_BackendData = True
         Exit Function
 ' On any error the message is logged, and rows copied before the error stay in the target grid.
 ErrorHandler:
