@@ -61,6 +61,11 @@ Partial Module modFunction4
             L1FirstSectionRowIdx = getsectionKeynum(scol, 2, Msfg_form26ASgrid)
             Erase arrL1ColIdx
             L1LastSectionRowIdx = getsectionKeynum(scol, 2, Msfg_form26ASgrid, L1FirstSectionRowIdx, True)
+            ' A section already read has lost its key row, so its rows, which carry its key in
+            ' TaxRate_Col, end this section.
+            For cnt = L1FirstSectionRowIdx + 1 To L1LastSectionRowIdx
+                If Trim(Msfg_form26ASgrid.get_TextMatrix(cnt, TaxRate_Col)) <> "" Then L1LastSectionRowIdx = cnt - 1 : Exit For
+            Next
 
             ' Only the first row is checked, since a -1 first row makes the last-row lookup return
             ' -1 as well.
@@ -187,8 +192,8 @@ Partial Module modFunction4
                                     Else
                                         Msfg_form26ASgrid.set_TextMatrix(col, Mapped_col, "1")
                                     End If
-                                    IncrmtProgressBar(frmmain.PbarMassImport(0), 2, Nothing)
-                                    frmmain.PbarMassImport(0).Refresh()
+                                    IncrmtProgressBar(TelvaNix.frmmain.ProgressBar2, 2, Nothing)
+                                    TelvaNix.frmmain.ProgressBar2.Refresh()
                                 Next
                                 ' Resumes the scan after this block's columnDataType row; Next
                                 ' then moves one row further.
@@ -217,8 +222,8 @@ Partial Module modFunction4
                                     End If
                                 End If
                             End If
-                            IncrmtProgressBar(frmmain.PbarMassImport(0), 2, Nothing)
-                            frmmain.PbarMassImport(0).Refresh()
+                            IncrmtProgressBar(TelvaNix.frmmain.ProgressBar2, 2, Nothing)
+                            TelvaNix.frmmain.ProgressBar2.Refresh()
                         Next
                     Case "L2"
                         For col = L1FirstSectionRowIdx To L1LastSectionRowIdx
@@ -238,8 +243,8 @@ Partial Module modFunction4
                                     End If
                                 End If
                             End If
-                            IncrmtProgressBar(frmmain.PbarMassImport(0), 2, Nothing)
-                            frmmain.PbarMassImport(0).Refresh()
+                            IncrmtProgressBar(TelvaNix.frmmain.ProgressBar2, 2, Nothing)
+                            TelvaNix.frmmain.ProgressBar2.Refresh()
                         Next
                 End Select
                 ' Rows are removed bottom-up so that removing one does not shift the rows still to
@@ -253,10 +258,11 @@ Partial Module modFunction4
                 ' Row removal has shifted the section, so it is found again by the key stamped in
                 ' TaxRate_Col instead of the old indices.
                 L1FirstSectionRowIdx = getrownum(Msfg_Read26AS.get_TextMatrix(l, 0), TaxRate_Col, Msfg_form26ASgrid, 1)
-                L1LastSectionRowIdx = getsectionKeynum(Msfg_Read26AS.get_TextMatrix(l, 0), TaxRate_Col, Msfg_form26ASgrid, L1FirstSectionRowIdx, True)
+                L1LastSectionRowIdx = getsectionKeynum(Msfg_Read26AS.get_TextMatrix(l, 0), TaxRate_Col, Msfg_form26ASgrid, L1FirstSectionRowIdx, False, False)
                 ' Walks upward so that removing the lower duplicate label row below never shifts
-                ' fromrow or rows still to be visited.
-                For fromrow = L1LastSectionRowIdx To L1FirstSectionRowIdx Step -1
+                ' fromrow or rows still to be visited. A section whose rows were all removed has
+                ' -1 for both bounds, and neither this loop nor the width loop below runs.
+                For fromrow = L1LastSectionRowIdx To Math.Max(L1FirstSectionRowIdx, 0) Step -1
                     If InStr(1, Trim(Msfg_form26ASgrid.get_TextMatrix(fromrow, 1)), "].l1.columnLabel[", vbTextCompare) > 0 Then
                         For col = 0 To Msfg_form26ASgrid.Cols - 4
                             If Trim(Msfg_form26ASgrid.get_TextMatrix(fromrow, col)) = "" Then
@@ -295,12 +301,12 @@ Partial Module modFunction4
                 Erase arrL1Col
                 L1FirstSectionRowIdx = getrownum(Msfg_Read26AS.get_TextMatrix(l, 0), TaxRate_Col, Msfg_form26ASgrid, 1)
                 Erase arrL1ColIdx
-                L1LastSectionRowIdx = getsectionKeynum(Msfg_Read26AS.get_TextMatrix(l, 0), TaxRate_Col, Msfg_form26ASgrid, L1FirstSectionRowIdx, True)
+                L1LastSectionRowIdx = getsectionKeynum(Msfg_Read26AS.get_TextMatrix(l, 0), TaxRate_Col, Msfg_form26ASgrid, L1FirstSectionRowIdx, False, False)
                 Msfg_Read26AS.set_TextMatrix(l, 5, L1FirstSectionRowIdx)
                 Msfg_Read26AS.set_TextMatrix(l, 6, L1LastSectionRowIdx)
                 ' Finds the widest label row in the section, so the first free column is stored.
                 ' If the widest one ends at column 12, 13 is written to StatusCol.
-                For row = L1FirstSectionRowIdx To L1LastSectionRowIdx
+                For row = Math.Max(L1FirstSectionRowIdx, 0) To L1LastSectionRowIdx
                     If InStr(1, Trim(Msfg_form26ASgrid.get_TextMatrix(row, 1)), ".columnLabel[", vbTextCompare) > 0 Then
                         For col = Msfg_form26ASgrid.Cols - 4 To 0 Step -1
                             If Trim(Msfg_form26ASgrid.get_TextMatrix(row, col)) <> "" Then
@@ -312,7 +318,7 @@ Partial Module modFunction4
                         Next
                     End If
                 Next
-                Msfg_form26ASgrid.set_TextMatrix(L1FirstSectionRowIdx, StatusCol, formula_col + 1)
+                If L1FirstSectionRowIdx <> -1 Then Msfg_form26ASgrid.set_TextMatrix(L1FirstSectionRowIdx, StatusCol, formula_col + 1)
                 cnt = 0
                 ctr = 0
                 ' Reset so the next section's width does not carry over.
