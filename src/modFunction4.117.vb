@@ -161,7 +161,7 @@ LocalErrorHandler:
                     Col_found = False
                     If Trim(pkstr) <> "" Then
                         'first preference to the earlier added coltype
-                        For j = oldUBound + 1 To IIf(PKArr_Ubound <> -2, PKArr_Ubound, UBound(PKArr))
+                        For j = LBound(PKArr) To IIf(PKArr_Ubound <> -2, PKArr_Ubound, UBound(PKArr))
                             If grnlrArr(i) = PKArr(j) Then
                                 grnColTypeArr(i) = PKColtypeArr(j)
                                 Col_found = True
