@@ -124,11 +124,13 @@ err_handler:
                                 PDFname = Trim(LCase(getArgColVal("PAN", DDEstring))) & get_required_format(get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("DOBFormula", "")) & ",ddmmyyyy)")
                                 If UCase(Trim(getArgColVal("AIS_OR_TIS", DDEstring))) = "AIS_SELFASSESMNT_TAX" Then
                                     If Trim(getArgColVal("AIS_PDFFILENAME_LATESTFY", DDEstring)) <> "" Then
-                                        latest_json_filepath = Miscdb_Folder_Path & "\" & Trim(UCase(getArgColVal("PAN", DDEstring))) & "-" & ay_First_part & "_AIS_" & VB6.Format(Now, "dd-mmm-yyyy hh.mm.ss AMPM") & ".json"
+                                        latest_json_filepath = Miscdb_Folder_Path & "\" & Trim(UCase(getArgColVal("PAN", DDEstring))) & "-" & ay_First_part & "_AIS_" & VB6.Format(Now, "dd-mmm-yyyy hh.mm.ss AMPM") & "_LATESTFY.json"
                                         If CopyFileNew(Trim(getArgColVal("AIS_PDFFILENAME_LATESTFY", DDEstring)), latest_json_filepath, True, "DDEeventexecute", 5) Then
                                             If FSO.FileExists(latest_json_filepath) = False Then
                                                 latest_json_filepath = ""
                                             End If
+                                        Else
+                                            latest_json_filepath = ""
                                         End If
                                     End If
                                 End If
@@ -243,7 +245,7 @@ err_handler:
                 Else
                     newstr = extra_str & "<>" & oldstr
                 End If
-                returnstr = Replace(existing_str, oldstr, newstr)
+                returnstr = Left(existing_str, pos + lm - 1) & newstr & Mid(existing_str, pos + lm + Len(oldstr))
             Else
                 ' This process has no section yet, so a new one with a single entry is appended at
                 ' the end.
