@@ -199,22 +199,24 @@ ErrHandler:
             base_fle_name = file_filesys.GetBaseName(dest_path)
             file_dirr = file_filesys.GetParentFolderName(dest_path)
             ext_name = file_filesys.GetExtensionName(dest_path)
-            File_Count = 0
+            Dim try_count As Integer = 0
             If file_filesys.FileExists(dest_path) Then
-                ' File_Count starts at 0 and is raised before each try, so the names tried are _1
-                ' to _6. If all six exist, the move still goes to the _6 name.
-                While File_Count <= 5
-                    File_Count = File_Count + 1
+                ' try_count starts at 0 and is raised before each try, so the names tried are _1
+                ' to _(File_Count + 1). If all of them exist, no move is made.
+                While try_count <= File_Count
+                    try_count = try_count + 1
                     ' For example, an existing C:\bk\a.txt leads to a try of C:\bk\a_1.txt, then
                     ' C:\bk\a_2.txt, and so on.
-                    dest_path = file_dirr & "\" & base_fle_name & "_" & File_Count & "." & ext_name
+                    dest_path = file_dirr & "\" & base_fle_name & "_" & try_count & "." & ext_name
                     If Not file_filesys.FileExists(dest_path) Then
                         Exit While
                     End If
                 End While
 
             End If
-            MoveFileNew(source_path, dest_path, "ChkFilealreadyexist_B4Move")
+            If Not file_filesys.FileExists(dest_path) Then
+                MoveFileNew(source_path, dest_path, "ChkFilealreadyexist_B4Move")
+            End If
 
         Catch ex As Exception
             msglog(Err.Description & Space(10) & "ChkFilealreadyexist_B4Move", False, True)
