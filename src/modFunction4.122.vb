@@ -257,6 +257,8 @@ ErrHandlers:
         close_recordsetcommon(rs_PAN_g)
         close_recordsetcommon(rs_mis2_ref)
         close_recordsetcommon(rs_mis2)
+        If ifreeLockfile(6) <> 0 Then FileClose(ifreeLockfile(6))
+        DeleteFileNew(data_folder_path & "\OtherData\ConEfilngStausAllLock.txt", "mass_eproceeding_download")
     End Sub
 
     ''' <summary>
@@ -282,18 +284,17 @@ ErrHandlers:
 
             Select Case strg_Char
                 Case """" ' " marks the start and end of a quoted field.
-                    inQuotes = Not inQuotes
 
                     'This next little bit is to Take care of the rare time we
                     ' have 2 qoutes in a row. In EXCEL, a 2 qoutes in a row
                     ' causes "" ,showing a single qoute in a cell.
                     ' We only want to strip out quotes, if they start and end
                     ' the cell entry.
-                    If I < Len(CSV) Then
-                        If Mid(CSV, (I + 1), 1) = """" Then
-                            field = field & """"
-                            I = I + 1
-                        End If
+                    If inQuotes AndAlso I < Len(CSV) AndAlso Mid(CSV, (I + 1), 1) = """" Then
+                        field = field & """"
+                        I = I + 1
+                    Else
+                        inQuotes = Not inQuotes
                     End If
 
                 Case "," '  ' is the comma
@@ -370,7 +371,7 @@ ErrHandler:
         Try
             CheckEproceedingGoingOn = False
             fso_GS = New Scripting.FileSystemObjectClass
-            If fso_GS.FolderExists(data_folder_path & "E-pro") Then
+            If fso_GS.FolderExists(data_folder_path & "\E-pro") Then
                 Call MsgWelrezo("3124")
                 CheckEproceedingGoingOn = True
                 Exit Function
