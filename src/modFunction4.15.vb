@@ -99,7 +99,7 @@ ErrHand:
                 new_summary_value = msfg1.TextMatrix(2, 39)
                 If UCase(Trim(getSpaceColSpecialStringValues(new_summary_value, "FILESTS", 0))) = "P" Then
                     msfg1.TextMatrix(rowno, 4) = "Completed"
-                ElseIf UCase(Trim(getSpaceColSpecialStringValues(new_summary_value, "SUBMITSTS", 0))) = "P" Then
+                ElseIf UCase(Trim(getSpaceColSpecialStringValues(new_summary_value, "SUBMITSTS", 0))) = "P" And UCase(Trim(getSpaceColSpecialStringValues(new_summary_value, "OFFSETSTS", 0))) <> "P" Then
                     ' Once submitted, the payment and set-off step is shown only when the formula
                     ' result is "Y". Otherwise the next step is filing.
                     If get_result_from_formula(msfg1, GetGlobalConstantValue("GSTR3B_OFFSET_APPLICABLE", "")) = "Y" Then
