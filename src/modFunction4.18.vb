@@ -851,11 +851,14 @@ Partial Module modFunction4
             End If
             row_number = GETRowNum_Group(GSTRtag)
             ' The group id in column 27 picks the GSTR2 JSON part. The web request date is then
-            ' read for that part from column 35.
-            tdate = getSpaceColSpecialStringValues(frmfbt.msfg1.TextMatrix(row_number, 27), "JSONGRPID", 3)
-            jsonpart = return_part_value(tdate, "GSTR2")
-            tdate = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row_number, 35), "WEB_REQ_DT", jsonpart))
-            webreq_date = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row_number, 35), "WEB_REQ_DT_ORG", jsonpart))
+            ' read for that part from column 35. Without a row there is no recorded date.
+            tdate = ""
+            If row_number <> -1 Then
+                tdate = getSpaceColSpecialStringValues(frmfbt.msfg1.TextMatrix(row_number, 27), "JSONGRPID", 3)
+                jsonpart = return_part_value(tdate, "GSTR2")
+                tdate = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row_number, 35), "WEB_REQ_DT", jsonpart))
+                webreq_date = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row_number, 35), "WEB_REQ_DT_ORG", jsonpart))
+            End If
             ' With a recorded request date, the Excel download flag and data folder are added.
             ' Otherwise only the form name is sent.
             If Not Trim(tdate) = "" Then
