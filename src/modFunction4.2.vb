@@ -222,9 +222,9 @@ Partial Module modFunction4
                                 End If
                             End If
                         End If
-                        importall = 0
                         If ri >= frmfbt.msfg1.Rows - 1 Then Exit For
                     Next ri
+                    importall = 0
                     frmmain.msfg_importedSWDAta = Nothing
                 End If
             End If
@@ -419,6 +419,7 @@ err1:
         ' The log is overwritten on each call and written as ASCII, not Unicode.
         objTxtStream = fso.CreateTextFile(CurUserAPPpath & "\reportinexcelErrLog.txt", True, False)
         objTxtStream.Write(mstr)
+        objTxtStream.Close()
         fso = Nothing
         Exit Sub
 err1:
