@@ -70,8 +70,8 @@ ErrHandler:
                     FlgOtherthan = True : FlgSame = False
                     ' A 9, 9A or 9C entry passes only if it matches appr_frm. 9C also passes when
                     ' appr_frm is "9". For example, with "9": 9 and 9C pass and 9A is skipped.
-                    If arrtemp(i_reg) = "9" Or UCase(Trim(arrtemp(i_reg))) = "9A" Or UCase(Trim(arrtemp(i_reg))) = "9C" Then
-                        If appr_frm <> arrtemp(i_reg) Then
+                    If Trim(arrtemp(i_reg)) = "9" Or UCase(Trim(arrtemp(i_reg))) = "9A" Or UCase(Trim(arrtemp(i_reg))) = "9C" Then
+                        If appr_frm <> UCase(Trim(arrtemp(i_reg))) Then
                             FlgOtherthan = False
                         End If
                         If appr_frm = "9" And UCase(Trim(arrtemp(i_reg))) = "9C" Then
