@@ -149,14 +149,13 @@ ErrHandler:
 
         Select Case UCase(tmpFunc)
             Case "PUT"
-                ' The split is at the first "IN", which is case sensitive. For "@A1 IN 5", tmpVal
-                ' is "@A1 " and the column is 5, so an index containing "IN" would be split
-                ' wrongly.
-                tmpVal = Mid(PRowCol, 1, InStr(1, PRowCol, "IN") - 1)
+                ' The split is at the last "IN", which is case sensitive. For "@A1 IN 5", tmpVal
+                ' is "@A1 " and the column is 5.
+                tmpVal = Mid(PRowCol, 1, InStrRev(PRowCol, "IN") - 1)
                 If InStr(1, tmpVal, "@") > 0 Then
                     ' The column text is converted to Short, so a non-numeric column raises an
                     ' error and is only logged.
-                    i = Mid(PRowCol, InStr(1, PRowCol, "IN") + 2)
+                    i = Mid(PRowCol, InStrRev(PRowCol, "IN") + 2)
                     findIndxPutValue_TLY(Mid(tmpVal, 2), i, gridVal)
                 End If
         End Select
