@@ -78,7 +78,7 @@ err_Renamed:
         Dim rowno As Integer
         Dim sortname As String
         'clear the grid
-        cleargrid(MDIItax.MSFGforms)
+        cleargrid(MSFGforms)
         'get data from a corresponding table for a particular form
         rs_w = New ADODB.Recordset
         ' A client-side cursor is needed for RecordCount and Sort below.
