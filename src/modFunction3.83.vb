@@ -359,7 +359,7 @@ err_:
 
         'Replace new line with symbol ` as user can send one line in many lines
         '//<-User can send one line in many lines, so need to neglect extra space  
-        Rem_fulladd = sFullAddress
+        Rem_fulladd = Microsoft.VisualBasic.LTrim(sFullAddress)
         ' The line-break marker and the comma clean-up are only applied when the address contains
         ' CRLF. An address typed on one line keeps its doubled commas.
         If InStr(Rem_fulladd, vbCrLf, CompareMethod.Binary) > 0 Then
