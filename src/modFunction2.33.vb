@@ -284,7 +284,7 @@ Partial Module modFunction2
 
                                     For i1 = 0 To msfg_importedswdetails.Rows - 1
 
-                                        If UCase(Trim(msfg_importedswdetails.TextMatrix(i1, 0))) = Trim(DetailsGrid.TextMatrix(DummyDBColumnNo, CategoryNameColNo)) And Trim(msfg_importedswdetails.TextMatrix(i1, 1)) = "" Then
+                                        If UCase(Trim(msfg_importedswdetails.TextMatrix(i1, 0))) = UCase(Trim(DetailsGrid.TextMatrix(DummyDBColumnNo, CategoryNameColNo))) And Trim(msfg_importedswdetails.TextMatrix(i1, 1)) = "" Then
 
 
                                             DetailRowsAlreadyImported = False
@@ -487,7 +487,7 @@ Partial Module modFunction2
 
                                 For i1 = 0 To msfg_importedswdetails.Rows - 1
 
-                                    If UCase(Trim(msfg_importedswdetails.TextMatrix(i1, 0))) = Trim(DetailsGrid.TextMatrix(DummyDBColumnNo, CategoryNameColNo)) And Trim(msfg_importedswdetails.TextMatrix(i1, 1)) = Trim(Window_sw_name) Then
+                                    If UCase(Trim(msfg_importedswdetails.TextMatrix(i1, 0))) = UCase(Trim(DetailsGrid.TextMatrix(DummyDBColumnNo, CategoryNameColNo))) And Trim(msfg_importedswdetails.TextMatrix(i1, 1)) = Trim(Window_sw_name) Then
 
 
                                         NotYetImported = False
@@ -589,8 +589,8 @@ Partial Module modFunction2
 
                                 ' This loop does real work only once. At the first non-empty value
                                 ' it gathers the block of following rows and then exits. A
-                                ' following row belongs to the block while its OP column equals
-                                ' the sub-table name exactly (case-sensitive) and its key column,
+                                ' following row belongs to the block while its OP column, trimmed
+                                ' and uppercased, equals the sub-table name and its key column,
                                 ' uppercased, equals UniqueCat. tmp_str collects the block's
                                 ' sequence values joined by "^", for example "1" then "1^2^3".
                                 For i1 = LBound(ArrPerg) To tmplen
@@ -603,11 +603,11 @@ Partial Module modFunction2
                                             PKexists = False
 
                                             If GST_Software = 1 Then
-                                                If DetailsGrid.TextMatrix(subRow, OPColNo) = Window_sw_name AndAlso UCase(Trim(DetailsGrid.TextMatrix(subRow, CategoryNameColNo))) = UniqueCat Then
+                                                If UCase(Trim(DetailsGrid.TextMatrix(subRow, OPColNo))) = Window_sw_name AndAlso UCase(Trim(DetailsGrid.TextMatrix(subRow, CategoryNameColNo))) = UniqueCat Then
                                                     PKexists = True
                                                 End If
                                             Else
-                                                If DetailsGrid.TextMatrix(subRow, OPColNo) = Window_sw_name AndAlso UCase(Trim(DetailsGrid.TextMatrix(subRow, SourceColNo))) = UniqueCat Then
+                                                If UCase(Trim(DetailsGrid.TextMatrix(subRow, OPColNo))) = Window_sw_name AndAlso UCase(Trim(DetailsGrid.TextMatrix(subRow, SourceColNo))) = UniqueCat Then
                                                     PKexists = True
                                                 End If
                                             End If
