@@ -122,4 +122,30 @@ Public Class HomePageTests
             fm.msfg1.Rows = saved(0) : fm.msfg1.Cols = saved(1) : rowsel = saved(2) : colsel = saved(3)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub GridEntry_OpeningTheEditorOnALabelledCellKeepsItsValue()
+        MainWindow.Open()
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Dim saved() As Integer = {fm.msfg1.Rows, fm.msfg1.Cols, rowsel, colsel}
+        If fm.msfg1.Rows < 21 Then fm.msfg1.Rows = 21
+        If fm.msfg1.Cols < 28 Then fm.msfg1.Cols = 28
+        Dim width As Integer = fm.msfg1.get_ColWidth(2)
+        ' A shown cell holding a label and its value with no space after the colon.
+        fm.msfg1.set_ColWidth(2, 1500)
+        fm.msfg1.set_TextMatrix(20, 2, "Rent:500")
+        Try
+            modFunction.placetxtinput(fm.msfg1, fm.txtinput, 20, 2)
+            Assert.Equal("500", fm.txtinput.Text)
+            Assert.Equal("Rent: 500", fm.msfg1.get_TextMatrix(20, 2))
+        Finally
+            placetxtflag = True
+            fm.txtinput.Text = ""
+            fm.txtinput.Visible = False
+            placetxtflag = False
+            fm.msfg1.set_TextMatrix(20, 2, "")
+            fm.msfg1.set_ColWidth(2, width)
+            fm.msfg1.Rows = saved(0) : fm.msfg1.Cols = saved(1) : rowsel = saved(2) : colsel = saved(3)
+        End Try
+    End Sub
 End Class
