@@ -52,6 +52,7 @@ Partial Module modFunction2
         fs = New Scripting.FileSystemObject
 
         Dim redrwflg As Boolean = frmmain.msfg1.Redraw
+        Dim tmrstate As Boolean = frmmain.Timer1.Enabled()
 
         CopyFileNew(curdir1 & "\converter\converted.mdb", CurUserAPPpath & "\converted.mdb", True, "importfromxml", 0)     '-- an empty file is kept in converter folder which was copied in program files folder during installation
 
@@ -76,7 +77,6 @@ Partial Module modFunction2
             Exit Sub
         End If
 
-        Dim tmrstate As Boolean
         ' The state is read before the timer is disabled, so both the normal exit and err_imp can
         ' restore it.
         tmrstate = frmmain.Timer1.Enabled()
@@ -186,7 +186,7 @@ Partial Module modFunction2
                 ' An empty file leaves sourcePath empty, which fails the header check and is
                 ' reported as not a valid file.
                 If EOF(j) = False Then
-                    sourcePath = InputString(j, CInt(FileLen(frmmain.MsfgInter(grdXMLFileList).get_TextMatrix(fno, 0))))
+                    sourcePath = System.IO.File.ReadAllText(frmmain.MsfgInter(grdXMLFileList).get_TextMatrix(fno, 0), System.Text.Encoding.Default)
                 End If
                 FileClose(j)
                 fno23 = 0
@@ -194,6 +194,10 @@ Partial Module modFunction2
                 deducteestatus = ""
                 dob = ""
                 ay = ""
+                assesseename = ""
+                saralminbatch = ""
+                xmlbatchno = ""
+                deductorname = ""
 
                 '-- error(diffrnt welrezo version) check is added for the generated xml file
                 If InStr(1, Replace(Replace(sourcePath, Space(1), ""), vbCrLf, ""), "<ExportDataToXML><xmlinfo><CreatedBy>Welrezo-TDS", CompareMethod.Text) > 0 Then
@@ -374,7 +378,11 @@ Partial Module modFunction2
                                 datapathsetting(data_folder_path, AssYear, True)
                             End If
                             If deductorname <> "" Then ' a new folder is created to save the files in,
-                                ffname = ffname & "\" & deductorname & "_" & Format(Now, "dd-MMM-yy HH.mm.ss")
+                                Dim safename As String = deductorname
+                                For Each badch As Char In "\/:*?""<>|" & New String(System.IO.Path.GetInvalidFileNameChars())
+                                    safename = safename.Replace(badch, "_"c)
+                                Next
+                                ffname = ffname & "\" & safename & "_" & Format(Now, "dd-MMM-yy HH.mm.ss")
                             Else
                                 ffname = ffname & "\TDSImport_" & Format(Now, "dd-MMM-yy HH.mm.ss")   '<-folder's name
                             End If
@@ -397,10 +405,13 @@ Partial Module modFunction2
                 End If
 
                 ' This runs only for source files that exist. A missing file gets no progress step
-                ' and keeps status 0.
+                ' and is marked with status 3.
                 IncrmtProgressBar(frmmain.PbarMassImport(0), 1, Nothing)          '<--- to increment progress bar by 1   '-- to increase the progress bar value
 
                 CType(frmmain.Controls("MsfgXmlImport"), Object).cols = cntt1  '-- the way to remove the formulaicon stored information from msfgxmlimport grid after each iteration of conversion
+            Else
+                frmmain.MsfgInter(grdXMLFileList).set_TextMatrix(fno, 2, "'xml' file not found")
+                frmmain.MsfgInter(grdXMLFileList).set_TextMatrix(fno, 3, CStr(3))
             End If
         Next fno
 
@@ -473,6 +484,14 @@ err_imp:
             FileClose(fno23)
         End If
         close_recordsetcommon(rst, 0, 0, True)
+        If Not ConConvrtFormula Is Nothing Then
+            If ConConvrtFormula.State = ADODB.ObjectStateEnum.adStateOpen Then ConConvrtFormula.Close()
+        End If
+        frmmain.Controls.Remove(frmmain.Controls("MsfgXmlImport"))
+        frmmain.Controls.Remove(frmmain.Controls("MsfgConvrtFormula"))
+        frmmain.Label2(3).Visible = False
+        frmmain.Label2(5).Visible = False
+        frmmain.FraMassImport.Visible = False
     End Sub
 
 End Module
