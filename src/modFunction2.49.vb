@@ -10,7 +10,7 @@ Partial Module modFunction2
     ''' Imports each grid row tagged with a sheet name in column 20 from the matching worksheet.
     ''' When an error workbook is given, a sheet of the same name there can act as the copy source.
     ''' copiedrowstart and copiedrowend are clamped in place, shformulaRange_reset grows across
-    ''' calls, and ErrOcc reports paste errors.
+    ''' calls, and ErrOcc reports paste and runtime errors.
     ''' </summary>
     Public Sub ImportFromExcel(ByRef xlapp As Object, ByRef xlWB As Object, ByRef Form1 As Object, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef Prg1 As System.Windows.Forms.ProgressBar, ByRef txtinput As System.Windows.Forms.TextBox, ByRef txtdummy As System.Windows.Forms.TextBox, ByRef lstsalaryitems As WinListBox, Optional ByRef OverWrite As Boolean = False, Optional ByRef CopiedSheet As String = "", Optional ByRef copiedrowstart As Integer = 0, Optional ByRef copiedrowend As Integer = 0, Optional ByVal ITRdataentrySWrow As Integer = -1, Optional ByRef ImportStartRow As Integer = 0, Optional ByVal AllChildTablesImport As Boolean = False, Optional ByRef ErrOcc As Boolean = False, Optional ByVal NoMsgOnErr As Boolean = False, Optional ByRef TempGrdGSTN As Object = Nothing, Optional ByRef shformulaRange_reset As String = "", Optional ByRef obj_tempErrorWB As Object = Nothing)
         On Error GoTo L1
@@ -605,9 +605,10 @@ Partial Module modFunction2
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
 L1:
-        ' Any runtime error ends the import here. Events and cursor are restored, and the error is
-        ' logged with the method name instead of being raised to the caller.
+        ' Any runtime error ends the import here. Events and cursor are restored, ErrOcc is set and
+        ' the error is logged with the method name instead of being raised to the caller.
         xlapp.EnableEvents = True
+        ErrOcc = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         errmsg = Err.Description & Space(10) & "ImportFromExcel"
         msglog(errmsg, False, True)
