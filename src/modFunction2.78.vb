@@ -41,8 +41,7 @@ Partial Module modFunction2
 
         Dim oldnorwcl_chg As Byte
         ' The grid flags and the selected column are saved so that both exit paths can restore
-        ' them. The error path restores Gridfocus to its saved value, while the normal path sets
-        ' it to False.
+        ' them.
         oldnorwcl_chg = no_rwcl_chg
         gridfocussave = Gridfocus
         oldProgressBarVisible = PBExportDesign.Visible
@@ -414,7 +413,7 @@ Partial Module modFunction2
         msfg.Redraw = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
         no_rwcl_chg = oldnorwcl_chg
-        Gridfocus = False
+        Gridfocus = gridfocussave
         SetBackFocus(msfg)
         xlcurrentsheet = Nothing
         Exit Sub
