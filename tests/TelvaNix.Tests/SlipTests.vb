@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 Imports Xunit
 
-''' <summary>Jobs that gave a wrong result through a slip: the template save, the data-path change and the restore.</summary>
+''' <summary>Jobs that gave a wrong result through a slip: the template save, the data-path change, the restore and the paper return.</summary>
 Public Class SlipTests
 
     <Fact>
@@ -121,6 +121,33 @@ Public Class SlipTests
         Finally
             InstallFolder.Unload(frm)
             TelvaNix.modTB.SaveCompInfoToGrid(mdi.Msfg_ServerSetting, "PeriodicBackupPath", kept, "", Nothing)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub find_and_replace_rtf_ARepeatHeaderFormWritesItsLastLinesOnce()
+        ' A Form 16 paper return (a repeat-header form) from a template with no field to fill,
+        ' saved under the automatic paper-return name.
+        InstallFolder.Prepare()
+        Dim name As String = "FORM_16_slip" & Guid.NewGuid().ToString("N") & ".rtf"
+        Dim template As String() = {"{\rtf1\ansi", "{\pard Form 16\par}", "{\pard Part B\par}", "}"}
+        File.WriteAllLines(Path.Combine(TelvaNix.filemodule.curdir1, "docs", name), template)
+        Dim output As String = Path.Combine(InstallFolder.NewFolder("paper"), "form16.rtf")
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        grid.Rows = 2
+        grid.Cols = 28
+        Dim keptAuto As Byte = TelvaNix.filemodule.PaperReturn_Auto
+        Dim keptName As String = TelvaNix.filemodule.PaperReturn_AutoFileName
+        TelvaNix.filemodule.PaperReturn_Auto = 1
+        TelvaNix.filemodule.PaperReturn_AutoFileName = output
+        Try
+            Dim failed As Boolean = False
+            TelvaNix.modFunction2.find_and_replace_rtf(grid, name, Nothing, False, 0, "YES", failed)
+            Assert.False(failed)
+            Assert.Equal(template, File.ReadAllLines(output))
+        Finally
+            TelvaNix.filemodule.PaperReturn_Auto = keptAuto
+            TelvaNix.filemodule.PaperReturn_AutoFileName = keptName
         End Try
     End Sub
 End Class
