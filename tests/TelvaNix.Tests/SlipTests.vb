@@ -150,4 +150,36 @@ Public Class SlipTests
             TelvaNix.filemodule.PaperReturn_AutoFileName = keptName
         End Try
     End Sub
+
+    <Fact>
+    Public Sub find_and_replace_rtf_ATableWithAnEmptyColumnIsWrittenRowByRow()
+        ' A Form 16 paper return whose table has two entries in its first column and none in
+        ' its second (the grid keeps a table's entries "^"-separated in column 6).
+        InstallFolder.Prepare()
+        Dim name As String = "FORM_16_slip" & Guid.NewGuid().ToString("N") & ".rtf"
+        File.WriteAllLines(Path.Combine(TelvaNix.filemodule.curdir1, "docs", name), {"{\rtf1\ansi", "{\pard !. R1 R2\par}", "}"})
+        Dim output As String = Path.Combine(InstallFolder.NewFolder("paper"), "form16.rtf")
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        grid.Rows = 3
+        grid.Cols = 28
+        grid.TextMatrix(1, 1) = "R1"
+        grid.TextMatrix(1, 5) = "1"
+        grid.TextMatrix(1, 6) = "Salary^Rent^"
+        grid.TextMatrix(2, 1) = "R2"
+        grid.TextMatrix(2, 5) = "1"
+        Dim keptAuto As Byte = TelvaNix.filemodule.PaperReturn_Auto
+        Dim keptName As String = TelvaNix.filemodule.PaperReturn_AutoFileName
+        Dim keptGst As Byte = TelvaNix.filemodule.GST_Software
+        TelvaNix.filemodule.PaperReturn_Auto = 1
+        TelvaNix.filemodule.PaperReturn_AutoFileName = output
+        TelvaNix.filemodule.GST_Software = 0
+        Try
+            TelvaNix.modFunction2.find_and_replace_rtf(grid, name, Nothing, False, 0, "YES", False)
+            Assert.Equal({"{\rtf1\ansi", "{\pard 1. Salary \par}{\pard 2. Rent \par}", "}"}, File.ReadAllLines(output))
+        Finally
+            TelvaNix.filemodule.PaperReturn_Auto = keptAuto
+            TelvaNix.filemodule.PaperReturn_AutoFileName = keptName
+            TelvaNix.filemodule.GST_Software = keptGst
+        End Try
+    End Sub
 End Class
