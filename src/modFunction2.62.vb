@@ -21,6 +21,7 @@ Partial Module modFunction2
         Dim sz As Integer
         Dim lastUrlVisited As String
         Dim lasttime As String = ""
+        Dim gridLoaded As Boolean = False
         Dim allLines() As String = Nothing
         Dim filePath As String = ""
         filePath = CurUserAPPpath & "\WebPageErrors.txt"
@@ -71,6 +72,7 @@ Partial Module modFunction2
         ' after the search.
         sz = frmmain.MsfgInter.UBound + 1
         frmmain.MsfgInter.Load(sz)
+        gridLoaded = True
 
         frmmain.MsfgInter(sz).Name = getArrayGridname(frmmain.MsfgInter(sz).Name, sz)
 
@@ -103,10 +105,12 @@ Partial Module modFunction2
             Next
         End If
         frmmain.MsfgInter.Unload(sz)
+        gridLoaded = False
         fs = Nothing
         Exit Function
 ErrHandler:
         msglog(Err.Description & Space(10) & "URLchangeCheck", False, True)
+        If gridLoaded Then frmmain.MsfgInter.Unload(sz)
     End Function
 
     Public Function shellExecuteAndWait(ByRef frm As Object, strFilePath As String, strCmdLineVal As String, Optional ByRef waitetimeinMilisec As Integer = 0) As Boolean
@@ -134,6 +138,7 @@ ErrHandler:
         If ret = 0 Then
             Exit Function
         End If
+        shellExecuteAndWait = True
         ' With the default of 0 the call returns at once. A value of 5000 waits up to 5 seconds.
         ret = WaitForSingleObject(SEI.hProcess, waitetimeinMilisec)
         Exit Function
