@@ -122,6 +122,7 @@ Partial Module modFunction2
 
                     loaddetails_forOtherRecreate(MDIItax.MSFGrecreateOthers, PDILcon, recreateAssyr)
                     CreateTableITRMIS(MDIItax.MSFGrecreateOthers, PDILcon, "")
+                    existingtables = getExistingtables(PDILcon, False)
                 Else ''IF THE DATABSE IS NOT CREATED THEK SHOW AN ERROR MESSAGE
                     If ExeRunningInHiddenMode <> 5 Then
                         MsgWelrezo("1483", "", "", "")
