@@ -30,6 +30,7 @@ Partial Module modFunction2
         Dim AssNm_Pan As String
         Dim RowLoopcnt As Integer
         Dim updatefileldVal As String
+        Dim scratchCols As Boolean
 
         tmpStr = "" : LastVal = ""
 
@@ -37,6 +38,7 @@ Partial Module modFunction2
 
         ' Columns 9 and 10 are scratch space for this run and are removed again before returning.
         MDIItax.MSFGrecreateOthers.Cols = MDIItax.MSFGrecreateOthers.Cols + 2
+        scratchCols = True
 
         For j = 1 To MDIItax.MSFGrecreateOthers.Rows - 1
 
@@ -389,11 +391,14 @@ Partial Module modFunction2
         AdoConn = Nothing
         ' This must follow the last use of columns 9 and 10.
         MDIItax.MSFGrecreateOthers.Cols = MDIItax.MSFGrecreateOthers.Cols - 2
+        scratchCols = False
 
         Exit Sub
 L0:
         msglog(Err.Description & Space(10) & "saveToDb_advRecreate", False, True)
         close_adodbconnection_common(AdoConn, True)
+        If frmmain.Controls.ContainsKey(filldtFrmName) Then frmmain.Controls.Remove(frmmain.Controls.Item(filldtFrmName))
+        If scratchCols Then MDIItax.MSFGrecreateOthers.Cols = MDIItax.MSFGrecreateOthers.Cols - 2
     End Sub
 
 End Module
