@@ -594,14 +594,14 @@ Partial Module modFunction2
                 ConCommonMIS.Open()
             Else
                 ConCommonMIS.Close()
-                ' renameDb returning "CANCEL" abandons the swap. ConCommonMIS is reopened on the
+                ' A cancelled or failed renameDb abandons the swap. ConCommonMIS is reopened on the
                 ' live database and the recreation database is left in place.
                 If CheckDbExist(MIS_SQLDbName, MasterSql_Conn) Then
                     If CheckDbExist(TempMIS_SQLDbName, MasterSql_Conn) Then
                         Sqlretry("ALTER DATABASE [" + TempMIS_SQLDbName + "] SET  SINGLE_USER WITH ROLLBACK IMMEDIATE;" + _
                          "DROP DATABASE [" + TempMIS_SQLDbName + "]", MasterSql_Conn, "Recreate_MIS", Nothing, 2)
                     End If
-                    If renameDb(MIS_SQLDbName, recreateAssyr) = "CANCEL" Then
+                    If renameDb(MIS_SQLDbName, recreateAssyr) <> "" Then
                         frmmain.FraMassImport.Visible = False
                         If ConCommonMIS.State = ADODB.ObjectStateEnum.adStateClosed Then
                             ConCommonMIS.ConnectionString = GetSQLConstrFrmSettingValues("")
