@@ -516,10 +516,9 @@ innererrorhandle:
         If InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") > 0 And Not substrflag Then
             ' Column 19, with "USER" removed, may name a source column as the digit just before
             ' its first R, e.g. "2R" means column 2. If that column is earlier and still blank,
-            ' the key is refused and the hint names the kind of data expected there. R must not be
-            ' the first character, since Mid then gets start 0 and raises an error.
+            ' the key is refused and the hint names the kind of data expected there.
             tempstring = Replace(msfg1.TextMatrix(rowsel, 19), "USER", "")
-            If Val(Mid(tempstring, InStr(1, tempstring, "R") - 1, 1)) < colsel And Trim(msfg1.TextMatrix(rowsel, Val(Mid(tempstring, InStr(1, tempstring, "R") - 1, 1)))) = "" Then
+            If InStr(1, tempstring, "R") > 1 AndAlso Val(Mid(tempstring, InStr(1, tempstring, "R") - 1, 1)) < colsel AndAlso Trim(msfg1.TextMatrix(rowsel, Val(Mid(tempstring, InStr(1, tempstring, "R") - 1, 1)))) = "" Then
                 If KeyAscii <> 8 Then
                     KeyAscii = 0
                     colstring = colsel
