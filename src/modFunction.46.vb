@@ -75,7 +75,7 @@ fin:
             ' column to its right can take a formula.
             If InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") > 0 Then
                 datactrl = Replace(msfg1.TextMatrix(rowsel, 19), "USER", "")
-                If Val(Mid(datactrl, InStr(1, datactrl, "R") - 1, 1)) < colsel And Trim(msfg1.TextMatrix(rowsel, Val(Mid(datactrl, InStr(1, datactrl, "R") - 1, 1)))) = "" Then Exit Function
+                If InStr(1, datactrl, "R") > 1 AndAlso Val(Mid(datactrl, InStr(1, datactrl, "R") - 1, 1)) < colsel AndAlso Trim(msfg1.TextMatrix(rowsel, Val(Mid(datactrl, InStr(1, datactrl, "R") - 1, 1)))) = "" Then Exit Function
             End If
         End If
 
