@@ -239,7 +239,7 @@ PLACE_NR:
             ' The single digit before "R" in column 19 (with "USER" removed) names a column.
             ' Emptying that column clears the column after it. For example, "3R" with colsel 3
             ' clears column 4.
-            If Val(Mid(Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) = colsel And Trim(txtinput.Text) = "" Then
+            If InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") > 1 AndAlso Val(Mid(Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) = colsel And Trim(txtinput.Text) = "" Then
                 msfg1.TextMatrix(rowsel, Val(Mid(Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) + 1) = ""
             End If
         End If
