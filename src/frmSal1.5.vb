@@ -164,7 +164,7 @@ Partial Friend Class frmSal1
         If InStr(1, Replace(msfg1.get_TextMatrix(rowsel, 19), "USER", ""), "R") > 0 Then
             'Only if the given column type is in the HEAD cell and the value is being deleted, then we renove
             ' the user input value from input cell details.
-            If Val(Mid(Replace(msfg1.get_TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.get_TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) = colsel And VB.Trim(txtinput.Text) = "" Then
+            If InStr(1, Replace(msfg1.get_TextMatrix(rowsel, 19), "USER", ""), "R") > 1 AndAlso Val(Mid(Replace(msfg1.get_TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.get_TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) = colsel And VB.Trim(txtinput.Text) = "" Then
                 msfg1.set_TextMatrix(rowsel, CInt(Val(Mid(Replace(msfg1.get_TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.get_TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) + 1), "")
             End If
         End If
