@@ -664,7 +664,7 @@ L3:
         ' before the first R names the column that must be filled before this one.
         If InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") > 0 And fllink = False Then
             x_Renamed = Replace(msfg1.TextMatrix(rowsel, 19), "USER", "")
-            If Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1)) < colsel And Trim(msfg1.TextMatrix(rowsel, Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1)))) = "" Then
+            If InStr(1, x_Renamed, "R") > 1 AndAlso Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1)) < colsel AndAlso Trim(msfg1.TextMatrix(rowsel, Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1)))) = "" Then
                 If KeyAscii <> 8 Then
                     KeyAscii = 0
                     Dim col As Integer
