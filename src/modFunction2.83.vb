@@ -193,7 +193,11 @@ err_handler:
 
         strArg_name_Value = "Impt_of_emp_frm16"
         temp_strargvalue = getArgColVal(strArg_name_Value, frmMain.msfg1.TextMatrix(8, 29))
-        txtval = Mid(temp_strargvalue, 1, InStr(1, temp_strargvalue, ",") - 1)
+        If InStr(1, temp_strargvalue, ",") > 0 Then
+            txtval = Mid(temp_strargvalue, 1, InStr(1, temp_strargvalue, ",") - 1)
+        Else
+            txtval = temp_strargvalue
+        End If
 
         ' Expects "emp,column,text", e.g. "12,3,ABC" gives employee 12, grid column 3 and prefix
         ' "ABC". A missing comma makes Mid get a negative length and raises an error. A
@@ -245,11 +249,13 @@ err_handler:
                 rsImportTbl.MoveFirst()
                 While Not rsImportTbl.EOF
                     ' Appends to the grid; rows already in Pangrid are kept.
-                    Pangrid.Rows = Pangrid.Rows + 1
-                    XCurr = Pangrid.Rows - 1
-                    Pangrid.TextMatrix(XCurr, 0) = rsImportTbl.Fields(0).Value
-                    If Not IsDBNull(rsImportTbl.Fields(1).Value) Then
-                        Pangrid.TextMatrix(XCurr, 1) = rsImportTbl.Fields(1).Value
+                    If Not IsDBNull(rsImportTbl.Fields(0).Value) Then
+                        Pangrid.Rows = Pangrid.Rows + 1
+                        XCurr = Pangrid.Rows - 1
+                        Pangrid.TextMatrix(XCurr, 0) = rsImportTbl.Fields(0).Value
+                        If Not IsDBNull(rsImportTbl.Fields(1).Value) Then
+                            Pangrid.TextMatrix(XCurr, 1) = rsImportTbl.Fields(1).Value
+                        End If
                     End If
 
                     rsImportTbl.MoveNext()
