@@ -14,6 +14,7 @@ Partial Module modFunction3
         Dim rsEfiling As ADODB.Recordset
         Dim table_name As String
         Dim strFields As String = ""
+        Dim bFieldsBuilt As Boolean = False
 
         ' Row 0 of the grid holds the field names, so an empty grid ends here and a header-only
         ' grid opens and closes the recordset without writing anything.
@@ -76,9 +77,9 @@ Partial Module modFunction3
                 ' Grid column j is written to recordset field j by position, so the grid's column
                 ' order must match the table's field order.
                 For j = 1 To msfg.cols - 1
-                    ' The field list is built once, from the header row, while row 1 is processed,
-                    ' e.g. "PAN|ACKNO|".
-                    If i = 1 Then
+                    ' The field list is built once, from the header row, while the first saved row
+                    ' is processed, e.g. "PAN|ACKNO|".
+                    If Not bFieldsBuilt Then
                         If Trim(UCase(msfg.get_TextMatrix(0, j))) <> "DATE_TIME" Then
 11:
                             strFields = strFields & msfg.get_TextMatrix(0, j) & "|"
@@ -93,6 +94,7 @@ Partial Module modFunction3
                         rsEfiling.Fields(j).Value = msfg.get_TextMatrix(i, j)
                     End If
                 Next
+                bFieldsBuilt = True
 13:
                 ' Set after the column loop, so any Date_time value from the grid is replaced.
                 rsEfiling.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
