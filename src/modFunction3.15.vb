@@ -208,10 +208,11 @@ ERR_Renamed:
 					End If
 					
 				ElseIf UCase(Trim(columnNames(indx))) = UCase(Trim("RecptNo")) Then 
-8:					If Not IsDbNull(rs_efiling.Fields(columnNames(indx)).Value) Then
-						' A receipt number is written only when the stored one is empty or "NA"; a
-						' null stored value leaves the grid unchanged.
-						If rs_efiling.Fields(columnNames(indx)).Value = "" OrElse IsDbNull(rs_efiling.Fields(columnNames(indx)).Value) OrElse Trim(UCase(rs_efiling.Fields(columnNames(indx)).Value)) = "NA" Then
+8:					If rs_efiling.EOF OrElse Not IsDbNull(rs_efiling.Fields(columnNames(indx)).Value) Then
+						' A receipt number is written only when there is no stored record, or when
+						' the stored one is empty or "NA"; a null stored value leaves the grid
+						' unchanged.
+						If rs_efiling.EOF OrElse rs_efiling.Fields(columnNames(indx)).Value = "" OrElse IsDbNull(rs_efiling.Fields(columnNames(indx)).Value) OrElse Trim(UCase(rs_efiling.Fields(columnNames(indx)).Value)) = "NA" Then
 9:							msfgprocessingstatus1.set_TextMatrix(rowIndx, getcolnum(columnNames(indx), msfgprocessingstatus1, 0, "", False), columnValues(indx))
 						End If
 					End If
