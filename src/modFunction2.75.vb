@@ -86,7 +86,7 @@ ErrHandler:    'Error Handling
             Else
                 sFieldnameOrdList = "[AssesseeKey],[Name],[PAN],[ITR Num]," & sFielddata
             End If
-            If InStr(1, tablefields, sFielddata, CompareMethod.Binary) = 0 Then
+            If InStr(1, tablefields, sFielddata, CompareMethod.Text) = 0 Then
                 NewSystemTable = True
                 If Trim(MSFGAdvRecreate.get_TextMatrix(1, 6)) = "" Then
                     sFielddata = "[" & MSFGAdvRecreate.get_TextMatrix(1, 5) & "]" & GETDataType(MSFGAdvRecreate.get_TextMatrix(1, 7))
