@@ -110,6 +110,27 @@ Public Class DataTests
         rs.Close()
         con.Close()
     End Sub
+
+    <Fact>
+    Public Sub AddRowsfrmTbltoGrid_AMisRowWithoutPanLeavesTheOtherRowsListed()
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("misr"), "CommonMIS.mdb")
+        File.WriteAllBytes(db, New Byte() {})
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        con.Execute("create table MIS45 (Pan text(12), Filepath1 text(100))")
+        con.Execute("insert into MIS45 values (null, 'D:\Data\blank.itx')")
+        con.Execute("insert into MIS45 values ('AAAPA 1111 A', 'D:\Data\asha.itx')")
+        con.Execute("insert into MIS45 values ('BBBPB 2222 B', 'D:\Data\ravi.itx')")
+        ' The MIS recreate lists the rows already in the register before it re-imports files.
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 0
+        grid.Cols = 3
+        TelvaNix.modFunction2.AddRowsfrmTbltoGrid("MIS45", grid, con, False)
+        con.Close()
+        Assert.Equal(2, grid.Rows)
+        Assert.Equal("AAAPA 1111 A", grid.TextMatrix(0, 0))
+        Assert.Equal("D:\Data\ravi.itx", grid.TextMatrix(1, 1))
+    End Sub
 End Class
 
 ''' <summary>Changing the assessment year opens that year's databases (the start and Tools → Change AY).</summary>
