@@ -131,6 +131,33 @@ Public Class DataTests
         Assert.Equal("AAAPA 1111 A", grid.TextMatrix(0, 0))
         Assert.Equal("D:\Data\ravi.itx", grid.TextMatrix(1, 1))
     End Sub
+
+    <Fact>
+    Public Sub splitValuesAndInsertToEfilingTable_ANewAckTwiceInOneRunKeepsOneRowWithBothStatuses()
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("ack"), "CommonMIS.mdb")
+        File.WriteAllBytes(db, New Byte() {})
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        con.Execute("create table Efiling2425 (AckNo text(20), Status text(255))")
+        con.Execute("insert into Efiling2425 values ('999999999999999', 'Processed')")
+        Dim rs As New ADODB.Recordset
+        rs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+        rs.Open("select * from Efiling2425", con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        ' The processing status grid: header row, one row per acknowledgement number.
+        Dim status As New AxwingridCAERPV1.Axwingrid
+        status.Rows = 1
+        status.Cols = 2
+        status.set_TextMatrix(0, 0, "AckNo")
+        status.set_TextMatrix(0, 1, "Status")
+        Dim seen As String = ""
+        ' The portal lists the same return twice: uploaded, then processed.
+        TelvaNix.modFunction3.splitValuesAndInsertToEfilingTable("|AckNo|Status", "|123456789012345|Uploaded", rs, "123456789012345", seen, "Efiling2425", status)
+        TelvaNix.modFunction3.splitValuesAndInsertToEfilingTable("|AckNo|Status", "|123456789012345|Processed", rs, "123456789012345", seen, "Efiling2425", status)
+        rs.Close()
+        con.Close()
+        Assert.Equal(2, status.Rows)
+        Assert.Equal("Uploaded," & vbLf & "Processed", status.get_TextMatrix(1, 1))
+    End Sub
 End Class
 
 ''' <summary>Changing the assessment year opens that year's databases (the start and Tools → Change AY).</summary>
