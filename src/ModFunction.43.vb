@@ -28,7 +28,7 @@ Partial Module modFunction
                         If InStr(1, msfg1.TextMatrix(tmprow, 1), ":") > 0 Then
                             tmptext = Trim(Mid(msfg1.TextMatrix(tmprow, 1), 1, InStr(1, msfg1.TextMatrix(tmprow, 1), ":") - 1))
                         Else
-                            tmptext = Trim(Mid(msfg1.TextMatrix(tmprow, 1), 1, Len(Trim(msfg1.TextMatrix(tmprow, 1)))))
+                            tmptext = Trim(msfg1.TextMatrix(tmprow, 1))
                         End If
                         ' The label's number is read from its last character. If that gives 1 or
                         ' less, the last two characters are read instead. For example, "Item 12"
@@ -56,7 +56,7 @@ Partial Module modFunction
                         If InStr(1, msfg1.TextMatrix(tmprow, 1), ":") > 0 Then
                             msfg1.TextMatrix(tmprow, 1) = tmptext & ":" & Mid(msfg1.TextMatrix(tmprow, 1), InStr(1, msfg1.TextMatrix(tmprow, 1), ":") + 1)
                         Else
-                            msfg1.TextMatrix(tmprow, 1) = tmptext & Mid(msfg1.TextMatrix(tmprow, 1), Len(Trim(msfg1.TextMatrix(tmprow, 1))) + 1)
+                            msfg1.TextMatrix(tmprow, 1) = tmptext
                         End If
                     End If
                     ' Column 19 carries a number between its first two backslashes, which is
