@@ -52,4 +52,21 @@ Public Class FormulaTests
         TelvaNix.filemodule.frow = 0
         Assert.Equal("100", TelvaNix.ModProcessFormula.get_sum_cat_str(grid, "(@N4DN20,ABC)`EQ`"))
     End Sub
+
+    <Fact>
+    Public Sub get_formula_ReadsAGReferenceWhoseIndexIsInRowZero()
+        InstallFolder.Prepare()
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 4
+        grid.Cols = 30
+        grid.TextMatrix(0, 8) = "A12" : grid.TextMatrix(0, 5) = "500"
+        grid.TextMatrix(3, 9) = "0" : grid.TextMatrix(3, 13) = "%G%5,A12"
+        ' A hidden mode, so that a false corruption report only logs instead of showing a box.
+        TelvaNix.filemodule.ExeRunningInHiddenMode = 1
+        Try
+            Assert.Equal("500", TelvaNix.modFunction3.get_formula(grid, 3))
+        Finally
+            TelvaNix.filemodule.ExeRunningInHiddenMode = 0
+        End Try
+    End Sub
 End Class
