@@ -295,8 +295,9 @@ Err_:
 		Else
 			' For "G1/G2/G3" only G1 and G3 are tested; middle segments are ignored.
 			If InStr(1, MainGrpId, "/") > 0 Then  ''/GSTRGRP15/GSTRGRP13/
-				GroupId1 = Mid(MainGrpId, 1, InStr(1, MainGrpId, "/") - 1)
-				GroupId2 = Mid(MainGrpId, InStrRev(MainGrpId, "/") + 1)
+				Temp = MainGrpId.Trim("/"c)
+				GroupId1 = Split(Temp, "/")(0)
+				GroupId2 = Mid(Temp, InStrRev(Temp, "/") + 1)
 				If Trim(GroupId1) <> "" Then
 					' Wrapping both sides in "/" matches whole segments only, so "G1" does not
 					' match "G10".
