@@ -118,4 +118,17 @@ Public Class CommonHelperTests
             frm.Dispose()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ipcol_empty_ReadsAndClearsTheInputColumnsListedInColumn11()
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        grid.Rows = 1
+        grid.Cols = 12
+        grid.set_TextMatrix(0, 11, "3,4")
+        grid.set_TextMatrix(0, 4, "500")
+        Assert.False(TelvaNix.modFunction3.ipcol_empty(grid, 0))
+        TelvaNix.modFunction3.ipcol_empty(grid, 0, True)
+        Assert.Equal("", grid.get_TextMatrix(0, 4))
+        Assert.Equal("3,4", grid.get_TextMatrix(0, 11))
+    End Sub
 End Class
