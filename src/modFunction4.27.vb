@@ -449,6 +449,8 @@ Errpart:
             errmsg = Err.Description & Space(10) & "ReturnValueFromWebService"
             writelog = False
             msglog(errmsg, writelog, True)
+        Finally
+            CloseServiceClient(objWebState)
         End Try
 
         ReturnValueFromWebService = retVal
@@ -492,6 +494,8 @@ Errpart:
             errmsg = Err.Description & Space(10) & "ReturnUpdatelogid_FromWebService"
             writelog = False
             msglog(errmsg, writelog, True)
+        Finally
+            CloseServiceClient(objWebState)
         End Try
 
         ReturnUpdatelogid_FromWebService = retVal
