@@ -72,7 +72,7 @@ Partial Friend Class frmfbt
                     ' Drops an earlier "_Errors_" part, so re-importing an error copy gives
                     ' "book_Errors_<stamp>.xlsx" rather than a growing chain of suffixes.
                     If InStr(1, x1, "_Errors_") > 0 Then x1 = Mid$(x1, 1, InStr(1, x1, "_Errors_") - 1)
-                    x1 = xlWB.path & "\" & x1 & "_Errors_" & Format(Now, "ddMMMyyyy_hh-mm-ss") & z
+                    x1 = xlWB.path & "\" & x1 & "_Errors_" & Format(Now, "ddMMMyyyy_HH-mm-ss") & z
                     DeleteFileNew(x1, "SetXlObjects", "")
                     CopyFileNew(xlWB.path & "\" & xlWB.Name, x1, True, "SetXlObjects", 0)
                     xlapp.visible = False
