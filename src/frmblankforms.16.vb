@@ -341,7 +341,7 @@ Partial Friend Class frmblankforms
         If invalidxml.FileExists(xlarr) Then
             ' The timestamp, down to the second, keeps an earlier report from being overwritten.
             ' The name is checked only once.
-            xlarr = Replace(xlarr, "JSON_XML Import Process Report", "JSON_XML Import Process Report_" & Format(Now, "ddMMMyyyy hh-mm-ss"))
+            xlarr = Replace(xlarr, "JSON_XML Import Process Report", "JSON_XML Import Process Report_" & Format(Now, "ddMMMyyyy HH-mm-ss"))
         End If
         XLworkBook.SaveAs(xlarr, IIf(XLApp.version >= 12, 51, -4143))
         XLApp.ScreenUpdating = True
