@@ -85,6 +85,8 @@ Partial Module modFunction4
                         If result_yesno = 6 Then
                             Checkcount = True
                         ElseIf result_yesno = 7 Then
+                            rs1.Close()
+                            frmmain.MsfgInter.Unload(GetGridIndex(MsgnonefilingUp, "", ""))
                             Exit Sub
                         End If
 
@@ -98,7 +100,8 @@ Partial Module modFunction4
                         If result_yesno = 7 Then
                             Checkcount = True
                         ElseIf result_yesno = 2 Then
-
+                            rs1.Close()
+                            frmmain.MsfgInter.Unload(GetGridIndex(MsgnonefilingUp, "", ""))
                             Exit Sub
 
                         End If
@@ -281,6 +284,7 @@ Partial Module modFunction4
                             Call close_recordsetcommon(rs_pan, 0, 0, True)
                             Call close_recordsetcommon(rs_static, 0, 0, True)
                             Call close_recordsetcommon(rsautologin, 0, 0, True)
+                            frmmain.MsfgInter.Unload(GetGridIndex(MsgnonefilingUp, "", ""))
 
                             Exit Sub
                         End If
@@ -306,6 +310,7 @@ Partial Module modFunction4
                     MsgWelrezo("2426", "assyear", AssYear, "")
                 End If
 
+                frmmain.MsfgInter.Unload(GetGridIndex(MsgnonefilingUp, "", ""))
                 Exit Sub
             End If
             rs_static.Close()
@@ -325,6 +330,7 @@ Partial Module modFunction4
             rs1.Close()
             MsgWelrezo("2425", "assyear", AssYear, "")
 
+            frmmain.MsfgInter.Unload(GetGridIndex(MsgnonefilingUp, "", ""))
             Exit Sub
         End If
 
@@ -343,6 +349,7 @@ ErrorHandler:
         Call close_recordsetcommon(rs_pan, 0, 0, True)
         Call close_recordsetcommon(rs_static, 0, 0, True)
         Call close_recordsetcommon(rsautologin, 0, 0, True)
+        Call close_recordsetcommon(rs_Efiling11, 0, 0, True)
 
     End Sub
 
