@@ -69,4 +69,10 @@ Public Class FormulaTests
             TelvaNix.filemodule.ExeRunningInHiddenMode = 0
         End Try
     End Sub
+
+    <Fact>
+    Public Sub NumToWord_SpellsTheRupeesOfAnAmountWithPaise()
+        InstallFolder.Prepare()
+        Assert.Equal("One Thousand Two Hundred Thirty-Four only", TelvaNix.modFunction3.NumToWord(1234.5))
+    End Sub
 End Class
