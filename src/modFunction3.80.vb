@@ -278,8 +278,8 @@ Partial Module modFunction3
                     For ct = LBound(arr) To UBound(arr)
                         ' Each list entry is matched against the end of the client code. With code
                         ' "100245" and entry "245", Mid starts at 6-3+1=4 and yields "245". An
-                        ' entry longer than the code makes Mid fail, and the catch leaves False.
-                        If arr(ct) <> "" AndAlso arr(ct) = Mid(clientcode, Len(clientcode) - Len(arr(ct)) + 1) Then
+                        ' entry longer than the code cannot match and is skipped.
+                        If arr(ct) <> "" AndAlso Len(arr(ct)) <= Len(clientcode) AndAlso arr(ct) = Mid(clientcode, Len(clientcode) - Len(arr(ct)) + 1) Then
                             Getconfigvalue_viewAdhaarPanLinkReport = True
                             Exit For
                         End If
