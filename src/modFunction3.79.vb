@@ -159,7 +159,7 @@ ErrHand:
                     For j = LBound(strarray) To UBound(strarray)
                         ' A suffix longer than str cannot match and is skipped, since Mid would
                         ' start below 1 and raise.
-                        If Len(strarray(j)) <= Len(str) AndAlso strarray(j) = Mid(str, Len(str) - Len(strarray(j)) + 1) Then
+                        If strarray(j) <> "" AndAlso Len(strarray(j)) <= Len(str) AndAlso strarray(j) = Mid(str, Len(str) - Len(strarray(j)) + 1) Then
                             Getvaluefromconfig = True
                             Exit Function
                         End If
