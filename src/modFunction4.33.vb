@@ -47,7 +47,7 @@ Partial Module modFunction4
             SetAndGetGST_EreturnStatus("W", FormName, "JSONSTATUS", SimplfyJsonstatus(web_status),,,,, False) 'uploading done
         End If
         SetAndGetGST_EreturnStatus("W", FormName, "METHOD", upload_method,,,,, False)
-        SetAndGetGST_EreturnStatus("W", FormName, "DT_TM", Format(Now, "dd-MMM-yyyy hh:mm:ss"),,,,, False)
+        SetAndGetGST_EreturnStatus("W", FormName, "DT_TM", Format(Now, "dd-MMM-yyyy HH:mm:ss"),,,,, False)
 
         GST_SaveAddInfo(FormName, "SAVE" & upload_method)
 
