@@ -49,9 +49,13 @@ Partial Module modFunction4
 						End If
 					End If
 				ElseIf UCase(Trim(subwinname)) = "92E" Then
-					s92E_processs_pending = s92E_processs_pending & childSWname & "," & My.Forms.frmmain.MSFGsw(frmarr).get_TextMatrix(rw, 8) & "|"
+					If InStr(1, "|" & s92E_processs_pending, "|" & childSWname & "," & My.Forms.frmmain.MSFGsw(frmarr).get_TextMatrix(rw, 8) & "|", CompareMethod.Text) = 0 Then
+						s92E_processs_pending = s92E_processs_pending & childSWname & "," & My.Forms.frmmain.MSFGsw(frmarr).get_TextMatrix(rw, 8) & "|"
+					End If
 					If get_PFcategorylist(rw, colnum, My.Forms.frmmain.MSFGsw(frmarr), pf_category) Then
-						s92E_processs_pending = s92E_processs_pending & childSWname & "," & pf_category & "|"
+						If InStr(1, "|" & s92E_processs_pending, "|" & childSWname & "," & pf_category & "|", CompareMethod.Text) = 0 Then
+							s92E_processs_pending = s92E_processs_pending & childSWname & "," & pf_category & "|"
+						End If
 					End If
 				ElseIf UCase(Trim(subwinname)) = "GSTANNUAL" Then
 					If InStr(1, "|" & gstAnnual_processs_pending, "|" & childSWname & "," & My.Forms.frmmain.MSFGsw(frmarr).get_TextMatrix(rw, 8) & "|", CompareMethod.Text) = 0 Then
