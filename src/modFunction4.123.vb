@@ -26,7 +26,9 @@ Partial Module modFunction4
         DestSourcefolderpath = ITR_asstyr_CommonfolderPath & "\" & findall_and_replace(frmmain.txtname(0).Text, ("/\:?*""<>|[]"), "") & "_" & FormName & "_" & VB.Format(Now, "dd-MMM-yyyy hh.mm.ss tt") & ".pdf"
         result = modTB.CopyFileNew(filename, DestSourcefolderpath,, "MoveFileToOrgPath_ITRPDF")
 
-        result = ModFilter.DeleteFileNew(filename, "MoveFileToOrgPath_XMLorPDF")
+        If result = True Then
+            result = ModFilter.DeleteFileNew(filename, "MoveFileToOrgPath_XMLorPDF")
+        End If
 
 
         fs = Nothing
@@ -148,7 +150,7 @@ LocalError:
                         FNF = Nothing
                         ' The marker is created even when no entries were found, so the file is
                         ' not scanned again.
-                        fs.CreateTextFile(data_folder_path & "\OtherData\ITR_subtomain_Details_Msg_shown.txt", True)
+                        fs.CreateTextFile(data_folder_path & "\OtherData\ITR_subtomain_Details_Msg_shown.txt", True).Close()
                     End If
                     ' The flag is saved even when the marker already existed, which keeps the
                     ' setting in step with the file.
