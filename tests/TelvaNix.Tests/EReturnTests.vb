@@ -81,4 +81,35 @@ Public Class EReturnTests
         grid.TextMatrix(1, 22) = "31-Mar-2025"
         Assert.Contains("Invalid Date", TelvaNix.ModXML.XMLValidateData(grid, 1, "31-Feb-2024"))
     End Sub
+
+    <Fact>
+    Public Sub AisSections_ASectionWithNoRowsOfItsFormatLeavesTheNextSectionToBeRead()
+        ' AIS JSON rows as Ais_proc lays them out (column 1 the path, column 2 the value), and two
+        ' FormAIS rules: section A read as L2, which has no l2 rows, then section B with all rows.
+        ' The columns end as key, first free column, then the AIS columns.
+        InstallFolder.Prepare()
+        Dim ais As New AxwingridCAERPV1.Axwingrid
+        ais.Rows = 7
+        ais.Cols = 4
+        Dim paths() As String = {"d.downloadDate|01-04-2024", "d.sections[0].sectionKey|A", "d.sections[0].l1.columnLabel[0]|Name", "d.sections[0].l1.columnData[0]|x",
+                                 "d.sections[1].sectionKey|B", "d.sections[1].columnLabel[0]|Name", "d.sections[1].columnData[0]|y"}
+        For r As Integer = 0 To 6
+            ais.set_TextMatrix(r, 1, Split(paths(r), "|")(0))
+            ais.set_TextMatrix(r, 2, Split(paths(r), "|")(1))
+        Next
+        Dim rules As New AxwingridCAERPV1.Axwingrid
+        rules.Rows = 2
+        rules.Cols = 12
+        rules.set_TextMatrix(0, 0, "SA")
+        rules.set_TextMatrix(0, 4, "#section$A|#Format_type$L2|")
+        rules.set_TextMatrix(1, 0, "SB")
+        rules.set_TextMatrix(1, 4, "#section$B|#Format_type$ALLROWS|")
+        GetType(TelvaNix.modFunction4).GetMethod("append_data_to_grd_ais", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, New Object() {ais, rules})
+        ' Section B's label and data rows stay, keyed SB, and its bounds are stored.
+        Assert.Equal(2, ais.Rows)
+        Assert.Equal("SB", ais.get_TextMatrix(1, 0))
+        Assert.Equal("y", ais.get_TextMatrix(1, 4))
+        Assert.Equal("0", rules.get_TextMatrix(1, 5))
+        Assert.Equal("1", rules.get_TextMatrix(1, 6))
+    End Sub
 End Class
