@@ -182,4 +182,13 @@ Public Class SlipTests
             TelvaNix.filemodule.GST_Software = keptGst
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AddDetails_ADownloadGoesIntoItsOwnSectionOfTheHistoryOnly()
+        ' The download history of the tax file: an AIS PDF and a TIS PDF fetched in the same
+        ' second, then a second TIS PDF.
+        Dim history As String = "$S$AISPDF$M$17-12-2026 10:00:00>WEB$E$$S$TISPDF$M$17-12-2026 10:00:00>WEB$E$"
+        Assert.Equal("$S$AISPDF$M$17-12-2026 10:00:00>WEB$E$$S$TISPDF$M$17-12-2026 11:00:00>WEB<>17-12-2026 10:00:00>WEB$E$",
+                     TelvaNix.modFunction4.AddDetails(history, "TISPDF", "17-12-2026 11:00:00>WEB"))
+    End Sub
 End Class
