@@ -191,4 +191,14 @@ Public Class SlipTests
         Assert.Equal("$S$AISPDF$M$17-12-2026 10:00:00>WEB$E$$S$TISPDF$M$17-12-2026 11:00:00>WEB<>17-12-2026 10:00:00>WEB$E$",
                      TelvaNix.modFunction4.AddDetails(history, "TISPDF", "17-12-2026 11:00:00>WEB"))
     End Sub
+
+    <Fact>
+    Public Sub ParseCSVStr_AnEmptyQuotedFieldEndsWithItsRow()
+        ' The PAN list of the mass e-proceeding download, a name left empty as "".
+        Dim parse As MethodInfo = GetType(TelvaNix.modFunction4).GetMethod("ParseCSVStr", BindingFlags.Static Or BindingFlags.NonPublic)
+        Dim rows(,) As Object = CType(parse.Invoke(Nothing, New Object() {"PAN,Name" & vbCrLf & "ABCDE1234F,""""" & vbCrLf & "PQRSX5678K,""Ravi """"R"""" Kumar""" & vbCrLf}), Object(,))
+        Assert.Equal("", rows(1, 1))
+        Assert.Equal("PQRSX5678K", rows(2, 0))
+        Assert.Equal("Ravi ""R"" Kumar", rows(2, 1))
+    End Sub
 End Class
