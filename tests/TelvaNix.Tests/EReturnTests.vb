@@ -82,33 +82,64 @@ Public Class EReturnTests
         Assert.Contains("Invalid Date", TelvaNix.ModXML.XMLValidateData(grid, 1, "31-Feb-2024"))
     End Sub
 
-    <Fact>
-    Public Sub AisSections_ASectionWithNoRowsOfItsFormatLeavesTheNextSectionToBeRead()
-        ' AIS JSON rows as Ais_proc lays them out (column 1 the path, column 2 the value), and two
-        ' FormAIS rules: section A read as L2, which has no l2 rows, then section B with all rows.
-        ' The columns end as key, first free column, then the AIS columns.
-        InstallFolder.Prepare()
+    ' AIS JSON rows as Ais_proc lays them out (column 1 the path, then the values): a header row,
+    ' section A, then section B, each a key row, a label row and a data row.
+    Private Shared Function AisGrid() As AxwingridCAERPV1.Axwingrid
         Dim ais As New AxwingridCAERPV1.Axwingrid
         ais.Rows = 7
         ais.Cols = 4
-        Dim paths() As String = {"d.downloadDate|01-04-2024", "d.sections[0].sectionKey|A", "d.sections[0].l1.columnLabel[0]|Name", "d.sections[0].l1.columnData[0]|x",
+        Dim paths() As String = {"d.downloadDate|01-04-2024", "d.sections[0].sectionKey|A", "d.sections[0].columnLabel[0]|Name", "d.sections[0].columnData[0]|x",
                                  "d.sections[1].sectionKey|B", "d.sections[1].columnLabel[0]|Name", "d.sections[1].columnData[0]|y"}
         For r As Integer = 0 To 6
             ais.set_TextMatrix(r, 1, Split(paths(r), "|")(0))
             ais.set_TextMatrix(r, 2, Split(paths(r), "|")(1))
         Next
+        ' Section B has a second column.
+        ais.set_TextMatrix(5, 3, "Amount")
+        ais.set_TextMatrix(6, 3, "10")
+        Return ais
+    End Function
+
+    ' The FormAIS rules, each "key|section|format", read into the sections by Ais_proc's step.
+    ' The columns end as key, first free column, then the AIS columns.
+    Private Shared Function ReadAisSections(ByVal ais As AxwingridCAERPV1.Axwingrid, ParamArray ByVal rule() As String) As AxwingridCAERPV1.Axwingrid
         Dim rules As New AxwingridCAERPV1.Axwingrid
-        rules.Rows = 2
+        rules.Rows = rule.Length
         rules.Cols = 12
-        rules.set_TextMatrix(0, 0, "SA")
-        rules.set_TextMatrix(0, 4, "#section$A|#Format_type$L2|")
-        rules.set_TextMatrix(1, 0, "SB")
-        rules.set_TextMatrix(1, 4, "#section$B|#Format_type$ALLROWS|")
+        For r As Integer = 0 To rule.Length - 1
+            rules.set_TextMatrix(r, 0, Split(rule(r), "|")(0))
+            rules.set_TextMatrix(r, 4, "#section$" & Split(rule(r), "|")(1) & "|#Format_type$" & Split(rule(r), "|")(2) & "|")
+        Next
         GetType(TelvaNix.modFunction4).GetMethod("append_data_to_grd_ais", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, New Object() {ais, rules})
+        Return rules
+    End Function
+
+    <Fact>
+    Public Sub AisSections_ASectionWithNoRowsOfItsFormatLeavesTheNextSectionToBeRead()
+        ' Section A read as L2, which has no l2 rows, then section B with all rows.
+        InstallFolder.Prepare()
+        Dim ais As AxwingridCAERPV1.Axwingrid = AisGrid()
+        Dim rules As AxwingridCAERPV1.Axwingrid = ReadAisSections(ais, "SA|A|L2", "SB|B|ALLROWS")
         ' Section B's label and data rows stay, keyed SB, and its bounds are stored.
         Assert.Equal(2, ais.Rows)
         Assert.Equal("SB", ais.get_TextMatrix(1, 0))
         Assert.Equal("y", ais.get_TextMatrix(1, 4))
+        Assert.Equal("0", rules.get_TextMatrix(1, 5))
+        Assert.Equal("1", rules.get_TextMatrix(1, 6))
+    End Sub
+
+    <Fact>
+    Public Sub AisSections_ASectionReadAfterTheOneBelowItKeepsToItsOwnRows()
+        ' The rule of section B comes first; section A, read next, ends where B's rows begin.
+        InstallFolder.Prepare()
+        Dim ais As AxwingridCAERPV1.Axwingrid = AisGrid()
+        Dim rules As AxwingridCAERPV1.Axwingrid = ReadAisSections(ais, "SB|B|ALLROWS", "SA|A|ALLROWS")
+        Assert.Equal(4, ais.Rows)
+        Assert.Equal({"SA", "SA", "SB", "SB"}, Enumerable.Range(0, 4).Select(Function(r) ais.get_TextMatrix(r, 0)).ToArray())
+        ' The first free column of A is counted on A's rows only, and B's on its own.
+        Assert.Equal("3", ais.get_TextMatrix(0, 1))
+        Assert.Equal("4", ais.get_TextMatrix(2, 1))
+        Assert.Equal("y", ais.get_TextMatrix(3, 4))
         Assert.Equal("0", rules.get_TextMatrix(1, 5))
         Assert.Equal("1", rules.get_TextMatrix(1, 6))
     End Sub
