@@ -160,7 +160,7 @@ Partial Friend Class frmmain
                 ' The single digit just before the first "R" in column 19 (with "USER" removed) is
                 ' a column number. Clearing that column also clears the next one, e.g. "3R" with
                 ' column 3 emptied clears column 4.
-                If Val(Mid$(Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) = colsel And Trim(txtinput.Text) = "" Then
+                If InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") > 1 AndAlso Val(Mid$(Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) = colsel And Trim(txtinput.Text) = "" Then
                     msfg1.TextMatrix(rowsel, Val(Mid$(Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") - 1, 1)) + 1) = ""
                 End If
             End If
