@@ -397,7 +397,7 @@ deladdEIT:
 				' Column 19 without "USER" can name a required column as the single digit before
 				' its first R, so "3R" means column 3. While that cell is empty, keys elsewhere on
 				' the row are refused, except backspace.
-				If Not (Val(Mid(str1, InStr(1, str1, "R", CompareMethod.Binary) - 1, 1)) = colsel) And Trim(msfg1.get_TextMatrix(rowsel, Val(Mid(str1, InStr(1, str1, "R", CompareMethod.Binary) - 1, 1)))) = "" And Not (keyascii = 8) Then
+				If InStr(1, str1, "R", CompareMethod.Binary) > 1 AndAlso Not (Val(Mid(str1, InStr(1, str1, "R", CompareMethod.Binary) - 1, 1)) = colsel) AndAlso Trim(msfg1.get_TextMatrix(rowsel, Val(Mid(str1, InStr(1, str1, "R", CompareMethod.Binary) - 1, 1)))) = "" And Not (keyascii = 8) Then
 					keyascii = 0
 					' colsel is switched only so checkfordatavalidity reads the required column's
 					' type. tempyear holds the real column and must restore it before colsel is
