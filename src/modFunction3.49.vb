@@ -274,6 +274,7 @@ Partial Module modFunction3
             If objEfolder.FileExists(htmlPath) = False Then
                 Call msglog("GenerateReportinXl Report Excel Template Not Found - FileName: " & htmlPath, False, True)
                 objEfolder = Nothing
+                UnloadInterGrids(SelectGridIndex)
                 Exit Sub
             End If
 
