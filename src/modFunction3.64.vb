@@ -203,11 +203,11 @@ Partial Module modFunction3
                                         methodtype = msgstr
                                     End If
 
-                                    If InStr(1, cols, "$QN$", vbTextCompare) > 0 Then cols = Replace(cols, "$QN$", "?")
-                                    If InStr(1, cols, "$HASH$", vbTextCompare) > 0 Then cols = Replace(cols, "$HASH$", "#")
-                                    If InStr(1, cols, "$FWSLASH$", vbTextCompare) > 0 Then cols = Replace(cols, "$FWSLASH$", "/")
-                                    If InStr(1, cols, "$GREATER$", vbTextCompare) > 0 Then cols = Replace(cols, "$GREATER$", ">")
-                                    If InStr(1, cols, "vbNewline", vbTextCompare) > 0 Then cols = Replace(cols, "vbNewline", vbNewLine)
+                                    If InStr(1, cols, "$QN$", vbTextCompare) > 0 Then cols = Replace(cols, "$QN$", "?", 1, -1, vbTextCompare)
+                                    If InStr(1, cols, "$HASH$", vbTextCompare) > 0 Then cols = Replace(cols, "$HASH$", "#", 1, -1, vbTextCompare)
+                                    If InStr(1, cols, "$FWSLASH$", vbTextCompare) > 0 Then cols = Replace(cols, "$FWSLASH$", "/", 1, -1, vbTextCompare)
+                                    If InStr(1, cols, "$GREATER$", vbTextCompare) > 0 Then cols = Replace(cols, "$GREATER$", ">", 1, -1, vbTextCompare)
+                                    If InStr(1, cols, "vbNewline", vbTextCompare) > 0 Then cols = Replace(cols, "vbNewline", vbNewLine, 1, -1, vbTextCompare)
 
                                     ' WARNING only shows the text; BLOCK shows it and returns
                                     ' True; YESNO returns True only when the user answers No.
@@ -235,10 +235,10 @@ Partial Module modFunction3
                         ' Any message text is shown as a warning first, whatever column 3 says.
                         If Trim(cols) <> "" Then
 
-                            If InStr(1, cols, "$QN$", vbTextCompare) > 0 Then cols = Replace(cols, "$QN$", "?")
-                            If InStr(1, cols, "$HASH$", vbTextCompare) > 0 Then cols = Replace(cols, "$HASH$", "#")
-                            If InStr(1, cols, "$FWSLASH$", vbTextCompare) > 0 Then cols = Replace(cols, "$FWSLASH$", "/")
-                            If InStr(1, cols, "$GREATER$", vbTextCompare) > 0 Then cols = Replace(cols, "$GREATER$", ">")
+                            If InStr(1, cols, "$QN$", vbTextCompare) > 0 Then cols = Replace(cols, "$QN$", "?", 1, -1, vbTextCompare)
+                            If InStr(1, cols, "$HASH$", vbTextCompare) > 0 Then cols = Replace(cols, "$HASH$", "#", 1, -1, vbTextCompare)
+                            If InStr(1, cols, "$FWSLASH$", vbTextCompare) > 0 Then cols = Replace(cols, "$FWSLASH$", "/", 1, -1, vbTextCompare)
+                            If InStr(1, cols, "$GREATER$", vbTextCompare) > 0 Then cols = Replace(cols, "$GREATER$", ">", 1, -1, vbTextCompare)
 
                             Call MsgWelrezo("2197", "IT_BLOCK_STR", cols, "")
                         End If
