@@ -234,11 +234,11 @@ err_Renamed:
                                 ' "#", "/" and ">" are the separators StringToGrid splits the
                                 ' download on, so messages carry them, and "?", as $...$ tokens
                                 ' that are turned back into characters here before display.
-                                If InStr(1, strfiltercol3, "$QN$", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "$QN$", "?")
-                                If InStr(1, strfiltercol3, "$HASH$", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "$HASH$", "#")
-                                If InStr(1, strfiltercol3, "$FWSLASH$", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "$FWSLASH$", "/")
-                                If InStr(1, strfiltercol3, "$GREATER$", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "$GREATER$", ">")
-                                If InStr(1, strfiltercol3, "vbNewline", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "vbNewline", vbNewLine)
+                                If InStr(1, strfiltercol3, "$QN$", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "$QN$", "?", 1, -1, CompareMethod.Text)
+                                If InStr(1, strfiltercol3, "$HASH$", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "$HASH$", "#", 1, -1, CompareMethod.Text)
+                                If InStr(1, strfiltercol3, "$FWSLASH$", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "$FWSLASH$", "/", 1, -1, CompareMethod.Text)
+                                If InStr(1, strfiltercol3, "$GREATER$", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "$GREATER$", ">", 1, -1, CompareMethod.Text)
+                                If InStr(1, strfiltercol3, "vbNewline", CompareMethod.Text) > 0 Then strfiltercol3 = Replace(strfiltercol3, "vbNewline", vbNewLine, 1, -1, CompareMethod.Text)
                                 If strfiltercol4 = "WARNING" Then
                                     Call MsgWelrezo("2197", "IT_BLOCK_STR", strfiltercol3)
                                 ElseIf strfiltercol4 = "BLOCK" Then
