@@ -139,6 +139,8 @@ Err_Renamed:
         Catch ex As Exception
             ' Any failure returns an empty string, so the caller leaves the form unrecorded.
             msglog(Err.Description & Space(10) & "UpdateInWebservice", False, True)
+        Finally
+            CloseServiceClient(objWeb)
         End Try
 
     End Function
