@@ -348,19 +348,15 @@ Err_: 'label
                 Resume  'Label
             End If
         ElseIf Not AvoidRecovery And CheckCounter < 3 And InStr(1, DBNameCaption, "Too many active users.", CompareMethod.Text) > 0 Then
-            If CheckCounter < 3 Then
-                CheckCounter = CheckCounter + 1
-                If CheckCounter = 3 Then AvoidRecovery = True
-                Sleep(1000)
-                Resume  'Label
-            End If
+            CheckCounter = CheckCounter + 1
+            If CheckCounter = 3 Then AvoidRecovery = True
+            Sleep(1000)
+            Resume  'Label
         ElseIf Not AvoidRecovery And CheckCounter < 3 And InStr(1, DBNameCaption, "The database has been placed in a state by user", CompareMethod.Text) > 0 And InStr(1, DBNameCaption, "on machine", CompareMethod.Text) > 0 And InStr(1, DBNameCaption, "that prevents it from being opened or locked", CompareMethod.Text) > 0 Then
-            If CheckCounter < 3 Then
-                CheckCounter = CheckCounter + 1
-                If CheckCounter = 3 Then AvoidRecovery = True
-                Sleep(2000)
-                Resume  'Label
-            End If
+            CheckCounter = CheckCounter + 1
+            If CheckCounter = 3 Then AvoidRecovery = True
+            Sleep(2000)
+            Resume  'Label
         Else
             If Abort_OnError Then
                 If Not Avoid_spclErrLog Then
@@ -424,19 +420,15 @@ Err_: 'label
                 Resume  'Label
             End If
         ElseIf Not AvoidRecovery And CheckCounter < 3 And InStr(1, Err.Description, "Too many active users.", CompareMethod.Text) > 0 Then
-            If CheckCounter < 3 Then
-                CheckCounter = CheckCounter + 1
-                If CheckCounter = 3 Then AvoidRecovery = True
-                Sleep(1000)
-                Resume  'Label
-            End If
+            CheckCounter = CheckCounter + 1
+            If CheckCounter = 3 Then AvoidRecovery = True
+            Sleep(1000)
+            Resume  'Label
         ElseIf Not AvoidRecovery And CheckCounter < 3 And InStr(1, Err.Description, "The database has been placed in a state by user", CompareMethod.Text) > 0 And InStr(1, Err.Description, "on machine", CompareMethod.Text) > 0 And InStr(1, Err.Description, "that prevents it from being opened or locked", CompareMethod.Text) > 0 Then
-            If CheckCounter < 3 Then
-                CheckCounter = CheckCounter + 1
-                If CheckCounter = 3 Then AvoidRecovery = True
-                Sleep(2000)
-                Resume  'Label
-            End If
+            CheckCounter = CheckCounter + 1
+            If CheckCounter = 3 Then AvoidRecovery = True
+            Sleep(2000)
+            Resume  'Label
         Else
             ' Also reached when a corruption error repeats after recovery, so MDBCorrupted is
             ' still reported.
