@@ -123,9 +123,7 @@ Partial Module ModFilter
     Exit Sub
 err_handler:
     msglog(Err.Description & Space(10) & "CreateFiledsInEfilingTable", False, True)
-    If frmmain.Controls.ContainsKey("MsfgEfilingDetails") Then
-      frmmain.Controls.Remove(frmmain.Controls("MsfgEfilingDetails"))
-    End If
+    RemoveGridControl("MsfgEfilingDetails")
     close_recordsetcommon(rs, 0, 0, True)
   End Sub
 #End Region
