@@ -248,7 +248,7 @@ Err_UpdateErrLog:
         Catch ex As Exception
             Call msglog(Err.Description & Space(10) & "replace_seperator_proc")
             Call close_recordsetcommon(RsMisDBUpdates)
-            If MIScn IsNot Nothing AndAlso MIScn.State = ADODB.ObjectStateEnum.adStateOpen Then MIScn.Close()
+            Call close_adodbconnection_common(MIScn)
 
         End Try
     End Sub
