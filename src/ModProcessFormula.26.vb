@@ -23,6 +23,7 @@ Partial Module ModProcessFormula
         Dim columnnamefromwhereitenterscode As String
         Dim oncode, isSearchForListOfBankNameInText As Boolean
         Dim gridcode, tempstr_col_txt, tempstr_col_num, gcatdatastr As String
+        Dim posIN, posUP, posDN As Integer
         pos = ""
         grid = Nothing
         tempstr = ""
@@ -180,16 +181,19 @@ Partial Module ModProcessFormula
         ' taken after the keyword itself.
         updatestr = Mid(code, InStr(code, ",") + 1)
         updatestr = Mid(updatestr, 1, Len(updatestr) - 1)
-        If InStrRev(updatestr, "IN") > InStrRev(updatestr, "UP") And InStrRev(updatestr, "IN") > InStrRev(updatestr, "DN") Then
-            pos = Trim(Mid(updatestr, 2, InStrRev(updatestr, "IN") - 2))
-            direction = "IN" : cp = Trim(Mid(updatestr, InStrRev(updatestr, "IN") + 2))
+        posIN = InStrRev(updatestr, "IN")
+        posUP = InStrRev(updatestr, "UP")
+        posDN = InStrRev(updatestr, "DN")
+        If posIN > posUP And posIN > posDN Then
+            pos = Trim(Mid(updatestr, 2, posIN - 2))
+            direction = "IN" : cp = Trim(Mid(updatestr, posIN + 2))
         Else
-            If InStrRev(updatestr, "UP") > InStrRev(updatestr, "DN") Then
-                pos = Trim(Mid(updatestr, 2, InStrRev(updatestr, "UP") - 2))
-                direction = "UP" : cp = Trim(Mid(updatestr, InStrRev(updatestr, "UP") + 2))
-            ElseIf InStrRev(updatestr, "DN") > 0 Then
-                pos = Trim(Mid(updatestr, 2, InStrRev(updatestr, "DN") - 2))
-                direction = "DOWN" : cp = Trim(Mid(updatestr, InStrRev(updatestr, "DN") + 2))
+            If posUP > posDN Then
+                pos = Trim(Mid(updatestr, 2, posUP - 2))
+                direction = "UP" : cp = Trim(Mid(updatestr, posUP + 2))
+            ElseIf posDN > 0 Then
+                pos = Trim(Mid(updatestr, 2, posDN - 2))
+                direction = "DOWN" : cp = Trim(Mid(updatestr, posDN + 2))
             End If
         End If
         ' Only the first row whose column 8 matches is used. Below it, the row whose column 0
