@@ -140,7 +140,6 @@ errpart:
         End If
         If Not (tempSelrs.EOF And tempSelrs.BOF) Then
 
-            filerow1 = frow
             tempSelrs.MoveFirst()
             Do While (Not tempSelrs.EOF)
                 Dim funcSTR As String = "GETUNCNAME"
