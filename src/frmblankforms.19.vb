@@ -112,7 +112,7 @@ Partial Friend Class frmblankforms
 Proc_Err:
         msglog(Err.Description & Space(10) & "Import_IT_Password", False, True)
         If Not WithTemplate AndAlso xlBooks IsNot Nothing Then ExcelWorkBookClose(xlBooks, True)
-        If frmmain.Controls.ContainsKey("MsfgLoginDetailsXML") Then frmmain.Controls.Remove(frmmain.Controls("MsfgLoginDetailsXML"))
+        RemoveGridControl("MsfgLoginDetailsXML")
         ' If Close raised the error, the flag is cleared so the form is not left marked as closed
         ' by code.
         If closing_in_code Then form_closed_in_code = False
