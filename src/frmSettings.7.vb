@@ -4,7 +4,6 @@ Imports ADODB
 Imports System.IO
 Partial Friend Class frmSettings
     Inherits System.Windows.Forms.Form
-    Private MergeDataFailed As Boolean
 
     Public Function SQLConversion(ByVal sourceType As Byte) As Boolean
         On Error GoTo Err_
@@ -199,15 +198,13 @@ Partial Friend Class frmSettings
 
             ' The merge reads from ConCommonMIS while it still points at the old database. It
             ' therefore has to run before that connection is reopened on the new one.
-            Call MergeDataFromsqltoSQl(conStr2Get_LDFPath, False)
-            If MergeDataFailed Then GoTo Err_
+            If Not MergeDataFromsqltoSQl(conStr2Get_LDFPath, False) Then GoTo Err_
 
             If ConCommonMIS.State = 1 Then ConCommonMIS.Close()
             frmmain.openSqlConnection(conStr2Get_LDFPath, ConCommonMIS, "SQLConversion", False)
             SetMisConnection("")
 
-            Call MergeDataFromsqltoSQl(conStr2Get_MDFPathStatic, True)
-            If MergeDataFailed Then GoTo Err_
+            If Not MergeDataFromsqltoSQl(conStr2Get_MDFPathStatic, True) Then GoTo Err_
             If ConStaticMIS.State = 1 Then ConStaticMIS.Close()
             frmmain.openSqlConnection(conStr2Get_MDFPathStatic, ConStaticMIS, "SQLConversion", False)
         End If
@@ -223,18 +220,17 @@ Err_:
     End Function
     ''' <summary>
     ''' Copies data from the connection currently held open into the database named by
-    ''' sqlconnectionstring.
+    ''' sqlconnectionstring. Returns True only when the merge went through.
     ''' </summary>
-    Public Sub MergeDataFromsqltoSQl(ByVal sqlconnectionstring As String, Optional ByRef IsStatic As Boolean = False)
+    Public Function MergeDataFromsqltoSQl(ByVal sqlconnectionstring As String, Optional ByRef IsStatic As Boolean = False) As Boolean
         On Error GoTo Err_
         Dim errstr As String, ErrDescription As String, fsize As String, NewConStrMsg As String, ConsourceSql As Connection
-        MergeDataFailed = True
         ' Nothing is merged unless the old connection was open; that connection is reopened first
         ' so the copy starts on a fresh session.
         If Check_OLDSQLOPENED(IsStatic) = False Then
             errstr = "1545": ErrDescription = "": fsize = "": NewConStrMsg = ""
             MsgWelrezo(errstr, ErrDescription, fsize, NewConStrMsg)
-            Exit Sub
+            Exit Function
         End If
         ConsourceSql = New Connection
         frmmain.openSqlConnection(sqlconnectionstring, ConsourceSql, "MergeDataFromsqltoSQl", False)
@@ -243,24 +239,23 @@ Err_:
                 errstr = "1545": ErrDescription = "": fsize = "": NewConStrMsg = ""
                 MsgWelrezo(errstr, ErrDescription, fsize, NewConStrMsg)
                 ConsourceSql.Close()
-                Exit Sub
+                Exit Function
             End If
         Else
             If MISDataUpdate_FromDifferentDB(1, 1, ConStaticMIS, ConsourceSql, "", "") = False Then
                 errstr = "1545": ErrDescription = "": fsize = "": NewConStrMsg = ""
                 MsgWelrezo(errstr, ErrDescription, fsize, NewConStrMsg)
                 ConsourceSql.Close()
-                Exit Sub
+                Exit Function
             End If
         End If
         ConsourceSql.Close()
-        MergeDataFailed = False
-        Exit Sub
+        Return True
 Err_:
         NewConStrMsg = Err.Description & Space(10) & "MergeDataFromsqltoSQl"
         msglog(NewConStrMsg, False, True)
         Call close_adodbconnection_common(ConsourceSql, True)
-    End Sub
+    End Function
     ''' <summary>
     ''' Returns True only when the connection was open and reopened without error. A closed
     ''' connection or an error gives False.
