@@ -16,7 +16,6 @@ Partial Friend Class frmRestore
 	''' Set only by ReplaceBuck to skip the CheckedChanged caused by its own revert.
 	''' </summary>
 	Dim forceSet As Boolean
-	Dim OtherRestoreFailed As Boolean
 	
 	Private Sub chkOtherData_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkOtherData.CheckStateChanged
 		'This Function will prepare grid for keeping Other files Information in it
@@ -404,7 +403,7 @@ ErrTrap:
 		msglog(Err.Description & Space(10) & "Display_ExistingOtherDataFiles")
 	End Sub
 	
-    Public Sub RestoreOtherData(ByRef back_up_path As String, ByRef Back_upFile As String, ByRef Org_path As String)
+    Public Function RestoreOtherData(ByRef back_up_path As String, ByRef Back_upFile As String, ByRef Org_path As String) As Boolean
         'Purpose : This Function will restore a selected other data file and keep a copy of the replaced one
         On Error GoTo ErrTrap
 
@@ -489,11 +488,10 @@ ErrTrap:
             End If
         End If
         fso = Nothing
-        Exit Sub
+        Return True
 ErrTrap:
-        OtherRestoreFailed = True
         msglog(Err.Description & Space(10) & "RestoreOtherData")
-    End Sub
+    End Function
 	
     Private Function ReplaceBuck(ByRef Buck_nm As String) As Boolean
         'Purpose : This Function will Check "Buckup " Folder is available or not
@@ -781,7 +779,7 @@ ErrHand:
         Dim fso As New Scripting.FileSystemObject
 
         Dim pend_file As Boolean
-        OtherRestoreFailed = False
+        Dim OtherRestoreFailed As Boolean
         For cnt_rest_othr = 1 To MsfgOtherData.Rows - 1
             ' The progress bar restarts for each grid row.
             PrgRestore.Value = 1
@@ -864,7 +862,7 @@ ErrHand:
                         MDIItax.MSFG_Pinfo.Tag = ""
                     End If
                     If can_Copy = True Then
-                        Call RestoreOtherData(back_up_path, org_pth, restpath)
+                        If Not RestoreOtherData(back_up_path, org_pth, restpath) Then OtherRestoreFailed = True
                     End If
                 End If
             End If
