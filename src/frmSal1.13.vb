@@ -21,6 +21,7 @@ Partial Friend Class frmSal1
         Dim gridsel As String
         Dim ssel As Boolean
         Dim lstref As New Microsoft.VisualBasic.Collection
+        Dim lstkey As String
         myfrm = msfg1.FindForm
         ' Saved so that the error handler can put Gridfocus back to this value.
         ssel = Gridfocus
@@ -192,8 +193,9 @@ Partial Friend Class frmSal1
                                     ' rwend is one row past the last item written. srow then goes
                                     ' back to rwstart, so each list column starts on the same row.
                                     rwend = srow
-                                    If lstref.Contains(msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col) Then lstref.Remove(msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col)
-                                    lstref.Add("=$" & Excelcol(Y) & "$" & rwstart & ":$" & Excelcol(Y) & "$" & rwend, msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col)
+                                    lstkey = msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col
+                                    If lstref.Contains(lstkey) Then lstref.Remove(lstkey)
+                                    lstref.Add("=$" & Excelcol(Y) & "$" & rwstart & ":$" & Excelcol(Y) & "$" & rwend, lstkey)
                                     Y = Y + 1
 
                                     srow = rwstart
@@ -238,6 +240,7 @@ Partial Friend Class frmSal1
                                         gridsel = Replace(gridsel, "P", "") & ","
                                         If InStr(1, gridsel, "," & col & ",") > 0 Then
 
+                                            lstkey = msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col
                                             For i = 0 To no_of_instructions - 1
                                                 With Wksheets.Range(Excelcol(Y) & (srow + i)).validation
                                                     ' Validation.Add raises an error if the cell already
@@ -247,7 +250,7 @@ Partial Friend Class frmSal1
                                                     ' Type 3 is a list, AlertStyle 1 is a stop alert
                                                     ' that rejects values outside the list, and Operator
                                                     ' 1 is xlBetween.
-                                                    .add(Type:=3, AlertStyle:=1, Operator:=1, Formula1:=If(lstref.Contains(msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col), lstref(msfg.get_TextMatrix(w, groupnoRowProp) & "|" & col), "=$A$" & rwstart & ":$A$" & rwend & ""))
+                                                    .add(Type:=3, AlertStyle:=1, Operator:=1, Formula1:=If(lstref.Contains(lstkey), lstref(lstkey), "=$A$" & rwstart & ":$A$" & rwend & ""))
                                                     .IgnoreBlank = True
                                                     .InCellDropdown = True
                                                     .InputTitle = ""
