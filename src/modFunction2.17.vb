@@ -268,7 +268,6 @@ Partial Module modFunction2
                     MSFG_report.TextMatrix(last_row, 1) = Trim(msfg1.TextMatrix(ic, 19))
                     MSFG_report.TextMatrix(last_row, 3) = R_SL_No
                     If InStr(1, msfg1.TextMatrix(ic, 27), "$%") > 0 Then
-                        MSFG_report.TextMatrix(last_row, 4) = Trim(msfg1.TextMatrix(ic, 27))
                         MSFG_report.TextMatrix(last_row, 4) = Trim(Mid(msfg1.TextMatrix(ic, 27), 1, InStr(1, msfg1.TextMatrix(ic, 27), "$%") - 1))
                     End If
 
