@@ -104,22 +104,18 @@ eh:
             ElseIf stt < 3 And InStr(1, err_capt, "Too many active users.", vbTextCompare) > 0 Then
                 ' Up to 3 retries, one second apart. If stt is already 3 or more from earlier
                 ' retries, the error goes to the logging branch below instead.
-                If stt < 3 Then
-                    stt = stt + 1
-                    If stt = 3 Then AvoidResume = True
-                    Sleep(1000)
-                    Resume
-                End If
+                stt = stt + 1
+                If stt = 3 Then AvoidResume = True
+                Sleep(1000)
+                Resume
 
             ElseIf stt < 3 And InStr(1, err_capt, "The database has been placed in a state by user", vbTextCompare) > 0 And InStr(1, err_capt, "on machine", vbTextCompare) > 0 And InStr(1, err_capt, "that prevents it from being opened or locked", vbTextCompare) > 0 Then
                 ' The message must contain all three fragments to count as this lock state. It is
                 ' retried up to 3 times, two seconds apart.
-                If stt < 3 Then
-                    stt = stt + 1
-                    If stt = 3 Then AvoidResume = True
-                    Sleep(2000)
-                    Resume
-                End If
+                stt = stt + 1
+                If stt = 3 Then AvoidResume = True
+                Sleep(2000)
+                Resume
             Else
                 If Abort_OnError Then
                     If Not Avoid_spclErrLog Then
