@@ -292,10 +292,7 @@ OpenSwerr:
                     ' that name is there. The grid link is set only if it is empty and the return
                     ' is not RECTIFIED.
                     If fso.FileExists(fso_path_Ack & FiliName) = False Then
-                        If fso.FolderExists(data_folder_path & "\FormV\" & AssYear) = False Then
-                            If fso.FolderExists(data_folder_path & "\FormV") = False Then fso.CreateFolder(data_folder_path & "\FormV")
-                            fso.CreateFolder(data_folder_path & "\FormV\" & AssYear)
-                        End If
+                        CreateFolderRecursive(data_folder_path & "\FormV\" & AssYear)
                         fso.CopyFile(filePdfToBeopened, fso_path_Ack, True)
                         If Trim(msfg1.TextMatrix(2, 19)) = ("") Then
                             If Trim(UCase(msfg1.TextMatrix(2, 4))) <> "RECTIFIED" Then
