@@ -149,13 +149,13 @@ ErrHandler: 'updating error log in tax file from here is not possible since MSFG
             ' failure returns "" and triggers the fallback.
             wcfObject.InnerChannel.OperationTimeout = New TimeSpan(0, 0, 10)
             reqres = wcfObject.ReturnUrl
-            wcfObject.Close()
             If Trim(reqres.RETURNVAL) <> "" Then
                 result = reqres.RETURNVAL
             End If
         Catch ex
             msglog(Err.Description & Space(10) & "GetURLfromWebService", False, True)
-            If wcfObject IsNot Nothing Then wcfObject.Abort()
+        Finally
+            CloseServiceClient(wcfObject)
         End Try
         Return result
     End Function
