@@ -136,8 +136,7 @@ Err_:
             msfgtemp.Cols = 6
             Call FileReadWrite("" & curdir1 & "\miscdb\PANvalid.txt", 1, 25, "", "RA", result, "", msfgtemp, "", "", False, False, "pan_validation_in_chrome", False, Nothing)
             commandline_echallan_chrome(msfgtemp, cmdline)
-            Me.Controls.Remove(Me.Controls("msfgtemp"))
-            msfgtemp.Dispose()
+            ModFilter.RemoveGridControl("msfgtemp")
             Dim Currentpan As String
             ' Spaces are removed and letters upper-cased, so " ab c1 " becomes "ABC1".
             Currentpan = UCase(Replace(txtname(6).Text, " ", ""))
