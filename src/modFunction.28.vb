@@ -1350,7 +1350,6 @@ EndOfRead:
         If InStr(1, frmmain.msfg1.get_TextMatrix(8, 7), "CORRUPTED", CompareMethod.Text) > 0 Then
             getfromfileErrhndlr(Trim(frmmain.msfg1.get_TextMatrix(8, 7)), "", filename, Errpart, aychange, getfromfile, yearChangeFunctionCalled, tflag, MsgString, False)
             UndoEventAvoidMassProcess = 0
-            swLoading = 0
             Exit Function
         End If
         ' Before 2021 formulas run here once. From 2021 only the head rows are found here, and
@@ -1392,7 +1391,6 @@ EndOfRead:
         If Trim(frmmain.msfg1.get_TextMatrix(1, 8)) = "" Then
             getfromfileErrhndlr("2nd row Index missing", "", filename, Errpart, aychange, getfromfile, yearChangeFunctionCalled, tflag, MsgString, False)
             UndoEventAvoidMassProcess = 0
-            swLoading = 0
             Exit Function
         End If
         If filedataex Then
@@ -1412,7 +1410,6 @@ EndOfRead:
                         getfromfileErrhndlr("Auto subtable creation error", "", filename _
                                             , Errpart, aychange, getfromfile, yearChangeFunctionCalled, tflag, MsgString, False)
                         UndoEventAvoidMassProcess = 0   '--null change
-                        swLoading = 0
                         Exit Function
                     End If
                 End If
