@@ -182,10 +182,8 @@ form_activate_event_Error:
                 If InBounds(lp, Me, msfg) Then
 
                     If WHEEL_SCROLL_LINES = -1 Then
-                        ' wp / Abs(wp) is the sign of wp, so a positive wp moves the top row up.
                         ' With -1, a notch moves 14 rows.
                         curscrline = 14
-                        mouVal = msfg.TopRow - (wp / System.Math.Abs(wp)) * curscrline
                     Else
                         ' Lines per notch are capped at 14. E.g. with 3 lines, wp 120 and TopRow
                         ' 10 give 7.
@@ -194,9 +192,9 @@ form_activate_event_Error:
                         Else
                             curscrline = WHEEL_SCROLL_LINES
                         End If
-
-                        mouVal = msfg.TopRow - (wp / System.Math.Abs(wp)) * curscrline
                     End If
+                    ' wp / Abs(wp) is the sign of wp, so a positive wp moves the top row up.
+                    mouVal = msfg.TopRow - (wp / System.Math.Abs(wp)) * curscrline
 
                     ' Kept between 0 and Rows - 1 before grid_scrol adjusts it.
                     If mouVal < 0 Then mouVal = 0
