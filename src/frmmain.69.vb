@@ -12,8 +12,8 @@ Partial Friend Class frmmain
 		Dim FirstFrom As Integer
 		Dim lastFrom As Integer
 		Dim sqlstr As String
-		Dim temp_ref_Table_name As String = ref_table_name
-		Dim tempformname As String = frmforms_form_name
+		Dim temp_ref_Table_name As String
+		Dim tempformname As String
 		Dim tempFormName3 As String
 
 		FirstFrom = 1
