@@ -400,7 +400,6 @@ Err_:
         Dim retobj As Object
         Dim csha As String
         Dim csaa As String
-        Dim lockTaken As Boolean
 
         If Not ForAutoOpen Then
             If CheckFileLock(9, False, False, "") = True Then
@@ -412,8 +411,6 @@ Err_:
             End If
         End If
 
-
-        lockTaken = True
 
         ' The body runs at most once, and only when mnusubviews has items.
         For j = 0 To MDIItax.mnusubviews.Count() - 1
@@ -437,12 +434,10 @@ Err_:
         Exit Sub
 Err_:
         msglog(Err.Description & Space(10) + "Open_Permenentinfo" & Space(10), False, True)
-        If lockTaken Then
-            If ifreeLockfile(9) Then
-                FileClose(ifreeLockfile(9))
-            End If
-            Call DeleteFileNew(data_folder_path & "\OtherData\ConPermInfoLock.txt", "mnusubviews_Click_event", "")
+        If ifreeLockfile(9) Then
+            FileClose(ifreeLockfile(9))
         End If
+        Call DeleteFileNew(data_folder_path & "\OtherData\ConPermInfoLock.txt", "mnusubviews_Click_event", "")
     End Sub
 
     Private Function RestructurSqlConnectionSetting(ByVal sqlconnectionstring As String) As Boolean
