@@ -142,9 +142,7 @@ L0:
             If frmmain.ProcessBeforeToolBarClick(2) = True Then
                 frmmain.fbtflag = 0
                 If GST_Software = 1 And InStr(1, frmmain.FrmXML.Tag, "FORMGSTR", vbTextCompare) > 0 Then
-                    If InStr(1, frmmain.FrmXML.Tag, "FORMGSTR", vbTextCompare) > 0 Then
-                        Call frmfbt.formGenCommon(0, UCase(Trim(frmmain.FrmXML.Tag)), -1, 0, True)
-                    End If
+                    Call frmfbt.formGenCommon(0, UCase(Trim(frmmain.FrmXML.Tag)), -1, 0, True)
                 Else
                     frmmain.mnuFormBA_Paperret_Click(UCase(Trim(frmmain.FrmXML.Tag)), 0)
                 End If
