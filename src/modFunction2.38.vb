@@ -52,6 +52,8 @@ Partial Module modFunction2
         fs = New Scripting.FileSystemObject
 
         Dim redrwflg As Boolean = frmmain.msfg1.Redraw
+        ' The state is read before the timer is disabled, so both the normal exit and err_imp can
+        ' restore it.
         Dim tmrstate As Boolean = frmmain.Timer1.Enabled()
 
         CopyFileNew(curdir1 & "\converter\converted.mdb", CurUserAPPpath & "\converted.mdb", True, "importfromxml", 0)     '-- an empty file is kept in converter folder which was copied in program files folder during installation
@@ -77,9 +79,6 @@ Partial Module modFunction2
             Exit Sub
         End If
 
-        ' The state is read before the timer is disabled, so both the normal exit and err_imp can
-        ' restore it.
-        tmrstate = frmmain.Timer1.Enabled()
         '-- these are kept so that even during importing, timer(for date/time setting)is to be disabled as it's re-set for every second
 
         importall = 5  '-- important to prevent 'nodemaster' proc from occurring
