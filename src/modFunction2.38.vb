@@ -21,7 +21,7 @@ Partial Module modFunction2
         Dim conprogress As System.Windows.Forms.ProgressBar
         Dim con1 As AxwingridCAERPV1.Axwingrid
         Dim xmlgrid As AxwingridCAERPV1.Axwingrid
-        Dim j, k, j1, temp As Integer
+        Dim k, j1, temp As Integer
         Dim rtestr As String
         Dim path, pan As String
         Dim name_of As String
@@ -39,7 +39,7 @@ Partial Module modFunction2
         Dim rst As ADODB.Recordset
         Dim fname As String, deductorname As String = "", tdrname As String
         Dim ffname As String = ""
-        Dim fno23 As Integer, flg23 As Byte
+        Dim flg23 As Byte
         Dim fldcnt As Integer
         Dim sourcePath As String
         Dim grdvalue As String, CurrRow As Integer
@@ -177,18 +177,9 @@ Partial Module modFunction2
             frmmain.MsfgInter(grdXMLFileList).set_TextMatrix(fno, 3, CStr(0))   '-- notation for the file conversion process is gonna start, so the value is set to zero(str is used so that it's after edit would look into the class 'txtfedit')
             '-- the following is a check to see whether the file is existing 
             If fs.FileExists(frmmain.MsfgInter(grdXMLFileList).get_TextMatrix(fno, 0)) = True Then   '-- to check the existence of the xml file in the specified path
-                ' fno23 keeps the open file number so err_imp can close it if reading fails.
-                ' FreeFile never returns 0, so 0 means no file is open.
-                j = FreeFile()
-                FileOpen(j, frmmain.MsfgInter(grdXMLFileList).get_TextMatrix(fno, 0), OpenMode.Input, OpenAccess.Default, OpenShare.Shared)
-                fno23 = j
                 ' An empty file leaves sourcePath empty, which fails the header check and is
                 ' reported as not a valid file.
-                If EOF(j) = False Then
-                    sourcePath = System.IO.File.ReadAllText(frmmain.MsfgInter(grdXMLFileList).get_TextMatrix(fno, 0), System.Text.Encoding.Default)
-                End If
-                FileClose(j)
-                fno23 = 0
+                sourcePath = System.IO.File.ReadAllText(frmmain.MsfgInter(grdXMLFileList).get_TextMatrix(fno, 0), System.Text.Encoding.Default)
                 deducteepan = ""
                 deducteestatus = ""
                 dob = ""
@@ -479,9 +470,6 @@ err_imp:
             frmmain.msfg1.Redraw = redrwflg
         End If
         msglog(Err.Description & Space(10) & "ImportFromXml", False, True)
-        If fno23 <> 0 Then
-            FileClose(fno23)
-        End If
         close_recordsetcommon(rst, 0, 0, True)
         If Not ConConvrtFormula Is Nothing Then
             If ConConvrtFormula.State = ADODB.ObjectStateEnum.adStateOpen Then ConConvrtFormula.Close()
