@@ -406,8 +406,6 @@ ErrHandler:    'Error Handling
         End If
     End Function
 
-    Private Declare Function ShareInfoBufferFree Lib "netapi32.dll" Alias "NetApiBufferFree" (ByVal Buffer As IntPtr) As Integer
-
     ' Conversion des noms de lecteur
     Public Function GetLocalPath(ByVal sUNCPath As String, Optional bNwPathReqd As Byte = 0) As String
         Dim sServer As String
@@ -457,7 +455,7 @@ ErrHandler:    'Error Handling
                 Dim Size As Integer = iPtr.ToInt32                  'pointer(address) to memory
                 Dim ptr As New IntPtr(Size)                         'convertion of pointer to new type
                 Dim s2 As SHARE_INFO_2 = CType(Marshal.PtrToStructure(ptr, typ), SHARE_INFO_2)  'To retrieve the values from memory and fills it into a structure.
-                ShareInfoBufferFree(iPtr)
+                NetApiBufferFree(Size)
                 sPath = s2.path                                     'pick the sharepath from the string
                 ' Worked example: for "\\PC1\Data\Sub\a.txt", where share Data maps to "D:\Data\",
                 ' the trailing "\" is dropped before "\Sub\a.txt" is appended, giving
