@@ -63,7 +63,7 @@ Partial Module modFunction3
                             End If
                         End If
                         Finally
-                            If tempconmis.State <> ADODB.ObjectStateEnum.adStateClosed Then tempconmis.Close()
+                            Call close_adodbconnection_common(tempconmis)
                         End Try
                     End If
                     ' "YES" is saved even when the mdb table was missing, so no update is tried on
