@@ -326,8 +326,8 @@ Err_handler:
 
         Exit Sub
 Err_handler:
-        If swdepresta = 1 Then swLoading = swloadstatic : rowsel = rowsel_depre
         If swdepresta = 1 Then
+            swLoading = swloadstatic : rowsel = rowsel_depre
             frmmain.fraprogress.Visible = False
             Prg1.Value = 0
             Prg1.Left = VB6.TwipsToPixelsX(Prg_curtop)
