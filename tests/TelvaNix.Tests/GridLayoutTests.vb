@@ -109,11 +109,7 @@ Public Class GridLayoutTests
                 ctx.Response.OutputStream.Write(reply, 0, reply.Length)
                 ctx.Response.Close()
             End Sub)
-        ' The trial balance window as a variable reference, without its load (which needs a
-        ' file's return forms).
-        TelvaNix.modFunction3.Avoidformloadforvarref = 1
-        Dim tb As TelvaNix.frmTB = TelvaNix.My.MyProject.Forms.frmTB
-        TelvaNix.modFunction3.Avoidformloadforvarref = 0
+        Dim tb As TelvaNix.frmTB = TrialBalanceWindow()
         Try
             tb.txtTlyPath.Text = tally
             ' File → Tally → Different company.
@@ -159,7 +155,8 @@ Public Class GridLayoutTests
         Assert.Equal(bkup & "|" & TelvaNix.filemodule.data_folder_path & ";" & TelvaNix.filemodule.data_folder_path & "\Ravi Kumar_24-25.wtx|01-Jan-2025;", found)
     End Sub
 
-    ' The trial balance window as a variable reference, without its load.
+    ' The trial balance window as a variable reference, without its load (which needs a
+    ' file's return forms).
     Private Shared Function TrialBalanceWindow() As TelvaNix.frmTB
         TelvaNix.modFunction3.Avoidformloadforvarref = 1
         Dim tb As TelvaNix.frmTB = TelvaNix.My.MyProject.Forms.frmTB
