@@ -4,17 +4,23 @@ Imports Xunit
 ''' <summary>The Forms window's load of a form's fields from the year's database.</summary>
 Public Class FormsWindowTests
 
-    <Fact>
-    Public Sub LoadForm_WithNoFieldsForTheForm_EndsTheLoading()
-        InstallFolder.Prepare()
+    ' The year's database the window reads (ConOtherAY), connected: the row of form FORM10E
+    ' names its data table, which lists no field for it.
+    Private Shared Function FormsDatabase() As ADODB.Connection
         Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), "Others.mdb")
         File.WriteAllBytes(db, New Byte() {})
         Dim con As New ADODB.Connection
         Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
-        ' The form's row names its data table, which lists no field for it.
         con.Execute("create table frmforms (form_name text, DATA text)")
         con.Execute("insert into frmforms values ('FORM10E', 'Form10E_Data')")
         con.Execute("create table Form10E_Data (fieldname text, [index] integer)")
+        Return con
+    End Function
+
+    <Fact>
+    Public Sub LoadForm_WithNoFieldsForTheForm_EndsTheLoading()
+        InstallFolder.Prepare()
+        Dim con As ADODB.Connection = FormsDatabase()
         Dim saved As Object() = {TelvaNix.filemodule.ConOtherAY, TelvaNix.filemodule.frmforms_form_name, TelvaNix.filemodule.ref_table_name, TelvaNix.filemodule.ay_First_part}
         Try
             TelvaNix.filemodule.ConOtherAY = con
@@ -39,13 +45,7 @@ Public Class FormsWindowTests
     <Fact>
     Public Sub SpecialIndex_MapTermWithCaretColumn_WritesThatColumn()
         InstallFolder.Prepare()
-        Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), "Others.mdb")
-        File.WriteAllBytes(db, New Byte() {})
-        Dim con As New ADODB.Connection
-        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
-        con.Execute("create table frmforms (form_name text, DATA text)")
-        con.Execute("insert into frmforms values ('FORM10E', 'Form10E_Data')")
-        con.Execute("create table Form10E_Data (fieldname text, [index] integer)")
+        Dim con As ADODB.Connection = FormsDatabase()
         Dim saved As Object() = {TelvaNix.filemodule.ConOtherAY, TelvaNix.filemodule.frmforms_form_name, TelvaNix.filemodule.ay_First_part}
         TelvaNix.filemodule.ConOtherAY = con
         TelvaNix.filemodule.frmforms_form_name = "FORM10E"
