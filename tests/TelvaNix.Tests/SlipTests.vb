@@ -124,31 +124,37 @@ Public Class SlipTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub find_and_replace_rtf_ARepeatHeaderFormWritesItsLastLinesOnce()
-        ' A Form 16 paper return (a repeat-header form) from a template with no field to fill,
-        ' saved under the automatic paper-return name.
-        InstallFolder.Prepare()
+    ' The lines of the paper return find_and_replace_rtf writes from a template of these lines
+    ' in the install's docs folder, saved under the automatic paper-return name.
+    Private Shared Function PaperReturn(ByVal grid As AxwingridCAERPV1.Axwingrid, ByVal template As String(), ByRef failed As Boolean) As String()
         Dim name As String = "FORM_16_slip" & Guid.NewGuid().ToString("N") & ".rtf"
-        Dim template As String() = {"{\rtf1\ansi", "{\pard Form 16\par}", "{\pard Part B\par}", "}"}
         File.WriteAllLines(Path.Combine(TelvaNix.filemodule.curdir1, "docs", name), template)
         Dim output As String = Path.Combine(InstallFolder.NewFolder("paper"), "form16.rtf")
-        Dim grid As New AxwingridCAERPV1.Axwingrid
-        grid.Rows = 2
-        grid.Cols = 28
         Dim keptAuto As Byte = TelvaNix.filemodule.PaperReturn_Auto
         Dim keptName As String = TelvaNix.filemodule.PaperReturn_AutoFileName
         TelvaNix.filemodule.PaperReturn_Auto = 1
         TelvaNix.filemodule.PaperReturn_AutoFileName = output
         Try
-            Dim failed As Boolean = False
             TelvaNix.modFunction2.find_and_replace_rtf(grid, name, Nothing, False, 0, "YES", failed)
-            Assert.False(failed)
-            Assert.Equal(template, File.ReadAllLines(output))
+            Return File.ReadAllLines(output)
         Finally
             TelvaNix.filemodule.PaperReturn_Auto = keptAuto
             TelvaNix.filemodule.PaperReturn_AutoFileName = keptName
         End Try
+    End Function
+
+    <Fact>
+    Public Sub find_and_replace_rtf_ARepeatHeaderFormWritesItsLastLinesOnce()
+        ' A Form 16 paper return (a repeat-header form) from a template with no field to fill.
+        InstallFolder.Prepare()
+        Dim template As String() = {"{\rtf1\ansi", "{\pard Form 16\par}", "{\pard Part B\par}", "}"}
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        grid.Rows = 2
+        grid.Cols = 28
+        Dim failed As Boolean = False
+        Dim written As String() = PaperReturn(grid, template, failed)
+        Assert.False(failed)
+        Assert.Equal(template, written)
     End Sub
 
     <Fact>
@@ -156,9 +162,6 @@ Public Class SlipTests
         ' A Form 16 paper return whose table has two entries in its first column and none in
         ' its second (the grid keeps a table's entries "^"-separated in column 6).
         InstallFolder.Prepare()
-        Dim name As String = "FORM_16_slip" & Guid.NewGuid().ToString("N") & ".rtf"
-        File.WriteAllLines(Path.Combine(TelvaNix.filemodule.curdir1, "docs", name), {"{\rtf1\ansi", "{\pard !. R1 R2\par}", "}"})
-        Dim output As String = Path.Combine(InstallFolder.NewFolder("paper"), "form16.rtf")
         Dim grid As New AxwingridCAERPV1.Axwingrid
         grid.Rows = 3
         grid.Cols = 28
@@ -167,18 +170,12 @@ Public Class SlipTests
         grid.TextMatrix(1, 6) = "Salary^Rent^"
         grid.TextMatrix(2, 1) = "R2"
         grid.TextMatrix(2, 5) = "1"
-        Dim keptAuto As Byte = TelvaNix.filemodule.PaperReturn_Auto
-        Dim keptName As String = TelvaNix.filemodule.PaperReturn_AutoFileName
         Dim keptGst As Byte = TelvaNix.filemodule.GST_Software
-        TelvaNix.filemodule.PaperReturn_Auto = 1
-        TelvaNix.filemodule.PaperReturn_AutoFileName = output
         TelvaNix.filemodule.GST_Software = 0
         Try
-            TelvaNix.modFunction2.find_and_replace_rtf(grid, name, Nothing, False, 0, "YES", False)
-            Assert.Equal({"{\rtf1\ansi", "{\pard 1. Salary \par}{\pard 2. Rent \par}", "}"}, File.ReadAllLines(output))
+            Dim written As String() = PaperReturn(grid, {"{\rtf1\ansi", "{\pard !. R1 R2\par}", "}"}, False)
+            Assert.Equal({"{\rtf1\ansi", "{\pard 1. Salary \par}{\pard 2. Rent \par}", "}"}, written)
         Finally
-            TelvaNix.filemodule.PaperReturn_Auto = keptAuto
-            TelvaNix.filemodule.PaperReturn_AutoFileName = keptName
             TelvaNix.filemodule.GST_Software = keptGst
         End Try
     End Sub
