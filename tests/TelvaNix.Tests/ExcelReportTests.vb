@@ -75,32 +75,38 @@ Public Class ExcelReportTests
         Next
     End Sub
 
-    <Fact>
-    Public Sub MisSummaryReport_ListsTheCheckedFieldsOfEachClient()
-        InstallFolder.Prepare()
+    ''' <summary>The MIS of 2024-2025 in the income-tax build, as the MIS window reads it: copies of
+    ''' the install's others.mdb, whose Formula table the statements formula give the MIS fields,
+    ''' and MIS.mdb, where the statements mis make the clients' table.</summary>
+    Private Shared Sub OpenMis(ByVal formula() As String, ByVal mis() As String)
         TelvaNix.filemodule.AssYear = "2024-2025"
         TelvaNix.filemodule.GST_Software = 0
         TelvaNix.filemodule.Formula_Tbl = "Formula"
         TelvaNix.filemodule.conothers = New ADODB.Connection
         OpenCopy(TelvaNix.filemodule.conothers, "miscdb/others.mdb")
-        ' The MIS fields as the Formula table describes them: frame 1 lists a field under
-        ' Assessee Info, 2 under Computation data; captions, ticks, order and widths.
-        Execute(TelvaNix.filemodule.conothers,
-                "alter table Formula add column Name text, PAN text, Net_Tax text",
-                "insert into Formula values ('Frame', '1', '1', '2')",
-                "insert into Formula values ('InterfaceName', 'Name', 'PAN', 'Net Tax')",
-                "insert into Formula values ('Default_Select', '1', '1', '1')",
-                "insert into Formula values ('ZeroReplace', '', '', '')",
-                "insert into Formula values ('ViewMisXlOrder', '2', '1', '3')",
-                "insert into Formula values ('XLColumnwidth', '20', '12', '10')")
+        Execute(TelvaNix.filemodule.conothers, formula)
         TelvaNix.filemodule.ConCommonMIS = New ADODB.Connection
         OpenCopy(TelvaNix.filemodule.ConCommonMIS, "miscdb/MIS.mdb")
-        Execute(TelvaNix.filemodule.ConCommonMIS,
-                "create table MIS45 (Name text, PAN text, Net_Tax text, Status text, asstyear text)",
-                "insert into MIS45 values ('Ravi Kumar', 'BBBPB2222B', '15000', 'Individual', '2024-2025')",
-                "insert into MIS45 values ('Asha Rao', 'AAAPA1111A', '', 'Individual', '2024-2025')",
-                "insert into MIS45 values ('Old Year', 'CCCPC3333C', '1', 'Individual', '2023-2024')")
+        Execute(TelvaNix.filemodule.ConCommonMIS, mis)
         TelvaNix.filemodule.conmis = TelvaNix.filemodule.ConCommonMIS
+    End Sub
+
+    <Fact>
+    Public Sub MisSummaryReport_ListsTheCheckedFieldsOfEachClient()
+        InstallFolder.Prepare()
+        ' The MIS fields as the Formula table describes them: frame 1 lists a field under
+        ' Assessee Info, 2 under Computation data; captions, ticks, order and widths.
+        OpenMis({"alter table Formula add column Name text, PAN text, Net_Tax text",
+                 "insert into Formula values ('Frame', '1', '1', '2')",
+                 "insert into Formula values ('InterfaceName', 'Name', 'PAN', 'Net Tax')",
+                 "insert into Formula values ('Default_Select', '1', '1', '1')",
+                 "insert into Formula values ('ZeroReplace', '', '', '')",
+                 "insert into Formula values ('ViewMisXlOrder', '2', '1', '3')",
+                 "insert into Formula values ('XLColumnwidth', '20', '12', '10')"},
+                {"create table MIS45 (Name text, PAN text, Net_Tax text, Status text, asstyear text)",
+                 "insert into MIS45 values ('Ravi Kumar', 'BBBPB2222B', '15000', 'Individual', '2024-2025')",
+                 "insert into MIS45 values ('Asha Rao', 'AAAPA1111A', '', 'Individual', '2024-2025')",
+                 "insert into MIS45 values ('Old Year', 'CCCPC3333C', '1', 'Individual', '2023-2024')"})
         Dim shown As String = ShownFile("Book1")
 
         Dim mis As New TelvaNix.frmMIS
@@ -297,25 +303,15 @@ Public Class ExcelReportTests
     <Fact>
     Public Sub MisSummaryReport_WithoutTheAdvanceTaxOption_KeepsAStoredNetTaxOfZero()
         InstallFolder.Prepare()
-        TelvaNix.filemodule.AssYear = "2024-2025"
-        TelvaNix.filemodule.GST_Software = 0
-        TelvaNix.filemodule.Formula_Tbl = "Formula"
-        TelvaNix.filemodule.conothers = New ADODB.Connection
-        OpenCopy(TelvaNix.filemodule.conothers, "miscdb/others.mdb")
-        Execute(TelvaNix.filemodule.conothers,
-                "alter table Formula add column Name text, Net_Tax text",
-                "insert into Formula values ('Frame', '1', '2')",
-                "insert into Formula values ('InterfaceName', 'Name', 'Net Tax')",
-                "insert into Formula values ('Default_Select', '1', '1')",
-                "insert into Formula values ('ZeroReplace', '', '')",
-                "insert into Formula values ('ViewMisXlOrder', '1', '2')",
-                "insert into Formula values ('XLColumnwidth', '20', '10')")
-        TelvaNix.filemodule.ConCommonMIS = New ADODB.Connection
-        OpenCopy(TelvaNix.filemodule.ConCommonMIS, "miscdb/MIS.mdb")
-        Execute(TelvaNix.filemodule.ConCommonMIS,
-                "create table MIS45 (Name text, Net_Tax text, Status text, asstyear text)",
-                "insert into MIS45 values ('Asha Rao', '0', 'Individual', '2024-2025')")
-        TelvaNix.filemodule.conmis = TelvaNix.filemodule.ConCommonMIS
+        OpenMis({"alter table Formula add column Name text, Net_Tax text",
+                 "insert into Formula values ('Frame', '1', '2')",
+                 "insert into Formula values ('InterfaceName', 'Name', 'Net Tax')",
+                 "insert into Formula values ('Default_Select', '1', '1')",
+                 "insert into Formula values ('ZeroReplace', '', '')",
+                 "insert into Formula values ('ViewMisXlOrder', '1', '2')",
+                 "insert into Formula values ('XLColumnwidth', '20', '10')"},
+                {"create table MIS45 (Name text, Net_Tax text, Status text, asstyear text)",
+                 "insert into MIS45 values ('Asha Rao', '0', 'Individual', '2024-2025')"})
         ShownFile("Book1")
 
         Dim mis As New TelvaNix.frmMIS
@@ -334,26 +330,16 @@ Public Class ExcelReportTests
     <Fact>
     Public Sub MisSummaryReport_ForAWardWithTheAdvanceTaxOption_ListsThatWardOnly()
         InstallFolder.Prepare()
-        TelvaNix.filemodule.AssYear = "2024-2025"
-        TelvaNix.filemodule.GST_Software = 0
-        TelvaNix.filemodule.Formula_Tbl = "Formula"
-        TelvaNix.filemodule.conothers = New ADODB.Connection
-        OpenCopy(TelvaNix.filemodule.conothers, "miscdb/others.mdb")
-        Execute(TelvaNix.filemodule.conothers,
-                "alter table Formula add column Name text, Net_Tax text, TDS text, Ward text",
-                "insert into Formula values ('Frame', '1', '2', '2', '1')",
-                "insert into Formula values ('InterfaceName', 'Name', 'Net Tax', 'TDS', 'Ward')",
-                "insert into Formula values ('Default_Select', '1', '1', '1', '1')",
-                "insert into Formula values ('ZeroReplace', '', '', '', '')",
-                "insert into Formula values ('ViewMisXlOrder', '1', '3', '4', '2')",
-                "insert into Formula values ('XLColumnwidth', '20', '10', '10', '10')")
-        TelvaNix.filemodule.ConCommonMIS = New ADODB.Connection
-        OpenCopy(TelvaNix.filemodule.ConCommonMIS, "miscdb/MIS.mdb")
-        Execute(TelvaNix.filemodule.ConCommonMIS,
-                "create table MIS45 (Name text, Net_Tax text, TDS text, Ward text, Status text, asstyear text)",
-                "insert into MIS45 values ('Asha Rao', '12000', '0', 'W1', 'Individual', '2024-2025')",
-                "insert into MIS45 values ('Ravi Kumar', '12000', '0', 'W2', 'Individual', '2024-2025')")
-        TelvaNix.filemodule.conmis = TelvaNix.filemodule.ConCommonMIS
+        OpenMis({"alter table Formula add column Name text, Net_Tax text, TDS text, Ward text",
+                 "insert into Formula values ('Frame', '1', '2', '2', '1')",
+                 "insert into Formula values ('InterfaceName', 'Name', 'Net Tax', 'TDS', 'Ward')",
+                 "insert into Formula values ('Default_Select', '1', '1', '1', '1')",
+                 "insert into Formula values ('ZeroReplace', '', '', '', '')",
+                 "insert into Formula values ('ViewMisXlOrder', '1', '3', '4', '2')",
+                 "insert into Formula values ('XLColumnwidth', '20', '10', '10', '10')"},
+                {"create table MIS45 (Name text, Net_Tax text, TDS text, Ward text, Status text, asstyear text)",
+                 "insert into MIS45 values ('Asha Rao', '12000', '0', 'W1', 'Individual', '2024-2025')",
+                 "insert into MIS45 values ('Ravi Kumar', '12000', '0', 'W2', 'Individual', '2024-2025')"})
         Dim shown As String = ShownFile("Book1")
 
         Dim mis As New TelvaNix.frmMIS
