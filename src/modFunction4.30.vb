@@ -143,6 +143,9 @@ Partial Module modFunction4
                         qrmp_del_allsubtable = "#DEL_SUBTABLE_DONE$YES|#JSON_FILEPATH$" & JsonPath & "|"
                         mnuGSTRereturnArr_Click_Event("GSTR" & GrpNo, "GETDATAGSTN", "", False)
                         qrmp_del_allsubtable = ""
+                        frmmain.MsfgInter.Unload(subrowpos)
+                        frmmain.Msfg_JSONFILEDATA = Nothing
+                        frmmain.msfg_importedSWDAta = Nothing
                         Exit Sub
                     Else
                         ' Whether the return is already completed decides the third argument
@@ -259,6 +262,9 @@ Partial Module modFunction4
                                             If imp_subtable = True Then
                                                 frmfbt.fraprogress.Visible = False
                                                 filemodule.importall = 0
+                                                frmmain.MsfgInter.Unload(subrowpos)
+                                                frmmain.Msfg_JSONFILEDATA = Nothing
+                                                frmmain.msfg_importedSWDAta = Nothing
                                                 Exit Sub
                                             End If
 
@@ -602,6 +608,7 @@ Partial Module modFunction4
                 Call MsgWelrezo("1646", "errostr", ErrorString, "")
             End If
 
+            If ShowInPaperReturn = False Then frmmain.MsfgInter.Unload(subrowpos)
         End If
 
         Exit Sub
@@ -612,6 +619,11 @@ ErrorHandler:
         Call msglog(Err.Description & Space(10) & "ImportGSTAllSubtable_fromJson", False, True)
         frmfbt.fraprogress.Visible = False
         filemodule.importall = 0
+        If ShowInPaperReturn = False Then
+            frmmain.Msfg_JSONFILEDATA = Nothing
+            frmmain.msfg_importedSWDAta = Nothing
+            If subrowpos > 0 And subrowpos <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(subrowpos)
+        End If
     End Sub
 
 End Module
