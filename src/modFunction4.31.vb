@@ -91,7 +91,7 @@ ErrHand:
                 temppos1 = InStr(1, tempstring, TagName, CompareMethod.Text) + Len(TagName)
                 temppos1 = InStr(temppos1, tempstring, """", CompareMethod.Binary) + 1
                 
-                temppos2 = InStr(temppos1 + 1, tempstring, """", CompareMethod.Binary)
+                temppos2 = InStr(temppos1, tempstring, """", CompareMethod.Binary)
                 ReadJsonFile_TagValue = Mid(tempstring, temppos1, temppos2 - temppos1)
                 Exit Function
             End If
