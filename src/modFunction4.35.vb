@@ -86,16 +86,14 @@ Partial Module modFunction4
                 Exit Function
             End If
 
-        Else
-            ' The reference number is checked only when the path resolved as read; a path repaired
-            ' above skips this check.
-            If InStr(1, Joson_path, refno, vbTextCompare) = 0 Then
-                ErrDesc = "JSON path not of given ref no, jsonpath=" & Joson_path & ", refno=" & refno
+        End If
+        ' The reference number is checked whether the path resolved as read or was repaired above.
+        If InStr(1, Joson_path, refno, vbTextCompare) = 0 Then
+            ErrDesc = "JSON path not of given ref no, jsonpath=" & Joson_path & ", refno=" & refno
 
-                modFunction.msglog(ErrDesc & Space(10) & "GSTR1B2BUploadLock3", False, True)
-                Exit Function
+            modFunction.msglog(ErrDesc & Space(10) & "GSTR1B2BUploadLock3", False, True)
+            Exit Function
 
-            End If
         End If
 
         ModProcessFormula.EditFormulaVar("GST_B2B_UPLOAD_LOCK", 1, 0)
@@ -111,6 +109,7 @@ Partial Module modFunction4
 
 ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "GSTR1B2BUploadLock", False, True)
+        ModProcessFormula.EditFormulaVar("GST_B2B_UPLOAD_LOCK", "", 1)
 
     End Function
 
@@ -121,8 +120,8 @@ ErrHandler:
             row = 2
             readwrite_GSTcomp("W", row, 39, "SUBMITSTS", "P", "", 0, Nothing, "")
             readwrite_GSTcomp("W", row, 39, "METHOD", upload_method, "", 0, Nothing, "")
-            ' "hh" is a 12-hour hour with no AM/PM, so 14:05 is stored as 02:05.
-            readwrite_GSTcomp("W", row, 39, "SUB_DT_TM", VB.Format(Now(), "dd-MMM-yyyy hh:mm:ss"), "", 0, Nothing, "")
+            ' "HH" is a 24-hour hour, so 14:05 is stored as 14:05.
+            readwrite_GSTcomp("W", row, 39, "SUB_DT_TM", VB.Format(Now(), "dd-MMM-yyyy HH:mm:ss"), "", 0, Nothing, "")
             ' The next action shown in grid column 4 depends on whether set-off applies. When it
             ' does, payment comes before filing.
             If ModProcessFormula.get_result_from_formula(My.Forms.frmfbt.msfg1, ModProcessFormula.GetGlobalConstantValue("GSTR3B_OFFSET_APPLICABLE", "")) = "Y" Then
