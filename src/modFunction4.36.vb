@@ -275,10 +275,10 @@ err:    msglog(Err.Description & Space(10) & "Gsp_offset_req", False, True)
                 importGSTRSubtable_FromJson(GrpID, True, returnform, imported_file_str, WORK_FILE_TO_BE_REPLACED_FILEPATH, frmmain.msfg_importedSWDAta, False, False, Nothing, "", "", BkupOthergrid, "", False, False, False)
                 frmfbt.fraprogress.Visible = False
                 frmmain.msfg_importedSWDAta = Nothing
-                ' Column 35 of the row is marked GETUNQKEY only after a successful import.
+                ' Column 35 is marked GETUNQKEY once the import has run, whatever its result.
                 readwrite_GSTcomp("W", row, 35, "GETUNQKEY", "", "", 0, Nothing, FormName)
                 GSTSave()
-                MoveToImportedFldr(TempFile, False, False)
+                MoveToImportedFldr(imported_file_str, False, False)
             End If
         Else
             ' A submitted or filed return stops here before any request is sent.
