@@ -57,10 +57,10 @@ Partial Module modFunction4
                 If Not msg_asked Then
                     If frmfbt.IsAnySubwindowEntered(row) Then
                         If UCase(Trim(FormName)) <> "GSTR9A" And UCase(Trim(FormName)) <> "GSTR9" And UCase(Trim(FormName)) <> "GSTR9C" Then
-                            ' For 2021 GSTR2/GSTR2B, January to March get the 2B-only wording and
-                            ' other months get the 2A/2B wording. A stored import date switches to
-                            ' the message that shows it.
-                            If ay_First_part = 2021 AndAlso (UCase(Trim(FormName)) = "GSTR2" OrElse UCase(Trim(FormName)) = "GSTR2B") Then
+                            ' For GSTR2/GSTR2B from 2021, later years and January to March 2021
+                            ' get the 2B-only wording and other 2021 months get the 2A/2B wording.
+                            ' A stored import date switches to the message that shows it.
+                            If ay_First_part >= 2021 AndAlso (UCase(Trim(FormName)) = "GSTR2" OrElse UCase(Trim(FormName)) = "GSTR2B") Then
                                 fullcenter_name = UCase(Trim(get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GetGSTCurMonth"))))
                                 Import_From_File_Dt = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row, 35, "", ""), "JSONIMPDT", returnpart))
                                 If (ay_First_part >= 2022) Or (ay_First_part = 2021 And (fullcenter_name = "JANUARY" Or fullcenter_name = "FEBRUARY" Or fullcenter_name = "MARCH")) Then
@@ -238,9 +238,11 @@ Partial Module modFunction4
                             file_download_grp_string_array = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "JSONDWNLOADPATH", returnpart))
                             If Trim(file_download_grp_string_array) <> "" Then
                                 If ObjFSO.FileExists(file_download_grp_string_array) Then
-                                    ' CDate raises an error if LAST_IMPORTED_DT is empty or not a
-                                    ' date. Control then passes to ErrHand.
-                                    MsgboxValue = MsgWelrezo("2077", "DATE_TIME", Format(CDate(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "LAST_IMPORTED_DT", returnpart))), "dd-MMM-yyyy hh:mm tt"))
+                                    ' The prompt is shown only when LAST_IMPORTED_DT holds a valid
+                                    ' date. Otherwise a fresh request follows.
+                                    If IsDate(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "LAST_IMPORTED_DT", returnpart))) Then
+                                        MsgboxValue = MsgWelrezo("2077", "DATE_TIME", Format(CDate(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "LAST_IMPORTED_DT", returnpart))), "dd-MMM-yyyy hh:mm tt"))
+                                    End If
                                     ' 6 (Yes) imports the saved file as GSTR2 in paper-return
                                     ' mode, and 2 (Cancel) stops. 7 (No) goes on to a fresh
                                     ' request.
