@@ -305,13 +305,16 @@ errHandler:
         ' Opened shared in append mode, so several writers can add lines without losing earlier
         ' ones.
         FileOpen(FilNum, Reqfilename, OpenMode.Append, OpenAccess.Write, OpenShare.Shared)
+        errfilnum = FilNum
         PrintLine(FilNum, lineHeader)
         FileClose(FilNum)
         errfilnum = 0
         Exit Sub
 errHandler:
-        If errfilnum <> 0 Then FileClose(errfilnum)
         msglog(Err.Description & Space(10) & "GSTEreturnLog", False, True)
+        On Error GoTo -1
+        On Error Resume Next
+        If errfilnum <> 0 Then FileClose(errfilnum)
     End Sub ' For GSTIN log
 
     Public Function Block_ReconcilePending(ByVal msfg As AxwingridCAERPV1.Axwingrid, ByVal GSTRGroupID As String, ByVal Ereturnmode As Byte, Optional ByRef subwindowindexrow As Integer = -1) As Boolean
