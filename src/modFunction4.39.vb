@@ -42,6 +42,13 @@ Partial Module modFunction4
 		Exit Sub
 ErrHandle: 
 		msglog(VB.Err.Description & VB.Space(10) & "ExcelToGrid", False, True)
+		On Error GoTo -1
+		On Error Resume Next
+		xlBook.Saved = True
+		ExcelWorkBookClose(xlBook, False)
+		If xlApp.Workbooks.count = 0 Then
+			xlApp.Quit()
+		End If
 	End Sub
 	
 	Public Sub SaveImportedExcel(ByRef MSFGsw As AxwingridCAERPV1.Axwingrid, ByVal ImportStartRow As Integer, ByVal xlSheetName As String, ByVal SwIndex As String)
@@ -156,7 +163,17 @@ ErrHandle:
 		fso = Nothing
 		Exit Sub
 ErrHandle: 
-		fso = Nothing
 		msglog(VB.Err.Description & VB.Space(10) & "SaveImportedExcel", False, True)
+		On Error GoTo -1
+		On Error Resume Next
+		xlBook1.Saved = True
+		If Not xlBook1 Is Nothing Then ExcelWorkBookClose(xlBook1, False)
+		If xlapp.Workbooks.count = 0 Then
+			xlapp.Quit()
+		End If
+		If fso.FileExists(sfilepath & "\" & excelP) And Not fso.FileExists(sfilepath & "\" & excelP & ".bkp") Then
+			Rename(sfilepath & "\" & excelP, sfilepath & "\" & excelP & ".bkp")
+		End If
+		fso = Nothing
 	End Sub
 End Module
