@@ -265,6 +265,7 @@ ErrHandler:
                                 Fstr = Mid$(Fstr, 1, InStr(1, Fstr, ","))
                                 Exit For
                             End If
+                            Fstr = ""
                         Next
                         ' The replace covers the whole searched range, so every formula in it
                         ' holding the same row bound changes too. Recalculating afterwards shows
