@@ -74,7 +74,7 @@ Partial Module modFunction4
         pksarr = Nothing
         originstring = ""
         granstring = ""
-        tgranarr = Nothing
+        tgranarr = Split("", ";")
         childgranarr_res = Nothing
         colgranarr = Nothing
         tempstr11 = ""
@@ -127,7 +127,7 @@ Partial Module modFunction4
         ' If PRIMARYKEY has one ";" entry per category, the entry at the index of this row's
         ' category is used. Otherwise the whole string is one comma-separated key list. If the
         ' counts differ, pykeyarr stays Nothing and tpykeyarr_len stays -2.
-        If IIf(pksarr_len <> -2, pksarr_len, UBound(pksarr)) > 0 Then
+        If If(pksarr_len <> -2, pksarr_len, UBound(pksarr)) > 0 Then
             If IIf(pksarr_len <> -2, pksarr_len, UBound(pksarr)) = catarr_len Then
                 For i = LBound(catarr) To catarr_len
                     If Trim(msfg.TextMatrix(iRow, 14)) = catarr(i) Then
