@@ -75,6 +75,7 @@ Partial Module modFunction4
         Exit Function
 err_err:
         ErrStr = Err.Description & Space(10) & "GetTotalRowCount"
+        CloseExcel(xlapp, xlWB, xlSH, valcheck)
         msglog(ErrStr, False, True)
     End Function
     Public Sub ExportExtraDetailsSubtableToExcel(ByRef Form1 As Object, _
@@ -188,8 +189,17 @@ err_err:
 
         Exit Sub
 err_err:
-        If Not xlapp Is Nothing Then xlapp.ScreenUpdating = True
         chkstr = Err.Description & Space(10) & "ExportExtraDetailsSubtableToExcel"
+        If Not xlapp Is Nothing Then
+            xlapp.ScreenUpdating = True
+            If Not xlWBss Is Nothing Then ExcelWorkBookClose(xlWBss, False)
+            xlapp.Quit()
+            xlSH = Nothing
+            xlWBss = Nothing
+            xlapp = Nothing
+            rowsel = rowselsave : colsel = colselsave
+            msfg1.Col = col : msfg1.Row = row
+        End If
         msglog(chkstr, False, True)
     End Sub
     Public Sub MoreDetSwXlDet_Save2Top10Rows(ByVal subwindowname As String, Optional ByVal xl_path As String = "", Optional ByVal flgClear As Boolean = False)
