@@ -36,7 +36,7 @@ Partial Module modFunction4
         End If
         If Not msfg1 Is Nothing Then
             If InStr(1, msfg1.get_TextMatrix(0, 27), "$%V$%", CompareMethod.Text) > 0 Then
-                tagvalue = frmSal1.msfg1.get_TextMatrix(0, 27)
+                tagvalue = msfg1.get_TextMatrix(0, 27)
                 k = InStr(1, tagvalue, "$%V$%", CompareMethod.Text)
                 ' Keeps only the text between the first and the last "$%V$%" marker.
                 tagvalue = Mid(tagvalue, k + Len("$%V$%"))
@@ -117,7 +117,7 @@ getErr:
             If col_exceed = False Then
                 ' Sized once from the first row; writes start at index 1, so row 0 and column 0
                 ' stay empty.
-                ReDim target_array(ubound_row, ubound_col + 1)
+                ReDim target_array(ubound_row, UBound(temp_arr) + 1)
                 col_exceed = True
             End If
 
