@@ -117,6 +117,7 @@ Partial Module modFunction4
             ' Runs hidden and waits up to 300000 ms (5 minutes).
             modTB.CheckAndShell(curdir1 & "\SupportPrg\JsonToDat\JsonToDat.exe", tempstring, False, AppWinStyle.Hide, 300000, "")
             If FSO.FileExists(FOLDERNAME) = False Then
+                PaperReturn_Auto = 0
                 FSO = Nothing
                 Exit Function
             End If
@@ -335,7 +336,8 @@ FuncError:
 
             ' In token mode gstrform is replaced only after the path is built, so the folder uses
             ' the earlier value.
-            gstrform = Replace$(Trim(Mid(geninvoiceID, 1, InStr(1, geninvoiceID, "-") - 1)), "GSTR", "", 1, -1, vbTextCompare)
+            If InStr(1, geninvoiceID, "-") > 0 Then gstrform = Mid(geninvoiceID, 1, InStr(1, geninvoiceID, "-") - 1)
+            gstrform = Replace$(Trim(gstrform), "GSTR", "", 1, -1, vbTextCompare)
 
         End If
 
