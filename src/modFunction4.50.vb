@@ -110,9 +110,9 @@ Partial Module modFunction4
         '*************************************************REPLACER FOR EXCEL END**********************
         With xlWB.Worksheets(sheet_no)
             If UCase(Trim(.Name)) = UCase(Trim("4A (B2B)")) Then
-                ' Row 0 is the header, so date filtering and merging run only when there are at
-                ' least two data rows.
-                If msfgnew.Rows > 2 Then
+                ' Row 0 is the header, so date filtering and merging run only when there is at
+                ' least one data row.
+                If msfgnew.Rows > 1 Then
                     'remove records dated on or before 31-03 of the assessment year's first year
                     col_no = getcolnum("Invoice Date", msfgnew, 0)
                     If col_no <> -1 Then
@@ -291,6 +291,7 @@ Partial Module modFunction4
         Exit Sub
 
 Line1:
+        RemoveGridControl("Msfg_Old")
         msglog(Err.Description & Space(10) & "find_and_replace_xl_sheetwise", False, True)
     End Sub
 
