@@ -62,7 +62,7 @@ Partial Module modFunction4
 							' last backslash, e.g. "A\B\Amt" gives "A\B\". A path with no
 							' backslash gives "", so all such fields share one parent.
 							XMLIsRowKeyPath = VB.Mid(ConFormula, 1, InStrRev(ConFormula, "\"))
-							If InStr(1, "," & PathCollec & ",", "," & XMLIsRowKeyPath & ",", CompareMethod.Text) = 0 Then
+							If InStr(1, PathCollec & ",", "," & XMLIsRowKeyPath & ",", CompareMethod.Text) = 0 Then
 								' PathCollec holds pairs of parent path and that path's row count
 								' from JSON column 2, e.g. ",A\B\,3". Only the first matched field
 								' under a parent records its count.
@@ -104,13 +104,13 @@ Partial Module modFunction4
 					If chkforrow Then
 						
 						XMLIsRowKeyPath = VB.Mid(ConFormula, 1, InStrRev(ConFormula, "\"))
-						If InStr(1, "," & PathCollec & ",", "," & XMLIsRowKeyPath & ",", CompareMethod.Text) > 0 Then
+						If InStr(1, PathCollec & ",", "," & XMLIsRowKeyPath & ",", CompareMethod.Text) > 0 Then
 							If Searchlable_in_msfgforms(xmllable, formsRownum) Then
 								' The text after the parent path token up to the next comma is its
 								' recorded count. With ",A\B\,3" and "A\B\" this gives "3", so the
-								' field is padded to "^^^". Wrapping PathCollec in commas
+								' field is padded to "^^^". Appending a comma to PathCollec
 								' guarantees a comma follows the last count.
-								XMLval = Mid("," & PathCollec & ",", InStr(1, "," & PathCollec & ",", "," & XMLIsRowKeyPath & ",", CompareMethod.Text) + Len("," & XMLIsRowKeyPath & ","))
+								XMLval = Mid(PathCollec & ",", InStr(1, PathCollec & ",", "," & XMLIsRowKeyPath & ",", CompareMethod.Text) + Len("," & XMLIsRowKeyPath & ","))
 								XMLval = Mid(XMLval, 1, InStr(1, XMLval, ",", CompareMethod.Text) - 1)
 								MDIItax.MSFGforms.set_TextMatrix(formsRownum, 1, xmllable)
 								MDIItax.MSFGforms.set_TextMatrix(formsRownum, 6, New String("^"c, CInt(Val(XMLval))))
@@ -319,7 +319,7 @@ ErrHandler:
 				If Not IsDBNull(ModXML.oRsGlob.Fields("List_Items").Value) AndAlso ModXML.oRsGlob.Fields("List_Items").Value = "*" Then
 					listval = xml_value
 				Else
-					listval = CStr(ModXML.oRsGlob.Fields("List_Items").Value)
+					listval = If(IsDBNull(ModXML.oRsGlob.Fields("List_Items").Value), "", CStr(ModXML.oRsGlob.Fields("List_Items").Value))
 				End If
 			End If
 			Return listval
@@ -336,7 +336,7 @@ ErrHandler:
 			If Not IsDBNull(rs.Fields("List_Items").Value) AndAlso rs.Fields("List_Items").Value = "*" Then
 				listval = xml_value
 			Else
-				listval = CStr(rs.Fields("List_Items").Value)
+				listval = If(IsDBNull(rs.Fields("List_Items").Value), "", CStr(rs.Fields("List_Items").Value))
 			End If
 			rs.MoveNext()
 		End If
