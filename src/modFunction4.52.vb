@@ -60,7 +60,7 @@ Partial Module modFunction4
         Dim pkvalue As String
         Dim cnt_pk, RowSW_tot_list_items1 As Integer
 
-        ' jsdt is cleared on the normal exit and on the final PK-count failure.
+        ' jsdt is cleared on the normal exit, on the final PK-count failure and in ErrPart.
         loadjsondataDict(msfgjsondatarows)
         Dim RsImportTable As ADODB.Recordset
         Dim flgDelimAdd As Boolean
@@ -487,6 +487,9 @@ Partial Module modFunction4
 
 ErrPart:
         msglog(Err.Description & Space(10) & "load_importData_From_FormGST", False, True)
+        ErrorInImport = True
+        Call close_recordsetcommon(RsImportTable, 0, 0, True)
+        If Not jsdt Is Nothing Then jsdt.Clear()
         close_adodbconnection_common(conCod, True)
     End Sub
 
