@@ -14,7 +14,7 @@ Partial Module modFunction4
         ' First tries an exact match on label2d. Failing that, every row is scanned for a label
         ' whose part before "`LR`" equals Rlableval, ignoring case, so "TOTAL`LR`X" matches
         ' "total". Returns False when nothing matches or on error.
-        Rs_formgst.Find("label2d='" & Rlableval & "'")
+        Rs_formgst.Find("label2d='" & Replace(Rlableval, "'", "''") & "'")
         If Rs_formgst.EOF Then
             Rs_formgst.MoveFirst()
             Dim tmpstring As String
