@@ -117,8 +117,9 @@ Partial Module modFunction4
             End If
 
             ' A missing output file means conversion failed. The sub exits without a message and
-            ' without setting ErrorInImport.
+            ' sets ErrorInImport.
             If Not fobj.FileExists(S) Then
+                ErrorInImport = True
                 If Issubtable_InsideImport Then
                     importall = 0
                 End If
@@ -474,8 +475,8 @@ Partial Module modFunction4
                     ' when the row is not found (l < 0). Under GSTANNUAL it depends on the
                     ' GSTR-9/9C caption. Otherwise SAVE availability takes precedence over
                     ' RECONCILE.
-                    If UCase(Trim(gstrform)) = "GSTR2" Or UCase(Trim(gstrform)) = "GSTR2B" And ay_First_part >= 2021 Then
-                        l = GETRowNum_Group(gstrform, Nothing, "", Nothing)
+                    If UCase(Trim(gstrform)) = "2" Or UCase(Trim(gstrform)) = "2B" And ay_First_part >= 2021 Then
+                        l = GETRowNum_Group("GSTR" & gstrform, Nothing, "", Nothing)
                         If l >= 0 Then
                             If UCase(Trim(special_sw_name)) = "GSTANNUAL" Then
                                 If get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GC_GSTR9_9A_CAPTION", "")) = "GSTR-9/9C" Then
