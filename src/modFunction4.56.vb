@@ -83,15 +83,18 @@ Partial Module modFunction4
             If Replace(UCase(frmmain.txtname(6).Text), " ", "") = UCase(Trim(getArgColVal("PAN", DDEstring))) Then
                 If Trim(getArgColVal("MEMSHIPNO_FORM_TAXFILE", DDEstring)) <> "" Then
                     MemshipNo_form_str = frmmain.msfg1.get_TextMatrix(5, 6)
-                    MemshipNo_form_str = Replace("," & MemshipNo_form_str, getArgColVal("MEMSHIPNO_FORM_TAXFILE", DDEstring), "", , , vbTextCompare)
+                    MemshipNo_form_str = Replace("," & MemshipNo_form_str & ",", "," & Trim(getArgColVal("MEMSHIPNO_FORM_TAXFILE", DDEstring)) & ",", ",", , , vbTextCompare)
                     If Mid(MemshipNo_form_str, 1, 1) = "," Then
                         MemshipNo_form_str = Mid(MemshipNo_form_str, 2)
+                    End If
+                    If VB.Right(MemshipNo_form_str, 1) = "," Then
+                        MemshipNo_form_str = VB.Left(MemshipNo_form_str, Len(MemshipNo_form_str) - 1)
                     End If
                     frmmain.msfg1.set_TextMatrix(5, 6, MemshipNo_form_str)
                     Call setflags_forfile_edit()
                 End If
                 If Trim(getArgColVal("SKIPPED_FORM_NAME", DDEstring)) <> "" Then
-                    frmmain.msfg1.set_TextMatrix(5, 23, Replace(frmmain.msfg1.get_TextMatrix(5, 23), "," & Trim(getArgColVal("SKIPPED_FORM_NAME", DDEstring)), ""))
+                    frmmain.msfg1.set_TextMatrix(5, 23, Replace(frmmain.msfg1.get_TextMatrix(5, 23), "," & Trim(getArgColVal("SKIPPED_FORM_NAME", DDEstring)), "", , , vbTextCompare))
                     Call setflags_forfile_edit()
                 End If
             End If
@@ -190,7 +193,7 @@ Partial Module modFunction4
             If is_same_taxfile(DDEstring) Then
                 Call save_ereturn_stage_and_browser("DIGEST_MISMATCH#" & Format(Now(), "dd-MMM-yyyy hh:mm:ss"), frmmain.msfg1.get_TextMatrix(8, 13), False, True)
                 If Trim(Trim(frmmain.msfg1.get_TextMatrix(5, 26))) <> "" Or InStr(1, Trim(frmmain.msfg1.get_TextMatrix(8, 9)), "/SUCC_STR_FOUND", vbTextCompare) > 0 Then
-                    SpecialErrorMsgLog("Ereturn upload stage-Digest mismatch", "DDEeventExcecute", "pan= " & panname & ",  stage= " & frmmain.msfg1.get_TextMatrix(8, 9), , True)
+                    SpecialErrorMsgLog("Ereturn upload stage-Digest mismatch", "DDEeventExcecute", "pan= " & Replace(frmmain.txtname(6).Text, " ", "") & ",  stage= " & frmmain.msfg1.get_TextMatrix(8, 9), , True)
                 End If
             End If
         End If
@@ -201,9 +204,7 @@ Partial Module modFunction4
             End If
             If pos = "1" Then
                 TypeVal = 1
-            ElseIf UCase(Trim(getArgColVal("SPECIALERROR_MAINDESC", DDEstring))) <> "ERETURN UPLOAD ERROR IN EVERIFY_OPTION_SELECT PROCEDURE" Then
-                TypeVal = 1
-            ElseIf UCase(Trim(getArgColVal("SPECIALERROR_MAINDESC", DDEstring))) <> "CHROME ERROR DUE TO SITE CHANGES IN" Then
+            ElseIf UCase(Trim(getArgColVal("SPECIALERROR_MAINDESC", DDEstring))) <> "ERETURN UPLOAD ERROR IN EVERIFY_OPTION_SELECT PROCEDURE" AndAlso UCase(Trim(getArgColVal("SPECIALERROR_MAINDESC", DDEstring))) <> "CHROME ERROR DUE TO SITE CHANGES IN" Then
                 TypeVal = 1
             End If
             If TypeVal = 1 Then
@@ -869,7 +870,7 @@ Partial Module modFunction4
         Exit Sub
 L3:
         frmmain.fraonlinefeature.Visible = False
-        caniE = specialbool
+        If TypeVal = 1 Then caniE = specialbool
         Gridfocus = gridfocus_cur
         Call msglog(Err.Description & Space(10) & "DDEeventExcecute", False, True)
     End Sub
