@@ -110,9 +110,9 @@ ReportB2BEretCountMismatchErr_EH:
         Dim refreshgrid As Boolean
         Try
             one_alphabet_grpid = ""
-            ' Nothing sets this to False, so GSTSave runs whenever frmfbt is loaded and the return
-            ' matches.
-            refreshgrid = True
+            ' This becomes True only when the stored request time is written or cleared, so GSTSave
+            ' runs only after a change.
+            refreshgrid = False
             If GST_Software = 1 Then
                 If UCase(Trim(getArgColVal("GSTR_EXCEL_REQUEST", DDEstring))) = "YES" OrElse UCase(Trim(getArgColVal("GSTR_EXCEL_DOWNLOAD", DDEstring))) = "YES" Then
 
