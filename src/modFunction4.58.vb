@@ -136,7 +136,7 @@ Partial Module modFunction4
             Exit Sub
         End If
 
-        cmd_to_send = cmd_to_send & "$frmWhich%" & " & CaseType & " & "$frmWhich%"
+        cmd_to_send = cmd_to_send & "$frmWhich%" & casetype & "$frmWhich%"
         cmd_to_send = cmd_to_send & "$FRMMAINTXTHWND%" & frmmain.txtname(10).Handle.ToInt32 & "$FRMMAINTXTHWND%"
 
         If UCase(Trim(casetype)) = "TAXPAYER_DETAILS" Then
@@ -184,7 +184,6 @@ Partial Module modFunction4
                 Sleep(100)
 
                 If UCase(Trim(getArgColVal("GSTRESPDWNLD", frmmain.DetailsFromReqSendExe))) = "DONE" Then
-                    frmmain.DetailsFromReqSendExe = ""
                     Exit For
                 End If
             Next i
@@ -498,7 +497,7 @@ Err:
             ' The extra export item is offered only from year 2019, and only for rows whose
             ' SHOWXLXPORT value is exactly this pattern.
             If ay_First_part >= 2019 Then
-                val_s = getSpaceColSpecialStringValues(msfg1.TextMatrix(msfg1.Row, 27), "SHOWXLXPORT", 0)
+                val_s = getSpaceColSpecialStringValues(msfg1.TextMatrix(rw, 27), "SHOWXLXPORT", 0)
                 If val_s = "1.05.*.00.00.00" Then
                     .mnuGSTXlXptData.Item(1).Visible = True
                     If isGST_UploadinvoiceIFF_selected(False, Nothing) Then
