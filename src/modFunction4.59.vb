@@ -113,6 +113,7 @@ Finish:
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "UpdateCALoginFileSlno", False, True)
+        If ff1 > 0 AndAlso ff1 <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload((ff1))
     End Sub
 
     ''' <summary>
