@@ -395,7 +395,7 @@ ErrHandler:
         getFstVal = getSpaceColSpecialStringValues(SpaceColVal, key, 3)
         ' Keys in this list are always stored whole, whatever setpart says. Wrapping the key in
         ' pipes makes only whole names match.
-        If InStr(1, "|JSONGRPID|DATFILE|GETUNQKEY|JSONREQID|JSONSPL|JSONIMPDT|PARENTGRPID|TOKENUNQ|WEB_REQ_DT|WEB_REQ_DT_ORG|SHOWINPAPERRETURN|FLTOKEN|GSP_PEND|WEB_REQ_XL_DT|", "|" & key & "|", CompareMethod.Text) = 0 Then
+        If InStr(1, "|JSONGRPID|DATFILE|GETUNQKEY|JSONREQID|JSONSPL|JSONIMPDT|PARENTGRPID|TOKENUNQ|WEB_REQ_DT|WEB_REQ_DT_ORG|SHOWINPAPERRETURN|FLTOKEN|GSP_PEND|WEB_REQ_XL_DT|", "|" & key & "|", CompareMethod.Text) > 0 Then
             If InStr(1, SpaceColVal, "$%" & key & "$%", CompareMethod.Text) = 0 Then Return SpaceColVal & "$%" & key & "$%" & keyValue & "$%" & key & "$%"
             ' The replace only matches when getFstVal is exactly the text stored between the
             ' markers.
