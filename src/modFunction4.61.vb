@@ -123,9 +123,9 @@ Partial Module modFunction4
         Next
 
         Frm_Id = UCase(Trim(Frm_Id))
-        ' The loop runs over the PRIMARYKEY entries, not over the categories. With no PRIMARYKEY
-        ' the bound stays -2, and with an empty one it is -1, so the body never runs.
-        For ctr = LBound(cat) To PrimaryKeys_ub
+        ' The loop runs over the categories. With no PRIMARYKEY the bound stays -2, and with an
+        ' empty one it is -1, so the body never runs.
+        For ctr = LBound(cat) To IIf(PrimaryKeys_ub < 0, PrimaryKeys_ub, UBound(cat))
             If Trim(PrimaryKey) <> "" Then
 
                 ' If there are as many key entries as categories, each category uses its own
@@ -470,8 +470,8 @@ ErrorHandler:
 
         ColTypes = Nothing
 
-        ' A "%" becomes "," before the list is split on spaces, so "3 5 7" gives three columns.
-        MatchColsStr = Replace(MatchColsStr, "%", ",")
+        ' A "%" becomes " " before the list is split on spaces, so "3 5 7" gives three columns.
+        MatchColsStr = Replace(MatchColsStr, "%", " ")
         MatchColsStr_a = Split(MatchColsStr, " ")
 
         If MatchColsStr = "" Then
