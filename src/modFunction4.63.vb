@@ -222,7 +222,7 @@ Errhand:
                     Exit Function
                 End If
             Next LoopCount
-            If Not IsNumeric(Mid(strvalue, 6, 4)) Or (AscW(UCase(Mid(strvalue, 10, 1))) < 65 And AscW(UCase(Mid(strvalue, 10, 1))) <= 90) Then
+            If Not IsNumeric(Mid(strvalue, 6, 4)) Or (AscW(UCase(Mid(strvalue, 10, 1))) < 65 Or AscW(UCase(Mid(strvalue, 10, 1))) > 90) Then
                 Exit Function
             End If
             ' Net effect is the ten characters uppercased, since the inserted spaces are removed
