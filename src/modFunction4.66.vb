@@ -21,6 +21,7 @@ Partial Module modFunction4
 
         Dim aa As Boolean
         Dim TempStr As String
+        Dim aboutLoadedHere As Boolean = False
 
         ' Nothing is reported when BigFirmLic is nonzero.
         If BigFirmLic = 0 Then
@@ -37,12 +38,13 @@ Partial Module modFunction4
 
             If CheckWebfeatureBlocked_new("AVOID_REPORTTOWEB", TempStr, aa, "") = False Then
 
-                ' frmAbout is loaded only to build the report and is closed again afterwards.
+                ' frmAbout is loaded to build the report; if loaded here, it is closed afterwards.
                 If IsFormLoaded("frmAbout", "") = False Then
                     Call frmAbout.form_load_manual()
+                    aboutLoadedHere = True
                 End If
                 frmAbout.PrepareUserReport((True), (True), (False), True, 0, True, calledfrom & "NW path:" & NWpath, "", False, False, TempStr, aa)
-                If IsFormLoaded("frmAbout", "") Then
+                If aboutLoadedHere AndAlso IsFormLoaded("frmAbout", "") Then
                     If Not frmAbout.IsHandleCreated Then
                         frmAbout.Select()
                     End If
