@@ -188,7 +188,7 @@ ErrHandler:
             If UCase(Trim(FinalStrList)) <> UCase(Trim(CurrentValue)) Then
                 Dim varFinalStrList As String
                 varFinalStrList = OldListValue & "||" & UCase(Trim(CurrentValue)) & "," & Today
-                HistoryStr = Replace(HistoryStr, OldListValue, varFinalStrList, 1, -1, CompareMethod.Text)
+                HistoryStr = Replace(HistoryStr, "$%" & Index & "$%" & OldListValue & "$%" & Index & "$%", "$%" & Index & "$%" & varFinalStrList & "$%" & Index & "$%", 1, -1, CompareMethod.Text)
             End If
         Else
             If Trim(CurrentValue) <> "" Then
