@@ -258,14 +258,13 @@ ErrPart:
         On Error GoTo ErrPart
         Dim fs As Scripting.FileSystemObject
         fs = New Scripting.FileSystemObject
+        Dim ErrorCount As Byte
         fs.CreateFolder((FolderName))
         CreateFolderNew = True
         fs = Nothing
         Exit Function
 ErrPart:
-        ' The retry count is Static, so it is shared by all calls and never reset here. After five
-        ' retries in total, later failures skip straight to giving up.
-        Static ErrorCount As Byte
+        ' The retry count is local to the call, so each call gets up to five retries.
         If ErrorCount < 5 Then
             ErrorCount = ErrorCount + 1
             msglog((Err.Description & Space(10) & "Called ProcName:" & Proc_name & ", Foldername:" & FolderName & ", errorCount:" & ErrorCount & Space(10) & "CreateFolderNew"))
