@@ -107,6 +107,7 @@ ErrorHandler:
         Avoidformloadforvarref = 0
         Call msglog(Err.Description & Space(10) & "createSQL_db")
 
+        close_adodbconnection_common(sqltempcon, True)
         close_adodbconnection_common(sqlCon, True)
     End Function
 
@@ -428,6 +429,9 @@ ErrorHandler:
                         bdigsign = "Yes"
                     ElseIf Mid(Right(ackno, 7), 1, 1) = "0" Then
                         bdigsign = "No"
+                    Else
+                        rs_efil.MoveNext()
+                        Continue Do
                     End If
                     rs_efil.Fields("DigitalSignature").Value = bdigsign
                     rs_efil.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
