@@ -221,10 +221,12 @@ ErrPart:
         Exit Sub
 ErrPart:
 
-        ' Only these three values are restored on this path before logging.
+        ' The saved values are restored on this path before logging.
         specialFBT_flag = tmpspecialFBT_flag
         totalsubwindowcolumns = tmptotalsubwindowcolumns
         ref_table_name = tmpref_table_name
+        rowsel = tmprowsel
+        colsel = tmpcolsel
 
         msglog(Err.Description & Space(10) & "doRelatedProcessformula")
     End Sub
