@@ -179,6 +179,7 @@ Err_:
         Exit Function
 ERR_details:
         msglog(Err.Description & Space(10) & "DetailsForCALoginExport", False)
+        If oldindex > 0 AndAlso oldindex <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(oldindex)
 
     End Function
     ''' <summary>
