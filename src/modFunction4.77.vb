@@ -129,10 +129,10 @@ ErrHand:
                     i = InStr(i, rstFndVal, "[LB(", vbTextCompare) + Len("[LB(")
                 End While
             Else
-                ' Adds the running count before this window's marks are counted. With two windows
+                ' Takes the running count before this window's marks are counted. With two windows
                 ' holding 2 and 3 "^" marks and ReptItemNo 4, the first ends with deduct 0 and
                 ' count 2, the second with deduct 2 and count 5, so 2 is returned.
-                ReptItemNoDeduct = ReptItemNoDeduct + ValsCount
+                ReptItemNoDeduct = ValsCount
                 If InStr(1, lval, "^") > 0 Then
                     ValsCount = ValsCount + Len(lval) - Len(Replace(lval, "^", ""))
                 End If
