@@ -320,9 +320,8 @@ err_Renamed:
         ' no dot makes Mid get length -1, which raises an error and returns False.
         fileno = CInt(Val(Mid(strIndex, 1, InStr(1, strIndex, Chr(46)) - 1)))
         Select Case fileno
-            Case 1, 6
-                ' Sections 1 and 6 depend only on arrindexposition. Section 4 is not gated by any
-                ' checkbox.
+            Case 1, 4, 6
+                ' Sections 1, 4 and 6 depend only on arrindexposition; no checkbox gates them.
                 If arrindexposition(fileno) <> -1 Then
                     GivenIndexHeadexist = True
                 End If
