@@ -21,11 +21,11 @@ Partial Module modFunction4
 				GetHTTPpart = "http://"
 			End If
 		ElseIf InStr(1, OS_Ver, "Windows Server 2003", CompareMethod.Text) > 0 Then
-			If Val(Replace(OS_Ver, "Windows Server 2003 Service Pack", "", 1, -1, CompareMethod.Text)) < 2 Then
+			If InStr(1, OS_Ver, "Windows Server 2003 R2", CompareMethod.Text) = 0 AndAlso Val(Replace(OS_Ver, "Windows Server 2003 Service Pack", "", 1, -1, CompareMethod.Text)) < 2 Then
 				GetHTTPpart = "http://"
 				GoTo FoundXP
 			End If
-			If Val(Replace(OS_Ver, "Windows Server 2003 R2 Service Pack", "", 1, -1, CompareMethod.Text)) < 2 Then
+			If InStr(1, OS_Ver, "Windows Server 2003 R2", CompareMethod.Text) > 0 AndAlso Val(Replace(OS_Ver, "Windows Server 2003 R2 Service Pack", "", 1, -1, CompareMethod.Text)) < 2 Then
 				GetHTTPpart = "http://"
 				GoTo FoundXP
 			End If
