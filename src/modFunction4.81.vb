@@ -302,7 +302,7 @@ Partial Module modFunction4
 
         End If
 
-        If sWork <> "EFILINGSTATUS" OrElse sWork <> "EFILINGSTATUSALL" Then
+        If sWork <> "EFILINGSTATUS" AndAlso sWork <> "EFILINGSTATUSALL" Then
             If FSO3.FileExists(CurUserAPPpath & "\IntimationReturnReport.txt") = True Then FSO3.DeleteFile(CurUserAPPpath & "\IntimationReturnReport.txt", False)
         End If
 
