@@ -75,9 +75,9 @@ Partial Module modFunction4
                 ' The "*" in Index is a wildcard. For Index "2.*.1" and fixedrowindex "2.5.1",
                 ' foundcmp is 3 and "2." matches "2.". The tail ".1" is compared with "2.5.1" from
                 ' its first "." at or after position 3, which is ".1", so it matches.
-                foundcmp = Val(CStr(InStr(1, Trim(rssalaryitems.Fields("Index").Value), "*")))
+                foundcmp = If(IsDBNull(rssalaryitems.Fields("Index").Value), 0, Val(CStr(InStr(1, Trim(rssalaryitems.Fields("Index").Value), "*"))))
                 ' The empty branches leave foundMatch False, so the item is rejected.
-                If IsDBNull(rssalaryitems.Fields("Index").Value) OrElse Mid(Trim(rssalaryitems.Fields("Index").Value), 1, foundcmp - 1) <> Mid(fixedrowindex, 1, foundcmp - 1) OrElse Mid(Trim(rssalaryitems.Fields("Index").Value), foundcmp + 1) <> Trim(Mid(fixedrowindex, InStr(foundcmp, fixedrowindex, "."))) Then
+                If IsDBNull(rssalaryitems.Fields("Index").Value) OrElse foundcmp = 0 OrElse Mid(Trim(rssalaryitems.Fields("Index").Value), 1, foundcmp - 1) <> Mid(fixedrowindex, 1, foundcmp - 1) OrElse Mid(Trim(rssalaryitems.Fields("Index").Value), foundcmp + 1) <> Trim(Mid(fixedrowindex, InStr(foundcmp, fixedrowindex, "."))) Then
                 ElseIf IsDBNull(rssalaryitems.Fields("category").Value) Then
                 Else
                     If rwcatval <> Trim(rssalaryitems.Fields("category").Value) Then
