@@ -234,8 +234,12 @@ generateerror:
         Dim firstbracket As String, secondbracket As String, temp As String, firstOpenbracket As String
         firstbracket = InStr(1, FormulaValue, "@") + 1
         secondbracket = InStr(CShort(firstbracket), FormulaValue, "IN")
-        ' The category is the trimmed text between the first "@" and the next case-sensitive "IN".
-        ' For example, "@Sales IN Grid" gives "Sales".
+        Do While secondbracket > 0 And Not Mid(FormulaValue, secondbracket + 2, 1) Like "#"
+            secondbracket = InStr(CShort(secondbracket + 1), FormulaValue, "IN")
+        Loop
+        ' The category is the trimmed text between the first "@" and the next case-sensitive "IN"
+        ' that is followed by the column number, so an "IN" inside the name is skipped.
+        ' For example, "@SALES INCOMEIN3" gives "SALES INCOME".
         temp = Trim(Mid(FormulaValue, firstbracket, secondbracket - firstbracket))
         Get_Category = temp
         Exit Function
