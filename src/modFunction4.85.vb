@@ -48,7 +48,7 @@ Partial Module modFunction4
         If (UCase(msfg.FindForm.Name) = UCase("FRMFORMS")) = True Then
             ' On FRMFORMS the test uses the form's bottom less 250 twips instead of the grid's
             ' bottom, and the list flips above the cell without shrinking.
-            If PixelsToTwipsY(lst.Top) + PixelsToTwipsY(lst.Height) + tops > PixelsToTwipsY(msfg.FindForm.Top + msfg.FindForm.Height) - 250 Then
+            If PixelsToTwipsY(lst.Parent.PointToScreen(New System.Drawing.Point(0, lst.Top)).Y) + PixelsToTwipsY(lst.Height) + tops > PixelsToTwipsY(If(msfg.FindForm.Parent Is Nothing, 0, msfg.FindForm.Parent.PointToScreen(New System.Drawing.Point(0, 0)).Y) + msfg.FindForm.Top + msfg.FindForm.Height) - 250 Then
                 lsttop = True
                 ' Leaves a 25-twip gap plus the frame height above the cell.
                 lst.Top = TwipsToPixelsY(PixelsToTwipsY(msfg.Top) + msfg.CellTop - PixelsToTwipsY(lst.Height) - tops - 25)
@@ -74,7 +74,7 @@ Partial Module modFunction4
                     Else
                         ' Shrinks the list in 100-twip steps until it fits between the cell bottom
                         ' and the grid bottom.
-                        Do Until PixelsToTwipsY(lst.Height) + tops <= PixelsToTwipsY(msfg.Height) - PixelsToTwipsY(lst.Top)
+                        Do Until PixelsToTwipsY(lst.Height) + tops <= PixelsToTwipsY(msfg.Top) + PixelsToTwipsY(msfg.Height) - PixelsToTwipsY(lst.Top)
                             lst.Height = TwipsToPixelsY(PixelsToTwipsY(lst.Height) - 100)
                         Loop
                     End If
