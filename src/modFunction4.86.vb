@@ -41,10 +41,10 @@ Partial Module modFunction4
         rsemp.Open("select * from mainwindow where mid(index,1,instr(1,index,'" & Replace(Encrypt(".", 0), "'", "''") & "')-1)='" & Replace(Encrypt(Mid(Rowind, 1, InStr(1, Rowind, ".") - 1), 0), "'", "''") & "' and instr(1,status,'" & Replace(Encrypt(CurStatus_Char, 0), "'", "''") & "')>0 order by index", con, 2, 3)
         If rsemp.EOF = False And rsemp.BOF = False Then
             rsemp.MoveFirst()
-            rsemp.Find("index='" & Encrypt(Rowind, 0) & "'")
+            rsemp.Find("index='" & Replace(Encrypt(Rowind, 0), "'", "''") & "'")
             If Not rsemp.EOF Then
                 rsemp.MoveFirst()
-                rsemp.Find("index='" & Encrypt(Rowind, 0) & "'")
+                rsemp.Find("index='" & Replace(Encrypt(Rowind, 0), "'", "''") & "'")
                 If rsemp.EOF = False Then
                     ' Walk backwards from the requested template to the nearest earlier one
                     ' already in the grid, and use that row as the insertion anchor. If none is
@@ -70,7 +70,7 @@ LoopExit:
                             ' Put the recordset back on the requested template row before leaving
                             ' the loop. addemployer and check_SourceFixedRowExist read the current
                             ' record, not the anchor found above.
-                            rsemp.Find("index='" & Encrypt(Rowind, 0) & "'")
+                            rsemp.Find("index='" & Replace(Encrypt(Rowind, 0), "'", "''") & "'")
                             Exit Do
                         End If
                         rsemp.MovePrevious()
@@ -97,7 +97,7 @@ LoopExit:
                                         If tstr = "FLEX" Then
                                             ' Move past the run of rows with exactly this category
                                             ' and "0" in column 9, so insertion follows that run.
-                                            Do While msfg1.get_TextMatrix(rowno, 14) = indstr And msfg1.get_TextMatrix(rowno, 9) = "0"
+                                            Do While rowno < (msfg1.Rows - 1) AndAlso msfg1.get_TextMatrix(rowno, 14) = indstr And msfg1.get_TextMatrix(rowno, 9) = "0"
                                                 rowno = rowno + 1
                                             Loop
                                             totalsubwindowcolumns = 5
