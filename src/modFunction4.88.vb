@@ -202,7 +202,7 @@ ErrHandler:
         ' An error in one folder ends the whole loop, leaving later folders untouched.
         For Each fldobj In FileObj.GetFolder(temppath).SubFolders
             If FileObj.FileExists(fldobj.path & "\" & MISMDBname) Then
-                Call DeleteFileNew(fldobj.path & MISMDBname, "deleteFileFromAllUserData", "")
+                Call DeleteFileNew(fldobj.path & "\" & MISMDBname, "deleteFileFromAllUserData", "")
             End If
             If FileObj.FileExists(fldobj.path & "\Backup.dat") Then
                 Call DeleteFileNew(fldobj.path & "\Backup.dat", "deleteFileFromAllUserData", "")
@@ -234,7 +234,7 @@ ErrHandler:
     Public Function GetADOPropertyUsingCon(ByVal conTemp As ADODB.Connection, ByVal retProperty As String) As String
         On Error GoTo ErrHandler
         ' On error the failure is logged and Nothing is returned.
-        GetADOPropertyUsingCon = conTemp.Properties("Data Source").Value
+        GetADOPropertyUsingCon = conTemp.Properties(retProperty).Value
         Exit Function
 ErrHandler:
         Dim errDesc As String
