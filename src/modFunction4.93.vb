@@ -130,6 +130,8 @@ Partial Module modFunction4
             Else
                 ''Get Firm PAN
                 strFirmPAN = GetOrSetArgValue(Trim(CurrSW(i)), "%S%FIRM_PAN%M%", "%E%", "", False, "")
+                str = ""
+                bFile_Exists = False
                 If Trim(strFirmPAN) <> "" Then
 
                     strFirmFilePath = GetFirmFilePathFromMISGivenPAN(strFirmPAN, False, False, "", False)
