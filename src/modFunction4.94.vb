@@ -295,7 +295,7 @@ errlbl:
                                     ' returns. If the import raises an error, the handler runs and
                                     ' no timestamp or save happens.
                                     ImportGSTAllSubtable_fromJson(rowno, "GSTR9C", "", "IMPORT_GSTR9C_DATA_FROM_PY_JSON", file_fullpath, False, 0, False, False, False, False, "", False, False, Nothing)
-                                    readwrite_GSTcomp("W", rowno, GridSWcolid.doc_no, "PY_9C_IMP_DT", Format(Now, "dd-MMM-yyyy hh:mm:ss"), "", 0, Nothing, "GSTR9C")
+                                    readwrite_GSTcomp("W", rowno, GridSWcolid.doc_no, "PY_9C_IMP_DT", Format(Now, "dd-MMM-yyyy HH:mm:ss"), "", 0, Nothing, "GSTR9C")
                                     GSTSave()
                                 End If
 
