@@ -187,9 +187,9 @@ lastline:
             If UCase(Trim(MStructForms.TextMatrix(FoundAt, 0))) = UCase(Trim(frmmain.Label1(28).Text)) Then
                 Prd_start = MStructForms.TextMatrix(FoundAt, 2)
                 If UCase(Trim(Prd_start)) = "DFY" Then
-                    ' DFY becomes 2024, the first four characters of the literal. A row with 2017
-                    ' and DFY matches ay_First_part 2023 but not 2025.
-                    Prd_start = Val(Mid(Trim("2024-2025"), 1, 4))
+                    ' DFY has no end year, so it takes ay_First_part. A row with 2017 and DFY
+                    ' matches any ay_First_part from 2017 on.
+                    Prd_start = CStr(ay_First_part)
                 End If
 
                 ' The first matching row wins, so row order in the constant matters.
