@@ -226,7 +226,7 @@ err_handle:
 					frmfbt.msfg1.Visible = True
 					' This is written only once per reset, after every row of the subgroup has
 					' been cleared.
-					SetAndGetGST_EreturnStatus("W", FormName, "RESET_DT_TM", Format(VB.Now, "dd-MMM-yyyy hh:mm:ss"), -1, "", Nothing, 0, False)
+					SetAndGetGST_EreturnStatus("W", FormName, "RESET_DT_TM", Format(VB.Now, "dd-MMM-yyyy HH:mm:ss"), -1, "", Nothing, 0, False)
 					frmfbt.msfg1.set_TextMatrix(GroupRow, 4, "e-Return Upload")
 					UpdateAndRemoveFileLockIdentity(frmfbt.msfg1, FormName, "", True, False, False)
 					UpdateAndRemove_eReturnIdentification(frmfbt.msfg1, Nothing, True, FormName, "")
