@@ -7,8 +7,9 @@ Imports Scripting
 Partial Module modFunction4
 Public Sub set_getoptions_ForGSTR3B()
     On Error GoTo eh
-    Dim Rvnum, getoption As Object
-    Dim Rvcolnum As Integer
+    Dim Rvnum As Object
+    Dim getoption As Object = -1
+    Dim Rvcolnum As Integer = -1
     Dim dont_proc As Boolean
     If UCase(Trim(CurActiveForm)) = "FRMFBT" And IsFormLoaded("frmfbt", "") And special_sw_name <> "GSTANNUAL" And ay_First_part > 2020 Then
         Dim get_slno As String = get_formularesult_frmfbt(GetGlobalConstantValue("GST_GSTR3B_GETGIVEN_SLNO", ""))
@@ -169,6 +170,12 @@ eh:
     Dim emsg As String
     emsg = Err.Description & Space(10) & "delete_Gstr2a_2b_json_import_rows"
     msglog(emsg, False, True)
+    If changedfbtstatus Then
+        frmfbt.msfg1.Row = tempr
+        frmfbt.msfg1.Col = tempc
+        colsel = tcolsel
+        rowsel = tensel
+    End If
 End Sub
 Public Sub write_featurecount_inuserdata(ByVal feature_id As String, Optional ByVal increment_count As Boolean = True, Optional ByVal new_feature_val As String = "")
     On Error GoTo eh
@@ -244,17 +251,6 @@ Public Sub update_featcount_inDP()
                 fromfiledata = Encrypt(fromfiledata, 1)
             End If
         End If
-        filenum1 = FreeFile()
-        On Error Resume Next
-        FileOpen(filenum1, fromfilename, OpenMode.Output, OpenAccess.Write, OpenShare.LockWrite)
-        ' If the shared file cannot be opened for writing, the merge is abandoned and the per-user
-        ' file is not deleted.
-        If Err.Number <> 0 Then
-            caniE = cansw
-            Exit Sub
-        End If
-        On Error GoTo eh
-        fnumfromFile = filenum1
         currfiledata = readcontentfromfile(currfilename)
 
         currfiledata = Encrypt(currfiledata, 1)
@@ -297,6 +293,17 @@ Public Sub update_featcount_inDP()
         Next
 
         fromfiledata = Encrypt(fromfiledata, 0)
+        filenum1 = FreeFile()
+        On Error Resume Next
+        FileOpen(filenum1, fromfilename, OpenMode.Output, OpenAccess.Write, OpenShare.LockWrite)
+        ' If the shared file cannot be opened for writing, the merge is abandoned and the per-user
+        ' file is not deleted.
+        If Err.Number <> 0 Then
+            caniE = cansw
+            Exit Sub
+        End If
+        On Error GoTo eh
+        fnumfromFile = filenum1
         caniE = cansw
         PrintLine(filenum1, fromfiledata)
         FileClose(filenum1)
