@@ -223,21 +223,23 @@ es:
                 Exit Function
             End If
             ' Each pass cuts off the text up to the first operator found, storing the operand and
-            ' then the operator. A leading sign yields an empty first operand, which Val reads as
-            ' 0, so "=-5" is evaluated as 0-5.
+            ' then the operator. A "-" right after an operator is the next operand's sign, so
+            ' "=5*-3" is 5 times -3. A leading sign yields an empty first operand, which Val reads
+            ' as 0, so "=-5" is evaluated as 0-5.
             While InStr(1, s_temp, "+") > 0 Or InStr(1, s_temp, "-") Or InStr(1, s_temp, "*") > 0 Or InStr(1, s_temp, "/") > 0
                 For j = 1 To Len(s_temp)
                     str_temp = Mid(s_temp, j, 1)
-                    If (str_temp = "+") Or (str_temp = "-") Or (str_temp = "*") Or (str_temp = "/") Then
+                    If ((str_temp = "+") Or (str_temp = "-") Or (str_temp = "*") Or (str_temp = "/")) And Not (str_temp = "-" And j = 1 And ariinp_counter > 0) Then
                         ReDim Preserve ariinp(ariinp_counter)
-                        ariinp(ariinp_counter) = Mid(s_temp, 1, InStr(1, s_temp, str_temp) - 1)
+                        ariinp(ariinp_counter) = Mid(s_temp, 1, j - 1)
                         ariinp_counter = ariinp_counter + 1
                         ReDim Preserve ariinp(ariinp_counter)
                         ariinp(ariinp_counter) = str_temp
                         ariinp_counter = ariinp_counter + 1
-                        s_temp = Mid(s_temp, InStr(1, s_temp, str_temp) + 1)
+                        s_temp = Mid(s_temp, j + 1)
                         Exit For
                     End If
+                    If j = Len(s_temp) Then Exit While
                 Next j
             End While
             If s_temp <> "" Then
