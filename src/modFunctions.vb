@@ -424,7 +424,7 @@ jump10:
                     AppendTextFromMainToSub(msfg1, frmSal1.msfg1)
                     frmSal1.Enabled = True
 
-                    If SwRowNumLoopIndx <> 0 Or importall = 5 Or IsConvertorImport() = True Or importall = 9 Or importall = 13 Then
+                    If SwRowNumLoopIndx <> 0 Or importall = 5 Or IsConvertorImport() = True Or importall = 9 Or importall = 13 Or importall = 14 Then
                         proc_stack = proc_stack & ">ea"
                         frmSal1.form_activate_event("")
                     Else
@@ -598,6 +598,7 @@ Error_Handler:
             swLoading = 0      ''frm_subtable_swLoadingFalse
             Firm2ParterImport_SubtblnavgnFlg = 0
             SubtableAlreadyOpened = ""
+            close_recordsetcommon(rs_swgrid)
         End If
 
     End Sub
