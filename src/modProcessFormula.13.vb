@@ -161,6 +161,7 @@ lbl_continue:
         Exit Function
 ErrHandler:
         msglog(Err.Description & Space(10) & "wdvrateformula", False, True)
+        If UBoundfrmmain > 0 AndAlso UBoundfrmmain <= frmmain.MsfgInter.UBound Then Call frmmain.MsfgInter.Unload(UBoundfrmmain)
         wdvrateformula = FixedVal
 
     End Function
@@ -344,7 +345,7 @@ ErrHandler:
             result3 = GetLocaleInfo(lcid, LCType, tmpstr, result)
             'Ok -- where is the first vbNullChar?
             NullPos = InStr(tmpstr, vbNullChar)
-            getRegionalSettingsString = Left$(tmpstr, NullPos - 1)
+            tmpstr = Left$(tmpstr, NullPos - 1)
             getRegionalSettingsString = tmpstr
         End If
         Exit Function

@@ -20,8 +20,8 @@ Public Class StartSwitchTests
             Assert.Equal("dd-MM-yyyy", TelvaNix.ModProcessFormula.getSystemDateFormat())
             Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
             Assert.Equal("German (Germany)", TelvaNix.ModProcessFormula.getRegionalSettingsString(False))
-            ' The machine's language (frmmain's check before a hidden mode), as its buffer holds it.
-            Assert.Equal(CultureInfo.InstalledUICulture.DisplayName & vbNullChar, TelvaNix.ModProcessFormula.getRegionalSettingsString(True))
+            ' The machine's language (frmmain's check before a hidden mode), cut at its terminating null.
+            Assert.Equal(CultureInfo.InstalledUICulture.DisplayName, TelvaNix.ModProcessFormula.getRegionalSettingsString(True))
         Finally
             Thread.CurrentThread.CurrentCulture = saved
         End Try
