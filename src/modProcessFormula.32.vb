@@ -177,6 +177,7 @@ Partial Module ModProcessFormula
 		ReDim saved_key_prev(frm_rows_cnt)
 		ReDim saved_key(frm_rows_cnt)
 		For frm_i = 0 To msfg2.Rows - 1
+			key_str = ""
 			space_val = getSpaceColSpecialStringValues(msfg1.TextMatrix(filemodule.frow, 35), "PROCESSGSTFLEX", 0)
 			saved_keys_arr = Split(space_val, "$%U$%")
 			If space_val = "" Then
@@ -208,7 +209,7 @@ Partial Module ModProcessFormula
 							part_val = key_str
 						Else
 							If saved_keys_cnt <> -1 Then
-								If Not saved_keys_cnt < frm_i Then
+								If Not saved_keys_cnt < part_i Then
 									part_val = saved_keys_arr(part_i)
 								End If
 							End If
@@ -739,7 +740,7 @@ Partial Module ModProcessFormula
 												part_val = key_str
 											Else
 												If saved_keys_cnt <> -1 Then
-													If Not saved_keys_cnt < frm_i Then
+													If Not saved_keys_cnt < part_i Then
 														part_val = saved_keys_arr(part_i)
 													End If
 												End If
