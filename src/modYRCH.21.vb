@@ -186,7 +186,7 @@ Partial Module ModYrch
                                                                 ' When the child-window call sets flgChild, the
                                                                 ' whole routine returns here, so mapping rows after
                                                                 ' the current one are not processed.
-                                                                If flgChild = True Then Exit Sub
+                                                                If flgChild = True Then close_recordsetcommon(rs2, 0, 0, True) : Exit Sub
                                                             End If
                                                             '-------------- Check for the child if the index of the main file is same (and parent defferent index) ----------Import file im ind in yeach
 
