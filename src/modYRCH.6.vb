@@ -196,7 +196,7 @@ Partial Module ModYrch
                                     ' Rows marked "E\" or "C\" in column 16 are skipped when there
                                     ' is no position suffix and the next master row is itself a
                                     ' category row.
-                                    If Not ((InStr(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 16), "E\") > 0 Or InStr(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 16), "C\") > 0) And PosPlus = 0 And Trim(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom + 1, 9)) = "0") Then
+                                    If Not ((InStr(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 16), "E\") > 0 Or InStr(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 16), "C\") > 0) And PosPlus = 0 AndAlso formulaindex_FilterCatefrom + 1 < MDIItax.MSFGYRCH.Rows AndAlso Trim(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom + 1, 9)) = "0") Then
                                         ' flag is set even when the value is empty, so a later
                                         ' non-matching row still ends the block.
                                         flag = True
@@ -241,7 +241,7 @@ Partial Module ModYrch
                                                 ' On MAIN, a "-" in column 16 marks an added row
                                                 ' whose next master row is a category row.
                                                 If UCase(Trim(windowname)) = "MAIN" Then
-                                                    If Trim(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom + 1, 9)) = "0" Then
+                                                    If formulaindex_FilterCatefrom + 1 < MDIItax.MSFGYRCH.Rows AndAlso Trim(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom + 1, 9)) = "0" Then
                                                         msfg1.set_TextMatrix(x + rowscount - 1, 16, "-")
                                                     End If
                                                 End If
