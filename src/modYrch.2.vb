@@ -47,12 +47,11 @@ Partial Module ModYrch
                 On Error Resume Next
                 If conTemp.State = 1 Then conTemp.Close()
                 ' The reopen is tried only if the close raised no error, and True is returned only
-                ' if the open also succeeded.
+                ' if the open and the reload that follows it also succeeded.
                 If Err.Number = 0 Then
 
                     conTemp.Open()
                     If Err.Number = 0 Then
-                        close_and_open_con_again = True
                         ' For the main database the list records are reloaded and rssublist is
                         ' reopened from the caller's string. Otherwise only a saved listitemsfrm
                         ' source is reopened.
@@ -73,8 +72,11 @@ Partial Module ModYrch
                                 End If
                             End If
                         End If
-                        Sleep(1000)
-                        Exit Function
+                        If Err.Number = 0 Then
+                            close_and_open_con_again = True
+                            Sleep(1000)
+                            Exit Function
+                        End If
                     End If
                 End If
                 On Error GoTo ErrHandler
