@@ -11,7 +11,7 @@ Partial Module modFunction
         'version conv start
         Dim ReqHeads() As String
         Dim ReqHeadsCG() As String
-        ReDim ReqHeads(11)
+        ReDim ReqHeads(10)
         ReqHeads(0) = "3.00.00.00.00.00"
         ReqHeads(1) = "3.04.00.00.00.00"
         ReqHeads(2) = "3.04.05.00.00.00"
@@ -24,7 +24,7 @@ Partial Module modFunction
         ReqHeads(9) = "3.07.00.00.02.00"
         ReqHeads(10) = "3.07.00.00.03.00"
 
-        ReDim ReqHeadsCG(3)
+        ReDim ReqHeadsCG(2)
         ReqHeadsCG(0) = "5.00.00.00.00.00"
         ReqHeadsCG(1) = "5.00.00.50.00.00"
         ReqHeadsCG(2) = "5.09.00.00.01.00"
@@ -165,10 +165,10 @@ Partial Module modFunction
 
         If CG_HeadSelectd = False Then
             index = 20
-            Do While index < frmmain.msfg1.Rows - 1
+            Do While index <= frmmain.msfg1.Rows - 1
                 If Trim(Mid(Trim(frmmain.msfg1.TextMatrix(index, 8)), 1, 2)) = "5." Then
                     If InStr(1, Trim(frmmain.msfg1.TextMatrix(index, 17)), "+") > 0 Then
-                        Num = CShort(Mid$(Trim(frmmain.msfg1.TextMatrix(index, 17)), InStr(1, Trim(frmmain.msfg1.TextMatrix(index, 17)), "+") + 1))
+                        Num = CInt(Val(Mid$(Trim(frmmain.msfg1.TextMatrix(index, 17)), InStr(1, Trim(frmmain.msfg1.TextMatrix(index, 17)), "+") + 1)))
                         Call UNLOAD_SUBGRID(Num) 'To Unload Sub Grid
                     End If
                     frmmain.msfg1.RemoveItem(index)
@@ -349,7 +349,7 @@ ErrHand:
         If exported = False Then
             profws = xlWB.Worksheets(1)
         Else
-            profws = xlWB.Worksheets.add(After:=xlWB.Worksheets.count)
+            profws = xlWB.Worksheets.add(After:=xlWB.Worksheets(xlWB.Worksheets.count))
         End If
 
         SheetName = subwindowname
