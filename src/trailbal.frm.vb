@@ -479,7 +479,7 @@ ErrHandler:
 		' outer loop stops there even when no NET BLOCK row follows it.
 		headerRow1 = getrownum("header", 0, Me.MsfgBS, 1)
 		For nbRow = headerRow1 + 2 To Me.MsfgBS.Rows - 1
-			If getCurBStype = "V1" And UCase(Trim(Me.MsfgBS.TextMatrix(nbRow, BSDespCol1))) = "FIXED ASSETS" Then
+			If (getCurBStype = "V2" Or getCurBStype = "H") And UCase(Trim(Me.MsfgBS.TextMatrix(nbRow, BSDespCol1))) = "FIXED ASSETS" Then
 				FixedAssetRow = nbRow
 				For j = nbRow + 1 To Me.MsfgBS.Rows - 1
 					If UCase(Trim(Me.MsfgBS.TextMatrix(j, BSDespCol1))) = "NET BLOCK" Then
