@@ -150,6 +150,7 @@ ErrHandler:
         ' The filter starts at the row after headrow and stops at EndRow. When EndRow is -1, it
         ' runs to the last row.
         For SourceRow = headrow + 1 To EndRow
+            rowvalid = False
             For SourceCol = 0 To MsfgSource.Cols - 1
                 If MsfgSource.TextMatrix(SourceRow, SourceCol) <> "" Then
                     rowvalid = True
@@ -202,7 +203,7 @@ ErrHandler:
                             Case "D"
                                 Source = datevalidity(Trim(Source), 0, 0)
                                 Cond = datevalidity(Cond, 0, 0)
-                                If CDate(Source) = CDate(Cond) Then Exist = TrueVal
+                                If Source <> "" AndAlso CDate(Source) = CDate(Cond) Then Exist = TrueVal
                         End Select
                     Case "DOES NOT EQUAL"
                         Select Case DataType
@@ -215,7 +216,7 @@ ErrHandler:
                             Case "D"
                                 Source = datevalidity(Trim(Source), 0, 0)
                                 Cond = datevalidity(Cond, 0, 0)
-                                If CDate(Source) <> CDate(Cond) Then Exist = TrueVal
+                                If Source = "" OrElse CDate(Source) <> CDate(Cond) Then Exist = TrueVal
                         End Select
                     Case "CONTAINS"
                         ' With an empty condition value, InStr returns 1, so CONTAINS is true and
