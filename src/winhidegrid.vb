@@ -36,7 +36,7 @@ Public Class winhidegrid
     Private Const RCPM_COLSEL As Integer = 8
     Private Declare Function lstrcmp Lib "kernel32" Alias "lstrcmpW" (ByVal lpString1 As Integer, ByVal lpString2 As Integer) As Integer
     Private Declare Function lstrcmpi Lib "kernel32" Alias "lstrcmpiW" (ByVal lpString1 As Integer, ByVal lpString2 As Integer) As Integer
-    <DllImport("kernel32.dll", EntryPoint:="CopyMemory", CharSet:=CharSet.Auto, SetLastError:=True)>
+    <DllImport("kernel32.dll", EntryPoint:="RtlMoveMemory", CharSet:=CharSet.Auto, SetLastError:=True)>
     Public Shared Sub CopyMemory(ByVal destination As IntPtr, ByVal source As IntPtr, ByVal length As UInteger)
     End Sub
     ''' <summary>
@@ -80,7 +80,7 @@ Public Class winhidegrid
         Dim i As Integer
         'already intiialized?
         If Not VBFlexGridCells.rows Is Nothing Then
-            If Not VBFlexGridCells.rows(0).cols Is Nothing Then
+            If Not VBFlexGridCells.rows(0).cols Is Nothing AndAlso VBFlexGridCells.rows(0).cols.Length > 0 Then
                 Exit Sub
             End If
         End If
@@ -232,10 +232,10 @@ Public Class winhidegrid
                     cmp = Math.Sign(t - x)
                     If Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericDescending Then cmp = -cmp
                 Case wingridCAERPV1.FlexSortConstants.flexSortStringNoCaseAsending, wingridCAERPV1.FlexSortConstants.flexSortStringNoCaseDecending
-                    cmp = lstrcmpi(StrPtr(Data(j).cols(col).text), StrPtr(StoreArray(l).cols(col).text))
+                    cmp = Math.Sign(String.Compare(Data(j).cols(col).text, StoreArray(l).cols(col).text, StringComparison.CurrentCultureIgnoreCase))
                     If Sort = wingridCAERPV1.FlexSortConstants.flexSortStringNoCaseDecending Then cmp = -cmp
                 Case wingridCAERPV1.FlexSortConstants.flexSortStringAscending, wingridCAERPV1.FlexSortConstants.flexSortStringDescending
-                    cmp = lstrcmp(StrPtr(Data(j).cols(col).text), StrPtr(StoreArray(l).cols(col).text))
+                    cmp = Math.Sign(String.Compare(Data(j).cols(col).text, StoreArray(l).cols(col).text, StringComparison.CurrentCulture))
                     If Sort = wingridCAERPV1.FlexSortConstants.flexSortStringDescending Then cmp = -cmp
                 ' Currency values are compared as Decimal, so the sign of the difference is exact
                 ' for amounts.
@@ -529,10 +529,10 @@ Public Class winhidegrid
                 Compare_QuickSort = Math.Sign(t - x)
                 If Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericDescending Then Compare_QuickSort = -Compare_QuickSort
             Case wingridCAERPV1.FlexSortConstants.flexSortStringNoCaseAsending, wingridCAERPV1.FlexSortConstants.flexSortStringNoCaseDecending
-                Compare_QuickSort = lstrcmpi(StrPtr(value1), StrPtr(value2))
+                Compare_QuickSort = Math.Sign(String.Compare(CStr(value1), CStr(value2), StringComparison.CurrentCultureIgnoreCase))
                 If Sort = wingridCAERPV1.FlexSortConstants.flexSortStringNoCaseDecending Then Compare_QuickSort = -Compare_QuickSort
             Case wingridCAERPV1.FlexSortConstants.flexSortStringAscending, wingridCAERPV1.FlexSortConstants.flexSortStringDescending
-                Compare_QuickSort = lstrcmp(StrPtr(value1), StrPtr(value2))
+                Compare_QuickSort = Math.Sign(String.Compare(CStr(value1), CStr(value2), StringComparison.CurrentCulture))
                 If Sort = wingridCAERPV1.FlexSortConstants.flexSortStringDescending Then Compare_QuickSort = -Compare_QuickSort
             Case wingridCAERPV1.FlexSortConstants.flexSortCurrencyAscending, wingridCAERPV1.FlexSortConstants.flexSortCurrencyDescending
                 p = 0
@@ -1142,16 +1142,10 @@ Public Class winhidegrid
             ReDim Preserve pArray(0 To (HighBound - iLBound - 1) + NumElements)
             Exit Sub
         End If
-        lElementLengthInBytes = Marshal.SizeOf(pArray(iLBound))
-        ReDim pDummy(0 To (NumElements * (lElementLengthInBytes)) - 1)
         ReDim Preserve pArray(0 To (HighBound - iLBound - 1) + NumElements)
-        'now copy from (psrc= arraypointer for StartIndex), for the number of bytes times the (Number of elements to shift)
-        'to the ptrDest= +num elements) (we are shifting archivalble to the end of the array)
-        Dim pSrc As IntPtr = Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex) 'this element in the dest array is to be replaced
-
-        CopyMemory(New IntPtr(pSrc.ToInt64() + (NumElements * (lElementLengthInBytes))), Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex), CUInt((HighBound - StartIndex) * (lElementLengthInBytes))) 'shift contents to the end of the array
-
-        CopyMemory(Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex), Marshal.UnsafeAddrOfPinnedArrayElement(pDummy, 0), CUInt(NumElements * (lElementLengthInBytes)))
+        'shift the elements from StartIndex towards the end of the array, then blank the opened slots
+        Array.Copy(pArray, StartIndex, pArray, StartIndex + NumElements, HighBound - StartIndex)
+        Array.Clear(pArray, StartIndex, NumElements)
 
         pDummy = Nothing
 
@@ -1172,15 +1166,10 @@ Public Class winhidegrid
             ReDim Preserve pArray(0 To (HighBound - iLBound - 1) + NumElements)
             Exit Sub
         End If
-        lElementLengthInBytes = Marshal.SizeOf(pArray(iLBound))
-        ReDim pDummy(0 To (NumElements * (lElementLengthInBytes)) - 1)
         ReDim Preserve pArray(0 To (HighBound - iLBound - 1) + NumElements)
-        'now copy from (psrc= arraypointer for StartIndex), for the number of bytes times the (Number of elements to shift)
-        'to the ptrDest= +num elements) (we are shifting archivalble to the end of the array)
-        Dim pSrc As IntPtr = Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex) 'this element in the dest array is to be replaced
-        CopyMemory(New IntPtr(pSrc.ToInt64() + (NumElements * (lElementLengthInBytes))), Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex), CUInt((HighBound - StartIndex) * (lElementLengthInBytes))) 'shift contents to the end of the array
-
-        CopyMemory(Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex), Marshal.UnsafeAddrOfPinnedArrayElement(pDummy, 0), CUInt(NumElements * (lElementLengthInBytes)))
+        'shift the elements from StartIndex towards the end of the array, then blank the opened slots
+        Array.Copy(pArray, StartIndex, pArray, StartIndex + NumElements, HighBound - StartIndex)
+        Array.Clear(pArray, StartIndex, NumElements)
         pDummy = Nothing
 
     End Sub
@@ -1199,19 +1188,9 @@ Public Class winhidegrid
             Exit Sub
         End If
         'deleted element is within the elements of the array.
-        lElementLengthInBytes = Marshal.SizeOf(pArray(iLBound))
-        ReDim pDummy(0 To (lElementLengthInBytes * NumElements) - 1)
-        'copy the deleted elements into the temporary (save) array for later retrieval, if needed
-        CopyMemory(Marshal.UnsafeAddrOfPinnedArrayElement(pDummy, 0), Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex), CUInt(lElementLengthInBytes * NumElements))
-
-        'copy the block from the LAST element backwards to the last element that was to be deleted
-        'so the tailing end of the array will take the place of the deleted elements. After this, simply
+        'the tailing end of the array takes the place of the deleted elements. After this, simply
         'redim the array to reduce the memory taken by the old extraneous elements.
-        CopyMemory(Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex), New IntPtr(Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex).ToInt64() + (NumElements * lElementLengthInBytes)), CUInt((HighBound - (StartIndex + 1)) * (lElementLengthInBytes)))
-
-        'now copy the deleted elements after the last element in the array.
-        CopyMemory(New IntPtr(Marshal.UnsafeAddrOfPinnedArrayElement(pArray, (HighBound - iLBound) - 1).ToInt64() - ((lElementLengthInBytes * (NumElements - 1)))), _
-        Marshal.UnsafeAddrOfPinnedArrayElement(pDummy, 0), CUInt(lElementLengthInBytes * NumElements))
+        Array.Copy(pArray, StartIndex + NumElements, pArray, StartIndex, HighBound - (StartIndex + NumElements))
         ReDim Preserve pArray(0 To ((HighBound - iLBound) - NumElements) - 1)
         pDummy = Nothing
 
@@ -1231,19 +1210,9 @@ Public Class winhidegrid
             Exit Sub
         End If
         'deleted element is within the elements of the array.
-        lElementLengthInBytes = Marshal.SizeOf(pArray(iLBound))
-        ReDim pDummy(0 To (lElementLengthInBytes * NumElements) - 1)
-        'copy the deleted elements into the temporary (save) array for later retrieval, if needed
-        CopyMemory(Marshal.UnsafeAddrOfPinnedArrayElement(pDummy, 0), Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex), CUInt(lElementLengthInBytes * NumElements))
-
-        'copy the block from the LAST element backwards to the last element that was to be deleted
-        'so the tailing end of the array will take the place of the deleted elements. After this, simply
+        'the tailing end of the array takes the place of the deleted elements. After this, simply
         'redim the array to reduce the memory taken by the old extraneous elements.
-        CopyMemory(Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex), New IntPtr(Marshal.UnsafeAddrOfPinnedArrayElement(pArray, StartIndex).ToInt64() + (NumElements * lElementLengthInBytes)), CUInt((HighBound - (StartIndex + 1)) * (lElementLengthInBytes)))
-
-        'now copy the deleted elements after the last element in the array.
-        CopyMemory(New IntPtr(Marshal.UnsafeAddrOfPinnedArrayElement(pArray, (HighBound - iLBound) - 1).ToInt64() - ((lElementLengthInBytes * (NumElements - 1)))), _
-        Marshal.UnsafeAddrOfPinnedArrayElement(pDummy, 0), CUInt(lElementLengthInBytes * NumElements))
+        Array.Copy(pArray, StartIndex + NumElements, pArray, StartIndex, HighBound - (StartIndex + NumElements))
         ReDim Preserve pArray(0 To ((HighBound - iLBound) - NumElements) - 1)
         pDummy = Nothing
 
