@@ -423,10 +423,12 @@ Errpart:
         Dim Secondary_IsSuccessfulCall As Boolean
         Dim SecondaryAsmxFirstCallTime As TimeSpan
         Try
-            ' A client from the default configuration is built first, so there is an endpoint to
-            ' fall back on when no URL comes back or the custom endpoint cannot be built.
+            ' A client from the default configuration is built first and closed once the URL is
+            ' fetched; a new one is built from the URL, or from the default configuration when no
+            ' URL comes back or the custom endpoint cannot be built.
             objWebState = New winInSecondary.ReturnUploadCountSoapClient()
             webURL = getURL(False, Secondary_IsSuccessfulCall, False, timeout, "") 'new path set for secondary asmx
+            CloseServiceClient(objWebState)
             If Trim(webURL) <> "" Then
                 Try
                     ' "ReturnUploadCountSoap" must match an endpoint configuration name in the
@@ -472,6 +474,7 @@ Errpart:
             ' found, otherwise the default configuration.
             objWebState = New winInSecondary.ReturnUploadCountSoapClient()
             webURL = getURL(False, Secondary_IsSuccessfulCall, True, 5000, "") 'new path set for secondary asmx
+            CloseServiceClient(objWebState)
             Dim ConnectionString As String
             If Trim(webURL) <> "" Then
                 Try
