@@ -108,6 +108,7 @@ Err_Renamed:
                     End If
                     'New return validation count--Febrary-2022
                     strupload = getURL(False, False, True, 5000, "")
+                    CloseServiceClient(objWeb)
                     If Trim(strupload) <> "" Then
                         Try
                             StrWebUrl = strupload & "/" & "ReturnUploadCount.asmx"
