@@ -259,6 +259,7 @@ Public Processformula_calledproc As String
             If http = "HTTP://" Then
                 PrimaryURL = Replace(PrimaryURL, "https://", "http://", 1, 1, CompareMethod.Text)
             End If
+            CloseServiceClient(client)
             ' An empty or malformed configured address falls back to the endpoint from the
             ' application config.
             If Not Trim(PrimaryURL) = "" Then
