@@ -16,6 +16,7 @@ Partial Module modFunction3
             ' The service is called only when FirmVerified is False; otherwise an empty string is
             ' returned.
             If FirmVerified = False Then
+                CloseServiceClient(mdnobj)
                 If Trim(url1) <> "" Then
                     Try
                         ' If this endpoint cannot be built, the client falls back to its
