@@ -44,6 +44,14 @@ Public Class EReturnTests
     End Sub
 
     <Fact>
+    Public Sub ReadJsonFile_TagValue_ReadsAnEmptyAcknowledgementNumberAsEmpty()
+        InstallFolder.Prepare()
+        Dim file As String = Path.Combine(InstallFolder.NewFolder("reply"), "K1_42.json")
+        System.IO.File.WriteAllText(file, "{""resp"":{""ack_num"":"""",""status_cd"":""0""}}")
+        Assert.Equal("", TelvaNix.modFunction4.ReadJsonFile_TagValue(file, """ack_num"":"))
+    End Sub
+
+    <Fact>
     Public Sub XMLValidateData_AcceptsTheOnlyValueOfAOneEntryList()
         InstallFolder.Prepare()
         TelvaNix.filemodule.ay_First_part = 2024
