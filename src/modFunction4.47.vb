@@ -217,6 +217,7 @@ ErrorGoTo:
             If startRow > 0 And LastRow = -1 Then
                 LastRow = i - 1
             End If
+            If startRow = -1 Then Exit Function
             For i = startRow To LastRow
                 ' Grids with 35 columns or fewer can never report an import.
                 If msfg.Cols > 35 Then
