@@ -62,9 +62,9 @@ Partial Module modFunction2
 
             filename = modFunction4.getSpaceColSpecialStringValues(modFunction4.readwrite_GSTcomp("R", filemodule.rowselsub, 27, "", "", "", 0, Nothing, ""), "JSONREQID", 0)
 
-            ' Keeps the text before the first "-". With no "-" the length is negative, Mid raises
-            ' an error, and the error handler logs it.
-            filename = Trim(Mid(filename, 1, InStr(1, filename, "-") - 1)) & mystring
+            ' Keeps the text before the first "-", or the whole id when it has none.
+            If InStr(1, filename, "-") > 0 Then filename = Mid(filename, 1, InStr(1, filename, "-") - 1)
+            filename = Trim(filename) & mystring
             category = gst_get_monthname_or_annual
 
             If UCase(Trim(frmmain.msfg1.get_TextMatrix(7, 24))) = "GSTIN" Then
