@@ -131,4 +131,13 @@ Public Class CommonHelperTests
         Assert.Equal("", grid.get_TextMatrix(0, 4))
         Assert.Equal("3,4", grid.get_TextMatrix(0, 11))
     End Sub
+
+    <Fact>
+    Public Sub CopyFrmClipboardToArr_FillsASingleColumnWhoseFirstCellIsBlank()
+        ' A one-column range copied from Excel: first cell blank, then two values.
+        Dim arr(,) As Object = Nothing
+        TelvaNix.modFunction4.CopyFrmClipboardToArr(vbCrLf & "A" & vbCrLf & "B" & vbCrLf, arr, Nothing)
+        Assert.Equal("A", arr(2, 1))
+        Assert.Equal("B", arr(3, 1))
+    End Sub
 End Class
