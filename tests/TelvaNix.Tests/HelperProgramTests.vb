@@ -75,4 +75,30 @@ Public Class HelperProgramTests
         Next
         Assert.True(reached)
     End Sub
+
+    <Fact>
+    Public Sub DDEeventExcecute_CaNotYetAdded_DropsOnlyThatFormsMembershipNumber()
+        InstallFolder.Prepare()
+        Dim fm As TelvaNix.frmmain = TelvaNix.My.MyProject.Forms.frmmain
+        Dim size As Integer() = {fm.msfg1.Rows, fm.msfg1.Cols}
+        Dim saved As Object() = {fm.txtname(6).Text, TelvaNix.filemodule.changes_saved, TelvaNix.filemodule.auto_changes_saved, TelvaNix.filemodule.is_subtable_edited, TelvaNix.ModXML.DDEstring_var}
+        fm.msfg1.Rows = 0
+        fm.msfg1.Rows = 9
+        fm.msfg1.Cols = 27
+        fm.txtname(6).Text = "ABCDE1234F"
+        fm.msfg1.set_TextMatrix(5, 6, "FORM3CA-123456,FORM10B-654321")
+        Try
+            TelvaNix.modFunction4.DDEeventExcecute("#ISCA_NOTYET_ADDED$YES|#PAN$ABCDE1234F|#MEMSHIPNO_FORM_TAXFILE$FORM10B-654321|")
+            Assert.Equal("FORM3CA-123456", fm.msfg1.get_TextMatrix(5, 6))
+        Finally
+            fm.msfg1.Rows = 0
+            fm.msfg1.Rows = size(0)
+            fm.msfg1.Cols = size(1)
+            fm.txtname(6).Text = CStr(saved(0))
+            TelvaNix.filemodule.changes_saved = CBool(saved(1))
+            TelvaNix.filemodule.auto_changes_saved = CBool(saved(2))
+            TelvaNix.filemodule.is_subtable_edited = CByte(saved(3))
+            TelvaNix.ModXML.DDEstring_var = CStr(saved(4))
+        End Try
+    End Sub
 End Class
