@@ -164,6 +164,9 @@ Partial Module modFunction4
 		Exit Sub
 lineerror: 
 		getdem = Nothing
+		If nn <> 0 Then
+			FileClose(New Integer() {nn})
+		End If
 		msglog(Err.Description & Space(10) & "Resume_RecreateMIS")
 	End Sub
 	
