@@ -264,6 +264,7 @@ lineerror:
 					FileOpen(PID_First_Proc, data_folder_path + "\OtherData\ConEfilngStausAllLock.txt", OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
 					FileGet(PID_First_Proc, myarray)
 					FileClose(New Integer() {PID_First_Proc})
+					PID_First_Proc = 0
 					' Remove the shared filing lock only when its second entry names this PC, so a
 					' lock held by another machine stays.
 					If myarray(1) = pcname() Then
@@ -279,6 +280,9 @@ lineerror:
 		KillChromeRelatedExes = ConEfilngStausLock
 		Exit Function
 lineerror: 
+		If PID_First_Proc <> 0 Then
+			FileClose(New Integer() {PID_First_Proc})
+		End If
 		msglog(Err.Description & Space(10) & "KillChromeRelatedExes")
 		KillChromeRelatedExes = ConEfilngStausLock
 	End Function
