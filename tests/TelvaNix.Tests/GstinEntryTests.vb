@@ -26,4 +26,20 @@ Public Class GstinEntryTests
             box.Modified = False
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AssesseeHistory_AChangedBoxAddsToItsOwnHistoryOnly()
+        MainWindow.Open()
+        Dim box As TextBox = TelvaNix.My.MyProject.Forms.frmmain.txtname(12)
+        Dim history As String = "$%11$%ABC,01-04-2024$%11$%$%12$%ABC,01-04-2024$%12$%"
+        box.Text = "XYZ"
+        Try
+            ' Box 11 holds the same value and date as box 12 held; only box 12 changes.
+            TelvaNix.modFunction4.getGSTAssessee_ChangedValues(12, history, TelvaNix.My.MyProject.Forms.frmmain)
+            Assert.Equal("$%11$%ABC,01-04-2024$%11$%$%12$%ABC,01-04-2024||XYZ," & Today & "$%12$%", history)
+        Finally
+            box.Text = ""
+            box.Modified = False
+        End Try
+    End Sub
 End Class
