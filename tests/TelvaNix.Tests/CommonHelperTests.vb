@@ -140,4 +140,12 @@ Public Class CommonHelperTests
         Assert.Equal("A", arr(2, 1))
         Assert.Equal("B", arr(3, 1))
     End Sub
+
+    <Fact>
+    Public Sub SetSpaceColSpecialStringValues_SetsPartsOfAKeyAndListedKeysWhole()
+        ' A download path keeps the part before its slash when only the part after it is set.
+        Assert.Equal("$%JSONDWNLOADPATH$%a/x$%JSONDWNLOADPATH$%", TelvaNix.modFunction4.SetSpaceColSpecialStringValues("$%JSONDWNLOADPATH$%a/b$%JSONDWNLOADPATH$%", "JSONDWNLOADPATH", "x", 2))
+        ' GETUNQKEY is one of the keys stored whole, whatever part is asked for.
+        Assert.Equal("$%GETUNQKEY$%x$%GETUNQKEY$%", TelvaNix.modFunction4.SetSpaceColSpecialStringValues("$%GETUNQKEY$%k1$%GETUNQKEY$%", "GETUNQKEY", "x", 1))
+    End Sub
 End Class
