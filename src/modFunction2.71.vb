@@ -12,7 +12,7 @@ Partial Module modFunction2
         On Error GoTo err_Renamed
         Dim mispath As String, Temp_MISDB As ADODB.Connection, sql1 As String
         Dim Shortyr As String, IntMIS As String, fso As New Scripting.FileSystemObject
-        Dim recnt As Integer, recnt1 As Integer, number_of_rows As Integer
+        Dim recnt As Integer, recnt1 As Integer, number_of_rows As Integer, listfile As Integer
         Dim which_file_path As String, ex_fl_path As Integer
         Dim RetaintempMIS As String = ""
         Dim ProceedIfLessThan200 As Boolean, ProceedIfEqual200 As Boolean, startingRow As Integer, motofsaved As Integer
@@ -49,7 +49,7 @@ Partial Module modFunction2
             ' read it is reused as the index of the last row of this batch.
             number_of_rows = FreeFile()
             FileOpen(number_of_rows, curdir1 + recremislist, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
-            recnt1 = number_of_rows
+            listfile = number_of_rows
             LoopEndCondition = 0
             Do While Not EOF(number_of_rows)
                 FileGet(number_of_rows, TempColValues)
@@ -79,7 +79,7 @@ Partial Module modFunction2
             Loop
 
             FileClose(number_of_rows)
-            recnt1 = 0
+            listfile = 0
             System.Array.Clear(TempColValues, 0, TempColValues.Length)
             If Trim(RecreateMisGrd.TextMatrix(RecreateMisGrd.Rows - 1, 0)) = "" Then
                 RecreateMisGrd.RemoveItem(RecreateMisGrd.Rows - 1)
@@ -720,6 +720,7 @@ Partial Module modFunction2
 ' resumes from it.
 err_Renamed:
         Call modFunction.msglog(Err.Description + Space(10) + "Recreate_MIS", False, True)
+        If listfile <> 0 Then FileClose(listfile)
         frmmain.FraMassImport.Visible = False
         frmReport.Label2(3).Visible = True
         importall = 0
