@@ -360,14 +360,18 @@ megaformula:
 408:        SRC_grd = frmmain.msfg1
         End If
 
-        ' The category name lies between "@" (the second "@" when mwindex is 1) and the next "IN",
-        ' which is matched case-sensitively. For example, "@ CAT IN" gives "CAT".
+        ' The category name lies between "@" (the second "@" when mwindex is 1) and the next "IN"
+        ' followed by the column number, which is matched case-sensitively. For example,
+        ' "@ MAIN CAT IN3" gives "MAIN CAT".
         If pdfformulafound = True Then
             x = InStr(1, formula, "@") + 1
             If mwindex = 1 Then
                 x = InStr(x + 1, formula, "@") + 1
             End If
             spc = InStr(x, formula, "IN")
+            Do While spc > 0 And Not Mid(formula, spc + 2, 1) Like "#"
+                spc = InStr(spc + 1, formula, "IN")
+            Loop
 
 415:        sbCategory = Trim(Mid(formula, x, spc - x))
             If tble = False Then
