@@ -75,4 +75,10 @@ Public Class FormulaTests
         InstallFolder.Prepare()
         Assert.Equal("One Thousand Two Hundred Thirty-Four only", TelvaNix.modFunction3.NumToWord(1234.5))
     End Sub
+
+    <Fact>
+    Public Sub Get_Category_KeepsAnInInsideTheCategoryName()
+        InstallFolder.Prepare()
+        Assert.Equal("INCOME", TelvaNix.modFunction4.Get_Category("[GETVALF(@INCOMEIN3)]"))
+    End Sub
 End Class
