@@ -148,4 +148,15 @@ Public Class CommonHelperTests
         ' GETUNQKEY is one of the keys stored whole, whatever part is asked for.
         Assert.Equal("$%GETUNQKEY$%x$%GETUNQKEY$%", TelvaNix.modFunction4.SetSpaceColSpecialStringValues("$%GETUNQKEY$%k1$%GETUNQKEY$%", "GETUNQKEY", "x", 1))
     End Sub
+
+    <Fact>
+    Public Sub GivenIndexHeadexist_FindsAPresentSectionFourHead()
+        Dim saved As Integer = TelvaNix.filemodule.arrindexposition(4)
+        TelvaNix.filemodule.arrindexposition(4) = 5
+        Try
+            Assert.True(TelvaNix.modFunction4.GivenIndexHeadexist("4.01.00.00.00.00"))
+        Finally
+            TelvaNix.filemodule.arrindexposition(4) = saved
+        End Try
+    End Sub
 End Class
