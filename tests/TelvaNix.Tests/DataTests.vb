@@ -158,6 +158,32 @@ Public Class DataTests
         Assert.Equal(2, status.Rows)
         Assert.Equal("Uploaded," & vbLf & "Processed", status.get_TextMatrix(1, 1))
     End Sub
+
+    <Fact>
+    Public Sub VC_update_Digitalsign_efiling_LeavesAnAckNoWithNeitherFlagAsItWas()
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("efil"), "CommonMIS.mdb")
+        File.WriteAllBytes(db, New Byte() {})
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        con.Execute("create table Efiling1516 (AckNo text(15), PAN text(10), DigitalSignature text(5), Date_time text(30))")
+        con.Execute("insert into Efiling1516 values ('111111111111111', 'AAAPA1111A', '', '')")
+        con.Execute("insert into Efiling1516 values ('111111115000000', 'BBBPB2222B', 'No', '')")
+        Dim saved As ADODB.Connection = TelvaNix.filemodule.ConCommonMIS
+        Dim savedType As Byte = TelvaNix.modFunction2.DatabaseType
+        TelvaNix.filemodule.ConCommonMIS = con
+        TelvaNix.modFunction2.DatabaseType = 1
+        Try
+            TelvaNix.modFunction4.VC_update_Digitalsign_efiling()
+        Finally
+            TelvaNix.filemodule.ConCommonMIS = saved
+            TelvaNix.modFunction2.DatabaseType = savedType
+        End Try
+        Dim rs As New ADODB.Recordset
+        rs.Open("select DigitalSignature from Efiling1516 where PAN = 'BBBPB2222B'", con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Assert.Equal("No", CStr(rs.Fields("DigitalSignature").Value))
+        rs.Close()
+        con.Close()
+    End Sub
 End Class
 
 ''' <summary>Changing the assessment year opens that year's databases (the start and Tools → Change AY).</summary>
