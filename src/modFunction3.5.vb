@@ -125,12 +125,12 @@ errorhandler:
             rstsecondary.Open("select * from mainwindow where mid(index,1,instr(1,index,'" & Encrypt(".", 0) & "')-1)='" & Replace(Encrypt(Mid(Rowind, 1, InStr(1, Rowind, ".") - 1), 0), "'", "''") & "' and instr(1,status,'" & Replace(Encrypt(CurStatus_Char, 0), "'", "''") & "')>0 order by index", con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
             If Not rstsecondary.EOF And Not rstsecondary.BOF Then
                 rstsecondary.MoveFirst()
-                rstsecondary.Find("index='" & Encrypt(Rowind, 0) & "'")
+                rstsecondary.Find("index='" & Replace(Encrypt(Rowind, 0), "'", "''") & "'")
                 If Not rstsecondary.EOF Then
                     rowPos = 0
                     rstsecondary.MoveFirst()
                     Dim displaytype As String
-                    rstsecondary.Find("index='" & Encrypt(Rowind, 0) & "'")
+                    rstsecondary.Find("index='" & Replace(Encrypt(Rowind, 0), "'", "''") & "'")
                     If Not rstsecondary.EOF Then
                         ' The query is ordered by index, so walking backwards finds the nearest
                         ' earlier row of the same head that is already in the grid. The new row
@@ -158,7 +158,7 @@ errorhandler:
                                 ' get_for_grid_from_db reads the current record, so the cursor
                                 ' goes back to the target row before the insert.
                                 rstsecondary.MoveFirst()
-                                rstsecondary.Find("index='" & Encrypt(Rowind, 0) & "'")
+                                rstsecondary.Find("index='" & Replace(Encrypt(Rowind, 0), "'", "''") & "'")
                                 Exit Do
                             End If
                             rstsecondary.MovePrevious()
@@ -168,7 +168,7 @@ errorhandler:
                         If rowPos = 0 Then ' default position
                             rowPos = arrindexposition(Mid(Rowind, 1, InStr(1, Rowind, ".") - 1))
                             rstsecondary.MoveFirst()
-                            rstsecondary.Find("index='" & Encrypt(Rowind, 0) & "'")
+                            rstsecondary.Find("index='" & Replace(Encrypt(Rowind, 0), "'", "''") & "'")
                         End If
                         VersionCon_FileSave = 1
 
