@@ -283,11 +283,11 @@ ErrHand:
         close_recordsetcommon(rst, 0, 0, True)
         ' CREATE DATABASE needs the target folders to exist, so both are created first.
         strsql = "declare @FilePath nvarchar(4000)" & vbNewLine &
-                "set @FilePath = '" & Replace(DBMdfPath, "'", "''") & "'" & vbNewLine &
+                "set @FilePath = N'" & Replace(DBMdfPath, "'", "''") & "'" & vbNewLine &
                 "EXEC master.dbo.xp_create_subdir @FilePath"
         mastercon.Execute(strsql)
         strsql = "declare @FilePath nvarchar(4000)" & vbNewLine &
-                "set @FilePath = '" & Replace(DBLdfPath, "'", "''") & "'" & vbNewLine &
+                "set @FilePath = N'" & Replace(DBLdfPath, "'", "''") & "'" & vbNewLine &
                 "EXEC master.dbo.xp_create_subdir @FilePath"
         mastercon.Execute(strsql)
 
