@@ -296,8 +296,8 @@ ErrHand:
         ' doubled inside string literals. RecoveryMode is added unquoted, so it must be a recovery
         ' keyword such as SIMPLE or FULL.
         strsql = "CREATE DATABASE [" & Replace(dbname, "]", "]]") & "] ON  PRIMARY " &
-                "( NAME = '" & Replace(dbname, "'", "''") & "', FILENAME = '" & Replace(DBMdfPath, "'", "''") & "\" & Replace(dbname, "'", "''") & ".mdf' , SIZE =" & DBSize & " , FILEGROWTH = 1024KB ) " &
-                "LOG ON ( NAME = '" & Replace(dbname, "'", "''") & "_log', FILENAME = '" & Replace(DBLdfPath, "'", "''") & "\" & Replace(dbname, "'", "''") & "_log.ldf' , SIZE = " & DBLogSize & " , FILEGROWTH = 10%) " &
+                "( NAME = '" & Replace(dbname, "'", "''") & "', FILENAME = N'" & Replace(DBMdfPath, "'", "''") & "\" & Replace(dbname, "'", "''") & ".mdf' , SIZE =" & DBSize & " , FILEGROWTH = 1024KB ) " &
+                "LOG ON ( NAME = '" & Replace(dbname, "'", "''") & "_log', FILENAME = N'" & Replace(DBLdfPath, "'", "''") & "\" & Replace(dbname, "'", "''") & "_log.ldf' , SIZE = " & DBLogSize & " , FILEGROWTH = 10%) " &
                 "IF (1 = FULLTEXTSERVICEPROPERTY('IsFullTextInstalled')) begin EXEC [" & Replace(dbname, "]", "]]") & "].[dbo].[sp_fulltext_database] @action = 'disable'end " &
                 "ALTER DATABASE [" & Replace(dbname, "]", "]]") & "] SET AUTO_CLOSE OFF " &
                 "ALTER DATABASE [" & Replace(dbname, "]", "]]") & "] SET RECOVERY " & RecoveryMode
