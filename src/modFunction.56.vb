@@ -225,8 +225,8 @@ localerr:
                 Else
                     ' When the server is on another machine, SQL Server creates the folders
                     ' itself, so the paths are made on the server's disk.
-                    con.Execute("declare @FilePath nvarchar(4000)" & vbNewLine & "set @FilePath = '" & Replace(destpath, "'", "''") & "'" & vbNewLine & "EXEC master.dbo.xp_create_subdir @FilePath")
-                    con.Execute("declare @FilePath nvarchar(4000)" & vbNewLine & "set @FilePath = '" & Replace(destpath_log, "'", "''") & "'" & vbNewLine & "EXEC master.dbo.xp_create_subdir @FilePath")
+                    con.Execute("declare @FilePath nvarchar(4000)" & vbNewLine & "set @FilePath = N'" & Replace(destpath, "'", "''") & "'" & vbNewLine & "EXEC master.dbo.xp_create_subdir @FilePath")
+                    con.Execute("declare @FilePath nvarchar(4000)" & vbNewLine & "set @FilePath = N'" & Replace(destpath_log, "'", "''") & "'" & vbNewLine & "EXEC master.dbo.xp_create_subdir @FilePath")
                 End If
 
             End If
