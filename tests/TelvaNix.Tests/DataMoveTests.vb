@@ -41,4 +41,25 @@ Public Class DataMoveTests
         Assert.True(CBool(chk.Invoke(frm, New Object() {old, newdp})))
         InstallFolder.Unload(frm)
     End Sub
+
+    <Fact>
+    Public Sub deleteFileFromAllUserData_DeletesTheMisDatabaseInEachUserFolder()
+        ' Tools → Options, a new data path made afresh: the MIS database that another user's
+        ' folder holds is deleted.
+        InstallFolder.Prepare()
+        Dim keepUser As String = TelvaNix.filemodule.CurUserAPPpath
+        Dim keepMis As String = TelvaNix.filemodule.MISMDBname
+        Dim users As String = InstallFolder.NewFolder("users")
+        Dim mis As String = Path.Combine(Directory.CreateDirectory(Path.Combine(users, "Ravi")).FullName, "CommonMIS.mdb")
+        File.WriteAllText(mis, "mis")
+        TelvaNix.filemodule.CurUserAPPpath = users & "\Asha"
+        TelvaNix.filemodule.MISMDBname = "CommonMIS.mdb"
+        Try
+            TelvaNix.modFunction4.deleteFileFromAllUserData()
+        Finally
+            TelvaNix.filemodule.CurUserAPPpath = keepUser
+            TelvaNix.filemodule.MISMDBname = keepMis
+        End Try
+        Assert.False(File.Exists(mis))
+    End Sub
 End Class
