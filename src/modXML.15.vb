@@ -285,6 +285,7 @@ LblError:
 LblError:
         Call msglog(Err.Description & Space(10) & "get_set_MIS_Data", False, True)
         Call close_recordsetcommon(rsMIS, 0, 0, True)
+        Call SetMisConnection("")
     End Function
     ''' <summary>
     ''' Expects a base name ending in "_&lt;date&gt;_&lt;ackNo&gt;". ackNo is overwritten even when
