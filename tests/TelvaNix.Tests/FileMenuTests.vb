@@ -36,4 +36,34 @@ Public Class FileMenuTests
         ' Column 1 holds the file's full path, which opening uses and the list hides.
         Assert.Equal(0, pathWidth)
     End Sub
+
+    <Fact>
+    Public Sub VersionConversion_WithBusinessSelected_KeepsTheRowsWithABlankHead()
+        ' An older file (4.8.8) opening with Business selected; rows 20 and 21 carry no head.
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Dim grid = fm.msfg1, size As Integer() = {fm.msfg1.Rows, fm.msfg1.Cols}
+        Dim chk As Windows.Forms.CheckState = fm.ChkArray(4).CheckState
+        grid.Rows = 0
+        grid.Rows = 23
+        grid.Cols = 35
+        grid.set_TextMatrix(1, 30, "4.8.8")
+        grid.set_TextMatrix(20, 1, "Note 1")
+        grid.set_TextMatrix(21, 1, "Note 2")
+        grid.set_TextMatrix(22, 8, "7.00.00.00.00.00")
+        filemodule.IsInitializing = True
+        fm.ChkArray(4).CheckState = Windows.Forms.CheckState.Checked
+        filemodule.IsInitializing = False
+        Try
+            TelvaNix.modFunction.Head_selectDeselect_versionconversion(0)
+            Assert.Equal(23, grid.Rows)
+            Assert.Equal("Note 2", grid.get_TextMatrix(21, 1))
+        Finally
+            filemodule.IsInitializing = True
+            fm.ChkArray(4).CheckState = chk
+            filemodule.IsInitializing = False
+            grid.Rows = 0
+            grid.Rows = size(0)
+            grid.Cols = size(1)
+        End Try
+    End Sub
 End Class
