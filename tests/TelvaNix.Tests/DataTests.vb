@@ -112,6 +112,30 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub get_set_MIS_Data_AnOldYearWithoutItsTableGoesBackToTheCommonMis()
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("misold"), "MIS.mdb")
+        File.WriteAllBytes(db, New Byte() {})
+        Dim old As New ADODB.Connection, common As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(old, db))
+        Dim saved As Object() = {TelvaNix.filemodule.ConCommonMIS, TelvaNix.filemodule.ConOldMIS, TelvaNix.filemodule.conmis, TelvaNix.filemodule.AssYear}
+        TelvaNix.filemodule.ConCommonMIS = common
+        TelvaNix.filemodule.ConOldMIS = old
+        TelvaNix.filemodule.conmis = common
+        TelvaNix.filemodule.AssYear = "2024-2025"
+        Try
+            ' The DOB of an ITR-V of 2010-2011, whose table MIS01 the old MIS does not have.
+            Assert.Equal("", TelvaNix.ModXML.get_set_MIS_Data("AAAPA1111A", "2010-2011", False))
+            Assert.Same(common, TelvaNix.filemodule.conmis)
+        Finally
+            TelvaNix.filemodule.ConCommonMIS = CType(saved(0), ADODB.Connection)
+            TelvaNix.filemodule.ConOldMIS = CType(saved(1), ADODB.Connection)
+            TelvaNix.filemodule.conmis = CType(saved(2), ADODB.Connection)
+            TelvaNix.filemodule.AssYear = CStr(saved(3))
+            old.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AddRowsfrmTbltoGrid_AMisRowWithoutPanLeavesTheOtherRowsListed()
         Dim db As String = Path.Combine(InstallFolder.NewFolder("misr"), "CommonMIS.mdb")
         File.WriteAllBytes(db, New Byte() {})
