@@ -307,4 +307,24 @@ Public Class GridLayoutTests
             tb.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub TrialBalanceCreditView_LeavesABlankSpacerRowAsItIs()
+        InstallFolder.Prepare()
+        Dim tb As TelvaNix.frmTB = TrialBalanceWindow()
+        Try
+            ' A group heading, a blank spacer row, a ledger with a credit and the TOTAL row.
+            Dim g As AxwingridCAERPV1.Axwingrid = tb.MSFgTrialBal
+            g.Rows = 12
+            g.Cols = 22
+            g.set_TextMatrix(8, 4, "Capital Account") : g.set_TextMatrix(8, 11, "1") : g.set_TextMatrix(8, 18, "H")
+            g.set_TextMatrix(10, 4, "Ravi Kumar") : g.set_TextMatrix(10, 11, "1.1") : g.set_TextMatrix(10, 9, "250000")
+            g.set_TextMatrix(11, 6, "TOTAL") : g.set_TextMatrix(11, 11, "8")
+            ' View → Credit balances.
+            GetType(TelvaNix.frmTB).GetMethod("mnuCr_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tb, Nothing)
+            Assert.NotEqual(0, g.get_RowHeight(9))
+        Finally
+            tb.Close()
+        End Try
+    End Sub
 End Class
