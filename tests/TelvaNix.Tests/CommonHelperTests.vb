@@ -159,4 +159,17 @@ Public Class CommonHelperTests
             TelvaNix.filemodule.arrindexposition(4) = saved
         End Try
     End Sub
+
+    <Fact>
+    Public Sub WorkGrid_StringSortDescendingPutsTheRowWithAPasswordFirst()
+        ' As the mass e-proceeding download orders its clients (column 1 the stored password).
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 3 : grid.Cols = 2
+        grid.TextMatrix(0, 0) = "Asha" : grid.TextMatrix(1, 0) = "Ravi" : grid.TextMatrix(1, 1) = "Ravi@123" : grid.TextMatrix(2, 0) = "Mehta"
+        grid.Col = 1
+        grid.Row = 0
+        grid.RowSel = grid.Rows - 1
+        grid.Sort = wingridCAERPV1.FlexSortConstants.flexSortStringDescending
+        Assert.Equal("Ravi", grid.TextMatrix(0, 0))
+    End Sub
 End Class
