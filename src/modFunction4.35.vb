@@ -133,7 +133,7 @@ ErrHandler:
         Else
             SetAndGetGST_EreturnStatus("W", FormName, "SUBMITSTS", "P", -1, "AFTER_SAVE", Nothing, 0, False)
             SetAndGetGST_EreturnStatus("W", FormName, "METHOD", upload_method, -1, "AFTER_SAVE", Nothing, 0, False)
-            SetAndGetGST_EreturnStatus("W", FormName, "SUB_DT_TM", VB.Format(Now(), "dd-MMM-yyyy hh:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
+            SetAndGetGST_EreturnStatus("W", FormName, "SUB_DT_TM", VB.Format(Now(), "dd-MMM-yyyy HH:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
 
             ' This is a substring match, so a name contained within any listed entry also counts.
             ' Listed forms leave the grid text unchanged.
@@ -271,7 +271,7 @@ ErrHandler:
         SetAndGetGST_EreturnStatus("W", FormName, "SUBMITSTS", "", -1, "AFTER_SAVE", Nothing, 0, False)
         ' The method is reset to "WEB" and SUB_DT_TM records when the reset happened.
         SetAndGetGST_EreturnStatus("W", FormName, "METHOD", "WEB", -1, "AFTER_SAVE", Nothing, 0, False)
-        SetAndGetGST_EreturnStatus("W", FormName, "SUB_DT_TM", VB.Format(Now(), "dd-MMM-yyyy hh:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
+        SetAndGetGST_EreturnStatus("W", FormName, "SUB_DT_TM", VB.Format(Now(), "dd-MMM-yyyy HH:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
         If GroupRow >= 0 Then
             ' After a reset, the grid offers upload only. Otherwise it offers upload with the
             ' form's next step, File or Submit.
