@@ -169,9 +169,9 @@ ErrHandler:
             If Trim(filing_date_str) <> "" Then
                 ' A non-empty date that CDate cannot parse raises an error, so the remaining
                 ' writes and GSTSave are skipped.
-                readwrite_GSTcomp("W", row, 39, "F_DT_TM", VB.Format(CDate(Trim(filing_date_str)), "dd-MMM-yyyy hh:mm:ss"), "", 0, Nothing, "")
+                readwrite_GSTcomp("W", row, 39, "F_DT_TM", VB.Format(CDate(Trim(filing_date_str)), "dd-MMM-yyyy HH:mm:ss"), "", 0, Nothing, "")
             Else
-                readwrite_GSTcomp("W", row, 39, "F_DT_TM", VB.Format(Now(), "dd-MMM-yyyy hh:mm:ss"), "", 0, Nothing, "")
+                readwrite_GSTcomp("W", row, 39, "F_DT_TM", VB.Format(Now(), "dd-MMM-yyyy HH:mm:ss"), "", 0, Nothing, "")
             End If
 
             readwrite_GSTcomp("W", row, 39, "FILEACKNO", ackNo, "", 0, Nothing, "")
@@ -216,18 +216,18 @@ ErrHandler:
             SetAndGetGST_EreturnStatus("W", "", "FILESTS_1E", "P", rw, "", Nothing, 0, False)
             SetAndGetGST_EreturnStatus("W", "", "METHOD_1E", upload_method, rw, "", Nothing, 0, False)
             If Trim(filing_date_str) <> "" Then
-                SetAndGetGST_EreturnStatus("W", "", "F_DT_TM_1E", VB.Format(CDate(Trim(filing_date_str)), "dd-MMM-yyyy hh:mm:ss"), rw, "", Nothing, 0, False)
+                SetAndGetGST_EreturnStatus("W", "", "F_DT_TM_1E", VB.Format(CDate(Trim(filing_date_str)), "dd-MMM-yyyy HH:mm:ss"), rw, "", Nothing, 0, False)
             Else
-                SetAndGetGST_EreturnStatus("W", "", "F_DT_TM_1E", VB.Format(Now(), "dd-MMM-yyyy hh:mm:ss"), rw, "", Nothing, 0, False)
+                SetAndGetGST_EreturnStatus("W", "", "F_DT_TM_1E", VB.Format(Now(), "dd-MMM-yyyy HH:mm:ss"), rw, "", Nothing, 0, False)
             End If
             SetAndGetGST_EreturnStatus("W", "", "FILEACKNO_1E", ackNo, rw, "", Nothing, 0, False)
         Else
             SetAndGetGST_EreturnStatus("W", FormName, "FILESTS", "P", -1, "AFTER_SAVE", Nothing, 0, False)
             SetAndGetGST_EreturnStatus("W", FormName, "METHOD", upload_method, -1, "AFTER_SAVE", Nothing, 0, False)
             If Trim(filing_date_str) <> "" Then
-                SetAndGetGST_EreturnStatus("W", FormName, "F_DT_TM", VB.Format(CDate(Trim(filing_date_str)), "dd-MMM-yyyy hh:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
+                SetAndGetGST_EreturnStatus("W", FormName, "F_DT_TM", VB.Format(CDate(Trim(filing_date_str)), "dd-MMM-yyyy HH:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
             Else
-                SetAndGetGST_EreturnStatus("W", FormName, "F_DT_TM", VB.Format(Now(), "dd-MMM-yyyy hh:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
+                SetAndGetGST_EreturnStatus("W", FormName, "F_DT_TM", VB.Format(Now(), "dd-MMM-yyyy HH:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
             End If
             SetAndGetGST_EreturnStatus("W", FormName, "FILEACKNO", ackNo, -1, "AFTER_SAVE", Nothing, 0, False)
         End If
