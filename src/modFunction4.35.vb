@@ -248,7 +248,7 @@ ErrHandler:
             row = 2
             readwrite_GSTcomp("W", row, 39, "OFFSETSTS", "P", "", 0, Nothing, "")
             readwrite_GSTcomp("W", row, 39, "METHOD", upload_method, "", 0, Nothing, "")
-            readwrite_GSTcomp("W", row, 39, "OFFSET_DT_TM", VB.Format(Now(), "dd-MMM-yyyy hh:mm:ss"), "", 0, Nothing, "")
+            readwrite_GSTcomp("W", row, 39, "OFFSET_DT_TM", VB.Format(Now(), "dd-MMM-yyyy HH:mm:ss"), "", 0, Nothing, "")
             ' GroupRow arrives as text. A non-numeric value makes CDbl raise, and the handler then
             ' skips GSTSave.
             If CDbl(GroupRow) >= 0 Then My.Forms.frmfbt.msfg1.set_TextMatrix(GroupRow, 4, "File")
@@ -256,7 +256,7 @@ ErrHandler:
 
             SetAndGetGST_EreturnStatus("W", FormName, "OFFSETSTS", "P", -1, "AFTER_SAVE", Nothing, 0, False)
             SetAndGetGST_EreturnStatus("W", FormName, "METHOD", upload_method, -1, "AFTER_SAVE", Nothing, 0, False)
-            SetAndGetGST_EreturnStatus("W", FormName, "OFFSET_DT_TM", VB.Format(Now(), "dd-MMM-yyyy hh:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
+            SetAndGetGST_EreturnStatus("W", FormName, "OFFSET_DT_TM", VB.Format(Now(), "dd-MMM-yyyy HH:mm:ss"), -1, "AFTER_SAVE", Nothing, 0, False)
         End If
         GSTSave()
 
