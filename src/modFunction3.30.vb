@@ -304,7 +304,7 @@ ErrHandler:
                         If sRow >= 0 Then frmfbt.msfg1.set_TextMatrix(sRow, 4, "Completed")
                         SetAndGetGST_EreturnStatus("W", gst_form_name, "FILESTS", "P")
                         SetAndGetGST_EreturnStatus("W", gst_form_name, "METHOD", "WEB")
-                        SetAndGetGST_EreturnStatus("W", gst_form_name, "F_DT_TM", Format(Now, "dd-MMM-yyyy hh:mm:ss"))
+                        SetAndGetGST_EreturnStatus("W", gst_form_name, "F_DT_TM", Format(Now, "dd-MMM-yyyy HH:mm:ss"))
                         GSTSave()
                     End If
                     Return True
