@@ -20,4 +20,23 @@ Public Class ControlArrayTests
         Assert.DoesNotContain("1051", asked)
         Assert.Equal("welrezo_report.exe #Rpt_Type$MAIN|", HelperProgramTests.WaitForText(log).Trim())
     End Sub
+
+    <Fact>
+    Public Sub ImportGSTAllSubtable_fromJson_WithNoJsonFile_LeavesNoScratchGridBehind()
+        MainWindow.Open()
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain
+        Dim grid = TelvaNix.My.MyProject.Forms.frmfbt.msfg1
+        Dim rows As Integer = grid.Rows, cols As Integer = grid.Cols
+        Dim before As Integer = fm.MsfgInter.UBound
+        Try
+            ' A GSTR1 load with no JSON path over one blank return row imports no row.
+            grid.Rows = 1
+            grid.Cols = 40
+            TelvaNix.modFunction4.ImportGSTAllSubtable_fromJson(0, "GSTR1", "", "P*")
+            Assert.Equal(before, fm.MsfgInter.UBound)
+        Finally
+            grid.Rows = rows
+            grid.Cols = cols
+        End Try
+    End Sub
 End Class
