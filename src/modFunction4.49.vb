@@ -62,6 +62,7 @@ Partial Module modFunction4
             If FSO.FileExists(json_file_Arry(geninvX)) = False Then
                 ans = "File Not yet downlaodd.plz try after some time" & Space(10) & "GeneratePaperRetrunForJSON"
                 msglog(ans, False, True)
+                PaperReturn_Auto = 0
                 FSO = Nothing
                 Exit Function
             End If
