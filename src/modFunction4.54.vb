@@ -526,7 +526,7 @@ Partial Module modFunction4
         End If
 
         Exit Sub
-' Runtime errors are logged with the procedure name. ErrorInImport is not set on this path.
+' Runtime errors are logged with the procedure name and set ErrorInImport.
 Error_Renamed:
         useoRsGlob = 0
         If Issubtable_InsideImport Then
@@ -534,6 +534,7 @@ Error_Renamed:
         End If
 
         msglog(Err.Description & Space(10) & "importGSTRSubtable_FromJson", False, True)
+        ErrorInImport = True
 
     End Sub
 
