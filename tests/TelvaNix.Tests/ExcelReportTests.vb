@@ -356,4 +356,32 @@ Public Class ExcelReportTests
         Assert.Equal("", lines(4))
     End Sub
 
+    <Fact>
+    Public Sub Gstr4aB2BSheet_AnInvoiceDatedBeforeTheYearIsLeftOutWhenItIsTheOnlyRow()
+        InstallFolder.Prepare()
+        TelvaNix.filemodule.AssYear = "2021-2022"
+        ' The main window has loaded, as at the start (the sheet's copy adds a grid to it).
+        TelvaNix.filemodule.IsFrmMainLoad = 1
+        Dim book As Object = CreateObject("Excel.Application").Workbooks.Add()
+        book.Worksheets(1).Name = "4A (B2B)"
+        ' The GSTR-4A grid: a header row and one invoice of March 2021, before the year began.
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        grid.Rows = 2
+        grid.Cols = 12
+        grid.set_TextMatrix(0, 0, "GSTIN")
+        grid.set_TextMatrix(0, 3, "Invoice Date")
+        grid.set_TextMatrix(1, 0, "27AAAAA0000A1Z5")
+        grid.set_TextMatrix(1, 3, "15-03-2021")
+        ' Day-first dates, as on the Indian machines the program is made for.
+        Dim saved As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-IN")
+            TelvaNix.modFunction4.find_and_replace_xl_sheetwise(grid, book, 1, False)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
+
+        Assert.Equal(1, grid.Rows)
+    End Sub
+
 End Class
