@@ -81,4 +81,20 @@ Public Class FormulaTests
         InstallFolder.Prepare()
         Assert.Equal("INCOME", TelvaNix.modFunction4.Get_Category("[GETVALF(@INCOMEIN3)]"))
     End Sub
+
+    <Fact>
+    Public Sub FindDuplicate_FindsRowsThatMatchOnEachColumnOfAPercentList()
+        InstallFolder.Prepare()
+        Dim grid As New TelvaNix.winhidegrid
+        grid.Rows = 3
+        grid.Cols = 30
+        ' Rows 0 and 2 of category C hold the same values in columns 3 and 5.
+        For r As Integer = 0 To 2
+            grid.TextMatrix(r, 14) = "C"
+        Next
+        grid.TextMatrix(0, 3) = "A" : grid.TextMatrix(0, 5) = "5"
+        grid.TextMatrix(1, 3) = "A" : grid.TextMatrix(1, 5) = "6"
+        grid.TextMatrix(2, 3) = "A" : grid.TextMatrix(2, 5) = "5"
+        Assert.Equal("A,5;", TelvaNix.modFunction4.FindDuplicate(grid, 0, "C", "3%5"))
+    End Sub
 End Class
