@@ -434,7 +434,7 @@ ErrorHandler:
                         Continue Do
                     End If
                     rs_efil.Fields("DigitalSignature").Value = bdigsign
-                    rs_efil.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy hh:mm:ss")
+                    rs_efil.Fields("Date_time").Value = Format(Now, "dd-MMM-yyyy HH:mm:ss")
                     rs_efil.Update()
                     ' The updation log is written only when bit 0 of DatabaseType is clear.
                     If Not (DatabaseType And 1) = 1 Then
