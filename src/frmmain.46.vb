@@ -320,7 +320,7 @@ ErrHand:
                     Loop
                     lstsalaryitems.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.msfg1.Top) + msfg1.CellTop - VB6.PixelsToTwipsY(lstsalaryitems.Height) - 25)
                 Else
-                    Do Until VB6.PixelsToTwipsY(lstsalaryitems.Height) <= (VB6.PixelsToTwipsY(Me.msfg1.Height) - VB6.PixelsToTwipsY(lstsalaryitems.Top))
+                    Do Until VB6.PixelsToTwipsY(lstsalaryitems.Height) <= (VB6.PixelsToTwipsY(Me.msfg1.Top) + VB6.PixelsToTwipsY(Me.msfg1.Height) - VB6.PixelsToTwipsY(lstsalaryitems.Top))
                         lstsalaryitems.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(lstsalaryitems.Height) - 100)
                     Loop
                 End If
