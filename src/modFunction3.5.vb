@@ -122,7 +122,7 @@ errorhandler:
             ' Rowind must contain a dot. The head is the text before it. Only rows of that head
             ' whose status contains the current status character are loaded, and quotes are
             ' doubled for the SQL literal.
-            rstsecondary.Open("select * from mainwindow where mid(index,1,instr(1,index,'" & Encrypt(".", 0) & "')-1)='" & Replace(Encrypt(Mid(Rowind, 1, InStr(1, Rowind, ".") - 1), 0), "'", "''") & "' and instr(1,status,'" & Replace(Encrypt(CurStatus_Char, 0), "'", "''") & "')>0 order by index", con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+            rstsecondary.Open("select * from mainwindow where mid(index,1,instr(1,index,'" & Replace(Encrypt(".", 0), "'", "''") & "')-1)='" & Replace(Encrypt(Mid(Rowind, 1, InStr(1, Rowind, ".") - 1), 0), "'", "''") & "' and instr(1,status,'" & Replace(Encrypt(CurStatus_Char, 0), "'", "''") & "')>0 order by index", con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
             If Not rstsecondary.EOF And Not rstsecondary.BOF Then
                 rstsecondary.MoveFirst()
                 rstsecondary.Find("index='" & Replace(Encrypt(Rowind, 0), "'", "''") & "'")
