@@ -75,7 +75,7 @@ Partial Module modFunction
             If repeatList = 1 Then 'do here stuff related to auto skipping of checked list items in groups.
                 ' Only a contiguous block of rows with the same category is read; the first
                 ' different row ends the loop.
-                Do While msfg.TextMatrix(row, 14) = catogaorey
+                Do While row < msfg.Rows AndAlso msfg.TextMatrix(row, 14) = catogaorey
                     If Trim(msfg.TextMatrix(row, 1)) <> "" Then
                         res = InStr(1, msfg.TextMatrix(row, 1), ":")
                         If res > 0 Then
@@ -116,7 +116,7 @@ Partial Module modFunction
                 End If
 
             End If
-            Do While msfg.TextMatrix(row, 14) = catogaorey
+            Do While row < msfg.Rows AndAlso msfg.TextMatrix(row, 14) = catogaorey
                 If Trim(msfg.TextMatrix(row, 1)) <> "" Then
                     i = InStr(1, msfg.TextMatrix(row, 1), ":")
                     If UCase(Trim(CType(lst.FindForm(), Object).Name)) = "FRMSAL1" Then
