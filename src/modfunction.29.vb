@@ -324,6 +324,7 @@ ErrHand:
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "ExportToExcelForVC", False, True)
+        If Ubound > 0 AndAlso Ubound <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(Ubound)
     End Sub
 
     Public Sub ExportDataEntrySWToExcelNew(ByRef MsfgInter As AxwingridCAERPV1.Axwingrid, ByRef subwindowname As String, ByRef xlWB As Object, ByVal exported As Boolean)
