@@ -140,6 +140,7 @@ ERR1:
 Err1:
         ConvertHorztoVertic = False
         msglog(Err.Description & Space(10) & "ConvertHorizontalToVertical_Click", False, True)
+        If icurindex > 0 AndAlso icurindex <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(icurindex)
     End Sub
     Public Sub SetSchColWidth()
         On Error GoTo err1
