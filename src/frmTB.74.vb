@@ -97,6 +97,7 @@ ErrHandler:
         ExitRowColChange = ExitRowColChangeStatus
         MSFgTrialBal.Redraw = msfgRedrawStatus
         msglog(Err.Description & Space(10) & "createDefaultGroupLedger")
+        If intSubwindowArray > 0 AndAlso intSubwindowArray <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(CShort(intSubwindowArray))
     End Function
 
     Private Function createGroupLedger(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal ResName As String, ByVal searchRowsFrom_To As Integer) As Integer
