@@ -235,6 +235,7 @@ ErrLn:
         Exit Sub
 ErrLn:
         msglog(Err.Description & Space(10) & "deleteDuplicateTBGrpcmp", False, True)
+        If idxx > 0 AndAlso idxx <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(idxx)
 
     End Sub
     Private Sub removeDuplicateMaster(ByVal master_start As Integer)
