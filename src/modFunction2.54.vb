@@ -110,6 +110,7 @@ Partial Module modFunction2
 err_Renamed:
         Mult_cell_Auto_proc = 0
         msglog(Err.Description & Space(10) & "ImportFromXl_mnuClick", False, True)
+        If iTag > 0 AndAlso iTag <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(CShort(iTag))
 
     End Sub
 
