@@ -1558,5 +1558,6 @@ L1:
         modFunction.bDontDisplayListBox = 0
         unionRange = Nothing
         modFunction.msglog(Err.Description & Space(10) & "PasteExcel_Click", False, True)
+        If gridIdx > 0 AndAlso gridIdx <= My.Forms.frmmain.MsfgInter.UBound() Then My.Forms.frmmain.MsfgInter.Unload(CShort(gridIdx))
     End Sub
 End Module
