@@ -202,6 +202,7 @@ exitsub:
         Exit Sub
 ErrHand:
         Call msglog(Err.Description & Space(10) & "PYTaxFile_MassImport_1516", False, True)
+        If newCnt > 0 AndAlso newCnt <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(newCnt)
     End Sub
     Public Sub PreparePYFilesGrid(ByVal msfgfiles As AxwingridCAERPV1.Axwingrid, ByRef MSFGDetails As AxwingridCAERPV1.Axwingrid)
         Dim strToImpstr As String
