@@ -400,9 +400,7 @@ es:
 			frapanel.Visible = True
 		End If
 		modFunction.msglog(Err.Description & Space(10) & "PYFilesMassImport", False, True)
-		If Me.Controls.ContainsKey("PyMassImprtGrd") Then
-			Me.Controls.Remove(Me.Controls.Item("PyMassImprtGrd"))
-		End If
+		ModFilter.RemoveGridControl("PyMassImprtGrd")
 		If k > 0 And MsfgInter.UBound >= k Then
 			MsfgInter.Unload(k)
 		End If
