@@ -63,6 +63,15 @@ Public Class DataTests
         con.Close()
     End Sub
 
+    ' A new empty database of that name in a folder of its own, connected.
+    Private Shared Function NewDatabase(ByVal name As String) As ADODB.Connection
+        Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), name)
+        File.WriteAllBytes(db, New Byte() {})
+        Dim con As New ADODB.Connection
+        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        Return con
+    End Function
+
     <Fact>
     Public Sub BillInfoOpenedByOtherUser_TakesOverALockLeftFromAnEarlierDay()
         InstallFolder.Prepare()
@@ -86,10 +95,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub UpdateEachMisExtraTable_OnYes_DeletesEveryRowOfThePanUnderAnotherKey()
-        Dim db As String = Path.Combine(InstallFolder.NewFolder("misx"), "CommonMIS.mdb")
-        File.WriteAllBytes(db, New Byte() {})
-        Dim con As New ADODB.Connection
-        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        Dim con As ADODB.Connection = NewDatabase("CommonMIS.mdb")
         con.Execute("create table MISAddlData2425 (AssesseeKey text(20), PAN text(10), NAME text(50), Date_Time text(30))")
         con.Execute("insert into MISAddlData2425 values ('K1', 'AAAPA1111A', 'Asha', '')")
         con.Execute("insert into MISAddlData2425 values ('K2', 'AAAPA1111A', 'Asha', '')")
@@ -113,10 +119,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub get_set_MIS_Data_AnOldYearWithoutItsTableGoesBackToTheCommonMis()
-        Dim db As String = Path.Combine(InstallFolder.NewFolder("misold"), "MIS.mdb")
-        File.WriteAllBytes(db, New Byte() {})
-        Dim old As New ADODB.Connection, common As New ADODB.Connection
-        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(old, db))
+        Dim old As ADODB.Connection = NewDatabase("MIS.mdb"), common As New ADODB.Connection
         Dim saved As Object() = {TelvaNix.filemodule.ConCommonMIS, TelvaNix.filemodule.ConOldMIS, TelvaNix.filemodule.conmis, TelvaNix.filemodule.AssYear}
         TelvaNix.filemodule.ConCommonMIS = common
         TelvaNix.filemodule.ConOldMIS = old
@@ -137,10 +140,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub AddRowsfrmTbltoGrid_AMisRowWithoutPanLeavesTheOtherRowsListed()
-        Dim db As String = Path.Combine(InstallFolder.NewFolder("misr"), "CommonMIS.mdb")
-        File.WriteAllBytes(db, New Byte() {})
-        Dim con As New ADODB.Connection
-        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        Dim con As ADODB.Connection = NewDatabase("CommonMIS.mdb")
         con.Execute("create table MIS45 (Pan text(12), Filepath1 text(100))")
         con.Execute("insert into MIS45 values (null, 'D:\Data\blank.itx')")
         con.Execute("insert into MIS45 values ('AAAPA 1111 A', 'D:\Data\asha.itx')")
@@ -158,10 +158,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub splitValuesAndInsertToEfilingTable_ANewAckTwiceInOneRunKeepsOneRowWithBothStatuses()
-        Dim db As String = Path.Combine(InstallFolder.NewFolder("ack"), "CommonMIS.mdb")
-        File.WriteAllBytes(db, New Byte() {})
-        Dim con As New ADODB.Connection
-        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        Dim con As ADODB.Connection = NewDatabase("CommonMIS.mdb")
         con.Execute("create table Efiling2425 (AckNo text(20), Status text(255))")
         con.Execute("insert into Efiling2425 values ('999999999999999', 'Processed')")
         Dim rs As New ADODB.Recordset
@@ -185,10 +182,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub VC_update_Digitalsign_efiling_LeavesAnAckNoWithNeitherFlagAsItWas()
-        Dim db As String = Path.Combine(InstallFolder.NewFolder("efil"), "CommonMIS.mdb")
-        File.WriteAllBytes(db, New Byte() {})
-        Dim con As New ADODB.Connection
-        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        Dim con As ADODB.Connection = NewDatabase("CommonMIS.mdb")
         con.Execute("create table Efiling1516 (AckNo text(15), PAN text(10), DigitalSignature text(5), Date_time text(30))")
         con.Execute("insert into Efiling1516 values ('111111111111111', 'AAAPA1111A', '', '')")
         con.Execute("insert into Efiling1516 values ('111111115000000', 'BBBPB2222B', 'No', '')")
