@@ -259,13 +259,7 @@ ErrHandler:
         Call msglog(Err.Description & Space(10) & "showchallan", False, True)
         If gridsaved Then
             MDIItax.MSFGforms.Clear()
-            MDIItax.MSFGforms.Cols = msfgtemp.Cols
-            MDIItax.MSFGforms.Rows = msfgtemp.Rows
-            For i = 0 To MDIItax.MSFGforms.Rows - 1
-                For j = 0 To MDIItax.MSFGforms.Cols - 1
-                    MDIItax.MSFGforms.set_TextMatrix(i, j, msfgtemp.get_TextMatrix(i, j))
-                Next j
-            Next i
+            GridToGrid(msfgtemp, MDIItax.MSFGforms, 0, False)
         End If
     End Sub
     Private Sub cmdclose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdclose.Click
