@@ -95,11 +95,7 @@ Partial Module modFunction3
                                         ' The password runs from just after "Password=" or "pwd="
                                         ' up to the next ";". If no ";" follows it, the password
                                         ' runs to the end of ConStr.
-                                        If InStr(j, ConStr, ";", CompareMethod.Text) > 0 Then
-                                            MyPassPhrase = Mid(ConStr, j, InStr(j, ConStr, ";", CompareMethod.Text) - j)
-                                        Else
-                                            MyPassPhrase = Mid(ConStr, j)
-                                        End If
+                                        MyPassPhrase = Split(Mid(ConStr, j), ";")(0)
                                         Exit For
                                     End If
                                 Next
