@@ -336,9 +336,9 @@ err_:
         Exit Sub
 err_:
         objFSO = Nothing
-        If Not rs_pin Is Nothing AndAlso rs_pin.State = 1 Then rs_pin.Close()
-        If Not con_pin Is Nothing AndAlso con_pin.State <> 0 Then con_pin.Close()
         msglog(Err.Description & Space(10) & "RecopyMDB_ToAppdata", False, True)
+        close_recordsetcommon(rs_pin, 0, 0, False)
+        close_adodbconnection_common(con_pin)
     End Sub
 
     ''' <summary>
