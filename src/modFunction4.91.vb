@@ -311,8 +311,8 @@ neext:
 ErrorHandler:
         ' On any error the recordset and connection are released so that later callers can open
         ' them again.
-        If rstcolor.State = 1 Then rstcolor.Close()
         msglog(Err.Description + Space(10) + "CheckAndShiftUserMDB", False, True)
+        close_recordsetcommon(rstcolor)
         close_adodbconnection_common(user_data_mdb, True)
     End Sub
 
