@@ -85,11 +85,7 @@ Partial Module modFunction3
 lstt:
         tempMsfg = Err.Description + Space(TokenStatistics) + "whetherMappingchanged"
         msglog(tempMsfg, False, True)
-        If MsfgInterIndex > 0 Then Resume lsttUnload
-        Exit Function
-lsttUnload:
-        On Error Resume Next
-        frmmain.MsfgInter.Unload(MsfgInterIndex)
-        frmmain.MsfgInter.Unload(sessionindx)
+        If MsfgInterIndex > 0 AndAlso MsfgInterIndex <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(MsfgInterIndex)
+        If sessionindx > 0 AndAlso sessionindx <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(sessionindx)
     End Function
 End Module
