@@ -221,7 +221,6 @@ Errhand:
         Dim loopcnt As Integer
         'back up for Tally_Excel
         Dim ExlRngval As String
-        Dim gridloaded As Boolean = False
         copystr = ""
         ' C1 holds the first data row, and the header row is two rows above it. For example, C1 =
         ' 8 gives headers on row 6 and pasting at A8.
@@ -231,7 +230,6 @@ Errhand:
         xx = GSTsheet.Range(GSTsheet.Cells(invcolindex, 1), GSTsheet.Cells(invcolindex, datecolindex))
         i = frmmain.MsfgInter.UBound + 1
         frmmain.MsfgInter.Load(i)
-        gridloaded = True
         frmmain.MsfgInter(i).Name = getArrayGridname(frmmain.MsfgInter(i).Name, i)
         frmmain.MsfgInter(i).Rows = frmmain.MsfgInter(Gridindex).Rows
         ' The count spans every header column up to the last non-empty one.
@@ -298,12 +296,11 @@ Errhand:
         My.Computer.Clipboard.Clear()
         ' The temporary grid is removed after a successful paste. The early exits above also
         ' remove it.
-        gridloaded = False
         frmmain.MsfgInter.Unload(i)
         Exit Sub
 Errhand:
         msglog(Err.Description & Space(TokenStatistics) & "Tallygrid_to_GSTexcel", False, True)
-        If gridloaded Then frmmain.MsfgInter.Unload(i)
+        If i > 0 AndAlso i <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(i)
     End Sub
 
     ''' <summary>
