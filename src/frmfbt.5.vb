@@ -402,9 +402,7 @@ error_Renamed:
         End If
 
         msglog(Err.Description & Space(10) & "vc_pending_process", False, True)
-        If numoftimes > 0 Then
-            If frmmain.MsfgInter.UBound >= numoftimes Then frmmain.MsfgInter.Unload(numoftimes)
-        End If
+        If numoftimes > 0 AndAlso numoftimes <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(numoftimes)
         'Code Added oon 27 June 2016------------------------End-----------------------------
     End Sub
 
