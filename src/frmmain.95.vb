@@ -445,9 +445,7 @@ ErrHandler:
         If th <> 0 Then
             FileClose(th)
         End If
-        If Controls.ContainsKey("MSFGDplist") Then
-            Controls.Remove(Controls("MSFGDplist"))
-        End If
+        ModFilter.RemoveGridControl("MSFGDplist")
     End Sub
 
     ''' <summary>
