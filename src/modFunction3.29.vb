@@ -121,7 +121,6 @@ Err_Handler:
         Else
             msg3 = "1960" : msg2 = "" : msg1 = "" : msg_code = ""
             Call MsgWelrezo(msg3, msg2, msg1, msg_code)
-            GoTo CLEAR_RES
         End If
 CLEAR_RES:
         frmmain.MsfgInter.Unload(arr1)
