@@ -397,7 +397,7 @@ Partial Module modFunction2
 L0:
         msglog(Err.Description & Space(10) & "saveToDb_advRecreate", False, True)
         close_adodbconnection_common(AdoConn, True)
-        If frmmain.Controls.ContainsKey(filldtFrmName) Then frmmain.Controls.Remove(frmmain.Controls.Item(filldtFrmName))
+        RemoveGridControl(filldtFrmName)
         If scratchCols Then MDIItax.MSFGrecreateOthers.Cols = MDIItax.MSFGrecreateOthers.Cols - 2
     End Sub
 
