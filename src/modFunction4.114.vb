@@ -377,8 +377,8 @@ Ais_err:
         msglog(Err.Description + Space(10) + "Ais_proc", False, True)
         If e > 0 AndAlso e <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(e)
         If j > 0 AndAlso j <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(j)
-        If frmmain.Controls.ContainsKey("form26ASgrid") Then frmmain.Controls.Remove(frmmain.Controls.Item("form26ASgrid"))
-        If frmmain.Controls.ContainsKey("rulesGrid") Then frmmain.Controls.Remove(frmmain.Controls.Item("rulesGrid"))
+        RemoveGridControl("form26ASgrid")
+        RemoveGridControl("rulesGrid")
         If ExportSWtoExcel = 1 Then
             rowsel = lastrowsel : colsel = lastcolsel : ExportSWtoExcel = 0
         End If
