@@ -471,9 +471,7 @@ err_imp:
         End If
         msglog(Err.Description & Space(10) & "ImportFromXml", False, True)
         close_recordsetcommon(rst, 0, 0, True)
-        If Not ConConvrtFormula Is Nothing Then
-            If ConConvrtFormula.State = ADODB.ObjectStateEnum.adStateOpen Then ConConvrtFormula.Close()
-        End If
+        close_adodbconnection_common(ConConvrtFormula)
         frmmain.Controls.Remove(frmmain.Controls("MsfgXmlImport"))
         frmmain.Controls.Remove(frmmain.Controls("MsfgConvrtFormula"))
         frmmain.Label2(3).Visible = False
