@@ -240,8 +240,9 @@ Partial Module modFunction4
                                 If ObjFSO.FileExists(file_download_grp_string_array) Then
                                     ' The prompt is shown only when LAST_IMPORTED_DT holds a valid
                                     ' date. Otherwise a fresh request follows.
-                                    If IsDate(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "LAST_IMPORTED_DT", returnpart))) Then
-                                        MsgboxValue = MsgWelrezo("2077", "DATE_TIME", Format(CDate(Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "LAST_IMPORTED_DT", returnpart))), "dd-MMM-yyyy hh:mm tt"))
+                                    Dim lastImportedDt As String = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "LAST_IMPORTED_DT", returnpart))
+                                    If IsDate(lastImportedDt) Then
+                                        MsgboxValue = MsgWelrezo("2077", "DATE_TIME", Format(CDate(lastImportedDt), "dd-MMM-yyyy hh:mm tt"))
                                     End If
                                     ' 6 (Yes) imports the saved file as GSTR2 in paper-return
                                     ' mode, and 2 (Cancel) stops. 7 (No) goes on to a fresh
