@@ -34,11 +34,6 @@ Public Class winhidegrid
     Private Const RCPM_COL As Integer = 2
     Private Const RCPM_ROWSEL As Integer = 4
     Private Const RCPM_COLSEL As Integer = 8
-    Private Declare Function lstrcmp Lib "kernel32" Alias "lstrcmpW" (ByVal lpString1 As Integer, ByVal lpString2 As Integer) As Integer
-    Private Declare Function lstrcmpi Lib "kernel32" Alias "lstrcmpiW" (ByVal lpString1 As Integer, ByVal lpString2 As Integer) As Integer
-    <DllImport("kernel32.dll", EntryPoint:="RtlMoveMemory", CharSet:=CharSet.Auto, SetLastError:=True)>
-    Public Shared Sub CopyMemory(ByVal destination As IntPtr, ByVal source As IntPtr, ByVal length As UInteger)
-    End Sub
     ''' <summary>
     ''' The cells are a jagged array rows(r).cols(c).text with zero-based indexes. A cell never
     ''' assigned holds Nothing.
@@ -1126,9 +1121,8 @@ Public Class winhidegrid
         EraseFlexGridCells()
     End Sub
     Private Sub InsertByPtr_TCOLS(ByRef pArray() As TCOLS, ByVal StartIndex As Integer, Optional ByVal NumElements As Integer = 1)
-        Dim iLBound As Integer, lElementLengthInBytes As Integer
+        Dim iLBound As Integer
         Dim HighBound As Integer
-        Dim pDummy As Byte()
 
         If NumElements < 1 Then Exit Sub
         iLBound = LBound(pArray)
@@ -1147,14 +1141,12 @@ Public Class winhidegrid
         Array.Copy(pArray, StartIndex, pArray, StartIndex + NumElements, HighBound - StartIndex)
         Array.Clear(pArray, StartIndex, NumElements)
 
-        pDummy = Nothing
 
 
     End Sub
     Private Sub InsertByPtr_TCELL(ByRef pArray() As TCELL, ByVal StartIndex As Integer, Optional ByVal NumElements As Integer = 1)
-        Dim iLBound As Integer, lElementLengthInBytes As Integer
+        Dim iLBound As Integer
         Dim HighBound As Integer
-        Dim pDummy As Byte()
 
         If NumElements < 1 Then Exit Sub
         iLBound = LBound(pArray)
@@ -1170,12 +1162,10 @@ Public Class winhidegrid
         'shift the elements from StartIndex towards the end of the array, then blank the opened slots
         Array.Copy(pArray, StartIndex, pArray, StartIndex + NumElements, HighBound - StartIndex)
         Array.Clear(pArray, StartIndex, NumElements)
-        pDummy = Nothing
 
     End Sub
     Private Sub DeleteByPtr_TCOLS(ByRef pArray() As TCOLS, ByVal StartIndex As Integer, Optional ByVal NumElements As Integer = 1)
-        Dim iLBound As Integer, lElementLengthInBytes As Integer, HighBound As Integer
-        Dim pDummy As Byte()
+        Dim iLBound As Integer, HighBound As Integer
 
         If NumElements < 1 Then Exit Sub
         iLBound = LBound(pArray)
@@ -1192,13 +1182,11 @@ Public Class winhidegrid
         'redim the array to reduce the memory taken by the old extraneous elements.
         Array.Copy(pArray, StartIndex + NumElements, pArray, StartIndex, HighBound - (StartIndex + NumElements))
         ReDim Preserve pArray(0 To ((HighBound - iLBound) - NumElements) - 1)
-        pDummy = Nothing
 
 
     End Sub
     Private Sub DeleteByPtr_TCELL(ByRef pArray() As TCELL, ByVal StartIndex As Integer, Optional ByVal NumElements As Integer = 1)
-        Dim iLBound As Integer, lElementLengthInBytes As Integer, HighBound As Integer
-        Dim pDummy As Byte()
+        Dim iLBound As Integer, HighBound As Integer
 
         If NumElements < 1 Then Exit Sub
         iLBound = LBound(pArray)
@@ -1214,19 +1202,10 @@ Public Class winhidegrid
         'redim the array to reduce the memory taken by the old extraneous elements.
         Array.Copy(pArray, StartIndex + NumElements, pArray, StartIndex, HighBound - (StartIndex + NumElements))
         ReDim Preserve pArray(0 To ((HighBound - iLBound) - NumElements) - 1)
-        pDummy = Nothing
 
 
     End Sub
 #Region "pointer helper functions"
-
-    Private Function StrPtr(ByVal obj As Object) As Integer
-        Dim gCh As GCHandle
-        gCh = GCHandle.Alloc(obj, GCHandleType.Pinned)
-        Dim RetVal As Integer = gCh.AddrOfPinnedObject.ToInt32
-        gCh.Free()
-        Return RetVal
-    End Function
 
     Public Function VarPtr(ByVal e As Object) As Integer
         Dim GCH As GCHandle = GCHandle.Alloc(e, GCHandleType.Pinned)
