@@ -134,9 +134,7 @@ Partial Module modFunction2
         Exit Function
 debugerror:
         Call msglog(VB.Err.Description & Space(10) & "createFilesForEfilingProcessingStatusCheck", False, True)
-        If frmmain.Controls.ContainsKey(dtEfilingDetail) Then
-            frmmain.Controls.Remove(frmmain.Controls(dtEfilingDetail))
-        End If
+        RemoveGridControl(dtEfilingDetail)
     End Function
     Public Sub MyWeb_FileDownloadEx_Event(ByRef shellExecFileName As String, ByRef cmnDialog As Object, ByVal wbUID As Integer, ByVal FileDlUID As Integer, ByVal sURL As String, ByVal sFilename As String, ByVal sExt As String, ByVal sExtraHeaders As String, ByVal sRedirURL As String, ByRef SendProgressEvents As Boolean, ByRef bStopDownload As Boolean, ByRef sPathToSave As String, Optional ByVal AvoidDialogBoxFor26AS As Byte = 0)
         Dim p As Integer
