@@ -158,7 +158,7 @@ err_1:
         ' Resume repeats the failing statement after a reconnect. Otherwise the sub ends with the
         ' grid partly filled and rs1 closed.
         If close_and_open_con_again("showhead", ay_str_description, 0, ay_byte_status, Nothing, False, False, True, "") = True Then Resume
-        If rs1.State = ADODB.ObjectStateEnum.adStateOpen Then rs1.Close()
+        close_recordsetcommon(rs1, 0, 0, False)
         LockWindowUpdate(-1)
 
     End Sub
