@@ -725,7 +725,7 @@ Partial Friend Class frmblankforms
                 End If
             Next tt
         End If
-        If Not rec_Loop Is Nothing AndAlso rec_Loop.State = ADODB.ObjectStateEnum.adStateOpen Then rec_Loop.Close()
+        close_recordsetcommon(rec_Loop, 0, 0, False)
 
         For tt = LBound(tbllst) To cntTblLst
             If rec_res(tt).State = ADODB.ObjectStateEnum.adStateOpen Then
