@@ -111,7 +111,7 @@ Partial Module modFunction3
         End If
 
 
-        If rst IsNot Nothing AndAlso rst.State = ADODB.ObjectStateEnum.adStateOpen Then rst.Close()
+        close_recordsetcommon(rst, 0, 0, False)
         rst = Nothing
         Exit Sub
 chkerror:
