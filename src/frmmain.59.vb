@@ -64,7 +64,7 @@ Partial Friend Class frmmain
             Call FileClose(xfilenum)
             tf = 0
             ' The lock counts as held only if it was written on the same calendar day; an older
-            ' file is treated as free, returns False and is left in place.
+            ' file is treated as free, returns False and is written over below.
             If DateDiff(DateInterval.Day, CDate(shar(2)), CDate(Format(Now, "dd-MMM-yyyy hh.mm.ss tt"))) = 0 Then
                 BillInfoOpenedByOtherUser = True
                 ' forRestore is ByRef, so a caller passing "RESTORE" gets back the holder's PC
