@@ -770,6 +770,7 @@ Partial Module modFunction2
                                 inputText = Replace(inputText, vbCr, vbCrLf) & vbCrLf
                             End If
                             My.Forms.frmmain.MsfgInter.Unload(CShort(gridIdx))
+                            gridIdx = 0
                         End If
                     End If
                     pkStartRow = catFirstRow
