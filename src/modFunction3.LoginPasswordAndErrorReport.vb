@@ -157,8 +157,8 @@ Partial Module modFunction3
 			' txtname(6), ignoring spaces and case. It comes from grid row 1, column 17, through
 			' password_encryption mode 1.
 			If UCase(Replace(UserPAN, " ", "")) = UCase(Replace(frmmain.txtname.Item(6).Text, " ", "")) Then
-				If frmmain.msfg1.get_TextMatrix(1, 17) <> "" Then '2642
-					GetlatestLoginPW = password_encryption(frmmain.msfg1.get_TextMatrix(1, 17), 1) '2642
+				If frmmain.msfg1.get_TextMatrix(1, 17) <> "" Then
+					GetlatestLoginPW = password_encryption(frmmain.msfg1.get_TextMatrix(1, 17), 1)
 				End If
 			End If
 			If Trim(frmmain.txtname.Item(0).Text) <> "" Then
@@ -396,10 +396,10 @@ checkerror:
 				End If
 				
 				
-				errfilepath = CurUserAPPpath & "\ErrReport.log" '3603
+				errfilepath = CurUserAPPpath & "\ErrReport.log"
 				' Sending needs ErrReport.log. Without BigFirmLic, the source error file is
 				' deleted once its text has been logged.
-				If fso.FileExists(errfilepath) Then '3603
+				If fso.FileExists(errfilepath) Then
 					If BigFirmLic = 0 Then
 						Call DeleteFileNew(FilePath, "Tax_Error_ReportToWeb", "")
 					End If
@@ -411,7 +411,7 @@ checkerror:
 						SpecialLOGNUM = 0
 					End If
 					
-					If fso.GetFile(errfilepath).Size > 0 Then '3603
+					If fso.GetFile(errfilepath).Size > 0 Then
 						
 						If BigFirmLic Then
 							FilePathTaxErrorReporToweb(actual_filepath)

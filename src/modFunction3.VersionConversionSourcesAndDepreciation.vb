@@ -4,8 +4,8 @@ Partial Module modFunction3
         Dim Changed As Boolean
         Dim j As Integer
         On Error GoTo errHandler
-        '25125.PF_sources are renumbered after selecting exemption amount
-        '25125.Changed the token while saving
+        'PF_sources are renumbered after selecting exemption amount
+        'Changed the token while saving
         Dim Pr As String
         Dim stext As String
         Dim Temp_txt As String
@@ -262,7 +262,7 @@ errHandler:      ' Error-handling routine.
             rowsel = srow
             colsel = 1
             getheadstartrows(frmmain.msfg1, False)
-            '190236-PF_Pending problem when updated in controlform since it is separate file
+            'PF_Pending problem when updated in controlform since it is separate file
             If ay_First_part >= 2015 Then
                 ' RemoveItem has shifted the rows up, so column 8 at srow now belongs to the row
                 ' that followed the deleted one, and that row's code is what gets queued or
