@@ -52,7 +52,6 @@ errHandler:
                 ' reuses the open workbook.
                 If UCase(Trim(xlapp.Workbooks.Item(i).fullname)) = UCase(Trim(xlpath)) Then
                     wkbobj = xlapp.Workbooks.Item(i)
-                    'SAR-57509
                     If wkbobj.Application.Windows(wkbobj.Name).Visible = False Then
                         wkbobj.Application.Windows(wkbobj.Name).Visible = True
                     End If
@@ -125,9 +124,7 @@ errhandler:
     ''' Example: "" becomes "39#NO$Change Currency Digit Grouping".
     ''' </summary>
     Sub DigitGroupingChange_GetCmdLine(ByRef cmdline_str As String)
-        'Changes for Jira Issue No: SAR-51839
         On Error GoTo errhandler
-        'Changes for Jira Issue No: SAR-62519
         If GetSetting("TelvaNix", "OneTimeProcess", "CurrencyDigitGrouping", "") <> "3;2;0" Then
             If cmdline_str = "" Then
                 cmdline_str = "39" & Chr(35) & "NO" & Chr(36) & "Change Currency Digit Grouping"
@@ -171,13 +168,10 @@ errhandler:
                 Exit Sub
             End If
         Else
-            'Changes for Jira Issue No: SAR-43489
             If InStr(1, Trim(msfg_test.get_TextMatrix(rw, 20)), "±M±") > 0 Then
                 strHlp = Trim(msfg_test.get_TextMatrix(rw, 20))
             Else
-                'Changes for Jira Issue No: SAR-48033
-                'Changes for Jira Issue No: SAR-47886
-                If InStr(1, Trim(msfg_test.get_TextMatrix(rw, 27)), "$%HLP$%", CompareMethod.Text) > 0 Then   'Changes for Jira Issue No: SAR-47886
+                If InStr(1, Trim(msfg_test.get_TextMatrix(rw, 27)), "$%HLP$%", CompareMethod.Text) > 0 Then
                     If ay_First_part = 2021 Then
                         strHlp = Trim(msfg_test.get_TextMatrix(rw, 27))
                         Flag = True
@@ -228,7 +222,7 @@ errhandler:
 
                 ' Only the first entry matching the column launches help.
                 If intPosition = col Then
-                    'Calls the HLP file of WinHelp.exe application:-JIRA 3779
+                    'Calls the HLP file of WinHelp.exe application
                     Dim fHelp As String
                     fHelp = curdir1 & "\ST Help\WinHelp.exe"
                     Dim cmdline As String
@@ -313,8 +307,6 @@ errhandler:
             End If
             If curcol = msfg1.Col Then
                 tooltiptext = VB.Trim(VB.Mid(newString, Pos + 1, iVal - (Pos + 1)))
-                'Changes for Jira Issue No: SAR-43420
-                'Changes for Jira Issue No: SAR-46953
                 If ay_First_part >= 2021 Then
                     If Trim(tooltiptext) <> "" Then
                         ' Text containing "[" is evaluated as a formula against the grid. This

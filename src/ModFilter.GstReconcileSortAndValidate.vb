@@ -289,7 +289,7 @@ ErrHandler:
 110:			If datatype = "L" And InStr(1, msfg1.TextMatrix(filemodule.rowsel, 10), "\P") <= 0 Then
 120:				Exit Sub
 			End If
-			'Blank Values CR12008
+			'Blank Values
 140:			If Mid(Trim(datatype), 1, 1) = "N" OrElse Mid(Trim(datatype), 1, 1) = "M" OrElse Mid(Trim(datatype), 1, 1) = "J" OrElse Mid(Trim(datatype), 1, 1) = "B" Then
 150:				If InStr(1, myValue, ".") > 0 And Val(myValue) <> 0 Then
 160:					myValue = Val(myValue) / Math.Abs(Val(myValue)) * Int(Math.Abs(Val(myValue)) + 0.5)
