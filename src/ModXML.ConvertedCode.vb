@@ -142,8 +142,6 @@ Partial Module ModXML
                     oRsGlob.MoveNext()
                 Loop
                 If (compname <> "") Then
-                    '' TRAP 2354, 2191.
-                    'Code added on 14/06/18 for TRAP 2354 
                     If Not oRsGlob.EOF Then oRsGlob.MoveFirst()
                     Do While Not oRsGlob.EOF
                         If (IsDBNull(oRsGlob.Fields("Description").Value) = False) AndAlso _
@@ -182,7 +180,7 @@ Partial Module ModXML
             If Not rsConv.EOF Then
                 If Not IsDBNull(rsConv.Fields("code").Value) Then XMLGetConvertedCode = rsConv.Fields("code").Value
             Else
-                If (compname <> "") Then  '' TRAP 2354.
+                If (compname <> "") Then
                     rsConv.Close()
                     sSql = "Select [code] from XML_converter where ucase(trim(Description))='" & UCase(Trim(Replace(sType, "'", "''"))) & "' and trim(List_items) = '*'"
                     If Trim(filter_val) <> "" Then

@@ -156,7 +156,7 @@ PROC_ERR:
 
     Public Sub XMLErrorWindowPlacement()
         On Error GoTo PROC_ERR
-        ' 4508 Setting the panel for XML_Error screen
+        ' Setting the panel for XML_Error screen
         frmmain.msfgxml.Left = VB6.TwipsToPixelsX(25)
         ' Twips to pixels keeps the ratio, so these are screen fractions. For example,
         ' 1080/1.363636 = 792 pixels tall, 1920/1.024328 ≈ 1874 wide, and the Top is 1080/22.22222
@@ -188,23 +188,23 @@ PROC_ERR:
         ' its Top, Width and Height.
         frmmain.cmdXmlExcel.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width) / 3.980099)
         ' At 96 DPI, 150 twips is 10 pixels. For example, 1080/1.212121 - 10 = 881.
-        frmmain.cmdXmlExcel.Top = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) / 1.212121) - 150)  '4508
+        frmmain.cmdXmlExcel.Top = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) / 1.212121) - 150)
         frmmain.cmdXmlExcel.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width) / 8.695652)
         frmmain.cmdXmlExcel.Height = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) / 16.66667)
 
 
-        ' 4508 Setting the Left from top panel for Proceed button
+        ' Setting the Left from top panel for Proceed button
         frmmain.cmdProc.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width) / 2.739726)
 
-        ' 4508 Setting height and width as per Excel button
+        ' Setting height and width as per Excel button
         frmmain.cmdProc.Top = frmmain.cmdXmlExcel.Top
         ' Proceed is 150 twips wider than Excel. Cancel's Left is computed from Proceed's Left and
         ' Width, so both must be set first.
         frmmain.cmdProc.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(frmmain.cmdXmlExcel.Width) + 150)
         frmmain.cmdProc.Height = frmmain.cmdXmlExcel.Height
-        ' 4508 Setting the Left from top panel for Cancel button
+        ' Setting the Left from top panel for Cancel button
         frmmain.cmdclose.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(frmmain.cmdProc.Left) + VB6.PixelsToTwipsX(frmmain.cmdProc.Width))
-        ' 4508 Setting height and width as per Excel button
+        ' Setting height and width as per Excel button
         frmmain.cmdclose.Top = frmmain.cmdXmlExcel.Top
         frmmain.cmdclose.Width = frmmain.cmdXmlExcel.Width
         frmmain.cmdclose.Height = frmmain.cmdXmlExcel.Height
