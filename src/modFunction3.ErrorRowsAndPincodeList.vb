@@ -292,7 +292,7 @@ ErrHandler:
         ' After spaces are removed, the code must be exactly six characters.
         If Len(tmpstr) <> 6 Then Exit Function
 
-        Loc_PinTit = Get_PincodeTbl(CStr(tmpstr), False)
+        Loc_PinTit = Get_PincodeTbl(tmpstr, False)
 
         If Trim(Loc_PinTit) <> "" Then
             ' The function returns True only when the locality list loads.

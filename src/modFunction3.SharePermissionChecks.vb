@@ -406,9 +406,9 @@ ErrHnd:
             result = Val(Mid("2024-2025", 1, 4))
             str_ayyr_to = "2024-2025"
         End If
-        str_ayyr_From = CInt(result - 1) & "-" & CInt(result)
+        str_ayyr_From = (result - 1) & "-" & result
         result = result - 1
-        str_ayyr = CInt(result - 1) & "-" & CInt(result)
+        str_ayyr = (result - 1) & "-" & result
         ' Only these three assessment years enable Permanent Info. When GST_Software = 0, they
         ' also enable the bill menus and show SEC_CONTACT.
         If AssYear = str_ayyr_to Or AssYear = str_ayyr_From Or AssYear = str_ayyr Then

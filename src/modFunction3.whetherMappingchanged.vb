@@ -40,7 +40,7 @@ Partial Module modFunction3
         End If
 
         ' With no positive index, nothing is compared and False is returned.
-        If CInt(primindx) > 0 Then
+        If primindx > 0 Then
             primindxPrevCol = searchforcategory(frmmain.MSFGsw(primindx), sessionRef, 0, 0, "")
             forwhichcolssearced = "Column in Tally excel"
             upp = Val(getcolnum(forwhichcolssearced, frmmain.MSFGsw(primindx), CDbl(primindxPrevCol) - 1, "", False))
