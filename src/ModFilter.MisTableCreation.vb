@@ -369,7 +369,7 @@ Err2:
                     ' MISAddlData1516, so ten years are covered.
                     PreviousAy = "MISAddlData" & Mid(ay, 3, 2) & CStr(Val(CStr(CDbl(Mid(ay, 3, 2)) + 1)))
                     If CheckTableExist(TempCon, PreviousAy, dbtype_temp) = False Then
-                        createFilesForEfilingProcessingStatusCheck(MISPath, "MISadditional", "", CStr(ay) & "-" & CStr(Val(ay) + 1))
+                        createFilesForEfilingProcessingStatusCheck(MISPath, "MISadditional", "", ay & "-" & CStr(Val(ay) + 1))
                         Create_MIS_LOG_STAT = GetGlobalConstantValue("SqlOTPuniqueIndex_PAN_Query", "")
                         ' New tables also get the index query, with &AY& replaced by the same four
                         ' digits used in the table name, for example "2425".
@@ -377,9 +377,9 @@ Err2:
                         ExecuteQuery(Create_MIS_LOG_STAT, TempCon)
                     Else
                         If Trim(VALUES_STR) = "" Then
-                            VALUES_STR = CStr(ay) & "-" & CStr(Val(ay) + 1)
+                            VALUES_STR = ay & "-" & CStr(Val(ay) + 1)
                         Else
-                            VALUES_STR = VALUES_STR & "|" & CStr(ay) & "-" & CStr(Val(ay) + 1)
+                            VALUES_STR = VALUES_STR & "|" & ay & "-" & CStr(Val(ay) + 1)
                         End If
                     End If
                     ay = CStr(Val(ay) - 1)

@@ -233,7 +233,7 @@ Err_Renamed:
         Dim arfilescount As Integer
         Dim i As Integer
 
-        files = CType(fso.GetFolder(curdir1 & "\docs"), Scripting.Folder).Files
+        files = fso.GetFolder(curdir1 & "\docs").Files
         ' Three steps are allowed per file, counting non-kts files too. The Value checks keep the
         ' bar from passing Maximum.
         pBar.Maximum = files.count * 3
