@@ -340,12 +340,10 @@ ErrHandler:
     ''' </summary>
     Public Function Conv_PixelsToTwipsX(ByVal x As Double) As Double
         Dim l As Double
-        Dim pLing As Double
         Conv_PixelsToTwipsX = 0
         Try
             l = 0
-            pLing = PixelsToTwipsX((x))
-            Conv_PixelsToTwipsX = pLing
+            Conv_PixelsToTwipsX = PixelsToTwipsX((x))
         Catch ex As Exception
             modFunction.msglog(Err.Description & VB.Space(TokenStatistics) & "Conv_PixelsToTwipsX", False, True)
             GoTo ErrHandler
@@ -355,12 +353,10 @@ ErrHandler:
     End Function
     Public Function Conv_PixelsToTwipsY(ByVal y As Double) As Double
         Dim l As Double
-        Dim pLing As Double
         Conv_PixelsToTwipsY = 0
         Try
             l = 0
-            pLing = PixelsToTwipsY((y))
-            Conv_PixelsToTwipsY = pLing
+            Conv_PixelsToTwipsY = PixelsToTwipsY((y))
         Catch ex As Exception
             modFunction.msglog(Err.Description & VB.Space(TokenStatistics) & "Conv_PixelsToTwipsY", False, True)
             GoTo ErrHandler
@@ -370,12 +366,10 @@ ErrHandler:
     End Function
     Public Function Conv_TwipsToPixelsX(ByVal x As Double) As Double
         Dim l As Double
-        Dim pLong As Double
         Conv_TwipsToPixelsX = 0
         Try
             l = 0
-            pLong = TwipsToPixelsX((x))
-            Conv_TwipsToPixelsX = pLong
+            Conv_TwipsToPixelsX = TwipsToPixelsX((x))
         Catch ex As Exception
             modFunction.msglog(Err.Description & VB.Space(TokenStatistics) & "Conv_TwipsToPixelsX", False, True)
             GoTo ErrHandler

@@ -17,7 +17,6 @@ Partial Module modFunction3
 		Dim Param As String
 		Dim DB_path As String
 		Dim Dp_path As Integer
-		Dim Param1 As String
 		Dim compname As String
         Dim Highest_year As String
         Dim productname As String
@@ -45,8 +44,7 @@ Partial Module modFunction3
 			' Backup locations are comma-separated. In full mode they are the periodic path, the
 			' mirror folder on an available drive and the external path. Backup-only mode passes
 			' only the periodic path.
-			Param1 = "#Backuppath$" & Org_periodic_bkp_path & "," & FS.BuildPath(get_available_drives(curdir1), "Welrezo's mir bkup") & "\tax," & exclusivebkup_path & "|"
-			Org_periodic_bkp_path = Param1
+			Org_periodic_bkp_path = "#Backuppath$" & Org_periodic_bkp_path & "," & FS.BuildPath(get_available_drives(curdir1), "Welrezo's mir bkup") & "\tax," & exclusivebkup_path & "|"
 		Else
 			Org_periodic_bkp_path = "#Backuppath$" & Org_periodic_bkp_path & "|"
 		End If

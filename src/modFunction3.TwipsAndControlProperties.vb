@@ -9,11 +9,7 @@ Partial Module modFunction3
         Dim retval As Double
         retval = 0
         Try
-            Dim z As Double
-            z = 0
-
-            z = TwipsToPixelsY(y)
-            retval = z
+            retval = TwipsToPixelsY(y)
         Catch ex As Exception
             ' On failure the error text and the routine name are logged ten spaces apart, and the
             ' function returns 0.
