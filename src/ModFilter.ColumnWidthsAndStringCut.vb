@@ -107,7 +107,7 @@ ErrHand:
 
     Public Function SetColWidth(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, Optional ByVal iWidthColNum As Integer = 0, Optional ByVal Subtomainstr As String = "", Optional ByVal for_3ceb_xlimport As Boolean = False) As Boolean
         Dim i, k, strt_pos, char_pos, end_pos, l As Integer
-        Dim str_tocheck, originalstrtocheck As String
+        Dim originalstrtocheck As String
         Dim bSubtomainNotBlnk As Boolean
         On Error GoTo ErrHand
         Dim iColWidth As Integer
@@ -131,8 +131,7 @@ ErrHand:
             strt_pos = 1
             ' The added leading backslash lets every field, the first included, be found as the
             ' text after a backslash.
-            str_tocheck = "\" & Trim(Subtomainstr)
-            originalstrtocheck = str_tocheck
+            originalstrtocheck = "\" & Trim(Subtomainstr)
             l = Len(originalstrtocheck)
             k = 1
             For i = strt_pos To l

@@ -341,7 +341,6 @@ err:
         On Error GoTo err_Renamed
 
         Dim spStr1 As String
-        Dim spStr2 As String
 
         GetSplArgVal = ""
 
@@ -350,8 +349,7 @@ err:
             ' This returns the text between the first two matches of KeyIdentity, in any case. For
             ' example, "a#x#b" with "#" gives "x". With only one match the length is -1, so Mid
             ' raises and the error path returns "".
-            spStr2 = Mid(spStr1, 1, InStr(1, spStr1, KeyIdentity, CompareMethod.Text) - 1)
-            GetSplArgVal = spStr2
+            GetSplArgVal = Mid(spStr1, 1, InStr(1, spStr1, KeyIdentity, CompareMethod.Text) - 1)
         End If
         Exit Function
 
@@ -366,12 +364,10 @@ err_Renamed:
         GetTop50SpecialErrors = ""
         Dim FileNum As Integer
         Dim temp_str As New VB6.FixedLengthString(1000)
-        Dim tmpTextStr As String
         Dim TmpCnt As Integer
         Dim ErrLogStr As String
         Dim Lastrec As Integer
         Dim ErrLogcnt As Integer
-        tmpTextStr = ""
         ErrLogStr = ""
         If filemodule.SpecialLOGNUM = 0 Then
             filemodule.SpecialLOGNUM = FreeFile()
@@ -414,8 +410,7 @@ err_Renamed:
             End If
         End If
 
-        tmpTextStr = ErrLogStr
-        GetTop50SpecialErrors = tmpTextStr
+        GetTop50SpecialErrors = ErrLogStr
         Exit Function
 err:
         msglog(Err.Description & Space(10) & "GetTop50SpecialErrors", False, True)
