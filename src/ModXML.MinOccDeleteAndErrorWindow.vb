@@ -13,13 +13,12 @@ Partial Module ModXML
     ''' </summary>
     Public Sub XMLDeleteMinOcc(ByRef msfgxml As AxwingridCAERPV1.Axwingrid, Optional ByRef Specialxmlflag As Byte = 0, Optional ByVal json As Byte = 0, Optional ByRef error_desc As String = "")
         On Error GoTo PROC_ERR
-        Dim i As Integer, j As Integer, K As Integer, l As Integer, m As Integer, n As Integer, ichkjumpflag As Boolean
+        Dim i As Integer, j As Integer, K As Integer, l As Integer, m As Integer, ichkjumpflag As Boolean
         Dim sXmlStr As String, strTagName As String, strgridTagName As String
         Dim istrReturn As String, sstrWholeTag As String
 
         ' The loop bound comes from XMLMSFGXMLRows, and row 0 is never examined.
-        n = XMLMSFGXMLRows(msfgxml, Specialxmlflag)
-        l = n
+        l = XMLMSFGXMLRows(msfgxml, Specialxmlflag)
         i = 1
         Do While i < l
             sstrWholeTag = msfgxml.TextMatrix(i, 7)
