@@ -270,7 +270,7 @@ ErrHand:
 			End If
 			' 6 is the Yes answer. Only then is the path handed back, and the caller uses it to
 			' open the child.
-			If msgval = 6 Then
+			If msgval = vbYes Then
 				childfilepath = returnfile
 			End If
 			check_childfile_created = True
@@ -278,7 +278,7 @@ ErrHand:
 			If flagprocess = 3 Then
 				' A No answer under flag 3 reports no child, so Allow_return goes on to offer a
 				' fresh file even though one exists on disk.
-				If msgval = 7 Then
+				If msgval = vbNo Then
 					check_childfile_created = False
 					Exit Function
 				End If
@@ -317,7 +317,7 @@ ErrHand:
 					' If the stored child has the clicked type but its file is missing, a No
 					' answer still returns True. Allow_return then stops without creating
 					' anything, because no path was handed back.
-					If msgval = 7 Then
+					If msgval = vbNo Then
 						check_childfile_created = True
 						Exit Function
 					End If

@@ -14,7 +14,7 @@ Partial Module modFunction3
         If GST_Software = 1 Then Exit Sub
         If ay_First_part <> 2018 Then Exit Sub
 
-        If frmmain.ChkArray(5).CheckState = 0 Then Exit Sub
+        If frmmain.ChkArray(5).CheckState = CheckState.Unchecked Then Exit Sub
 
         Dim ifind As Integer
         Dim StartPos As Integer, EndPos As Integer
@@ -89,7 +89,7 @@ errHandler:      ' Error-handling routine.
         If ay_First_part <> 2018 Then Exit Sub
 
         ' Runs when any of options 3, 4 or 5 is checked.
-        If frmmain.ChkArray(4).CheckState = 0 And frmmain.ChkArray(5).CheckState = 0 And frmmain.ChkArray(3).CheckState = 0 Then Exit Sub
+        If frmmain.ChkArray(4).CheckState = CheckState.Unchecked And frmmain.ChkArray(5).CheckState = CheckState.Unchecked And frmmain.ChkArray(3).CheckState = CheckState.Unchecked Then Exit Sub
 
         Dim Ifind As Integer, Srow As Integer
         Dim Maxrow As String

@@ -46,7 +46,7 @@ Partial Module modFunction3
 			End If
 			If value_1a <> "" Then
 				retvalue = MsgWelrezo("2082", "GstTable", value_1a, "")
-				If retvalue = 7 Then
+				If retvalue = vbNo Then
 					Exit Function
 				End If
 			End If
@@ -84,7 +84,7 @@ Partial Module modFunction3
 					' list.
 					If InStr(1, all_request_str, "$NOTREQUESTED", CompareMethod.Text) = 0 And InStr(1, all_request_str, "$REQUESTED", CompareMethod.Text) = 0 And InStr(1, all_request_str, "$IMPORTED", CompareMethod.Text) = 0 And InStr(1, all_request_str, "$DOWNLOADED", CompareMethod.Text) = 0 Then
 						retvalue = MsgWelrezo("2029", "", "", "")
-						If retvalue = 6 Then
+						If retvalue = vbYes Then
 							frmmain.msfg1.TextMatrix(7, 31) = SetSpaceColSpecialStringValues(frmmain.msfg1.TextMatrix(7, 31), UCase(Trim(FormName)) & "GETALL", "", 0)
 							all_request_str = getSpaceColSpecialStringValues(frmmain.msfg1.TextMatrix(7, 31), UCase(Trim(FormName)) & "GETALL", 0)
 						Else
@@ -262,7 +262,7 @@ Partial Module modFunction3
 				' On 7 (MsgBoxResult.No), a timer call re-arms timerLinkWindow to fire in 60000 ms
 				' (one minute), with the form, GSTIN and financial year packed into its Tag. The
 				' data-entry path just stops.
-				If retvalue = 7 Then
+				If retvalue = vbNo Then
 					If UCase(Trim(calledfrom)) = "TIMER" Then
 						frmmain.timerLinkWindow.Tag = "#FORMNAME$" & UCase(Trim(FormName)) & "|"
 						frmmain.timerLinkWindow.Tag = frmmain.timerLinkWindow.Tag & "#VALUE$" & "0" & "|"
@@ -309,7 +309,7 @@ Partial Module modFunction3
 					Exit Function
 				End If
 				retvalue = MsgWelrezo("1898", "GST_FORM", Replace(UCase(Trim(FormName)), "GSTR", "GSTR-"), "")
-				If retvalue = 7 Then
+				If retvalue = vbNo Then
 					If UCase(Trim(calledfrom)) = "TIMER" Or (UCase(Trim(FormName)) = "GSTR2A" And UCase(Trim(calledfrom)) = "DATAENTRYOPEN") Then
 						frmmain.timerLinkWindow.Tag = ""
 						frmmain.timerLinkWindow.Tag = frmmain.timerLinkWindow.Tag & "#FORMNAME$" & UCase(Trim(FormName)) & "|"
@@ -353,7 +353,7 @@ Partial Module modFunction3
 					Exit Function
 				ElseIf UCase(Trim(calledfrom)) = "MENU" Then 
 					retvalue = MsgWelrezo("1901", "", "", "")
-					If retvalue = 7 Then
+					If retvalue = vbNo Then
 						gst_mass_download_and_import = False
 						Exit Function
 					End If

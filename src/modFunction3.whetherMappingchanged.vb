@@ -66,8 +66,8 @@ Partial Module modFunction3
             Else
                 ' Both lists are sorted so a reordering alone does not count as a change;
                 ' cells are then compared trimmed and case-insensitive.
-                frmmain.MsfgInter(MsfgInterIndex).Sort = 7  ' sort the rows
-                frmmain.MsfgInter(sessionindx).Sort = 7
+                frmmain.MsfgInter(MsfgInterIndex).Sort = wingridCAERPV1.FlexSortConstants.flexSortStringAscending  ' sort the rows
+                frmmain.MsfgInter(sessionindx).Sort = wingridCAERPV1.FlexSortConstants.flexSortStringAscending
                 ' The loop does not stop at the first mismatch; it only ever sets the result
                 ' to True.
                 For sortedRowIndex = 0 To frmmain.MsfgInter(MsfgInterIndex).Rows - 1
