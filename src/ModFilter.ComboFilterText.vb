@@ -38,7 +38,7 @@ Partial Module ModFilter
 		msfgDest.Row = StartRow_Sort
 		msfgDest.RowSel = msfgDest.Rows - 1
 		msfgDest.Col = StartCol_sort
-		msfgDest.Sort = 7
+		msfgDest.Sort = wingridCAERPV1.FlexSortConstants.flexSortStringAscending
 		
 		Exit Sub
 		
