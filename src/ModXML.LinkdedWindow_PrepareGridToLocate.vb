@@ -436,7 +436,7 @@ Partial Module ModXML
                                 ' Any other answer sets neither, so those rows are removed below.
                                 Msgcode = MsgWelrezo("2058", "TYPE_OF_INCOME|HEAD_OF_INCOME|ITEM", _
                                     "Special Business: Income from Firm, speculation, without books, 44AE…|Special Business 44AD/AE etc." & "|" & ItemName, "")
-                                If Msgcode = 7 Then
+                                If Msgcode = vbNo Then
                                     ItemfoundTobedisabled = True
                                     If Frm3cdnavigation > 0 Then
                                         frmmain.MsfgInter(grd3CD).TextMatrix(frmmain.MsfgInter(grd3CD).Row, _
@@ -447,7 +447,7 @@ Partial Module ModXML
                                         getNextLinkrw(frmmain.MsfgInter(grd3CD).Row, frmmain.MsfgInter(grd3CD), True)
                                         Exit Sub
                                     End If
-                                ElseIf Msgcode = 6 Then
+                                ElseIf Msgcode = vbYes Then
                                     CheckSpecialIncome = True
                                 End If
                             ElseIf CheckIncomeothersourceexist Then
@@ -456,7 +456,7 @@ Partial Module ModXML
 
                                 Msgcode = MsgWelrezo("2058", "TYPE_OF_INCOME|HEAD_OF_INCOME|ITEM", _
                                     "Income from Other sources|Income from Other sources" & "|" & ItemName, "")
-                                If Msgcode = 7 Then
+                                If Msgcode = vbNo Then
                                     ItemfoundTobedisabled = True
                                     If Frm3cdnavigation > 0 Then
                                         frmmain.MsfgInter(grd3CD).TextMatrix(frmmain.MsfgInter(grd3CD).Row, _
@@ -467,7 +467,7 @@ Partial Module ModXML
                                         getNextLinkrw(frmmain.MsfgInter(grd3CD).Row, frmmain.MsfgInter(grd3CD), True)
                                         Exit Sub
                                     End If
-                                ElseIf Msgcode = 6 Then
+                                ElseIf Msgcode = vbYes Then
                                     CheckSpecialIncome = True
                                 End If
                             End If
