@@ -15,7 +15,7 @@ Partial Module modFunction3
 
     Public Function GenerateLocalNtwrkPathStr(ByVal path As String) As String
         Dim slashLenth As Integer
-        Dim adddcaernw_net, adddcaernw As String
+        Dim networkpath, localpath As String
         Dim pcnam, CaerDrive As String
 
         ' Set first so that any error path still returns the input path unchanged. A successful
@@ -23,27 +23,27 @@ Partial Module modFunction3
         GenerateLocalNtwrkPathStr = path
 
         On Error GoTo ProcError_frmOptn
-        adddcaernw = ""
-        adddcaernw_net = ""
+        localpath = ""
+        networkpath = ""
         If isNetworkfold(path) = "NETWORK" Then
 
             pcnam = CommonObj.GetPcName_fromdll(path)
 
-            adddcaernw_net = path
-            adddcaernw = Replace(path, "\\" & pcnam & "\", "", , , vbTextCompare)
-            slashLenth = InStr(adddcaernw, "\")
+            networkpath = path
+            localpath = Replace(path, "\\" & pcnam & "\", "", , , vbTextCompare)
+            slashLenth = InStr(localpath, "\")
             ' Turns the share form into a drive path by making the first folder the drive letter.
             ' For example, "\\PC1\D\Data" becomes "D\Data" after removing the machine prefix, then
             ' "D:\Data". If no backslash follows the share name, Left gets -1 and raises an error,
             ' so the caller gets the input path back.
-            adddcaernw = Left(adddcaernw, slashLenth - 1) & ":" & Mid(adddcaernw, slashLenth)
+            localpath = Left(localpath, slashLenth - 1) & ":" & Mid(localpath, slashLenth)
         Else
             pcnam = pcname()
-            adddcaernw = path
-            adddcaernw_net = GetNetworkPath(path)
+            localpath = path
+            networkpath = GetNetworkPath(path)
         End If
 
-        GenerateLocalNtwrkPathStr = pcnam & "?" & adddcaernw & "?" & adddcaernw_net
+        GenerateLocalNtwrkPathStr = pcnam & "?" & localpath & "?" & networkpath
         Exit Function
 
 ProcError_frmOptn:

@@ -19,7 +19,7 @@ Partial Module modFunction3
         Dim SPECIAL_KD As String
         Dim grpid As String
         Dim Rcnt As Integer
-        Dim xxx As String
+        Dim strError As String
         Dim spcl_exprtfmt_str As String
         Dim anycalledproc As Boolean
         Dim mdiv_folder_name As String
@@ -64,8 +64,8 @@ Partial Module modFunction3
         Exit Sub
 LABEL_ONERROR_handler:
         ' The ten spaces separate the error text from the procedure name in the log.
-        xxx = Err.Description & Space(TokenStatistics) & "exportxl_with_data"
-        Call msglog(xxx, False, True)
+        strError = Err.Description & Space(TokenStatistics) & "exportxl_with_data"
+        Call msglog(strError, False, True)
     End Sub
     '############# For export################ end
     '################### this function is used with 2 different purpose so , please re-check(12/01/2006) ####

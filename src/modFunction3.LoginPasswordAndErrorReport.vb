@@ -31,13 +31,13 @@ Partial Module modFunction3
 		
 		GetlatestLoginPW = ""
 		REsStr = ""
-		Dim Golbjjj As Byte
+		Dim db_type As Byte
 		
 		
 		If (DatabaseType And 1) = 1 Then
-			Golbjjj = 1
+			db_type = 1
 		Else
-			Golbjjj = 0
+			db_type = 0
 		End If
 		
 		' Unless exporting or deleting, the call returns an empty string when avoid_password_save
@@ -93,7 +93,7 @@ Partial Module modFunction3
 				' The old database is used only when the new one has no row for this PAN and
 				' static_MIS exists there. Bit 0 of DatabaseType selects the mode passed to
 				' CheckTableExist.
-				If CheckTableExist(ConCommonMIS, "static_MIS", Golbjjj) Then
+				If CheckTableExist(ConCommonMIS, "static_MIS", db_type) Then
 					rs = New ADODB.Recordset
 					Call OpenStaticMISByPAN(rs, ConCommonMIS, UserPAN)
 					

@@ -116,16 +116,16 @@ Err_Renamed:
 
         On Error GoTo Err_Renamed
         Dim rstr As String
-        Dim lmn As Integer
+        Dim colno As Integer
         rstr = Trim(msfg1.TextMatrix(rw, TokenRestrictedSids))
         ' The trailing comma lets the loop treat the last entry like the others, e.g. "3, 5,7" is
         ' checked as columns 3, 5 and 7.
         rstr = rstr & ","
         Do Until InStr(1, rstr, ",") <= 0
-            lmn = Val(Trim(Mid(rstr, 1, InStr(1, rstr, ",") - 1)))
+            colno = Val(Trim(Mid(rstr, 1, InStr(1, rstr, ",") - 1)))
             ' Column 1 is never checked, even when it is listed.
-            If lmn <> 1 Then
-                If Trim(msfg1.TextMatrix(rw, lmn)) <> "" Then
+            If colno <> 1 Then
+                If Trim(msfg1.TextMatrix(rw, colno)) <> "" Then
                     Return True
                 End If
             End If

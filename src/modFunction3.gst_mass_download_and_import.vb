@@ -19,7 +19,7 @@ Partial Module modFunction3
 		Dim retvalue, i, k As Integer
 		Dim import_downloaded_json_files As Boolean
 		Dim not_usually_requested_value As String
-		Dim abc, lenn As Integer
+		Dim start_pos, lenn As Integer
 		Dim k_values_arr(), value_1a As String
 		Dim k_len As Integer
 		Dim is_quaterly As Boolean
@@ -153,9 +153,9 @@ Partial Module modFunction3
 				If Trim(month_array(i)) <> "" Then
 					' requested_str is the text between the first "#" and the first "$".
 					' "#April$REQUESTED,..." gives "April".
-					abc = InStr(1, month_array(i), "#") + 1
+					start_pos = InStr(1, month_array(i), "#") + 1
 					k = InStr(1, month_array(i), "$")
-					requested_str = Mid(month_array(i), abc, k - abc)
+					requested_str = Mid(month_array(i), start_pos, k - start_pos)
 					
 					' The trailing "|" closes the single entry so the value lookup finds its end.
 					gst_form_given_value = Trim(GetOrSetArgValue(month_array(i) & "|", "#" & requested_str & "$", "|", "", False, ""))
