@@ -104,16 +104,16 @@ ErrHandler:
     Sub Spcl_inputRemove(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal headindex As String, ByVal nextidx As Integer, ByVal empchangepos As Integer, ByVal ColNo As Integer)
         On Error GoTo ErrHandler
         Dim Retstr As String
-        Dim dummycol As String
+        Dim nextidxstr As String
         Dim k As Integer
         Dim idxstr2 As String
         Dim cnt2 As Byte
         Dim actionstr As String
-        dummycol = CStr(nextidx)
-        If Len(Trim(dummycol)) < 2 Then dummycol = "0" & Trim(dummycol)
+        nextidxstr = CStr(nextidx)
+        If Len(Trim(nextidxstr)) < 2 Then nextidxstr = "0" & Trim(nextidxstr)
         ' Replaces the two characters at empchangepos with nextidx padded to two digits. For
         ' example, headindex "A01B03", empchangepos 5 and nextidx 7 give "A01B07".
-        idxstr2 = Mid(headindex, 1, empchangepos - 1) & dummycol & Mid(headindex, empchangepos + 2, Len(headindex))
+        idxstr2 = Mid(headindex, 1, empchangepos - 1) & nextidxstr & Mid(headindex, empchangepos + 2, Len(headindex))
 
         k = searchforindex(msfg1, idxstr2, 0, 0, False, 0, "")
         If k > 0 Then
