@@ -195,15 +195,15 @@ Partial Module ModXML
             rsConv.Close()
             rsConv = Nothing
         End If
-        Dim return_AAA As String = XMLGetConvertedCode
+        Dim convertedcode As String = XMLGetConvertedCode
         ' Only reachable on the cache path; logs that a non-blank code came from the table after
         ' strDictKey missed the cache.
-        If Trim(return_AAA) <> "" AndAlso ay_First_part >= 2023 Then
-            Dim tracestr_aaa As String = strDictKey & " not found in dictionary " & Space(10) & "XMLGetConvertedCode"
+        If Trim(convertedcode) <> "" AndAlso ay_First_part >= 2023 Then
+            Dim tracestr As String = strDictKey & " not found in dictionary " & Space(10) & "XMLGetConvertedCode"
             Compare = False
             logAttXML = True
             ' Passes False then True, the same order as the error call below.
-            msglog(tracestr_aaa, Compare, logAttXML)
+            msglog(tracestr, Compare, logAttXML)
         End If
         Exit Function
 LbLError:
