@@ -172,9 +172,9 @@ ErrHand:
                     ' rewrites the source item's text permanently.
                     mnu.DropDownItems(J).Text = "-" 'Change the value of separator into "-" for simpler handling
                 End If
-                With New modFunction3.t2
+                With New modFunction3.ContextMenuRelay
                     .mnuItem = mnu.DropDownItems(J)
-                    ' Each item gets its own t2 object holding the source ToolStripItem, and that
+                    ' Each item gets its own ContextMenuRelay object holding the source ToolStripItem, and that
                     ' object's RunMnu becomes the click handler. The item can therefore be found
                     ' when the legacy menu item is clicked.
                     cntxtMenu.MenuItems.Add(mnu.DropDownItems(J).Text, AddressOf .RunMnu)
@@ -199,7 +199,7 @@ ErrHand:
                             If TypeName(MenuLevel1.DropDownItems(m)) = "ToolStripSeparator" Then
                                 MenuLevel1.DropDownItems(m).Text = "-" 'Change the value of separator into "-" for simpler handling
                             End If
-                            With New modFunction3.t3
+                            With New modFunction3.ContextMenuRelayLevel2
                                 .mnuItem = MenuLevel1.DropDownItems(m)
                                 cntxtMenu.MenuItems(J).MenuItems.Add(MenuLevel1.DropDownItems(m).Text, AddressOf .RunMnu)
                             End With
@@ -220,7 +220,7 @@ ErrHand:
                                         If TypeName(MenuLevel2.DropDownItems(e)) = "ToolStripSeparator" Then
                                             MenuLevel2.DropDownItems(e).Text = "-" 'Change the value of separator into "-" for simpler handling
                                         End If
-                                        With New modFunction3.t4
+                                        With New modFunction3.ContextMenuRelayLevel3
                                             .mnuItem = MenuLevel2.DropDownItems(e)
                                             cntxtMenu.MenuItems(J).MenuItems(m).MenuItems.Add(MenuLevel2.DropDownItems(e).Text, AddressOf .RunMnu)
                                         End With

@@ -80,19 +80,19 @@ Partial Module modFunction3
 
     ''' <summary>
     ''' Relay for the context menu built from a form's menu strip: a click on the menu item made
-    ''' for mnuItem clicks mnuItem itself. t3 and t4 serve the second and third menu levels.
+    ''' for mnuItem clicks mnuItem itself. The Level2 and Level3 relays serve the second and third menu levels.
     ''' </summary>
-    Public Class t2
+    Public Class ContextMenuRelay
         Public mnuItem As System.Windows.Forms.ToolStripItem
         Public Sub RunMnu(ByVal sender As Object, ByVal e As EventArgs)
             If mnuItem IsNot Nothing Then mnuItem.PerformClick()
         End Sub
     End Class
-    Public Class t3
-        Inherits t2
+    Public Class ContextMenuRelayLevel2
+        Inherits ContextMenuRelay
     End Class
-    Public Class t4
-        Inherits t2
+    Public Class ContextMenuRelayLevel3
+        Inherits ContextMenuRelay
     End Class
 
     ''' <summary>
