@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports Microsoft.Win32
 
-' Members of ModFilter that its pieces and the other modules call and no piece held: the
+' Members of ModFilter that its pieces and the other modules call: the
 ' reference-copy restore, the lock-file test, the memo column conversion, the SepCut argument
 ' reader, the table/row/column string splitter, process ending, the trial balance number format
 ' of an Excel export and the registry read of Surrender_reg.

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-' Members of ModProcessFormula that its pieces call and no piece held: the Windows functions it
+' Members of ModProcessFormula that its pieces call: the Windows functions it
 ' calls (done with .NET), the marker scan of str_cut and GetFirstSepPos, the matching-row search
 ' of getGridVal, the quarter dates of FRM16TDS, the Form 26AS "AllCols" copy and the form
 ' details lookups.

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-' Members of ModXML that its pieces and the other modules call and no piece held: the MIS
+' Members of ModXML that its pieces and the other modules call: the MIS
 ' connection of a year, the PDF password test, the window and task checks, the process-wait
 ' constants and the preparation of the XML error/warning grid.
 Partial Module ModXML

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-' Members of ModYrch that its pieces and the other modules call and no piece held: the messages
+' Members of ModYrch that its pieces and the other modules call: the messages
 ' and settings of a previous-year import, the head creation of a list selection and the ITR
 ' entered check after a file is opened.
 Partial Module ModYrch

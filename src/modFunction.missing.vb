@@ -3,7 +3,7 @@ Option Explicit On
 Imports ADODB
 Imports VB = Microsoft.VisualBasic
 
-' Members of modFunction that the forms and modules call and no piece held: the column-control,
+' Members of modFunction that the forms and modules call: the column-control,
 ' input/output and date checks on grid cells, the record cipher of the tax files, the section
 ' starts of the main grid and the small helpers around them.
 Partial Module modFunction

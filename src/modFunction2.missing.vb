@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
 
-' Members of modFunction2 that its callers use and no piece declared: the Excel constants the
+' Members of modFunction2 that its callers use: the Excel constants the
 ' report sheets are formatted with, the process look-ups, the grid helpers of the data-entry
 ' windows and the exports of grid data to Excel.
 Partial Module modFunction2

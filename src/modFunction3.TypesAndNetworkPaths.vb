@@ -3,7 +3,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports System.Runtime.InteropServices
 
-' Members of modFunction3 that its callers use and no piece declared: the grid column names of
+' Members of modFunction3 that its callers use: the grid column names of
 ' the data-entry grid, the product switch, the Windows token calls behind IsAdministrator, the
 ' context-menu relays, the network-path checks and the pin code list.
 Partial Module modFunction3
