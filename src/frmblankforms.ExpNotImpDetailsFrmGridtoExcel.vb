@@ -58,7 +58,6 @@ Partial Friend Class frmblankforms
         ' -1 means no overlong names were set aside. ReDim Preserve can only grow the last
         ' dimension, so entries are indexed on dimension 2.
         invcell2 = -1
-        '>>59762>>
         irow = -1
         Do While Not rc.EOF
             If Not IsDBNull(rc.Fields("FileNames").Value) Then
@@ -76,7 +75,6 @@ Partial Friend Class frmblankforms
                 xferrarr(idr, 0) = ""
             End If
 
-            '<<59762<<
             rc.MoveNext()
             idr = idr + 1
         Loop
@@ -103,10 +101,8 @@ Partial Friend Class frmblankforms
                 End If
             End If
         Else
-            '''''>>65972
             IsMassXMLdownload = 0
             CreateExcelappObject(XLApp)
-            '<<65972
             XLApp.SheetsInNewWorkbook = 3
             XLworkBook = XLApp.Workbooks.add
         End If

@@ -34,7 +34,7 @@ FileDeatilBoxMouseDown_Error:
         Call MsgLog(Err.Description & Space(10) & "TxtFileDetails_MouseDown", False, True)
     End Sub
     Public Function Check_MoveTaxFileOnGroupChange() As Boolean
-        'TKT-2231 T21754-Old file is not deleted,on changing Category the group in the general tab
+        'Old file is not deleted,on changing Category the group in the general tab
         '(Same File is created under the Proper category)
         On Error GoTo ErrHandler
         Dim strmsg As String = ""
@@ -154,7 +154,7 @@ FileDeatilBoxMouseDown_Error:
                                 ' Strips folder and extension for the recent list. Example:
                                 ' "D:\Data\X\client.tax" with File_Extnsn "tax" gives "client".
                                 strmsg = Mid(strmsg, 1, (InStrRev(strmsg, "." & File_Extnsn, , CompareMethod.Text) - 1))
-                                'T21585 after selecting the no of files and closing the screen the files is updating to below of recent list box-28/07/2016
+                                'after selecting the no of files and closing the screen the files is updating to below of recent list box-28/07/2016
                                 frmmain.SaveToRecentGrid(strmsg, newfilepath, MDIItax.MsfgRecent)
                                 DeleteFileNew(revisedfilepath & "\" & cFilenameOnly, "Check_MoveTaxFileOnGroupChange", "")
                             End If
