@@ -295,13 +295,12 @@ Partial Friend Class frmfbt
 
                     End If 'modify
                 Else   'changes
-                    '41016 for Rawexcel file in case of a row match this action col was clear in case of childform
+                    'for Rawexcel file in case of a row match this action col was clear in case of childform
                     If reconcileRow And (Not originCol = -1) And Not ActionCol = -1 And ChecksumCol <> -1 And UploadedCol <> -1 Then
                         ' Applies only to a row with no match that belongs to Reg_Id or has no
                         ' origin.
                         If UCase(Trim(msfg.TextMatrix(irow, originCol))) = UCase(Trim(Reg_Id)) Or Trim(msfg.TextMatrix(irow, originCol)) = "" Then
                             If Not Trim(msfg.TextMatrix(irow, ChecksumCol)) = "" Or Not Trim(msfg.TextMatrix(irow, UploadedCol)) = "" Then
-                                '' Ticket_id 27330
                                 'Updating action  "DELETE"  when there is no matched  row found in IMS register
                                 If Not supActionCol = -1 Then
                                     If Not UCase(Trim(msfg.TextMatrix(irow, supActionCol))) = "UPLOADED" And UCase(Trim(msfg.TextMatrix(irow, ActionCol))) = "PENDING" Then
