@@ -15,7 +15,7 @@ Partial Friend Class frmMIS
         i = 0
         ' Keeps the text before the first "-", so "2024-2025" gives "2024". The combo text must
         ' contain "-", or Mid gets a negative length and the error goes to Err_Handler.
-        tempYear = CStr(Mid(Trim(cmbAssessmentyr.Text), 1, InStr(1, Trim(cmbAssessmentyr.Text), "-", vbBinaryCompare) - 1))
+        tempYear = Mid(Trim(cmbAssessmentyr.Text), 1, InStr(1, Trim(cmbAssessmentyr.Text), "-", vbBinaryCompare) - 1)
         Lst_AssessDetail.Items.Insert(0, "[Select All]")
         Lst_AssessDetail.Items.Insert(1, "[Select None]")
         ' Slots 0 and 1 mirror the "[Select All]" and "[Select None]" items, so that array indexes
