@@ -164,7 +164,7 @@ MSFGextra_KeyPress_Error:
 				End If
 			Else
 				
-                If special_lostfocus_validations(MSFGextra, txtextra.Text, validation(MSFGextra.Col), CBool(True), CBool(False), "", 1, False) = "" Then
+                If special_lostfocus_validations(MSFGextra, txtextra.Text, validation(MSFGextra.Col), True, False, "", 1, False) = "" Then
                     Call txt_to_grid()
                     txtextra.Visible = False
                 Else
