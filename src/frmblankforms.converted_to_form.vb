@@ -636,7 +636,7 @@ Partial Friend Class frmblankforms
                                     ' The target column is the last comma-separated part of the
                                     ' formula reference. For example, "3,5" gives 5. A non-numeric
                                     ' part raises an error.
-                                    filemodule.colsel = CShort(Mid(tmp_formula, CInt(InStrRev(tmp_formula, ",")) + 1))
+                                    filemodule.colsel = CShort(Mid(tmp_formula, InStrRev(tmp_formula, ",") + 1))
                                 Else
                                     filemodule.colsel = CShort(tmp_formula)
                                 End If

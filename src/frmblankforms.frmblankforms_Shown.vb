@@ -296,11 +296,11 @@ Partial Friend Class frmblankforms
             ' alone.
             If frmmain.msfg1.TextMatrix(3, 29) = "1" Then
 
-                TxtMainName(3).Text = CStr(frmmain.msfg1.TextMatrix(3, 25))
-                TxtMainName(4).Text = CStr(frmmain.msfg1.TextMatrix(3, 26))
-                TxtMainName(5).Text = CStr(frmmain.msfg1.TextMatrix(3, 27))
+                TxtMainName(3).Text = frmmain.msfg1.TextMatrix(3, 25)
+                TxtMainName(4).Text = frmmain.msfg1.TextMatrix(3, 26)
+                TxtMainName(5).Text = frmmain.msfg1.TextMatrix(3, 27)
                 If ay_First_part < "2024" Then
-                    TxtMainName(6).Text = CStr(frmmain.msfg1.TextMatrix(3, 28))
+                    TxtMainName(6).Text = frmmain.msfg1.TextMatrix(3, 28)
                 End If
 
             ElseIf frmmain.txtname(4).Text <> "" Then
