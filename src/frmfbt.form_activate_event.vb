@@ -457,8 +457,8 @@ Partial Friend Class frmfbt
                                         If FilterString = UCase(Trim(cmbreconcile.Items(rowsidx))) Then
                                             Dim EnabledFlag As Boolean = cmbreconcile.Enabled
                                             cmbreconcile.Enabled = False
-                                            cmbreconcile.Text = cmbreconcile.Items.Item(CInt(rowsidx)).ToString
-                                            cmbreconcile.SelectedIndex = CInt(rowsidx)
+                                            cmbreconcile.Text = cmbreconcile.Items.Item(rowsidx).ToString
+                                            cmbreconcile.SelectedIndex = rowsidx
                                             Call ReconcileOptionSelect(0, True, "", -1, -1, True, 1)
                                             cmbreconcile.Enabled = EnabledFlag
                                             Exit For
