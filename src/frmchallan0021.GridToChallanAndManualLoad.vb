@@ -113,8 +113,7 @@ errhandler:
         _txtname_6.AutoSize = False
         txtArea.AutoSize = False
 
-        Dim helpimagepath As String = curdir1 & "\Icons\cellHelp.ico"
-        Me.picselfasttaxhelp.Image = ImageFromFile(helpimagepath)
+        Me.picselfasttaxhelp.Image = ImageFromFile(curdir1 & "\Icons\cellHelp.ico")
         ' This is the screen width in pixels. The form is resized only when it is not 640.
         If VB6.PixelsToTwipsX(Screen.PrimaryScreen.Bounds.Width) \ VB6.TwipsPerPixelX <> 640 Then
             SetResForform("FormChallan", Me)
