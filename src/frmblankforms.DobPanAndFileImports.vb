@@ -99,8 +99,7 @@ Partial Friend Class frmblankforms
                 If ifreeLockfile(6) Then
                     FileClose(ifreeLockfile(6))
                 End If
-                Dim lockFile As String = data_folder_path & "\OtherData\ConEfilngStausAllLock.txt"
-                DeleteFileNew(lockFile, "txtname_Change")
+                DeleteFileNew(data_folder_path & "\OtherData\ConEfilngStausAllLock.txt", "txtname_Change")
             End If
         End If
 
