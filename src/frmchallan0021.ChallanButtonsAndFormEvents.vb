@@ -106,7 +106,7 @@ optErrHandler:
         If compulsory() = True Then Exit Sub
         ' The coloured challan needs a reply of 6 to the prompt and always uses the 280 template,
         ' whatever the title.
-        If MsgWelrezo("150", "", "", "") = 6 Then
+        If MsgWelrezo("150", "", "", "") = MsgBoxResult.Yes Then
             ' Input is disabled while the document is generated and turned back on afterwards.
             fradetail.Enabled = False
             'Challan colored
@@ -169,7 +169,7 @@ ErrHandler:
         ' Any nonzero mbox means the year did not match the rule for this challan title. A reply
         ' of 7 to the warning blocks the challan; any other reply goes on to the field check.
         If mbox Then
-            If MsgWelrezo("151", "cmbastyear", cmbastyear.Text, "") = 7 Then
+            If MsgWelrezo("151", "cmbastyear", cmbastyear.Text, "") = MsgBoxResult.No Then
                 compulsory = True
                 Exit Function
             End If
@@ -187,7 +187,7 @@ ErrHandler:
         End Select
         ' A reply of 6 lets the user print with the missing field anyway.
         If compulsory = True Then
-            If MsgWelrezo("107", "", "", "") = 6 Then
+            If MsgWelrezo("107", "", "", "") = MsgBoxResult.Yes Then
                 compulsory = False
                 Exit Function
             End If
