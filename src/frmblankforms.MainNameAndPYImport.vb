@@ -352,7 +352,7 @@ PROC_ERR:
                             ' 7 is the No answer, which drops the key. Any other answer clears the
                             ' flag and marks the file as edited, so the question is asked only
                             ' once.
-                            If MsgWelrezo("2225", "", "", "") = 7 Then
+                            If MsgWelrezo("2225", "", "", "") = MsgBoxResult.No Then
 
                                 KeyAscii = 0
                                 GoTo PROC_EXIT

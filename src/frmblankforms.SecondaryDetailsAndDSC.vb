@@ -330,7 +330,7 @@ MobNo_ChkBox_Disply_Error:
                 buttontext = ""
                 title = ""
                 imagetyp = ""
-                If MsgWelrezo(msgtext, buttontext, title, imagetyp) = 7 Then
+                If MsgWelrezo(msgtext, buttontext, title, imagetyp) = MsgBoxResult.No Then
                     MatchDSC_PAN = True
                 End If
             End If
@@ -342,7 +342,7 @@ MobNo_ChkBox_Disply_Error:
                 msgtext = ""
                 ' Only the variable names differ from the USB branch: the message code is still
                 ' passed first.
-                If MsgWelrezo(imagetyp, title, buttontext, msgtext) = 7 Then
+                If MsgWelrezo(imagetyp, title, buttontext, msgtext) = MsgBoxResult.No Then
                     MatchDSC_PAN = True
                 End If
             End If
