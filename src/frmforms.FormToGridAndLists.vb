@@ -61,7 +61,7 @@ Partial Friend Class frmforms
                 End If
             Else
                 If CurrentDateTickMsg = True Then
-                    If MsgWelrezo("12", "", "", "") = 6 Then
+                    If MsgWelrezo("12", "", "", "") = MsgBoxResult.Yes Then
                         UnlockedTheForm = 2
                     End If
                 End If
@@ -110,7 +110,7 @@ Partial Friend Class frmforms
                     Else
                         resp = MsgWelrezo("2551", "", "", "")
                     End If
-                    If resp = 6 Then
+                    If resp = MsgBoxResult.Yes Then
 
                         ' -120 marks that no file number is open. It is reset after closing so the
                         ' file is never closed twice.
@@ -149,7 +149,7 @@ Partial Friend Class frmforms
                             Else
                                 resp = MsgWelrezo("1068", "", "", "")
                             End If
-                            If resp = 6 Then
+                            If resp = MsgBoxResult.Yes Then
                                 If openfnumber <> -120 Then
                                     FileClose(openfnumber)
                                     openfnumber = -120

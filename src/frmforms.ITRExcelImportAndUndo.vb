@@ -89,14 +89,14 @@ Partial Friend Class frmforms
                     lmsg = vbCrLf & "Note: " & lmsg
                 End If
                 ' 6 is the Yes result; any other answer cancels the whole import.
-                If MsgWelrezo("678", "msgStr", lmsg, "") = 6 Then
+                If MsgWelrezo("678", "msgStr", lmsg, "") = MsgBoxResult.Yes Then
                 Else
                     Exit Sub
                 End If
 
             Else
 
-                If MsgWelrezo("300", "msgStr", lmsg, "") = 6 Then
+                If MsgWelrezo("300", "msgStr", lmsg, "") = MsgBoxResult.Yes Then
                     Progressbar.Visible = True
                     deleteOldValues(ID_string, Progressbar, 0, False, XlFlexImport)
                 Else

@@ -425,7 +425,7 @@ err_handler:
                             ' A reply of 7 (No) keeps the computed cell: the text is cleared,
                             ' IORetainOutput is set to 1 and nothing is written. Any other reply
                             ' converts the cell to input first.
-                            If MsgWelrezo("704") = 7 Then ' Quit and continue
+                            If MsgWelrezo("704") = MsgBoxResult.No Then ' Quit and continue
                                 placetxtflag = True
                                 txtinput.Text = ""
                                 placetxtflag = False

@@ -28,7 +28,7 @@ Partial Friend Class frmforms
         ' with nothing changed. Later runs clear them without asking.
         If Trim(frmmain.msfg1.TextMatrix(1, 16)) <> "YES" Then
             If anyValueExist("BalanceSheet,ProfitAndLossAccount", False, "", True, False, False) = True Then
-                If MsgWelrezo("296", "", "", "") = 6 Then
+                If MsgWelrezo("296", "", "", "") = MsgBoxResult.Yes Then
                     deleteOldValues("BalanceSheet,ProfitAndLossAccount", pb1, 0, True, False)
                 Else : Return False
                 End If
