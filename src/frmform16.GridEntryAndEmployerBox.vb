@@ -408,7 +408,7 @@ eHandler:
             Next start
 
 
-            If rtr >= 2 And KeyAscii = 13 Then
+            If rtr >= 2 And KeyAscii = System.Windows.Forms.Keys.Enter Then
                 KeyAscii = 0
 
 

@@ -237,16 +237,16 @@ ERR1:
         ' when it is blank.
         If Index = 0 Then
             If Trim(txtCIT(Index).Text) = "" Then
-                If KeyCode = 40 Then
+                If KeyCode = System.Windows.Forms.Keys.Down Then
                     Call SendKeysNew("{tab}", False)
-                ElseIf KeyCode = 38 Then
+                ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                     Call SendKeysNew("+{tab}", False)
                 End If
             End If
         Else
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 Call SendKeysNew("{tab}", False)
-            ElseIf KeyCode = 38 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                 Call SendKeysNew("+{tab}", False)
             End If
         End If
@@ -375,9 +375,9 @@ ERR1:
         Dim Index As Integer = txtemployernam_16B.GetIndex(eventSender)
         On Error GoTo ERR1
         ' Down arrow acts as Tab and Up arrow as Shift+Tab.
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             Call SendKeysNew("{tab}", False)
-        ElseIf KeyCode = 38 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
             Call SendKeysNew("+{tab}", False)
         End If
         If KeyCode = 0 Then eventArgs.SuppressKeyPress = True
@@ -390,7 +390,7 @@ ERR1:
         Dim Index As Integer = txtemployernam_16B.GetIndex(eventSender)
         On Error GoTo ERR1
         ' Enter moves to the next field.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Enter Then
             Call SendKeysNew("{tab}", False)
         End If
         GoTo LEAVES
