@@ -272,9 +272,9 @@ ErrHand:
             GoTo EventExitSub
         End If
         ' Escape closes the list and Enter picks the value. Any other key is swallowed.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             lstadv.Visible = False
-        ElseIf KeyAscii = 13 Then
+        ElseIf KeyAscii = System.Windows.Forms.Keys.Return Then
             TaxationList_Select()
         Else
             KeyAscii = 0
