@@ -206,7 +206,7 @@ UpperLevelErrorHandler:
         On Error GoTo UpperLevelErrorHandler
         ' Setting Height and Width below raises Resize again, so this static flag blocks re-entry.
         Static AlreadyGoing As Boolean
-        Dim aa As Integer
+        Dim showsPasswordPanel As Integer
         If IsFrmBlankFormsLoad = 0 Then Exit Sub
         If IsInitializing = True Then Exit Sub
         If AlreadyGoing = True Then Exit Sub
@@ -216,11 +216,11 @@ UpperLevelErrorHandler:
 
             ' Only these impcon values show the password panel and fit the form to it.
             Case 11, 40, 50
-                aa = 1
+                showsPasswordPanel = 1
             Case Else
-                aa = 0
+                showsPasswordPanel = 0
         End Select
-        If aa <> 0 Then
+        If showsPasswordPanel <> 0 Then
             fraDeleteEfilingPassword.Visible = True
             fraDeleteEfilingPassword.Left = 0
             fraDeleteEfilingPassword.Top = 0

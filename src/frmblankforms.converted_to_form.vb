@@ -18,7 +18,7 @@ Partial Friend Class frmblankforms
         Dim da As String
         Dim tt As Integer
         Dim Cant_import As Boolean
-        Dim xx As Integer
+        Dim allocatedRows As Integer
         Dim fldItemLeft() As String
         Dim rec_Loop As ADODB.Recordset
         Dim s1 As String
@@ -50,7 +50,7 @@ Partial Friend Class frmblankforms
         Dim s_Msg As String
         Dim s_New As String
         Dim s As String
-        Dim s11 As String
+        Dim loopColNames As String
         Dim strPat As String
         Dim strPatPart1 As String
         Dim lColSel As Integer
@@ -418,7 +418,7 @@ Partial Friend Class frmblankforms
             ' in blocks of 10000 rows and trimmed to cntrow + 1 after the loop.
             cntrow = -1
             MsfgComputationDet.Rows = 10000
-            xx = MsfgComputationDet.Rows
+            allocatedRows = MsfgComputationDet.Rows
             Do While rec_Loop.EOF = False
                 If IsDBNull(rec_Loop.Fields("Year_applicable").Value) Then
                     FormName = ""
@@ -465,9 +465,9 @@ Partial Friend Class frmblankforms
                             ' The argument lists companion columns. Each resolves to "^"-separated
                             ' values stored as gOnErAr_colValDet(column, position), so position tt
                             ' lines up with the tt-th target value.
-                            s11 = getArgColVal("Loop_ColName", s_New)
-                            fldItemLeft = Split(s11, ",")
-                            If s11 = "" Then
+                            loopColNames = getArgColVal("Loop_ColName", s_New)
+                            fldItemLeft = Split(loopColNames, ",")
+                            If loopColNames = "" Then
                                 lleft = -1
                             Else
                                 lleft = UBound(fldItemLeft)
@@ -519,9 +519,9 @@ Partial Friend Class frmblankforms
                 rec_Loop.MoveNext()
                 ' Growth is checked once per formula row. When the last row is reached, another
                 ' 10000 rows are added.
-                If cntrow >= xx - 1 Then
+                If cntrow >= allocatedRows - 1 Then
                     MsfgComputationDet.Rows = MsfgComputationDet.Rows + 10000
-                    xx = MsfgComputationDet.Rows
+                    allocatedRows = MsfgComputationDet.Rows
                 End If
             Loop
             MsfgComputationDet.Rows = cntrow + 1
