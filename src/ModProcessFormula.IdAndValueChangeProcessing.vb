@@ -14,7 +14,7 @@ Imports TelvaNix.modFunction4
 
 Partial Module ModProcessFormula
     Private Function search_subwindow_And_Getval_YRCH(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef code As String) As String
-        'BG-2841 - to process GetVal for subwindow for income deduction grid
+        'to process GetVal for subwindow for income deduction grid
         Dim retval As String = ""
         On Error GoTo schk1
         ' The text before the first comma is the row name, e.g. "@GST_ITC,'89'" gives "@GST_ITC"
