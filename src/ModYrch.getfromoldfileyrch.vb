@@ -980,7 +980,7 @@ closefile:
         PrevYearImporting = 0 'PrevYearImport Import check set off.
 
         If GST_Software = 0 Then  ''This code is not required to execute for GST
-            'Fix for Target issue id 114102: 2.2.6 Cannot open a file saved at workplace having business/Profession option from home
+            'Cannot open a file saved at workplace having business/Profession option from home
             If importall = 0 Then Call ImportDataFrom_FirmFile("", 0) 'selects and imports data from CLient DOL or DOB (added line on 20070818),if not 2001-2002 AY and brief details was empty
 
             If ay_First_part = 2015 Or ay_First_part = 2016 Then
@@ -996,7 +996,7 @@ closefile:
                 Call encrypt_pw_in_file()
             End If
 
-            'Below code added for BFR32995 version conversion
+            'Below code added for version conversion
             If fversion < "7.0.7" And ay_First_part = 2022 Then
                 Call VC_remove_null_fetchedITname(prev_filetype_conv)
             End If
@@ -1004,7 +1004,7 @@ closefile:
             If fversion < "6.9.8" And ay_First_part = 2022 Then
                 Call VC_RemovePincodetoptenerrorcell()
             End If
-            ''Below Code added for the bug id:131146 in my reports in version 4.1.5
+            ''Below Code added for my reports in version 4.1.5
             If ay_First_part <= 2019 Then
                 Call VC_Clear_panholdername_xx()
             End If
