@@ -428,7 +428,7 @@ Err_Renamed:
                     msgTitle = ""
                     ' A reply of 7 to the overwrite question abandons the attach and clears the
                     ' clipboard.
-                    If (MsgWelrezo(msgtext, sDefaultResponse, copyfromfile, msgTitle) = 7) Then 'JIRA 3719 - change from 6 to 7
+                    If (MsgWelrezo(msgtext, sDefaultResponse, copyfromfile, msgTitle) = 7) Then
                         My.Computer.Clipboard.Clear()
                         Exit Sub
                     End If
