@@ -151,17 +151,17 @@ errhandler:
         ' The first value starts at position 2 to skip the opening "(". The last one runs up to
         ' ")". Example: "(5,3,8)" gives 3. Val turns non-numeric items into 0, and they still
         ' count toward the minimum.
-        dminvalue = CDbl(Val(Trim(Mid(code, 2, InStr(1, code, ",") - 2))))
+        dminvalue = Val(Trim(Mid(code, 2, InStr(1, code, ",") - 2)))
         code = Trim(Mid(code, (InStr(1, code, ",") + 1)))
 
         ' At least one comma is required. A single value makes Mid raise, and the handler returns
         ' Nothing.
         While Trim(code) <> ""
             If InStr(1, code, ",") > 0 Then
-                principle = CDbl(Val(Trim(Mid(code, 1, InStr(1, code, ",") - 1))))
+                principle = Val(Trim(Mid(code, 1, InStr(1, code, ",") - 1)))
                 code = Trim(Mid(code, (InStr(1, code, ",") + 1)))
             Else
-                principle = CDbl(Val(Trim(Mid(code, 1, InStr(1, code, ")") - 1))))
+                principle = Val(Trim(Mid(code, 1, InStr(1, code, ")") - 1)))
                 code = ""
             End If
 
@@ -182,15 +182,15 @@ errhandler:
         End If
 
         ' Parsed the same way as in low_of_n_values, so "(5,3,8)" gives 8.
-        dmaxvalue = CDbl(Val(Trim(Mid(code, 2, InStr(1, code, ",") - 2))))
+        dmaxvalue = Val(Trim(Mid(code, 2, InStr(1, code, ",") - 2)))
         code = Trim(Mid(code, (InStr(1, code, ",") + 1)))
 
         While Trim(code) <> ""
             If InStr(1, code, ",") > 0 Then
-                principle = CDbl(Val(Trim(Mid(code, 1, InStr(1, code, ",") - 1))))
+                principle = Val(Trim(Mid(code, 1, InStr(1, code, ",") - 1)))
                 code = Trim(Mid(code, (InStr(1, code, ",") + 1)))
             Else
-                principle = CDbl(Val(Trim(Mid(code, 1, InStr(1, code, ")") - 1))))
+                principle = Val(Trim(Mid(code, 1, InStr(1, code, ")") - 1)))
                 code = ""
             End If
             If dmaxvalue < principle Then dmaxvalue = principle
@@ -259,7 +259,7 @@ errhandler:
             rebate_dob = frmmain.txtname(3).Text
 
             If Trim(rebate_dob) <> "" And CommonObj.is_date_fromDLL(rebate_dob) = True Then
-                If check_condition_cdbl(CDbl(Val(Mid(rebate_dob, Len(rebate_dob) - 1))), Mid(CStr(Year(Today)), Len(Year(Today) - 1)), "GREATERTHANANDEQUAL") Then
+                If check_condition_cdbl(Val(Mid(rebate_dob, Len(rebate_dob) - 1)), Mid(CStr(Year(Today)), Len(Year(Today) - 1)), "GREATERTHANANDEQUAL") Then
                     ltaxrebatelimitedtoamt = 1
 
                 End If
@@ -312,20 +312,20 @@ errhandler:
             ' otherwise women born after the cutoff checked below.
             If InStr(1, rebate_condition_str, ">") Then
                 If ltaxrebateonlyfullyear = 1 Then
-                    special_formula_rebatebc = (CDbl(Val(string_formula)))
+                    special_formula_rebatebc = (Val(string_formula))
                 Else
                     special_formula_rebatebc = 0
                 End If
             ElseIf InStr(1, rebate_condition_str, "<") Then
                 If ltaxrebateonlyfullyear = 0 And lstrDOB = "FEMALE" Then
-                    special_formula_rebatebc = (CDbl(Val(string_formula)))
+                    special_formula_rebatebc = (Val(string_formula))
                 Else
                     last_day_amt_dob = datevalidity(rebate_dob, 0, 0)
                     If CommonObj.is_date_fromDLL(last_day_amt_dob) = True Then
                         ' The cutoff is 1 April of (the year in the first four characters of row
                         ' 0, column 22 of the main grid) minus the threshold.
                         If CDate(last_day_amt_dob) > DateSerial((CDbl(Mid(Trim(frmmain.msfg1.get_TextMatrix(0, 22)), 1, 4)) - family_rebate_year_type), 4, 1) And lstrDOB = "FEMALE" Then
-                            special_formula_rebatebc = (CDbl(Val(string_formula)))
+                            special_formula_rebatebc = (Val(string_formula))
                         Else
                             special_formula_rebatebc = 0
 

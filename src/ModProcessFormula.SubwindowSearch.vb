@@ -266,7 +266,7 @@ L0:
         ' A total of zero returns "" rather than "0", so a true zero looks the same as no match.
         ' Val turns empty or non-numeric text into 0.
         If Not ssumstr = 0 Then
-            rv = CDbl(ssumstr)
+            rv = ssumstr
         Else
             rv = ""
         End If
@@ -325,7 +325,7 @@ L0:
             temptxt2no = 0
         Next
         If Not ssumstr = 0 Then
-            rv = CDbl(ssumstr)
+            rv = ssumstr
         Else
             rv = ""
         End If
