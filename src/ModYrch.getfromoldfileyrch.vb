@@ -1008,7 +1008,7 @@ closefile:
             If ay_First_part <= 2019 Then
                 Call VC_Clear_panholdername_xx()
             End If
-            Call ChangePaperReturnIcon(frmmain.Toolbar(CInt(1)), "paper.ico", "PaperComp.ico", "PAPERRETURN", False)
+            Call ChangePaperReturnIcon(frmmain.Toolbar(1), "paper.ico", "PaperComp.ico", "PAPERRETURN", False)
         End If
 
 

@@ -180,7 +180,7 @@ Partial Module ModYrch
                                 ' AvoidCategory does not exclude it.
                                 NOVALUE = True
 
-                                If check_DB(CStr(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 1)), formulaindex_FilterCatefrom, xprincomp_filterval, windowname) = True Then
+                                If check_DB(MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, 1), formulaindex_FilterCatefrom, xprincomp_filterval, windowname) = True Then
                                     NOVALUE = False
                                 Else
                                     'This logic is to even out avoid row for the main form as well
