@@ -62,7 +62,7 @@ ErrHandler:
                         ' An entry without "=" gives Mid a negative length, which raises an error
                         ' and ends in ErrHandler.
                         Text_ = Mid(End_str, 1, InStr(1, End_str, "=", CompareMethod.Binary) - 1)
-                        If Text_ = CStr(optview(Index).Text) Then
+                        If Text_ = optview(Index).Text Then
                             ' Recalculation and the edited flag happen only when the stored value
                             ' differs from header column 6, so picking an option again changes
                             ' nothing.

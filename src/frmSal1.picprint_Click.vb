@@ -74,7 +74,7 @@ Partial Friend Class frmSal1
             If Mid(Trim(frmmain.msfg1.get_TextMatrix(0, 5)), Len(Trim(frmmain.msfg1.get_TextMatrix(0, 5))) - 1) = vbCrLf Then
                 frmmain.msfg1.set_TextMatrix(0, 5, Replace(Trim(frmmain.msfg1.get_TextMatrix(0, 5)), vbCrLf & vbCrLf, vbCrLf))
                 frmmain.msfg1.set_TextMatrix(0, 5, Replace(Trim(frmmain.msfg1.get_TextMatrix(0, 5)), vbCrLf & vbCrLf, vbCrLf))
-                If Mid(Trim(frmmain.msfg1.get_TextMatrix(0, 5)), Len(Trim(frmmain.msfg1.get_TextMatrix(0, 5))) - 1) <> vbCrLf Then frmmain.msfg1.set_TextMatrix(0, 5, CStr(frmmain.msfg1.get_TextMatrix(0, 5)) & vbCrLf)
+                If Mid(Trim(frmmain.msfg1.get_TextMatrix(0, 5)), Len(Trim(frmmain.msfg1.get_TextMatrix(0, 5))) - 1) <> vbCrLf Then frmmain.msfg1.set_TextMatrix(0, 5, frmmain.msfg1.get_TextMatrix(0, 5) & vbCrLf)
             Else
                 frmmain.msfg1.set_TextMatrix(0, 5, Replace(Trim(frmmain.msfg1.get_TextMatrix(0, 5)), vbCrLf & vbCrLf, vbCrLf))
                 frmmain.msfg1.set_TextMatrix(0, 5, Replace(Trim(frmmain.msfg1.get_TextMatrix(0, 5)), vbCrLf & vbCrLf, vbCrLf))

@@ -188,7 +188,7 @@ Partial Friend Class frmSal1
                             Inpvaldn_basedonFormula(msfg1, rowsel, False, False, False, True)
                             Exit Sub
                         End If
-                        If DA_validtaion(msfg1, CStr(respobj1)) <> "" Then
+                        If DA_validtaion(msfg1, respobj1) <> "" Then
                             msfg1.TextMatrix(rowsel, colsel) = ""
                             txtinput.Text = ""
                             Inpvaldn_basedonFormula(msfg1, rowsel, False, False, False, True)
@@ -224,7 +224,7 @@ Partial Friend Class frmSal1
                 End If
             End If
 
-        ElseIf Mid(Trim(cellstatus), 1, 1) = "L" And ThisColHasControl(CStr(msfg1.TextMatrix(rowsel, 10)), "P", colsel) = True Then
+        ElseIf Mid(Trim(cellstatus), 1, 1) = "L" And ThisColHasControl(msfg1.TextMatrix(rowsel, 10), "P", colsel) = True Then
             'handling for listbox lostfocus 'p' handled as part of Q
             'p handled as q with the difference being that shift key is
             'not disablekeyed for the listbox dropdown in case of P
