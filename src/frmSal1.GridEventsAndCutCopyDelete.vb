@@ -169,8 +169,7 @@ Partial Friend Class frmSal1
         Exit Sub
 ' Errors are logged with the handler name and not raised again, so the key action just stops.
 sonu:
-        Dim msg As String = Err.Description & Space(10) & "MSFG1_KeyDown"
-        Call msglog((msg), False, True)
+        Call msglog(Err.Description & Space(10) & "MSFG1_KeyDown", False, True)
     End Sub
 
     Private Sub msfg1_MouseMoveEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseMoveEvent) Handles msfg1.MouseMoveEvent
@@ -221,8 +220,7 @@ sonu:
 
         Exit Sub
 sonu:
-        Dim msg As String = Err.Description & Space(10) & "MSFG1_MouseMove"
-        Call msglog((msg), False, True)
+        Call msglog(Err.Description & Space(10) & "MSFG1_MouseMove", False, True)
     End Sub
 
 
@@ -232,8 +230,7 @@ sonu:
         grid_mouseup_event(msfg1, eventArgs.button, eventArgs.shift, eventArgs.x, eventArgs.y, 2)
         Exit Sub
 sonu:
-        Dim msg As String = Err.Description & Space(10) & "MSFG1_MouseUp"
-        Call msglog((msg), False, True)
+        Call msglog(Err.Description & Space(10) & "MSFG1_MouseUp", False, True)
 
     End Sub
 
@@ -366,8 +363,7 @@ sonu:
 
         Exit Sub
 sonu:
-        Dim msg As String = Err.Description & Space(10) & "MSFG1_RowColChange"
-        Call msglog((msg), False, True)
+        Call msglog(Err.Description & Space(10) & "MSFG1_RowColChange", False, True)
     End Sub
 
 
@@ -395,16 +391,14 @@ sonu:
         Exit Function
 ' The result is assigned only after the loop, so a read error returns 0 and no shrinking happens.
 sonu:
-        Dim msg As String = Err.Description & Space(10) & "sumheight"
-        Call msglog((msg), False, True)
+        Call msglog(Err.Description & Space(10) & "sumheight", False, True)
     End Function
     Public Sub mnurccopy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurccopy.Click
         On Error GoTo sonu
         Call rightclick_copy_row(msfg1, "SUB", 0, False)
         Exit Sub
 sonu:
-        Dim msg As String = Err.Description & Space(10) & "mnurccopy_Click"
-        Call msglog((msg), False, True)
+        Call msglog(Err.Description & Space(10) & "mnurccopy_Click", False, True)
 
 
     End Sub
@@ -415,8 +409,7 @@ sonu:
         Exit Sub
 
 sonu:
-        Dim msg As String = Err.Description & Space(10) & "mnurccut_Click"
-        Call msglog((msg), False, True)
+        Call msglog(Err.Description & Space(10) & "mnurccut_Click", False, True)
     End Sub
     Public Sub mnurcdelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurcdelete.Click
         On Error GoTo sonu
@@ -425,8 +418,7 @@ sonu:
         If IsBilling = 1 Then cmdsave.Enabled = True
         Exit Sub
 sonu:
-        Dim msg As String = Err.Description & Space(10) & "mnurcdelete_Click"
-        Call msglog((msg), False, True)
+        Call msglog(Err.Description & Space(10) & "mnurcdelete_Click", False, True)
     End Sub
 
 End Class

@@ -168,8 +168,7 @@ lblCaption.Top = 0
         Exit Sub
 ' Errors are only logged with the procedure name, so the layout can be left partly applied.
 errhandle:
-Dim strName As String = Err.Description & Space(10) & "SetSubWindowResnew"
-msglog(strName)
+msglog(Err.Description & Space(10) & "SetSubWindowResnew")
     End Sub
 
 
@@ -183,8 +182,7 @@ msglog(strName)
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuImportAdd_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuImportAdd_Click")
 
     End Sub
     Public Sub mnuImportAdd_rc_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuImportAdd_rc.Click
@@ -196,8 +194,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuImportAdd_rc_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuImportAdd_rc_Click")
 
     End Sub
     Public Sub mnuImportAdd_rc2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuImportAdd_rc2.Click
@@ -209,8 +206,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuImportAdd_rc2_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuImportAdd_rc2_Click")
 
     End Sub
     Public Sub mnuImportData_1011B_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuImportData_1011B.Click
@@ -221,8 +217,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuImportData_1011B_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuImportData_1011B_Click")
 
 
     End Sub
@@ -237,8 +232,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuImportOverwrite_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuImportOverwrite_Click")
 
     End Sub
     Public Sub mnuImportOverwrite_rc_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuImportOverwrite_rc.Click
@@ -250,8 +244,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuImportOverwrite_rc_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuImportOverwrite_rc_Click")
 
     End Sub
     Public Sub mnuImportOverwrite_rc2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuImportOverwrite_rc2.Click
@@ -263,8 +256,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuImportOverwrite_rc2_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuImportOverwrite_rc2_Click")
 
     End Sub
 
@@ -275,8 +267,7 @@ errhandle:
         ModFunction2.ExportSubWindowFormatToExcel(Me, msfg1, txtinput, lstsalaryitems, CommonDialog1Save, Me.PBExportDesign, ModFilter.GetCurrentSubwindowName(frmmain.msfg1, rowselmain), False)
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuExportFormat_1011B_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuExportFormat_1011B_Click")
     End Sub
     Public Sub mnuExportWithData_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuExportWithData.Click
         On Error GoTo errhandle
@@ -287,8 +278,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuExportWithData_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuExportWithData_Click")
     End Sub
 
     Public Sub mnuExportWithoutData_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuExportWithoutData.Click
@@ -299,8 +289,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "mnuExportWithoutData_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "mnuExportWithoutData_Click")
 
     End Sub
 
@@ -313,8 +302,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "picExcelImport_Click"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "picExcelImport_Click")
     End Sub
 
 
@@ -334,8 +322,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "XL_import_menu_settings_1011B"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "XL_import_menu_settings_1011B")
 
     End Sub
 
@@ -365,8 +352,7 @@ errhandle:
 
         Exit Sub
 errhandle:
-        Dim strName As String = Err.Description & Space(10) & "formActivate_forErrorWindow_eh"
-        msglog(strName)
+        msglog(Err.Description & Space(10) & "formActivate_forErrorWindow_eh")
 
 
     End Sub
