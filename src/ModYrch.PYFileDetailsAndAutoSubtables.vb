@@ -33,8 +33,7 @@ Partial Module ModYrch
         selrs = Nothing
         Exit Function
 errHandler:
-        Dim errString As String = Err.Description & Space(10) & "ChkRowDelForsw"
-        msglog(errString, False, True)
+        msglog(Err.Description & Space(10) & "ChkRowDelForsw", False, True)
         close_recordsetcommon(selrs, 0, 0, True)
     End Function
     Public Function CanCopyCurrowItems(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef currow As Integer) As Boolean
@@ -121,8 +120,7 @@ errHandler:
         Exit Function
 errpart:
         colsel = colsel1
-        Dim errString As String = Err.Description & Space(10) & "CanCopyCurrowItems"
-        msglog(errString, False, True)
+        msglog(Err.Description & Space(10) & "CanCopyCurrowItems", False, True)
         Exit Function
     End Function
     Private Sub SavePYImportedFileDetails(ByVal PYFilePath As String)
@@ -164,8 +162,7 @@ errpart:
         Exit Sub
 errHandler:
         frow = filerow1
-        Dim errString As String = Err.Description & Space(10) & "SavePYImportedFileDetails"
-        msglog(errString, False, True)
+        msglog(Err.Description & Space(10) & "SavePYImportedFileDetails", False, True)
         close_recordsetcommon(tempSelrs, 0, 0, True)
     End Sub
     Public Sub createAutoSubtables(Optional ByRef forErrCor As Byte = 0, Optional ByRef VersionCon_FileSave As Byte = 0, Optional ByVal head_index As String = "", Optional ByRef Autocreate_subwindowstr As String = "", Optional ByRef subwindow_err As Boolean = False)
@@ -341,7 +338,6 @@ L1:
         End If
         Exit Sub
 errHandler:
-        Dim errString As String = Err.Description & Space(10) & "GetPYFileDetails"
-        msglog(errString, False, True)
+        msglog(Err.Description & Space(10) & "GetPYFileDetails", False, True)
     End Sub
 End Module
