@@ -220,7 +220,7 @@ ErrHandler:
         Dim assigndefualtvalue_sub As Boolean
         Dim cell_is_iocell As Boolean
         ' Esc closes the list and returns focus to the input box when it is shown.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             lstsalaryitems.Visible = False
             If txtinput.Visible = True Then
                 txtinput.Focus()
@@ -228,7 +228,7 @@ ErrHandler:
             txtinput.SelectionLength = 0
         End If
         ' Enter writes the picked item into the current cell and marks the return as edited.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             cell_is_iocell = True
             setflags_forfile_edit()
             selected_subform = listselect(lstsalaryitems)
@@ -276,7 +276,7 @@ ErrHandler:
                         If assigndefualtvalue_sub = False Then
                             ' 7 is MsgBoxResult.No. If the output cell is not to be converted, the
                             ' pending entry is cleared and nothing is written.
-                            If MsgWelrezo("704") = 7 Then
+                            If MsgWelrezo("704") = vbNo Then
                                 placetxtflag = True
                                 txtinput.Text = ""
                                 placetxtflag = False
@@ -322,7 +322,7 @@ ErrHandler:
             If txtinput.Visible = True Then
                 txtinput.Focus()
                 txtinput.SelectionLength = 0
-                If KeyAscii <> 8 Then
+                If KeyAscii <> System.Windows.Forms.Keys.Back Then
                     ' Characters 40 and 41 are left out here; the KeyDown handler forwards codes
                     ' 40 and 41 itself when Shift is held.
                     If KeyAscii <> 40 And KeyAscii <> 41 Then
@@ -402,7 +402,7 @@ EventExitSub:
                             End If
                         End If
                         If assigndefualtvalue_sub = False Then
-                            If MsgWelrezo("704") = 7 Then
+                            If MsgWelrezo("704") = vbNo Then
                                 placetxtflag = True
                                 txtinput.Text = ""
                                 placetxtflag = False

@@ -80,7 +80,7 @@ Partial Friend Class frmSal1
 
                     If avoidIO_spcl = False Then
                         'The block below checks that we really can say that the cell is an input cell.
-                        If MsgWelrezo("171", "", "", "") = 7 Then
+                        If MsgWelrezo("171", "", "", "") = vbNo Then
                             placetxtflag = True
                             txtinput.Text = ""
                             placetxtflag = False

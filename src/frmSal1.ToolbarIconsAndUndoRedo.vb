@@ -426,9 +426,9 @@ Err_Renamed:
                     msgtext = CStr(1529)
                     sDefaultResponse = "FILEPATH"
                     msgTitle = ""
-                    ' A reply of 7 to the overwrite question abandons the attach and clears the
+                    ' A No reply to the overwrite question abandons the attach and clears the
                     ' clipboard.
-                    If (MsgWelrezo(msgtext, sDefaultResponse, copyfromfile, msgTitle) = 7) Then
+                    If (MsgWelrezo(msgtext, sDefaultResponse, copyfromfile, msgTitle) = vbNo) Then
                         My.Computer.Clipboard.Clear()
                         Exit Sub
                     End If
@@ -444,8 +444,8 @@ Err_Renamed:
             msgTitle = ""
             sDefaultResponse = ""
             msgIcon = ""
-            ' A reply of 6 opens the attached file straight away.
-            If (MsgWelrezo(msgtext, msgTitle, sDefaultResponse, msgIcon) = 6) Then
+            ' A Yes reply opens the attached file straight away.
+            If (MsgWelrezo(msgtext, msgTitle, sDefaultResponse, msgIcon) = vbYes) Then
                 Me.mnuopensavedfile_Click(Me.mnuopensavedfile, New System.EventArgs())
             End If
         Else
