@@ -289,7 +289,7 @@ Err_Renamed:
     Public Sub cmdsave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdsave.Click
         Dim rhtemp As Recordset
         Dim temp, anslnm, ansrow As Integer
-        Dim tmpppp As Integer
+        Dim colMatched As Integer
         On Error GoTo Err_Renamed
         rhtemp = New Recordset
         ' In import modes 1 to 3 the save button stays enabled, so the export can be run again.
@@ -325,20 +325,20 @@ Err_Renamed:
                             ' The loop looks for the Bill_formula rows named BILLNO and BILLDATE
                             ' and stops once both are found. temp counts the matches.
                             If (IsDBNull(rhtemp.Fields("colName").Value) OrElse UCase(Trim(rhtemp.Fields("colName").Value)) <> "BILLNO") Then
-                                tmpppp = 0
+                                colMatched = 0
                             Else
-                                tmpppp = 1
+                                colMatched = 1
                             End If
-                            If tmpppp Then
+                            If colMatched Then
                                 ansrow = searchforindex(msfg1, Trim(rhtemp.Fields("Index").Value), 0, 0, False, 0, "")
                                 temp = temp + 1
                             Else
                                 If (IsDBNull(rhtemp.Fields("colName").Value) OrElse UCase(Trim(rhtemp.Fields("colName").Value)) <> "BILLDATE") Then
-                                    tmpppp = 0
+                                    colMatched = 0
                                 Else
-                                    tmpppp = 1
+                                    colMatched = 1
                                 End If
-                                If tmpppp Then
+                                If colMatched Then
                                     anslnm = searchforindex(msfg1, Trim(rhtemp.Fields("Index").Value), 0, 0, False, 0, "")
                                     temp = temp + 1
                                 End If

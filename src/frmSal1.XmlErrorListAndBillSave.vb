@@ -213,20 +213,20 @@ errHandler:
         End If
         Dim msg As Integer
         Dim netfogname As String
-        Dim konntTest As String
+        Dim shortcutText As String
         ' A read-only data folder stops the save. The warnings differ for a UNC path on another PC
         ' or a mapped drive versus a local folder, and the method exits without writing.
         If read_only_check(data_folder_path & "\OtherData") = True Then
             netfogname = CommonObj.GetPcName_fromdll(file_path)
 
             If (Mid(file_path, 1, 2) = "\\" And UCase(netfogname) <> UCase(pcname())) Or isNetworkfold(file_path) = "MAP_NET" Then
-                konntTest = CreateShortCutforsharing()
+                shortcutText = CreateShortCutforsharing()
                 If BigFirmLic > 0 Then
                     If MsgWelrezo("1228", "folderpath|processname", Mid(file_path, 1, InStrRev(file_path, "\") - 1) & "| ", "") = vbYes Then
                         Call Show_help(frmmain, "", "", "", Get_BKM_OSwise(GetGlobalConstantValue("ShareFolder_Help", "")))
                     End If
                 Else
-                    Call MsgWelrezo("1522", "folderpath|pcname|shortcut|processname", Mid(file_path, 1, InStrRev(file_path, "\") - 1) & "|" & netfogname & "|" & konntTest & "|", "")
+                    Call MsgWelrezo("1522", "folderpath|pcname|shortcut|processname", Mid(file_path, 1, InStrRev(file_path, "\") - 1) & "|" & netfogname & "|" & shortcutText & "|", "")
                 End If
             Else
                 msg = MsgWelrezo("1521", "processname|folderpath|softwarename", "|" & Mid(file_path, 1, InStrRev(file_path, "\") - 1) & "|" & ProductTitle, "")
