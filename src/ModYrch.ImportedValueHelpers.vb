@@ -151,7 +151,7 @@ err_Renamed:
         get_sumcs_yrch = ""
         On Error GoTo err_Renamed
         Dim pos1 As Integer, pos2 As Integer
-        Dim str1 As String, field2 As String
+        Dim field2 As String
         Dim field3 As Short
         If UCase(Trim(windowname)) = "MAIN" Then
             pos1 = InStr(1, formula, "@")
@@ -201,8 +201,7 @@ err_Renamed:
 Renamed:
         Exit Function
 err_Renamed:
-        str1 = Err.Description & Space(10) & "get_sumcs_yrch"
-        Call msglog(str1, False, True)
+        Call msglog(Err.Description & Space(10) & "get_sumcs_yrch", False, True)
         Exit Function
     End Function
     Private Function get_val_at_index_yrch(ByRef msfg1 As AxwingridCAERPV1.Axwingrid,
@@ -256,7 +255,7 @@ err_Renamed:
     End Function
     Private Function DueDateYrch(ByRef yrcharrindexposition() As Integer) As Boolean
         Dim ind As Integer
-        Dim Str98 As String, str1 As String
+        Dim str1 As String
         On Error GoTo err_Renamed
         ind = searchforindex(frmMain.msfg1, "0.18.00.00.00.00", 0, 0, False, 0, "")
         ' This reads column 17 of the prior-year row "0.18.00.00.00.00" as raw text, because of
@@ -291,8 +290,7 @@ err_Renamed:
         Exit Function
 
 err_Renamed:
-        Str98 = Err.Description & Space(10) & "DueDateYrch"
-        Call msglog(Str98, False, True)
+        Call msglog(Err.Description & Space(10) & "DueDateYrch", False, True)
 
     End Function
     Public Sub ImportedCellMakeInputFinal(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal CurrCol As Integer,
@@ -333,7 +331,7 @@ err_Renamed:
     Public Function ChkPrevYearInput(ByRef MsfgPY As AxwingridCAERPV1.Axwingrid, ByVal ColPY As Integer, ByVal rwPY As Integer, ByVal WindowPy As String, ByVal IndexPy As String, ByVal WindowCY As String, ByVal IndexCY As Object, ByVal ColCy As Integer) As Boolean
         'should return true if you want to input is not done in pervious year(i.e. you want to automate the value of current year)
         On Error GoTo err_Renamed
-        Dim IsIoAr As String, ErrMsg As String
+        Dim IsIoAr As String
         ChkPrevYearInput = False
         IsIoAr = ""
         If ay_First_part >= 2016 Then
@@ -361,8 +359,7 @@ err_Renamed:
         End If
         Exit Function
 err_Renamed:
-        ErrMsg = Err.Description & Space(10) & "ChkPrevYearInput"
-        Call msglog(ErrMsg, False, True)
+        Call msglog(Err.Description & Space(10) & "ChkPrevYearInput", False, True)
     End Function
 
 

@@ -130,7 +130,6 @@ L0:
         'Do the filtration.
         Dim rr As Integer
         Dim rr1 As Integer
-        Dim dummy As String = ""
         If DeleteYRCH = False Then
             special_sw_getinputsfromfileyrch(ConOtherAY, msfg1, MDIItax.MSFGSWB4YRCH(index), "", 0, SubWindName, True, SubWindName)
             If GST_Software = 1 And ay_First_part >= 2021 Then
@@ -152,8 +151,7 @@ L0:
 
         Exit Sub
 L0:
-        dummy = Err.Description & Space(10) & "CHKandDO_SpecialSubwindow_YRCH"
-        msglog(dummy, False, True)
+        msglog(Err.Description & Space(10) & "CHKandDO_SpecialSubwindow_YRCH", False, True)
     End Sub
 
     Public Sub special_sw_getinputsfromfileyrch(ByRef ConnYrCh As ADODB.Connection,

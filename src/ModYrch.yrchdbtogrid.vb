@@ -35,7 +35,6 @@ Partial Module ModYrch
         Dim PrevValuecl As String
         Dim SWIDcl As String
 
-        Dim messagetodisplay As String
         Dim RefrecCAEYrch As New ADODB.Recordset
         Dim PrevYR As String
         Dim grouphandled As Boolean
@@ -420,8 +419,7 @@ Partial Module ModYrch
 ' Logs the error with the procedure name, clears versionopenflag and closes the recordset. An
 ' error in a nested call is handled there, and the outer call then closes its own recordset.
 VBRigErrorRoutine:
-        messagetodisplay = Err.Description & Space(10) & "yrchdbtogrid"
-        Call msglog(messagetodisplay, False, True)
+        Call msglog(Err.Description & Space(10) & "yrchdbtogrid", False, True)
         versionopenflag = False
         Call close_recordsetcommon(RefrecCAEYrch, 0, 0, True)
     End Sub
