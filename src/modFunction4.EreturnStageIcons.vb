@@ -57,17 +57,17 @@ Partial Module modFunction4
         Else
             ' The filed icon needs all three values. With the form id blank, it is shown only for
             ' rectified or defective returns.
-            If ITR_Verif_pending_date <> "" And str_ITRFV_date <> "" And formid_LastGenerated <> "" Then    'CAP-12921
+            If ITR_Verif_pending_date <> "" And str_ITRFV_date <> "" And formid_LastGenerated <> "" Then
                 frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ERETUPLOAD")).Visible = True
-                If frmmain.msfg1.get_TextMatrix(9, 4) = "TRUE" Then 'CAP-31384
+                If frmmain.msfg1.get_TextMatrix(9, 4) = "TRUE" Then
                     frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ERETUPLOAD")).ToolTipText = "e-Filed on : " & ITR_Verif_pending_date & " and later edited. To view Summary of changes, go to 'View' menu --> Changes summary."
                 Else
                     frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ERETUPLOAD")).ToolTipText = "e-Filed on : " & ITR_Verif_pending_date & "."
                 End If
-            ElseIf ITR_Verif_pending_date <> "" And str_ITRFV_date <> "" Then 'CAP-8579
+            ElseIf ITR_Verif_pending_date <> "" And str_ITRFV_date <> "" Then
                 If UCase(frmmain.msfg1.get_TextMatrix(2, 4)) = "RECTIFIED" Or UCase(Trim(frmmain.msfg1.get_TextMatrix(6, 9))) = "DEFECTIVE" Then
                     frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ERETUPLOAD")).Visible = True
-                    If frmmain.msfg1.get_TextMatrix(9, 4) = "TRUE" Then 'CAP-31384
+                    If frmmain.msfg1.get_TextMatrix(9, 4) = "TRUE" Then
                         frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ERETUPLOAD")).ToolTipText = "e-Filed on : " & ITR_Verif_pending_date & " and later edited. To view Summary of changes, go to 'View' menu --> Changes summary."
                     Else
                         frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ERETUPLOAD")).ToolTipText = "e-Filed on : " & ITR_Verif_pending_date & "."
@@ -77,16 +77,16 @@ Partial Module modFunction4
                     frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ITRVERFPEND")).Enabled = True
                     frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ITRVERFPEND")).ToolTipText = "ITR-Verification pending"
                 End If
-            Else    'CAP-17973 
+            Else
                 ' These markers are matched without regard to case. A cancelled submission keeps
                 ' the recheck icon off even when a verification date exists.
-                If InStr(1, DDEstring, "/SUBMIT_CANCELLED", vbTextCompare) > 0 Or InStr(1, DDEstring, "/OTP_WINDOW_CANCELLED", vbTextCompare) > 0 Or InStr(1, DDEstring, "/OTP_SUBMIT_CANCELLED", vbTextCompare) > 0 Or InStr(1, DDEstring, "/OTP_CANCELLED_AFTER15MIN", vbTextCompare) > 0 Then ' CAP-25449
+                If InStr(1, DDEstring, "/SUBMIT_CANCELLED", vbTextCompare) > 0 Or InStr(1, DDEstring, "/OTP_WINDOW_CANCELLED", vbTextCompare) > 0 Or InStr(1, DDEstring, "/OTP_SUBMIT_CANCELLED", vbTextCompare) > 0 Or InStr(1, DDEstring, "/OTP_CANCELLED_AFTER15MIN", vbTextCompare) > 0 Then
                     frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "RETURNRECHECK")).Visible = False
                     frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "RETURNRECHECK")).Enabled = False
                 Else
                     ' The recheck icon appears only for assessment years starting in 2021 or
                     ' later.
-                    If ITR_Verif_pending_date <> "" Or InStr(1, DDEstring, "/OTP_WIN_SHOWN", vbTextCompare) > 0 Or InStr(1, DDEstring, "/CONF_SUBM", vbTextCompare) > 0 Then 'CAP-34747
+                    If ITR_Verif_pending_date <> "" Or InStr(1, DDEstring, "/OTP_WIN_SHOWN", vbTextCompare) > 0 Or InStr(1, DDEstring, "/CONF_SUBM", vbTextCompare) > 0 Then
                         If filemodule.ay_First_part >= 2021 Then
                             frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "RETURNRECHECK")).Visible = True
                             frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "RETURNRECHECK")).Enabled = True

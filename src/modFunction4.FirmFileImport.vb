@@ -17,22 +17,21 @@ Partial Module modFunction4
         Dim strFirmFilePath As String
         Dim bFile_Exists As Boolean
 
-        Dim str As String = "", arr_firm_det(7) As String, arr_firm_det_frm_file(7) As String, arr_Partner_Details() As String = New String(6) {} ''SUP-68809
+        Dim str As String = "", arr_firm_det(7) As String, arr_firm_det_frm_file(7) As String, arr_Partner_Details() As String = New String(6) {}
         Dim CurrSW() As String, c As Integer
         Dim fso As New FileSystemObject
         Dim bIsMatch As Boolean
 
-        Dim CurrCol As Integer, tmpRev As Integer ''SUP-57584
+        Dim CurrCol As Integer, tmpRev As Integer
 
-        ''SUP-57584
-        Dim lvlRow As Integer ''SUP-57584
+        Dim lvlRow As Integer
 
         Dim bDoFirmDetailsMatch As Boolean
         Dim str_err_bup As String
         Dim sPANNoSpace As String, sPANSpaced As String
         Dim sFirstName As String, sMiddleName As String, sLastName As String, sFullName As String
-        Dim sImportStatus As String ''SUP-62772
-        Dim sImportWarning As String ''SUP-62772
+        Dim sImportStatus As String
+        Dim sImportWarning As String
 
         ' The caller's frow is saved before it is set to 0 below. It is restored at the normal
         ' end, at the early exit for Original returns, and in Err1.
@@ -64,7 +63,6 @@ Partial Module modFunction4
             Exit Function
         End If
 
-        ''SUP-90233 
         If UCase(Trim(frmMain.msfg1.TextMatrix(0, 30))) = "TRUE" Then
             Exit Function
         End If
@@ -76,7 +74,6 @@ Partial Module modFunction4
         ' value already stored under that kind in cell (5,25) stops the import.
         sOrg_Rev = Trim(get_result_from_formula(frmMain.msfg1, "S#$X={[GETVALF(@0.03.00.00.00.00IN3)]},$Y={[GETVALF(@0.03.00.00.00.00IN4)]},$Z={[GETVALF(@0.07.00.00.00.00IN9)]}E#[IF([MID([GETVALF(@0.01.00.00.00.00IN3)],1,4)]<2013)?[IF($X=Revised)?[IF($Y=Rectified)?3:2]:[IF($Y=Rectified)?1:0]]:[IF($X=Updated Return)?Updated Return:[IF([FORM1GETVALF(@1.04.01.00.00.00IN2)]=139(8A) - Updated return)?Updated Return:[IF($X=Revised)?[IF($Z=Defective)?Revised_Defective:[IF($Y=Rectified)?Revised_Rectified:Revised]]:[IF($Z=Defective)?Defective:[IF($Y=Rectified)?Rectified:Original]]]]]]"))
 
-        ''SUP-68809
         If UCase(Trim(sOrg_Rev)) = "ORIGINAL" Then
             If GetOrSetArgValue(frmMain.msfg1.TextMatrix(5, 25), "%S%" & sOrg_Rev & "%M%", "%E%", "", False, "") <> "" Then
                 filemodule.frow = row_old
@@ -85,7 +82,6 @@ Partial Module modFunction4
         End If
 
         Dim sFirmFile_AddressDetails As String
-        ''SUP-68809
         sFirmFile_AddressDetails = GetGlobalConstantValue("PartnerDetailsAddressFirmFile", "")
 
 
@@ -94,12 +90,11 @@ Partial Module modFunction4
         ' the function through Err1.
         arr_Partner_Details(0) = Trim(Mid(sFirmFile_AddressDetails, 1, InStr(1, sFirmFile_AddressDetails, "|", CompareMethod.Binary) - 1))
         arr_Partner_Details(1) = Mid(sFirmFile_AddressDetails, InStr(1, sFirmFile_AddressDetails, "|", CompareMethod.Binary) + 1)
-        arr_Partner_Details(2) = "0.07.00.00.00.00" ''SUP-99360
-        arr_Partner_Details(3) = 5 ''SUP-90183
+        arr_Partner_Details(2) = "0.07.00.00.00.00"
+        arr_Partner_Details(3) = 5
         filemodule.frow = 0
 
         If ImportDet_CurrSW = "" Then
-            ''SUP-68809
             ImportDet_CurrSW = get_result_from_formula(frmMain.msfg1, GetGlobalConstantValue("FIRMIMPORT", ""))
         End If
 
@@ -119,9 +114,9 @@ Partial Module modFunction4
             ' Slots 4 to 6 are filled per firm by the firm-file lookup: slot 4 is the password
             ' flag and slot 6 the firm file number. They are cleared so one firm's values never
             ' carry into the next.
-            arr_Partner_Details(4) = "" ''SUP-90183
+            arr_Partner_Details(4) = ""
             arr_Partner_Details(5) = ""
-            arr_Partner_Details(6) = "" ''SUP-110628
+            arr_Partner_Details(6) = ""
 
             ' A blank entry does nothing and falls through to the clearing at Next1.
             If Trim(CurrSW(i)) = "" Then
@@ -135,10 +130,9 @@ Partial Module modFunction4
                 If Trim(strFirmPAN) <> "" Then
 
                     strFirmFilePath = GetFirmFilePathFromMISGivenPAN(strFirmPAN, False, False, "", False)
-                    'SUP-110628
                     If strFirmFilePath <> "" Then
                         bFile_Exists = True
-                        str = GetFirmFilePartnerDetailsGivenPAN(strFirmFilePath, strPartnerPAN, bFile_Exists, arr_Partner_Details) ''SUP-68809
+                        str = GetFirmFilePartnerDetailsGivenPAN(strFirmFilePath, strPartnerPAN, bFile_Exists, arr_Partner_Details)
                     Else
                         bFile_Exists = False
                     End If
@@ -151,7 +145,6 @@ Partial Module modFunction4
                 ''Compare column with Description
                 CurrCol = searchforindex(frmMain.msfg1, sDescription, 0, 0, False, 0, "")
 
-                ''SUP-65021
                 If CurrCol > 0 Then
                     ' COLNO picks the column in row CurrCol that holds this firm's import string.
                     tmpRev = CInt(Val(GetOrSetArgValue(Trim(CurrSW(i)), "%S%COLNO%M%", "%E%", "", False, "")))
@@ -189,7 +182,6 @@ Partial Module modFunction4
                     ' With no usable firm file, the cell's details are left untouched, and only
                     ' status and warning change; hence "RETAINED".
                     If bFile_Exists = False Then
-                        ''SUP-62772
                         If UCase(arr_Partner_Details(4)) = "YES" Then
                             sImportStatus = "FIRM FILE PASSWORD PROTECTED"
                         Else
@@ -199,7 +191,6 @@ Partial Module modFunction4
                             sImportStatus = sImportStatus & ", LAST IMPORTED DETAILS RETAINED"
                         End If
 
-                        ''SUP-62772
                         If bIsMatch Then
                             If UCase(arr_Partner_Details(4)) = "YES" Then
                                 sImportWarning = "FIRM FILE PASSWORD PROTECTED"
@@ -240,13 +231,11 @@ Partial Module modFunction4
                         ImportDataFrom_FirmFile = 1
                     End If
 
-                    '' SUP-110706
                     If sImportStatus <> GetOrSetArgValue(frmMain.msfg1.TextMatrix(CurrCol, tmpRev), "%S%IMPORT_STATUS%M%", "%E%", "", False, "") Then
                         frmMain.msfg1.TextMatrix(CurrCol, tmpRev) = GetOrSetArgValue(frmMain.msfg1.TextMatrix(CurrCol, tmpRev), "%S%IMPORT_STATUS%M%", "%E%", "", True, sImportStatus)
                         ImportDataFrom_FirmFile = 1
                     End If
 
-                    ''SUP-62772
                     If sImportWarning <> GetOrSetArgValue(frmMain.msfg1.TextMatrix(CurrCol, tmpRev), "%S%IMPORT_WARNING%M%", "%E%", "", False, "") Then
                         frmMain.msfg1.TextMatrix(CurrCol, tmpRev) = GetOrSetArgValue(frmMain.msfg1.TextMatrix(CurrCol, tmpRev), "%S%IMPORT_WARNING%M%", "%E%", "", True, sImportWarning)
                         ImportDataFrom_FirmFile = 1
@@ -268,13 +257,11 @@ Partial Module modFunction4
                 End If
             End If
 Next1:
-            ''SUP-65871
             Array.Clear(arr_firm_det, 0, arr_firm_det.Length)
             Array.Clear(arr_firm_det_frm_file, 0, arr_firm_det_frm_file.Length)
         Next
         filemodule.frow = row_old
 
-        ''SUP-65871
         Array.Clear(arr_firm_det, 0, arr_firm_det.Length)
         Array.Clear(arr_firm_det_frm_file, 0, arr_firm_det_frm_file.Length)
         Array.Clear(arr_Partner_Details, 0, arr_Partner_Details.Length)
@@ -284,9 +271,6 @@ Next1:
         If fso.FileExists(data_folder_path & "\OtherData\PANName.mdb") Then
             If filemodule.ay_First_part >= 2015 Then
                 If FromFile = True Then
-                    ''SUP-59371
-                    'SUP-122142
-                    'SUP-62220-213882
                     str_err_bup = "VALIDATION_FROM_IT_SITE"
                     str = "PANNAME"
                     If Not UCase(Trim(getArgColVal(str_err_bup, frmMain.msfg1.TextMatrix(5, 4)))) = "YES" And Not UCase(Trim(getArgColVal(str, frmMain.msfg1.TextMatrix(5, 4)))) = "INVALID PAN" Then
@@ -299,13 +283,11 @@ Next1:
 
                         TDSCon = New ADODB.Connection
 
-                        'SUP-122142
                         str_err_bup = data_folder_path & "\OtherData\PANName.mdb"
-                        ''SUP-99503
                         If OpenCon_ReadonlyMdb(TDSCon, str_err_bup, False, False, -1, True, True, 0) Then
                             myrs = New ADODB.Recordset
 
-                            ''SUP-55796 (added PAN condition in query)
+                            ''added PAN condition in query
                             myrs.Open("select * from PANDetails where PAN='" & Replace(sPANSpaced, "'", "''") & "' or PAN='" & Replace(sPANNoSpace, "'", "''") & "'", TDSCon, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
 
                             If Not myrs.BOF And Not myrs.EOF Then
@@ -362,11 +344,11 @@ Next1:
                 End If
             End If
         End If
-        Exit Function 'SUP-65713
+        Exit Function
 
 Err1:
         filemodule.frow = row_old
-        str = Err.Description & Space(10) & "ImportDataFrom_FirmFile" ''SUP-66391
+        str = Err.Description & Space(10) & "ImportDataFrom_FirmFile"
 
         msglog(str, False, True)
         close_adodbconnection_common(TDSCon, True)
@@ -393,7 +375,7 @@ Err1:
         Exit Sub
 
 Err1:
-        str = Err.Description & Space(10) & "GetFirmDetailsFromArgValue" ''SUP-66391
+        str = Err.Description & Space(10) & "GetFirmDetailsFromArgValue"
         msglog(str, False, True)
 
     End Sub

@@ -176,7 +176,6 @@ Partial Module modFunction4
             End If
         End If
         'Config Rec change
-        'UAT-1744 changes related to Group Update start
         If UCase(Trim(getSpaceColSpecialStringValues(Trim(frmfbt.msfg1.TextMatrix(rowselsub, 27)), "GRPUPDATE", 0))) = "SAME_ACTION" Then
             grpupdateflag = True
         End If
@@ -243,7 +242,6 @@ Partial Module modFunction4
                 tempstr11 = Mid(tempstr11, InStr(1, tempstr11, "]") + 1)
             End If
         End If
-        'UAT-1391
         If Trim(origstr) <> "" Then
             originstring = Trim(msfg.TextMatrix(iRow, origincol))
         End If

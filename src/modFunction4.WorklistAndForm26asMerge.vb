@@ -1,9 +1,5 @@
 Partial Module modFunction4
     Public Function WorklistApproveDate(Optional ByVal From_Chrome As Boolean = False, Optional ByVal DDEstring As String = "")
-        '-------------------------------------------------------------------------------------------------------------------
-        'Header ID                      :  ERETURN_X_0029
-        'Created/Modified as per       :  CR-CAN-1712-18499
-        '---------------------------------------------------------------------------------------------------------------------
         On Error GoTo ErrTrap
         Dim rs As New ADODB.Recordset
         Dim strConst As String
