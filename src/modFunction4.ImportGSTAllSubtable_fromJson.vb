@@ -377,7 +377,7 @@ Partial Module modFunction4
 
                 For rowstr = LBound(delimiters) To subStartIndex
 
-                    Call MoveToImportedFldr(CStr(delimiters(rowstr)), False, False)
+                    Call MoveToImportedFldr(delimiters(rowstr), False, False)
 
                 Next
             End If
