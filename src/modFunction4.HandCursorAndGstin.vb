@@ -46,8 +46,7 @@ Partial Module modFunction4
                             MsgWelrezo(spacedstr_linkmsg, dummystupp1, dummystupp2, spacedstr_linkmsgshow)
                             '--------------------set tooltip to show link msg
                             Dim f As Object
-                            Dim msfg1_form = msfg1.FindForm
-                            f = msfg1_form
+                            f = msfg1.FindForm
                             ' f is Object, so any form works through late binding. A form without
                             ' lblgtooltip raises an error that goes to err1 after biconset is
                             ' already True and before the icon is set.
@@ -109,8 +108,7 @@ err1:
                             MsgWelrezo(spacedstr_linkmsg, dummystupp1, dummystupp2, spacedstr_linkmsgshow)
                             '--------------------set tooltip to show link msg
                             Dim f As Object
-                            Dim msfg1_form = msfg1.FindForm
-                            f = msfg1_form
+                            f = msfg1.FindForm
                             Dim t As Label = f.lblgtooltip
                             showtooltip_new(t, msfg1, spacedstr_linkmsgshow, msfg1.MouseRow, Val(X), Val(Y))
                             f.lblgtooltip = t

@@ -250,7 +250,6 @@ ErrHandler:
     ''' </summary>
     Function GetBackUpPath(ByVal inputPath As String, ByVal ShowMsg As Boolean, Optional ByRef showForm As Boolean = False, Optional ByRef IsFrom_otp As Boolean = False, Optional ByRef frm As Object = Nothing) As Object
         On Error GoTo ErrHandler
-        Dim foldName As String
 
         GetBackUpPath = ""
         Dim FileNamber As Integer
@@ -377,8 +376,7 @@ ErrHandler:
                     Exit Function
                 End If
         End Select
-        foldName = UNCnamePath & "?" & userName & "?" & LocalPath
-        GetBackUpPath = foldName
+        GetBackUpPath = UNCnamePath & "?" & userName & "?" & LocalPath
         FSO = Nothing
         Exit Function
 ErrHandler:
