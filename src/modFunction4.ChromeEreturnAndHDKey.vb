@@ -47,7 +47,7 @@ ErrHandler:
         If UCase(Trim(get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("EVERFICATION_APPLICABLE", "")))) = "YES" Then
             If UCase(Trim(get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("DigitalSignChk", "")))) = "Y" Then psseverify = 1
             If psseverify = 1 Then
-                If MsgWelrezo("2550", "", "", "") = 7 Then
+                If MsgWelrezo("2550", "", "", "") = vbNo Then
                     Call UncheckCurDate(1, False, 0, False)
                     Exit Function
                 Else

@@ -32,7 +32,7 @@ Partial Module modFunction4
                 If GSThavexist Then
                     errorMsg = "1663"
                     'here writing this msg because resulting is coming in gstr1 at the time for run so 
-                    If MsgWelrezo(errorMsg) = 6 Then
+                    If MsgWelrezo(errorMsg) = vbYes Then
                         GSTuploadFinalise = 1
                         GSTuploadDetails = "#isSaveType$" & "1" & "|" & "#FormName$" & GSTRtag & "|"
                         GST_UploadProcess()

@@ -23,7 +23,7 @@ Partial Module modFunction4
         str = ""
         imsgwin_resp = MsgWelrezo(p_id, str, "", msgstr)
         ' Closing the prompt returns False without starting the browser helper.
-        If imsgwin_resp = 7 Then 'no button clicked X button
+        If imsgwin_resp = vbNo Then 'no button clicked X button
             msgstr = "frmblankforms"
             l_id = ""
             If IsFormLoaded(msgstr, l_id) = True Then

@@ -65,20 +65,20 @@ Partial Module modFunction4
                                 Import_From_File_Dt = Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", row, 35, "", ""), "JSONIMPDT", returnpart))
                                 If (ay_First_part >= 2022) Or (ay_First_part = 2021 And (fullcenter_name = "JANUARY" Or fullcenter_name = "FEBRUARY" Or fullcenter_name = "MARCH")) Then
                                     If Trim(Import_From_File_Dt) = "" Then
-                                        If MsgWelrezo("2473") = 7 Then Exit Sub
+                                        If MsgWelrezo("2473") = vbNo Then Exit Sub
                                     Else
-                                        If MsgWelrezo("3155", "importDate|Formname", VB6.Format(Import_From_File_Dt, FullDateFormat) & "|2B") = 7 Then Exit Sub
+                                        If MsgWelrezo("3155", "importDate|Formname", VB6.Format(Import_From_File_Dt, FullDateFormat) & "|2B") = vbNo Then Exit Sub
                                     End If
                                 Else
                                     If Trim(Import_From_File_Dt) = "" Then
-                                        If MsgWelrezo("2194") = 7 Then Exit Sub
+                                        If MsgWelrezo("2194") = vbNo Then Exit Sub
                                     Else
-                                        If MsgWelrezo("3155", "importDate|Formname", VB6.Format(Import_From_File_Dt, FullDateFormat) & "|2A/2B") = 7 Then Exit Sub
+                                        If MsgWelrezo("3155", "importDate|Formname", VB6.Format(Import_From_File_Dt, FullDateFormat) & "|2A/2B") = vbNo Then Exit Sub
                                     End If
                                 End If
                             Else
                                 If FormName <> "GSTR3BCASH" Then
-                                    If MsgWelrezo("1726") = 7 Then Exit Sub
+                                    If MsgWelrezo("1726") = vbNo Then Exit Sub
                                 End If
                             End If
                         Else
@@ -87,11 +87,11 @@ Partial Module modFunction4
                             ' JSONDWNLOADPATH.
                             If (ay_First_part = 2018 And UCase(Trim(FormName)) = "GSTR9") Then
                                 If Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "JSONDWNLOADPATH_NEW", returnpart)) = "" Then
-                                    If MsgWelrezo("1726") = 7 Then Exit Sub
+                                    If MsgWelrezo("1726") = vbNo Then Exit Sub
                                 End If
                             Else
                                 If Trim(getSpaceColSpecialStringValues(readwrite_GSTcomp("R", GroupRow, 35, "", ""), "JSONDWNLOADPATH", returnpart)) = "" Then
-                                    If MsgWelrezo("1726") = 7 Then Exit Sub
+                                    If MsgWelrezo("1726") = vbNo Then Exit Sub
                                 End If
                             End If
                         End If
@@ -194,19 +194,19 @@ Partial Module modFunction4
 
                                         If Trim(Import_From_File_Dt) <> "" Then
                                             MsgboxValue = MsgWelrezo("2139", "DOWNLOAD_DATE", VB6.Format(Import_From_File_Dt, "dd-mmm-yyyy"))
-                                            If MsgboxValue = 7 Then
+                                            If MsgboxValue = vbNo Then
                                                 alt_msgname = getSpaceColSpecialStringValues(frmfbt.msfg1.TextMatrix(GroupRow, 27), "SHOWXLXPORT", 0)
                                                 frmfbt.ExportFormatToExcel_GST(True, alt_msgname, False)
                                                 Call ImportGSTAllSubtable_fromJson(GroupRow, Jsonqetgrpid, "", "WebDownAndImport", file_download_grp_string_array)
                                                 Exit Sub
-                                            ElseIf MsgboxValue = 2 Then
+                                            ElseIf MsgboxValue = vbCancel Then
                                                 Exit Sub
                                             End If
                                         End If
                                     Else
                                         ' 6 (Yes) exports to Excel, then imports the saved file.
                                         ' Every reply ends the call here.
-                                        If MsgWelrezo("1985") = 6 Then
+                                        If MsgWelrezo("1985") = vbYes Then
                                             alt_msgname = getSpaceColSpecialStringValues(frmfbt.msfg1.TextMatrix(GroupRow, 27), "SHOWXLXPORT", 0)
                                             frmfbt.ExportFormatToExcel_GST(True, alt_msgname, False)
                                             Call ImportGSTAllSubtable_fromJson(GroupRow, Jsonqetgrpid, "", "WebDownAndImport", file_download_grp_string_array)
@@ -247,10 +247,10 @@ Partial Module modFunction4
                                     ' 6 (Yes) imports the saved file as GSTR2 in paper-return
                                     ' mode, and 2 (Cancel) stops. 7 (No) goes on to a fresh
                                     ' request.
-                                    If MsgboxValue = 6 Then
+                                    If MsgboxValue = vbYes Then
                                         Call ImportGSTAllSubtable_fromJson(GroupRow, "GSTR2", "", "WebDownAndImport", Trim(file_download_grp_string_array), , , True, True)
                                         Exit Sub
-                                    ElseIf MsgboxValue = 2 Then
+                                    ElseIf MsgboxValue = vbCancel Then
                                         Exit Sub
                                     End If
                                 End If

@@ -271,13 +271,13 @@ err1:
                 frow = b_form4_clas_frmpage_num
 
                 If UCase(res) = "TRUE" Then
-                    If frmmain.ChkArray(4).CheckState = 0 And frmmain.ChkArray(5).CheckState = 0 Then
+                    If frmmain.ChkArray(4).CheckState = CheckState.Unchecked And frmmain.ChkArray(5).CheckState = CheckState.Unchecked Then
                         ' With the profession box disabled, only the business question is asked,
                         ' and 6 is the standard Yes result.
                         If frmmain.ChkArray(5).Enabled = False Then showbypass = True
                         If showbypass = True Then
                             msgs = MsgWelrezo("2095", "", "", "")
-                            If msgs = 6 Then
+                            If msgs = vbYes Then
                                 retelect = ("BUSINESS")
                             End If
                         Else

@@ -31,18 +31,18 @@ Partial Module modFunction4
                     If DateDiff(DateInterval.Day, CDate(VB6.Format(OriginalReqDate, "dd-mmm-yyyy")), CDate(VB6.Format(Now, "dd-mmm-yyyy"))) >= 3 Then
                         MsgRes = MsgWelrezo("1706", "", "", "")
                     Else
-                        MsgRes = 6
+                        MsgRes = vbYes
                     End If
                 Else
                     MsgRes = MsgWelrezo("1706", "", "", "")
                 End If
             Else
                 ' 6 passes both early exits below, so the download goes ahead with no prompt.
-                MsgRes = 6
+                MsgRes = vbYes
             End If
             ' 7 re-arms the retry timer, opens the request flow and stops. 2 stops with nothing
             ' scheduled.
-            If MsgRes = 7 Then
+            If MsgRes = vbNo Then
 
                 If ShowInPaperReturn Then
                     If Get2APR Then
@@ -58,7 +58,7 @@ Partial Module modFunction4
                 frmfbt.TmrGSTJsnDwnload.Enabled = True
                 GST_OnlineMenuloginBasedonId(UCase(Trim(FormName)) & "_INVOICE_REQUEST", "$GSTFORMNAME%" & FormName & "$GSTFORMNAME%", False, False)
                 Exit Sub
-            ElseIf MsgRes = 2 Then
+            ElseIf MsgRes = vbCancel Then
                 Exit Sub
             End If
             If ShowInPaperReturn Then
@@ -83,7 +83,7 @@ Partial Module modFunction4
                 ' For GSTR9 from 2021, answering 7 defers to the timer, with the Excel flag in the
                 ' tag.
                 If ay_First_part >= 2021 AndAlso UCase(FormName) = "GSTR9" Then
-                    If MsgWelrezo("2588", "", "", "") = 7 Then
+                    If MsgWelrezo("2588", "", "", "") = vbNo Then
                         frmfbt.TmrGSTJsnDwnload.Tag = "#FORMNAME$" & FormName & "|" & "#VALUE$0" & "|" & "#GSTR_XL_TIMER$YES|"
                         frmfbt.TmrGSTJsnDwnload.Enabled = True
                         Exit Sub

@@ -70,7 +70,7 @@ Partial Module modFunction4
                             ' The message lists the current month and the two before it, e.g.
                             ' month 6 gives 4, 5 and 6. A reply of 7 (No) cancels the whole
                             ' import.
-                            If MsgWelrezo("2175", "monthval", getmonthfromnumber(monthnum - 2, True) & ", " & getmonthfromnumber(monthnum - 1, True) & " && " & getmonthfromnumber(monthnum, True), "") = 7 Then
+                            If MsgWelrezo("2175", "monthval", getmonthfromnumber(monthnum - 2, True) & ", " & getmonthfromnumber(monthnum - 1, True) & " && " & getmonthfromnumber(monthnum, True), "") = vbNo Then
                                 Exit Sub
                             End If
                             msg_asked = True

@@ -137,7 +137,7 @@ err_err:
         End If
         If chk_file.FileExists(xltempfilepath) = True Then
             ' A return of 7 is No, meaning the user declined to overwrite the existing file.
-            If MsgWelrezo(1529, "FILEPATH", xltempfilepath, "") = 7 Then
+            If MsgWelrezo(1529, "FILEPATH", xltempfilepath, "") = vbNo Then
                 'abort currently executing function
                 'send control back
                 ExcelWorkBookClose(xlWBss, False)

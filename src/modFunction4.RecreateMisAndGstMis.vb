@@ -71,7 +71,7 @@ Partial Module modFunction4
 				' done from the automatic start.
 				If isTempDP = 1 Then
 					If Frommenuclik = True Then
-						If MsgWelrezo("27", "MIS", "MIS") = 6 Then
+						If MsgWelrezo("27", "MIS", "MIS") = vbYes Then
 							save_Data_Path(, )
 						Else
 							Exit Sub
@@ -228,7 +228,7 @@ lineerror:
 		If IsChromeBrowserExeRunning(STR_PID_lodctr, ownername, STR_PID_TaskMgr, A, YesNoval) = True Then
 			If Trim(UCase(ownername)) = Trim(UCase(pcname())) Then
 				If UCase(Trim(calledfrom)) = "GST_MASS_GET_IMPORT" Then
-					If MsgWelrezo("1920") = 6 Then
+					If MsgWelrezo("1920") = vbYes Then
 						el_he_pp = 1
 					Else
 						ConEfilngStausLock = False
@@ -237,7 +237,7 @@ lineerror:
 					If directlykill = True Then
 						el_he_pp = 1
 					Else
-						If MsgWelrezo("1567") = 6 Then
+						If MsgWelrezo("1567") = vbYes Then
 							el_he_pp = 1
 						Else
 							ConEfilngStausLock = False

@@ -169,7 +169,7 @@ ErrPart:
         Dim blnLastDigit As Boolean
         Dim todayYear As String
         '***** If BackSpace Or Esc key is pressed
-        If KeyAscii = 8 Or KeyAscii = 27 Or KeyAscii = 13 Then Exit Function
+        If KeyAscii = Keys.Back Or KeyAscii = Keys.Escape Or KeyAscii = Keys.Return Then Exit Function
         '***** If user input first month characterwise
         If txtinput.SelectionStart = 0 Then
             ' A first digit of 4-9 cannot begin a two-digit value, so it is padded at once, e.g. 5

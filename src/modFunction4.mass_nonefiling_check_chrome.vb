@@ -82,9 +82,9 @@ Partial Module modFunction4
                         result_yesno = MsgWelrezo("3009", "lastUpdatedDate", lastupdateddate, "")
                         ' If every unfiled PAN was already checked, Yes (6) resets the checks and
                         ' No (7) quits.
-                        If result_yesno = 6 Then
+                        If result_yesno = vbYes Then
                             Checkcount = True
-                        ElseIf result_yesno = 7 Then
+                        ElseIf result_yesno = vbNo Then
                             rs1.Close()
                             frmmain.MsfgInter.Unload(GetGridIndex(MsgnonefilingUp, "", ""))
                             Exit Sub
@@ -97,9 +97,9 @@ Partial Module modFunction4
                         result_yesno = MsgWelrezo("3008", "CHECKEDCOUNT | TOTALCOUNT | lastUpdatedDate", j & "|" & i & "|" & lastupdateddate, "")
                         ' In this partial case No (7) resets all checks, Cancel (2) quits, and Yes
                         ' carries on with only the unchecked PANs.
-                        If result_yesno = 7 Then
+                        If result_yesno = vbNo Then
                             Checkcount = True
-                        ElseIf result_yesno = 2 Then
+                        ElseIf result_yesno = vbCancel Then
                             rs1.Close()
                             frmmain.MsfgInter.Unload(GetGridIndex(MsgnonefilingUp, "", ""))
                             Exit Sub

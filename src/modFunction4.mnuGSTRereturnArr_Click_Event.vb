@@ -281,7 +281,7 @@ Partial Module modFunction4
                         End If
                         If UCase(Trim(str)) = "YES" Then
                             ' Answer 7 (No) cancels filing the nil return.
-                            If MsgWelrezo(2556) = 7 Then
+                            If MsgWelrezo(2556) = vbNo Then
                                 Exit Sub
                             End If
                         End If
@@ -454,7 +454,7 @@ Partial Module modFunction4
                                 MsgWelrezo(2423)
                                 Exit Sub
                             End If
-                            If MsgWelrezo(1714) = 6 Then
+                            If MsgWelrezo(1714) = vbYes Then
                                 gstr3b_offset_process(MethodType, GSTRtag)
                             Else
                                 ' Declining stores NIL. NIL still passes the status test above, so
@@ -477,7 +477,7 @@ Partial Module modFunction4
                 Else
                     GSTRtag = "GSTR3BCASH"
                     If UCase(Trim(get_result_from_formula(frmfbt.msfg1, GetGlobalConstantValue("SHOWMSG_GSTR3BIMPORTCASH")))) = "YES" Then
-                        If MsgWelrezo(2202) = 7 Then
+                        If MsgWelrezo(2202) = vbNo Then
                             Exit Sub
                         End If
                     End If
@@ -514,7 +514,7 @@ Partial Module modFunction4
                                     If GetOrSetArgValue(Ret_CurrentYear, "#" + UCase(Trim(gst_get_monthname_or_annual())) + "$", "|") = "COMPLETED" Then
                                         ' The Replace is for display only, e.g. "GSTR1" becomes
                                         ' "GSTR-1".
-                                        If MsgWelrezo(3117, "GSTRtag", Replace(GSTRtag, "GSTR", "GSTR-", , , CompareMethod.Text)) = 7 Then
+                                        If MsgWelrezo(3117, "GSTRtag", Replace(GSTRtag, "GSTR", "GSTR-", , , CompareMethod.Text)) = vbNo Then
                                             Exit Sub
                                         End If
                                         autofill_const = True
@@ -885,7 +885,7 @@ Partial Module modFunction4
             ' upload or save states and Completed only show a message. Any other status does
             ' nothing.
             If UCase(Trim(frmfbt.msfg1.TextMatrix(row_number, 4))) = UCase("File") Then
-                If MsgWelrezo(2465) = 7 Then
+                If MsgWelrezo(2465) = vbNo Then
                     Exit Sub
                 End If
                 GST_OnlineMenuloginBasedonId("GSTR3B_TAXLIABILITY_BREAKUP", "", False)
