@@ -45,7 +45,7 @@ ErrHandler:
         Dim t As String = txtinput.Text
         Dim s As Integer = txtinput.SelectionStart
         Dim l As Integer = txtinput.SelectionLength
-        If KeyAscii = 8 Then
+        If KeyAscii = Keys.Back Then
             If l > 0 Then
                 t = Left(t, s) & Mid(t, s + l + 1)
             ElseIf s > 0 Then
