@@ -247,9 +247,9 @@ err1:
         End If
         Return errorrowinterms
 err1:
-        Dim dumstuff As String
-        dumstuff = Err.Description & Space(10) & "validate_pantanchar"
-        msglog(dumstuff, False, True)
+        Dim errmsg As String
+        errmsg = Err.Description & Space(10) & "validate_pantanchar"
+        msglog(errmsg, False, True)
         Return errorrowinterms
     End Function
 

@@ -12,7 +12,7 @@ Partial Module modFunction4
 		On Error GoTo lineerror
 		Dim Arg As String
 		Dim pp As Integer
-		Dim getdem As New Scripting.FileSystemObject
+		Dim fso As New Scripting.FileSystemObject
 		Dim nn, i As Integer
 		Dim dontopenandniderrormsg As Boolean
 		Dim X As Byte
@@ -160,10 +160,10 @@ Partial Module modFunction4
 		End If
 		
 		RecreateMISAutoContinue = False
-		getdem = Nothing
+		fso = Nothing
 		Exit Sub
 lineerror: 
-		getdem = Nothing
+		fso = Nothing
 		If nn <> 0 Then
 			FileClose(New Integer() {nn})
 		End If
@@ -218,9 +218,9 @@ lineerror:
 		Dim STR_PID_TaskMgr As Integer
 		Dim STR_PID_lodctr As Integer
 		Dim PID_First_Proc As Integer
-		Dim el_he_pp As Byte
+		Dim kill_exes As Byte
 		Dim ConEfilngStausAllLock As String
-		Dim getdem As New Scripting.FileSystemObject
+		Dim fso As New Scripting.FileSystemObject
 		Dim ConEfilngStausLock As Boolean = True
 		Dim myarray(9) As String
 		Dim ownername As String = ""
@@ -229,16 +229,16 @@ lineerror:
 			If Trim(UCase(ownername)) = Trim(UCase(pcname())) Then
 				If UCase(Trim(calledfrom)) = "GST_MASS_GET_IMPORT" Then
 					If MsgWelrezo("1920") = vbYes Then
-						el_he_pp = 1
+						kill_exes = 1
 					Else
 						ConEfilngStausLock = False
 					End If
 				Else
 					If directlykill = True Then
-						el_he_pp = 1
+						kill_exes = 1
 					Else
 						If MsgWelrezo("1567") = vbYes Then
-							el_he_pp = 1
+							kill_exes = 1
 						Else
 							ConEfilngStausLock = False
 						End If
@@ -246,7 +246,7 @@ lineerror:
 				End If
 			End If
 		End If
-		If el_he_pp = 1 Then
+		If kill_exes = 1 Then
 			' Zero means that process was not found, so it is skipped.
 			If Not Val(CStr(STR_PID_lodctr)) = 0 Then
 				TerminateProcessUsingID(STR_PID_lodctr)
@@ -259,7 +259,7 @@ lineerror:
 			End If
 			If GST_Software = 0 Then
 				ConEfilngStausAllLock = data_folder_path & "\OtherData\ConEfilngStausAllLock.txt"
-				If getdem.FileExists(ConEfilngStausAllLock) Then
+				If fso.FileExists(ConEfilngStausAllLock) Then
 					PID_First_Proc = FreeFile
 					FileOpen(PID_First_Proc, data_folder_path + "\OtherData\ConEfilngStausAllLock.txt", OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
 					FileGet(PID_First_Proc, myarray)
@@ -274,7 +274,7 @@ lineerror:
 						DeleteFileNew(ConEfilngStausAllLock, "KillChromeRelatedExes")
 					End If
 				End If
-				getdem = Nothing
+				fso = Nothing
 			End If
 		End If
 		KillChromeRelatedExes = ConEfilngStausLock
