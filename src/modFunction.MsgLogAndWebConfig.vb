@@ -83,7 +83,7 @@ Partial Module modFunction
                 FilePut(254, msg.Value, ctr, True)
             End If
 
-            'cr 35 otherwise output in reversed order is displayed
+            'otherwise output in reversed order is displayed
             logstr = msg.Value
             ctr = ctr + 1
             ' After slot 1000 the ring wraps to slot 2, overwriting the oldest entry. Record 1 is

@@ -20,7 +20,6 @@ Partial Module modFunction
             ret_val2 = Trim(get_result_from_formula(frmmain.msfg1, "S#$X={[GETVALF(@0.03.00.00.00.00IN3)]},$Y={[GETVALF(@0.03.00.00.00.00IN4)]},$Z={[GETVALF(@0.07.00.00.00.00IN9)]}E#[IF([MID([GETVALF(@0.01.00.00.00.00IN3)],1,4)]<2013)?[IF($X=Revised)?[IF($Y=Rectified)?3:2]:[IF($Y=Rectified)?1:0]]:[IF($X=Updated Return)?Updated Return:[IF([FORM1GETVALF(@1.04.01.00.00.00IN2)]=139(8A) - Updated return)?Updated Return:[IF($X=Revised)?[IF($Z=Defective)?Revised_Defective:[IF($Y=Rectified)?Revised_Rectified:Revised]]:[IF($Z=Defective)?Defective:[IF($Y=Rectified)?Rectified:Original]]]]]]"))
 
             If ay_First_part >= 2024 Then
-                ' #5655
                 frmmain.msfg1.TextMatrix(7, 10) = frmmain.msfg1.TextMatrix(7, 10) & "$@$" & frmmain.msfg1.TextMatrix(9, 11)
                 ' The key includes the return-type result, so the key differs for each return
                 ' type.
@@ -134,7 +133,7 @@ Partial Module modFunction
                             For rowWinHideGridmain = 20 To frmmain.msfg1.Rows - 1
                                 If InStr(1, frmmain.msfg1.TextMatrix(rowWinHideGridmain, 17), "+") > 0 Then
                                     If UCase(Trim(frmmain.msfg1.TextMatrix(rowWinHideGridmain, 17))) = UCase(Trim(MainGridText)) Then
-                                        'Sub table explode corrpondent changes-#459
+                                        'Sub table explode corrpondent changes
                                         If UCase(Trim(msfg1.TextMatrix(rowWinHideGridsub, 3))) = "YES" Then
                                             If Trim(frmmain.msfg1.TextMatrix(rowWinHideGridmain, 11)) <> "" Then
                                                 ' Save the global selection and the grid cursor,

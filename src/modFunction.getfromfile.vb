@@ -1254,7 +1254,6 @@ Partial Module modFunction
                             ' ENDOFFILE inside a sub-window block is logged. Column widths are set
                             ' before each jump to EndOfRead, because the jump skips 1156.
                             If Trim(any.fieldname) = "ENDOFFILE" Then
-                                '13200
                                 SpecialErrorMsgLog("'ENDOFFILE' in between" & Space(10) & "Proc:getfromfile, filename =" & filename & ",ErrPart = " & Errpart, "getfromfile", "", Nothing, False, True, False, False, -1)
                                 finishflag = True
                                 If InStr(1, UCase(filename), UCase(AutorecoverStr)) > 0 Then
@@ -1522,7 +1521,6 @@ EndOfRead:
         'VC reopen coz of file lock start
         If Not vc_reopned_file = "" Then
             If UCase(Trim(vc_reopned_file)) = UCase(Trim(filename)) Then
-                '13200
                 SpecialErrorMsgLog("VC REOPEN SOLVED" & Space(10) & "Proc:getfromfile, filename =" & filename & ",ErrPart = " & Errpart, "getfromfile", "", Nothing, False, True, False, False, -1)
             End If
             vc_reopned_file = ""

@@ -48,14 +48,12 @@ Partial Module modFunction
             ' avoidlist_sort_flag is set while it is off.
             sortedListbox = lst.sorted
             If (sortedListbox) Then lst.sorted = False
-            'Win7 SP5 - 25176 - to avoid the autoSort
+            'to avoid the autoSort
             If (sortedListbox) Then avoidlist_sort_flag = True
-            'End of Win7 SP5 - 25176 
             lst.Items.Insert(0, "[Select All]")
-            'Win7 SP5 - 25176 - to avoid the autoSort
+            'to avoid the autoSort
             If (sortedListbox) Then lst.sorted = True
             If (sortedListbox) Then avoidlist_sort_flag = False
-            'End of Win7 SP5 - 25176 
 
             row = searchforcategory(msfg, catogaorey, 0, 0, "")
             ' The Tag holds the first grid row of the category, found from row 0.

@@ -333,7 +333,7 @@ Partial Module modFunction
 			' Formulas are evaluated only when form1_loading_flag is 0.
 			If filemodule.form1_loading_flag = 0 Then
 				If filemodule.ay_First_part >= 2015 Then
-					processformulasub(msfg1, 0, True) ' Bug fix 121 images for CAER 246 IAP18/0117
+					processformulasub(msfg1, 0, True)
 				Else
 					processformulasub(msfg1, 0)
 				End If

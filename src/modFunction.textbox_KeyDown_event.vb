@@ -79,7 +79,6 @@ Partial Module modFunction
 		If KeyCode = 46 Or (Shift And 1) <> 0 And KeyCode = 45 Then
 
 			temptext = checkfordatavalidity(Trim(msfg1.get_TextMatrix(rowsel, 11)), Trim(msfg1.get_TextMatrix(rowsel, 15)))
-			'Fix for the ER #2411
 			CheckAndChangeLockedCellToEdit(msfg1, temptext, rowsel, colsel)
 
 			' Values of type L or W cannot be deleted or pasted over.
@@ -100,7 +99,6 @@ Partial Module modFunction
 				End If
 			End If
 
-			' user info id#204
 			If (UCase(msfg1.FindForm.Name) = "FRMFBT" Or UCase(msfg1.FindForm.Name) = "FRMFORMS") And Not inchildwindow Then
 				' This call can cancel the key by setting KeyCode to 0.
 				Call textitemchange_forsubwindow(KeyCode, msfg1, txtinput)
@@ -205,7 +203,6 @@ Partial Module modFunction
 				End If
 				removeblankrow(msfg1, False, False)
 				temptext = checkfordatavalidity(Trim(msfg1.get_TextMatrix(rowsel, 11)), Trim(msfg1.get_TextMatrix(rowsel, 15)))
-				'Fix for the ER #2411
 				CheckAndChangeLockedCellToEdit(msfg1, temptext, rowsel, colsel)
 				' Numeric input is evaluated and formatted through txtdummy, so the grid stores
 				' the formatted result, not the typed text.
@@ -284,7 +281,6 @@ Partial Module modFunction
 					Exit Sub
 				End If
 				temptext = checkfordatavalidity(Trim(msfg1.get_TextMatrix(rowsel, 11)), Trim(msfg1.get_TextMatrix(rowsel, 15)))
-				'Fix for the ER #2411
 				CheckAndChangeLockedCellToEdit(msfg1, temptext, rowsel, colsel)
 				If Mid(Trim(temptext), 1, 1) = "N" Or Mid(Trim(temptext), 1, 1) = "M" Or Mid(Trim(temptext), 1, 1) = "J" Or Mid(Trim(temptext), 1, 1) = "B" Then
 					frm.txtdummy.Text = txtinput.Text
@@ -402,7 +398,6 @@ Partial Module modFunction
 			Call ShowPopUpMnu_TxtBoxRytClk(frm, msfg1, txtinput, rowsel, colsel, True, False, False)
 		End If
 
-		' user info id#204
 
 		If KeyCode = 114 And Shift = 0 Then
 			temptext = checkfordatavalidity(Trim(msfg1.get_TextMatrix(msfg1.Row, 11)), Trim(msfg1.get_TextMatrix(msfg1.Row, 15)), msfg1.Col)
