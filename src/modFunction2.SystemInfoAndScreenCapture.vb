@@ -23,7 +23,6 @@ Partial Module modFunction2
         sName = ""
         FSO = New Scripting.FileSystemObjectClass
         TraceFileName = curdir1 & "\WorkGroupError.txt"
-        'JIRA-ID 166
         If (FSO.FileExists(TraceFileName)) Then
             FSO = Nothing
             Return (sReturn)

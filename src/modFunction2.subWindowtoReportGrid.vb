@@ -58,7 +58,7 @@ Partial Module modFunction2
 
             MSFG_report.set_TextMatrix(rpt_grd_rw, 8, cols)
         Else
-            MSFG_report.set_TextMatrix(0, 1, "CHILD_WINDOW_PRINT") 'R44JAL - 3444
+            MSFG_report.set_TextMatrix(0, 1, "CHILD_WINDOW_PRINT")
         End If
         MSFG_report.Rows = MSFG_report.Rows + 1
         Rownum = Rownum + 1
@@ -84,7 +84,7 @@ Partial Module modFunction2
             For j = 1 To cols
                 itemarray(j) = ""
             Next j
-            MsfgSub.set_TextMatrix(i, 32, "") 'R45JAL- 3455
+            MsfgSub.set_TextMatrix(i, 32, "")
             '****************Code for hide/unhide
             tempst = Trim(MsfgSub.get_TextMatrix(i, 30)) + "\"
             pos1 = InStr(1, tempst, "\")
@@ -98,7 +98,7 @@ Partial Module modFunction2
                     frow = i
                     formstr = get_result_from_formula(MsfgSub, formula)
                     If Trim(formstr) = "-" Then
-                        formstr = "" 'R44JAL-5168 to remove'-'in hide/unhide struct
+                        formstr = "" 'to remove'-'in hide/unhide struct
                     End If
                     Select Case UCase(formstr)
                         Case "HIDE"
@@ -107,9 +107,9 @@ Partial Module modFunction2
                             ' so far, and other results are appended as "\result".
                             Exit While
                         Case "UNHIDE"
-                            MsfgSub.set_TextMatrix(i, 32, "") 'R45JAL-3455
+                            MsfgSub.set_TextMatrix(i, 32, "")
                         Case Else
-                            MsfgSub.set_TextMatrix(i, 32, MsfgSub.get_TextMatrix(i, 32) + "\" + formstr) 'R45JAL-3455
+                            MsfgSub.set_TextMatrix(i, 32, MsfgSub.get_TextMatrix(i, 32) + "\" + formstr)
                     End Select
                 End If
                 tempst = Mid(tempst, pos1 + 1)
@@ -134,9 +134,9 @@ Partial Module modFunction2
                 bflg = rowwithvalues(MsfgSub, i)
             End If
 
-            If InStr(1, UCase(MsfgSub.get_TextMatrix(i, 32)), "HIDE") > 0 Then 'R45JAL-3455
-                bflg = False 'R45JAL-3455
-            End If 'R45JAL-3455
+            If InStr(1, UCase(MsfgSub.get_TextMatrix(i, 32)), "HIDE") > 0 Then
+                bflg = False
+            End If
             If bflg = True Then
                 ' Any other style code keeps k from the last printed row, or "" if none has been
                 ' printed yet.
@@ -240,7 +240,7 @@ Partial Module modFunction2
                             tempst = Mid(tempst, InStr(1, tempst, "\") + 1)
                         Loop While InStr(tempst, "\") > 0
                     Else
-                        itemarray(1) = Trim(get_result_from_formula(MsfgSub, tempst)) 'R44JAL-4624
+                        itemarray(1) = Trim(get_result_from_formula(MsfgSub, tempst))
                     End If
                 End If
 
@@ -271,9 +271,9 @@ Partial Module modFunction2
                             itemarray(j) = ""
                         End If
                     Next
-                    If InStr(1, MsfgSub.get_TextMatrix(i, 20), "±D±") > 0 Then 'R47AMS-3521
+                    If InStr(1, MsfgSub.get_TextMatrix(i, 20), "±D±") > 0 Then
                         For j = 1 To cols
-                            MSFG_report.set_TextMatrix(rpt_grd_rw, 9 + j - 1, RemoveSpecifiedRightMostChar(itemarray(j), "*^")) 'R47AMS-3521
+                            MSFG_report.set_TextMatrix(rpt_grd_rw, 9 + j - 1, RemoveSpecifiedRightMostChar(itemarray(j), "*^"))
                         Next
                     Else
                         For j = 1 To cols
