@@ -180,7 +180,7 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         errmsg = Err.Description
-        SpecialErrorMsgLog(errmsg, "changetoemp", "oldval=" & CStr(oldval) & ",newval=" & CStr(newval) & ",hindex=" & CStr(hindex) & ",Active=" & CStr(main_already_activated) & ",Retry=" & CStr(retry), msfg1, True, False, False, False, -1)
+        SpecialErrorMsgLog(errmsg, "changetoemp", "oldval=" & CStr(oldval) & ",newval=" & CStr(newval) & ",hindex=" & hindex & ",Active=" & CStr(main_already_activated) & ",Retry=" & CStr(retry), msfg1, True, False, False, False, -1)
         ' Resume re-runs the statement that failed once the connection is reopened.
         If close_and_open_con_again("changetoemp", errmsg, solve1, retry, con, False, False, True, "") Then Resume
         close_recordsetcommon(rs, 0, 0, True)

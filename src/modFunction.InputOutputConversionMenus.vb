@@ -213,8 +213,8 @@ Partial Module modFunction
 		' keeps the two lists aligned.
 		For loc = 0 To hier_up
 			If RC = CDbl(hierarchyarr(loc)) Then
-				hierarchyarr(loc) = CStr("-")
-				hier_up_str(loc) = CStr("-")
+				hierarchyarr(loc) = "-"
+				hier_up_str(loc) = "-"
 			End If
 		Next 
 		
@@ -267,7 +267,7 @@ Partial Module modFunction
 				
 			End If
 		Else
-			hierarchy = CStr("-")
+			hierarchy = "-"
 		End If
 		
 		

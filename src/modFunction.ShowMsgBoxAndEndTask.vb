@@ -377,7 +377,7 @@ L0:
                 ' FindCaption fills strShowMsg with '|'-separated captions for this msgType, and
                 ' the button count is the UBound of the split.
                 Call FindCaption(msgType, strShowMsg)
-                arrShowMsg = Split(CStr(strShowMsg), "|")
+                arrShowMsg = Split(strShowMsg, "|")
 
                 If strShowMsg = "" Then
                     ' No captions gives -1, which matches no case below, so only the message text

@@ -251,7 +251,7 @@ Partial Module modFunction
 
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
             'Close Excel
-            If CBool(BusSWExported) Then
+            If BusSWExported Then
                 ' Excel is left open and visible so the exported sub-windows can be filled in by
                 ' hand. Only the references are released.
                 xlapp.Visible = True

@@ -204,14 +204,14 @@ PLACE_NR:
                         issplexists = 0
                     Else
                         start_index = ReturnSearchHead(msfg1, rowsel, sl)
-                        issplexists = searchforindex(msfg1, CStr(sl), rowsel, start_index, False, 0, "")
+                        issplexists = searchforindex(msfg1, sl, rowsel, start_index, False, 0, "")
                     End If
                 Else
                     ' This is a string comparison, not a numeric one.
                     If (Trim(msfg1.TextMatrix(rowsel, 8)) > sl) Then
-                        issplexists = searchforindex(msfg1, CStr(sl), rowsel, 10, False, 0, "")
+                        issplexists = searchforindex(msfg1, sl, rowsel, 10, False, 0, "")
                     Else
-                        issplexists = searchforindex(msfg1, CStr(sl), rowsel, 2, False, 0, "")
+                        issplexists = searchforindex(msfg1, sl, rowsel, 2, False, 0, "")
                     End If
                 End If
                 dblSplitLimit = Val(Trim(msfg1.TextMatrix(issplexists, Val(Trim(msfg1.TextMatrix(issplexists, 12))))))

@@ -10,7 +10,7 @@ Partial Module modFunction
         frmmain.lstsalaryitems.Visible = False
         frmmain.txtinput.Visible = False
         ' Starts at the row below RowNo; RowNo itself is left unchanged.
-        foldunfold(msfg1, RowNo + 1, CStr("+"), 1)
+        foldunfold(msfg1, RowNo + 1, "+", 1)
         Exit Sub
 err_Renamed:
         msglog(Err.Description & " unfoldwhenaddemployers ", False, True)
