@@ -281,22 +281,22 @@ UpdateFileTypeHistory:
         ' Earlier stages implied by the type are listed with value 0, and the current (6,5) value
         ' comes last. For example, Revised_Rectified gives "Original,Revised,Revised_Rectified"
         ' and "0,0,<value>".
-        If CStr(Trim(sFtypefrmhistory1)) = "Original" Then
+        If Trim(sFtypefrmhistory1) = "Original" Then
             finalvalstr = "Original"
             finalcolstr = strvalhistory
-        ElseIf CStr(Trim(sFtypefrmhistory1)) = "Revised" Then
+        ElseIf Trim(sFtypefrmhistory1) = "Revised" Then
             finalvalstr = "Original,Revised"
             finalcolstr = "0," & strvalhistory
-        ElseIf CStr(Trim(sFtypefrmhistory1)) = "Rectified" Then
+        ElseIf Trim(sFtypefrmhistory1) = "Rectified" Then
             finalvalstr = "Original,Rectified"
             finalcolstr = "0," & strvalhistory
-        ElseIf CStr(Trim(sFtypefrmhistory1)) = "Defective" Then
+        ElseIf Trim(sFtypefrmhistory1) = "Defective" Then
             finalvalstr = "Original,Defective"
             finalcolstr = "0," & strvalhistory
-        ElseIf CStr(Trim(sFtypefrmhistory1)) = "Revised_Rectified" Then
+        ElseIf Trim(sFtypefrmhistory1) = "Revised_Rectified" Then
             finalvalstr = "Original,Revised,Revised_Rectified"
             finalcolstr = "0,0," & strvalhistory
-        ElseIf CStr(Trim(sFtypefrmhistory1)) = "Revised_Defective" Then
+        ElseIf Trim(sFtypefrmhistory1) = "Revised_Defective" Then
             finalvalstr = "Original,Revised,Revised_Defective"
             finalcolstr = "0,0," & strvalhistory
         Else
