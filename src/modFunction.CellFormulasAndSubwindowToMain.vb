@@ -100,12 +100,12 @@ fin:
                 ' With the caret before the "=", only Enter, Esc and Backspace pass, so nothing
                 ' can be typed ahead of it.
                 If txtinput.SelectionStart = 0 Then
-                    If (KeyAscii <> VB.Asc(Chr(13))) And (KeyAscii <> VB.Asc(Chr(27))) And (KeyAscii <> 8) Then KeyAscii = 0
+                    If (KeyAscii <> VB.Asc(Chr(13))) And (KeyAscii <> VB.Asc(Chr(27))) And (KeyAscii <> Keys.Back) Then KeyAscii = 0
                 Else
                     If txtinput.SelectionStart = 1 Then
                         ' Backspace right after "=" is dropped while more text follows, so the
                         ' marker cannot be removed from under an existing formula.
-                        If KeyAscii = 8 And Len(txtinput.Text) > 1 Then KeyAscii = 0
+                        If KeyAscii = Keys.Back And Len(txtinput.Text) > 1 Then KeyAscii = 0
                     End If
                 End If
             End If

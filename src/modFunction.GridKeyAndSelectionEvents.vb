@@ -23,10 +23,10 @@ Partial Module modFunction
         curRow = msfg1.Row
         curCol = msfg1.Col
         ' Shift 1 with key 13 is Shift+Enter, which moves back; plain Enter moves forward.
-        If Shift = 1 And KeyCode = 13 Then
+        If Shift = 1 And KeyCode = Keys.Enter Then
             previousinputbox(msfg1, txtinput, curRow, curCol)
             Exit Sub
-        ElseIf Shift = 0 And KeyCode = 13 Then
+        ElseIf Shift = 0 And KeyCode = Keys.Enter Then
             nextinputbox(msfg1, txtinput, curRow, curCol, False, False, False)
             Exit Sub
         Else
@@ -113,7 +113,7 @@ Partial Module modFunction
                         gotochildsubwindow(msfg1, fbtGrid) ' code modified on 03062008 for gotochildsubwindow
                     End If
                 End If
-            ElseIf (Shift = 0 And KeyCode = 93) Then
+            ElseIf (Shift = 0 And KeyCode = Keys.Apps) Then
                 ' Key 93 is the Windows context-menu key. It is turned into a right button press
                 ' 10 units inside the current cell.
                 Dim ret_val As Integer
@@ -122,7 +122,7 @@ Partial Module modFunction
                 ' ret_val starts at -1; only a 0 from the mouse handler ends here and skips
                 ' makeinvisible.
                 If ret_val = 0 Then Exit Sub 'added on 13112007 right click single click anomaly
-            ElseIf (Shift = 2 And KeyCode = 67) Then
+            ElseIf (Shift = 2 And KeyCode = Keys.C) Then
                 Dim FlagForAllow As Boolean
                 '*** code added on 03-Aug-2011 for allowing to copy
 
@@ -147,7 +147,7 @@ Partial Module modFunction
                         End If
                     End If
                 End If
-            ElseIf (Shift = 2 And KeyCode = 86) Then
+            ElseIf (Shift = 2 And KeyCode = Keys.V) Then
                 Dim FlagForAllow As Boolean
 
                 FlagForAllow = True
@@ -168,7 +168,7 @@ Partial Module modFunction
                         End If
                     End If
                 End If
-            ElseIf (Shift = 2 And KeyCode = 88) Then
+            ElseIf (Shift = 2 And KeyCode = Keys.X) Then
                 Dim FlagForAllow As Boolean
 
                 ' code added on 05 Aug 2011 for matching with the requirement of GST
@@ -190,12 +190,12 @@ Partial Module modFunction
                         End If
                     End If
                 End If
-            ElseIf (Shift = 2 And KeyCode = 70) Then
+            ElseIf (Shift = 2 And KeyCode = Keys.F) Then
                 ' Find opens only on frmfbt or on the msfg_fbt grid of frmforms.
                 If (UCase(msfg1.FindForm.Name) = "FRMFBT") Or (UCase(msfg1.FindForm.Name) = "FRMFORMS" And UCase(getGridname(msfg1)) = "MSFG_FBT") Then
                     FrmFind.fndshow(My.Forms.FrmFind, msfg1, 1, "")
                 End If
-            ElseIf KeyCode = 75 And Shift = 2 Then
+            ElseIf KeyCode = Keys.K And Shift = 2 Then
                 ' Key 75 with Shift 2 is Ctrl+K.
                 OpenLinkOrPath(msfg1, 0, frm)
             End If
@@ -220,7 +220,7 @@ gridkeydown_err: 'error trap added on 26 jun 08
 
         ' Below 48 only '-' (45), space (32) and Escape (27) go on; every other low code ends here.
         If KeyAscii < 48 Then 'code added on 26-jun-2006 to enter in spaces or other characters only on a numeric control
-            If KeyAscii <> 45 And KeyAscii <> 32 And KeyAscii <> 27 Then
+            If KeyAscii <> 45 And KeyAscii <> Keys.Space And KeyAscii <> Keys.Escape Then
                 Exit Sub
             End If
         End If
@@ -228,7 +228,7 @@ gridkeydown_err: 'error trap added on 26 jun 08
         curCol = msfg1.Col
 
         ' code added on 20 feb 07 to ensure that the select control list (dropdown list) is no longer there on the form
-        If KeyAscii = 27 Then
+        If KeyAscii = Keys.Escape Then
             frm.lstsalaryitems.Visible = False
             txtinput.Visible = False
             If frm.lbltooltip.visible = True Then
@@ -238,7 +238,7 @@ gridkeydown_err: 'error trap added on 26 jun 08
         End If
         ' end here
 
-        If KeyAscii = 32 Then
+        If KeyAscii = Keys.Space Then
             ' Space toggles a check box only in a column with a "C" control and only after the
             ' unlock check passes.
             If ThisColHasControl(msfg1.TextMatrix(curRow, 10), "C", curCol, "", False) = True Then
@@ -255,7 +255,7 @@ gridkeydown_err: 'error trap added on 26 jun 08
             ' Space never reaches the input box, whether or not it toggled a box.
             Exit Sub
         Else
-            If (KeyAscii <> 13 And KeyAscii <> 27) Then
+            If (KeyAscii <> Keys.Enter And KeyAscii <> Keys.Escape) Then
                 If InStr(1, Trim(msfg1.TextMatrix(curRow, 11)), CStr(curCol)) > 0 Then
                     inputindex = checkwhetherinputposition(msfg1, curRow, curCol)
                     If inputindex = curCol Then

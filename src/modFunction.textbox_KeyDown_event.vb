@@ -29,7 +29,7 @@ Partial Module modFunction
 		End If
 
 		If UCase(parentFrm.Name) = "FRMFORMS" Then
-			If KeyCode = 46 Then
+			If KeyCode = Keys.Delete Then
 				If TBimportedVal(msfg1, frm) = True Then
 					' A marker in column 27 skips the confirmation. Otherwise a No answer (result
 					' 7) cancels the delete of an imported value.
@@ -47,11 +47,11 @@ Partial Module modFunction
 
 		End If
 
-		If KeyCode = 75 And Shift = 2 Then OpenLinkOrPath(txtinput, 1, frm)
+		If KeyCode = Keys.K And Shift = 2 Then OpenLinkOrPath(txtinput, 1, frm)
 		' Reset on every key, so only Shift+Enter leaves movehere at 1.
 		frm.movehere = 0
 		'to handle enter key press to move to the next cell.
-		If KeyCode = 13 And Shift = 1 Then
+		If KeyCode = Keys.Enter And Shift = 1 Then
 			frm.movehere = 1
 		End If
 
@@ -61,13 +61,13 @@ Partial Module modFunction
 		' In LIST cells the caret is kept behind the double space that ends the code. For "A01
 		' Salary" the separator is found at 4, so Left from caret 5 is blocked and Home puts the
 		' caret back at 5.
-		If (KeyCode = 37 Or KeyCode = 36) And InStr(1, DefaultListCheck(msfg1, rowsel, colsel, 0), "LIST") > 0 Then
+		If (KeyCode = Keys.Left Or KeyCode = Keys.Home) And InStr(1, DefaultListCheck(msfg1, rowsel, colsel, 0), "LIST") > 0 Then
 			If InStr(1, msfg1.get_TextMatrix(rowsel, colsel), ":") = 0 Then
 				If InStr(1, LTrim(txtinput.Text), "  ") > 0 And txtinput.SelectionStart < InStr(1, LTrim(txtinput.Text), "  ") + 2 Then
 					KeyCode = 0
 					txtinput.SelectionStart = InStr(1, LTrim(txtinput.Text), "  ") + 1
 				Else
-					If InStr(1, LTrim(txtinput.Text), "  ") > 0 And KeyCode = 36 Then
+					If InStr(1, LTrim(txtinput.Text), "  ") > 0 And KeyCode = Keys.Home Then
 						KeyCode = 0
 						txtinput.SelectionStart = InStr(1, LTrim(txtinput.Text), "  ") + 1
 					End If
@@ -76,7 +76,7 @@ Partial Module modFunction
 		End If
 
 		' And binds tighter than Or, so this means Delete, or Shift+Insert.
-		If KeyCode = 46 Or (Shift And 1) <> 0 And KeyCode = 45 Then
+		If KeyCode = Keys.Delete Or (Shift And 1) <> 0 And KeyCode = Keys.Insert Then
 
 			temptext = checkfordatavalidity(Trim(msfg1.get_TextMatrix(rowsel, 11)), Trim(msfg1.get_TextMatrix(rowsel, 15)))
 			CheckAndChangeLockedCellToEdit(msfg1, temptext, rowsel, colsel)
@@ -86,7 +86,7 @@ Partial Module modFunction
 				KeyCode = 0
 				Exit Sub
 			End If
-			If KeyCode = 46 Then
+			If KeyCode = Keys.Delete Then
 				' For numeric types, Delete at caret 0 is blocked while more text follows the
 				' leading "=", so a formula such as "=A+B" keeps its "=".
 				If temptext = "M" Or temptext = "N" Or temptext = "J" Or temptext = "B" Then
@@ -107,14 +107,14 @@ Partial Module modFunction
 
 			If UCase(Trim(DefaultListCheck(msfg1, rowsel, colsel, 0))) = "LIST" Then
 				' LIST cells refuse Delete but still let Shift+Insert through.
-				If KeyCode = 46 Then Exit Sub
+				If KeyCode = Keys.Delete Then Exit Sub
 			End If
 
 		End If
 
 
 		'F11 key press
-		If Shift = 0 And KeyCode = 122 Then
+		If Shift = 0 And KeyCode = Keys.F11 Then
 			' A failing cell keeps the editor with all text selected. KeyCode is left unchanged.
 			display_ButtonVal = check_current_cell_validation(msfg1, txtinput, "", False, False, False, False, False, False, False)
 			If display_ButtonVal <> "" Then
@@ -132,7 +132,7 @@ Partial Module modFunction
 			End If
 
 			'Page down key press
-		ElseIf KeyCode = 34 Then
+		ElseIf KeyCode = Keys.PageDown Then
 
 			display_ButtonVal = check_current_cell_validation(msfg1, txtinput, "", False, False, False, False, False, False, False)
 			If display_ButtonVal <> "" Then
@@ -159,7 +159,7 @@ Partial Module modFunction
 			End If
 			KeyCode = 0
 			' Page up key press
-		ElseIf KeyCode = 33 Then
+		ElseIf KeyCode = Keys.PageUp Then
 
 			display_ButtonVal = check_current_cell_validation(msfg1, txtinput, "", False, False, False, False, False, False, False)
 			If display_ButtonVal <> "" Then
@@ -180,7 +180,7 @@ Partial Module modFunction
 			frm.makeinvisible()
 			KeyCode = 0
 			'Up key press
-		ElseIf KeyCode = 38 Then
+		ElseIf KeyCode = Keys.Up Then
 
 			display_ButtonVal = check_current_cell_validation(msfg1, txtinput, "", False, False, False, False, False, False, False)
 			If display_ButtonVal <> "" Then
@@ -245,7 +245,7 @@ Partial Module modFunction
 				KeyCode = 0
 			End If
 			'Down key press
-		ElseIf KeyCode = 40 Then
+		ElseIf KeyCode = Keys.Down Then
 
 			display_ButtonVal = check_current_cell_validation(msfg1, txtinput, "", False, False, False, False, False, False, False)
 			If display_ButtonVal <> "" Then
@@ -317,7 +317,7 @@ Partial Module modFunction
 				KeyCode = 0
 			End If
 			'F4 key press
-		ElseIf KeyCode = 115 And Shift = 0 Then
+		ElseIf KeyCode = Keys.F4 And Shift = 0 Then
 
 			' F4 is ignored in column 1 when column 17 holds anything but blank or "-".
 			If Not ((colsel = 1) And Not Trim(msfg1.get_TextMatrix(rowsel, 17)) = "" And Not Trim(msfg1.get_TextMatrix(rowsel, 17)) = "-") Then
@@ -394,12 +394,12 @@ Partial Module modFunction
 
 			End If
 			' Added for F2 Enhancement
-		ElseIf Shift = 0 And KeyCode = 93 Then
+		ElseIf Shift = 0 And KeyCode = Keys.Apps Then
 			Call ShowPopUpMnu_TxtBoxRytClk(frm, msfg1, txtinput, rowsel, colsel, True, False, False)
 		End If
 
 
-		If KeyCode = 114 And Shift = 0 Then
+		If KeyCode = Keys.F3 And Shift = 0 Then
 			temptext = checkfordatavalidity(Trim(msfg1.get_TextMatrix(msfg1.Row, 11)), Trim(msfg1.get_TextMatrix(msfg1.Row, 15)), msfg1.Col)
 			If Not ((Mid(Trim(temptext), 1, 1) = "L" Or Mid(Trim(temptext), 1, 1) = "W") And ThisColHasControl(msfg1.get_TextMatrix(msfg1.Row, 10), "P", msfg1.Col)) Then
 				Add_items_to_List(msfg1, rssublist, msfg1.Row, msfg1.Col, txtinput)

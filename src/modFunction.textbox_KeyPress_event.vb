@@ -52,10 +52,10 @@ Partial Module modFunction
         If KeyPress_Copypaste(KeyAscii, frm, msfg1, txtinput, True, -1, -1) Then Exit Sub
         ' Keys.C/T/L equal the ASCII codes of "C"/"T"/"L". 48–57 are digits, 8 is backspace, 46 is
         ' a dot and 45 is a minus. In column 1 every key except Enter and Esc enters this block.
-        If KeyAscii = Keys.C Or KeyAscii = Keys.T Or KeyAscii = Keys.L Or (KeyAscii = Asc("c") Or KeyAscii = Asc("t") Or KeyAscii = Asc("l")) Or (KeyAscii > 47 And KeyAscii < 58) Or KeyAscii = 8 Or KeyAscii = 46 Or KeyAscii = 45 Or (colsel = 1 And KeyAscii <> 13 And KeyAscii <> 27) Then
+        If KeyAscii = Keys.C Or KeyAscii = Keys.T Or KeyAscii = Keys.L Or (KeyAscii = Asc("c") Or KeyAscii = Asc("t") Or KeyAscii = Asc("l")) Or (KeyAscii > 47 And KeyAscii < 58) Or KeyAscii = Keys.Back Or KeyAscii = 46 Or KeyAscii = 45 Or (colsel = 1 And KeyAscii <> Keys.Enter And KeyAscii <> Keys.Escape) Then
 
             If UCase(msfg1.FindForm.Name) = "FRMFORMS" Then
-                If KeyAscii <> 13 And KeyAscii <> 27 Then
+                If KeyAscii <> Keys.Enter And KeyAscii <> Keys.Escape Then
                     If TBimportedVal(msfg1, frm) = True Then
                         ' The marker in column 27 suppresses the prompt. Answering No drops the
                         ' key.
@@ -117,7 +117,7 @@ Partial Module modFunction
 
             ' KA allows 4 decimals and KS/KC allow 2. Str1 is the text with the current selection
             ' removed, because a keystroke replaces the selection.
-            If Mid(Trim(ronum), 1, 1) = "K" And KeyAscii <> 8 Then
+            If Mid(Trim(ronum), 1, 1) = "K" And KeyAscii <> Keys.Back Then
                 If Mid(Trim(ronum), 1, 2) = "KS" Or Mid(Trim(ronum), 1, 2) = "KC" Or Mid(Trim(ronum), 1, 2) = "KA" Then
                     If txtinput.SelectionLength > 0 Then
                         Str1 = Mid(txtinput.Text, 1, txtinput.SelectionStart) & Mid(txtinput.Text, txtinput.SelectionStart + txtinput.SelectionLength + 1)
@@ -583,7 +583,7 @@ L3:
             ' (frmfbt only when GST_Software = 1) the key is then dropped instead of being capped.
             If txtsettings(LTrim(txtinput.Text), frm.pictooltip, False, True) > VB6.PixelsToTwipsX(txtinput.Width) - 200 And txtinput.SelectionLength = 0 Then
                 If (Trim(msfg1.TextMatrix(rowsel, 17)) = "" Or Trim(msfg1.TextMatrix(rowsel, 17)) = "-" Or colsel <> 1) And Not (Mid(Trim(ronum), 1, 1) = "D") Then
-                    If KeyAscii = 8 Then
+                    If KeyAscii = Keys.Back Then
                         If ((frm.Name <> "frmforms" And frm.Name <> "frmfbt" And GST_Software = 0) Or (frm.Name <> "frmfbt" And GST_Software = 1)) Then
                             txtinput.Width = VB6.TwipsToPixelsX(txtsettings(LTrim(txtinput.Text), frm.pictooltip, False, True))
                         Else
@@ -601,7 +601,7 @@ L3:
                         End If
                     End If
                 Else
-                    If KeyAscii <> 8 Then
+                    If KeyAscii <> Keys.Back Then
                         If Mid(Trim(ronum), 1, 1) <> "D" Then
                             KeyAscii = 0
                         Else
@@ -645,7 +645,7 @@ L3:
             ' Backspace is exempt.
             If colsel <> returncolumns And Trim(msfg1.TextMatrix(rowsel, returncolumns)) = "" Then
                 fllink = True
-                If KeyAscii <> 8 Then
+                If KeyAscii <> Keys.Back Then
                     ' For GST software names the key is not blocked, but fllink is still set.
                     If Not ((special_sw_name = "GST" Or special_sw_name = "GSTANNUAL") Or UCase(Trim(special_sw_name)) = "GSTCOMPOSITION") Then
                         KeyAscii = 0
@@ -665,7 +665,7 @@ L3:
         If InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") > 0 And fllink = False Then
             x_Renamed = Replace(msfg1.TextMatrix(rowsel, 19), "USER", "")
             If InStr(1, x_Renamed, "R") > 1 AndAlso Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1)) < colsel AndAlso Trim(msfg1.TextMatrix(rowsel, Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1)))) = "" Then
-                If KeyAscii <> 8 Then
+                If KeyAscii <> Keys.Back Then
                     KeyAscii = 0
                     Dim col As Integer
                     col = colsel
@@ -696,7 +696,7 @@ L3:
                 End If
             End If
         End If
-        If ((Mid(Trim(ronum), 1, 1) = "N" Or Mid(Trim(ronum), 1, 1) = "B")) And KeyAscii <> 8 Then
+        If ((Mid(Trim(ronum), 1, 1) = "N" Or Mid(Trim(ronum), 1, 1) = "B")) And KeyAscii <> Keys.Back Then
             ' N allows up to 13 characters and B up to 14, unless a selection will be replaced.
             If Mid(Trim(ronum), 1, 1) = "N" And Len(Trim(txtinput.Text)) > 12 And txtinput.SelectionLength < 1 Then
                 KeyAscii = 0
@@ -753,7 +753,7 @@ L3:
                 ' A digit typed while the text has no T, L or C resets MaxLength to 2000.
                 If achpres(txtinput.Text, "TLC", 0) = 0 Then txtinput.MaxLength = 2000
             End If
-        ElseIf Mid(Trim(ronum), 1, 1) = "J" And KeyAscii <> 8 Then
+        ElseIf Mid(Trim(ronum), 1, 1) = "J" And KeyAscii <> Keys.Back Then
             If Len(Trim(txtinput.Text)) > 12 And txtinput.SelectionLength < 1 Then KeyAscii = 0
             If InStr(1, txtinput.Text, ".") > 0 And KeyAscii = 46 Then KeyAscii = 0
             If Not (KeyAscii = Keys.Back Or (KeyAscii >= Keys.D0 And KeyAscii <= Keys.D9) Or (InStr(1, txtinput.Text, "-") <= 0 And KeyAscii = 45 And txtinput.SelectionStart = 0) Or KeyAscii = 46) Then
@@ -769,7 +769,7 @@ L3:
                 Exit Sub
 
             End If
-        ElseIf Mid(Trim(ronum), 1, 1) = "M" And KeyAscii <> 8 Then
+        ElseIf Mid(Trim(ronum), 1, 1) = "M" And KeyAscii <> Keys.Back Then
             ' A minus is accepted only at position 0. If one already exists, it is accepted only
             ' when a selection starting at 0 will replace it.
             If KeyAscii = 45 Then
@@ -797,7 +797,7 @@ L3:
                 KeyAscii = 0
                 Exit Sub
             End If
-        ElseIf Mid(Trim(ronum), 1, 1) = "K" And KeyAscii <> 8 Then
+        ElseIf Mid(Trim(ronum), 1, 1) = "K" And KeyAscii <> Keys.Back Then
             If Mid(Trim(ronum), 1, 2) <> "KT" And Mid(Trim(ronum), 1, 2) <> "KC" Then
                 If Len(Trim(txtinput.Text)) > 12 And txtinput.SelectionLength < 1 Then KeyAscii = 0
                 If InStr(1, txtinput.Text, ".") > 0 And KeyAscii = 46 Then KeyAscii = 0
