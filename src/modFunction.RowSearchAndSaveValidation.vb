@@ -517,13 +517,13 @@ errhand:
         If ((changes_saved = False And ReadOnlyFile = "") Or efillingSave = 1) Then
             ' In import and export modes changes are discarded without asking.
             If IsConvertorImport() Or importall = 5 Or importall = 2 Or importall = 3 Or importall = 4 Or ExportDataToTDS = 1 Or importall = 8 Or importall = 9 Then
-                msg = 7
+                msg = vbNo
             Else
                 ' An e-filing save is answered Yes without a prompt. The flag is cleared so only
                 ' one save is forced.
                 If efillingSave = 1 Then
 
-                    msg = 6
+                    msg = vbYes
 
                     setflags_forfile_edit(False)
                     efillingSave = 0
@@ -536,7 +536,7 @@ errhand:
                     datechange = True
                 End If
             End If
-            If msg = 6 Then
+            If msg = vbYes Then
                 If process_save(CommonDialog1, msfg1, False, "", "") = "ok" Then
                     save_validate = "ok"
                 Else
@@ -554,7 +554,7 @@ errhand:
                         End If
                     End If
                 End If
-            ElseIf msg = 7 Then
+            ElseIf msg = vbNo Then
                 save_validate = "no"
                 ' Discarding removes the autosave copy and forgets its name. DeleteFile with True
                 ' also removes a read-only copy.
@@ -579,7 +579,7 @@ errhand:
                 ' Exit here so the grid-to-database sync at the end does not run a second time.
                 ' That sync is skipped on this path when GST_Software is not 0.
                 Exit Function
-            ElseIf msg = 2 Then
+            ElseIf msg = vbCancel Then
                 save_validate = "cancel"
             End If
         Else

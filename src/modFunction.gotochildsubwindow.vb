@@ -180,7 +180,7 @@ Partial Module modFunction
 820:
                                 ' 7 is the No result of a message box; answering No leaves the row
                                 ' untouched.
-                                If MsgWelrezo(CStr(pindex), "", "", "") = 7 Then
+                                If MsgWelrezo(CStr(pindex), "", "", "") = vbNo Then
 830:
                                     Exit Sub
 840:
@@ -196,7 +196,7 @@ Partial Module modFunction
 890:
                         ' Asked whenever the row has input. is_value is True only if the import
                         ' prompt above was answered Yes, and only then is the formula check run.
-                        If MsgWelrezo(724, "", "", "") = 7 Then
+                        If MsgWelrezo(724, "", "", "") = vbNo Then
 900:
                             txtShow = mainFormObj.txtinput
 910:

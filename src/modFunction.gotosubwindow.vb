@@ -166,7 +166,7 @@ Partial Module modFunction
                     windowsErrMsgGoback = "724" : temp_welrezo = "" : txtinputvalue = "" : subName = ""
                     ' A result of 7 keeps the typed value, restores the formula text into the
                     ' input box and returns without opening the subtable.
-                    If MsgWelrezo(windowsErrMsgGoback, temp_welrezo, txtinputvalue, subName) = 7 Then
+                    If MsgWelrezo(windowsErrMsgGoback, temp_welrezo, txtinputvalue, subName) = vbNo Then
                         If frmmain.txtinput.Visible = False Then
                             msfg1.Focus()
                         Else

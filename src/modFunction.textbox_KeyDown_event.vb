@@ -34,7 +34,7 @@ Partial Module modFunction
 					' A marker in column 27 skips the confirmation. Otherwise a No answer (result
 					' 7) cancels the delete of an imported value.
 					If InStr(1, msfg1.get_TextMatrix(rowsel, 27), "$%NO_TB_IMP$%", CompareMethod.Text) = 0 Then
-						If MsgWelrezo("678", "msgStr") = 7 Then
+						If MsgWelrezo("678", "msgStr") = vbNo Then
 							KeyCode = 0
 							Exit Sub
 						End If
