@@ -384,7 +384,7 @@ ErrHand:
             If renameBack = False Then
                 ' Reply 7 cancels the whole rename. Any other reply closes this connection and
                 ' runs the rename again.
-                If MsgWelrezo("1174", "", "", "") = 7 Then
+                If MsgWelrezo("1174", "", "", "") = vbNo Then
                     renameDb = "CANCEL"
                     close_adodbconnection_common(ftConnection, True)
                     Exit Function

@@ -310,7 +310,7 @@ Partial Module modFunction2
             ' OverWrite turned off. Any other answer stops it.
             If min = True Then
                 If OverWrite Then
-                    If MsgWelrezo("2051", "", "", "") = 6 Then
+                    If MsgWelrezo("2051", "", "", "") = vbYes Then
                         OverWrite = False
                     Else
                         xlAp = Nothing
@@ -491,7 +491,7 @@ Partial Module modFunction2
                 ' The overwrite prompt appears only when the current grid already holds entered
                 ' data. An answer of 7 (vbNo) cancels.
                 If (inchildwindow = False And dataentered = True) Or (inchildwindow = True And dataenteredinchildgrid = True) Then
-                    If MsgWelrezo("199", "xlSheetName", shWorkSheet, "") = 7 Then
+                    If MsgWelrezo("199", "xlSheetName", shWorkSheet, "") = vbNo Then
                         xlAp = Nothing
                         xlWB = Nothing
                         xlWS1 = Nothing

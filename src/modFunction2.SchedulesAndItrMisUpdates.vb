@@ -254,7 +254,7 @@ L1:
         If isTempDP = 1 Then
             If MsgRqd Then
                 RetVal = MsgWelrezo("27", "MIS", "ITR MIS", "")
-                If RetVal = 6 Then
+                If RetVal = vbYes Then
                     save_Data_Path(False, False)
                 Else
                     ITRMISRecreateRequired = False
