@@ -112,7 +112,7 @@ LocalErr:
                 GF_VISI = Gridfocus
                 Gridfocus = True
                 thisform.ChkArray(10).CheckState = CShort(msfg1.TextMatrix(8, 23))
-                If thisform.ChkArray(10).CheckState = 1 And Trim(msfg1.TextMatrix(8, 22)) <> "" Then set_QRMPlist(msfg1.TextMatrix(8, 22))
+                If thisform.ChkArray(10).CheckState = System.Windows.Forms.CheckState.Checked And Trim(msfg1.TextMatrix(8, 22)) <> "" Then set_QRMPlist(msfg1.TextMatrix(8, 22))
                 Gridfocus = GF_VISI
             Else
                 thisform.ChkArray(10).CheckState = System.Windows.Forms.CheckState.Unchecked
