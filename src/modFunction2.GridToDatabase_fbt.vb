@@ -41,7 +41,7 @@ Partial Module modFunction2
         Dim mstr_condition As String = ""
         Dim tmp_col_fifth As String
         Dim tmp_sound_six As String
-        Dim tmp_sound_two As Integer
+        Dim tmp_commapos As Integer
         Dim tmp_col_no As Integer
 
         Call assessee_info_to_db(frmmain.msfg1, True)
@@ -175,31 +175,31 @@ Partial Module modFunction2
                         ' commas, such as "1,3,4,5,6,7,8". A missing comma gives a Mid length of
                         ' -1 and raises an error. The length passed to Mid reaches past the next
                         ' comma, but Val reads only the leading number.
-                        tmp_sound_two = InStr(1, tmp_res, ",")
-                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, 1, tmp_sound_two - 1)))
+                        tmp_commapos = InStr(1, tmp_res, ",")
+                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, 1, tmp_commapos - 1)))
                         tmp_col_first = Trim(msfg1.TextMatrix(tmp_code, tmp_pos_colrefno))
-                        tmp_counter = tmp_sound_two + 1
-                        tmp_sound_two = InStr(tmp_counter, tmp_res, ",")
-                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_sound_two - 1)))
+                        tmp_counter = tmp_commapos + 1
+                        tmp_commapos = InStr(tmp_counter, tmp_res, ",")
+                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_commapos - 1)))
                         tmp_col_sec = Trim(msfg1.TextMatrix(tmp_code, tmp_pos_colrefno))
-                        tmp_counter = tmp_sound_two + 1
-                        tmp_sound_two = InStr(tmp_counter, tmp_res, ",")
-                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_sound_two - 1)))
+                        tmp_counter = tmp_commapos + 1
+                        tmp_commapos = InStr(tmp_counter, tmp_res, ",")
+                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_commapos - 1)))
                         tmp_col_third = Trim(msfg1.TextMatrix(tmp_code, tmp_pos_colrefno))
-                        tmp_counter = tmp_sound_two + 1
-                        tmp_sound_two = InStr(tmp_counter, tmp_res, ",")
-                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_sound_two - 1)))
+                        tmp_counter = tmp_commapos + 1
+                        tmp_commapos = InStr(tmp_counter, tmp_res, ",")
+                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_commapos - 1)))
                         tmp_col_fourth = Trim(msfg1.TextMatrix(tmp_code, tmp_pos_colrefno))
-                        tmp_counter = tmp_sound_two + 1
-                        tmp_sound_two = InStr(tmp_counter, tmp_res, ",")
-                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_sound_two - 1)))
+                        tmp_counter = tmp_commapos + 1
+                        tmp_commapos = InStr(tmp_counter, tmp_res, ",")
+                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_commapos - 1)))
                         tmp_col_fifth = Trim(msfg1.TextMatrix(tmp_code, tmp_pos_colrefno))
-                        tmp_counter = tmp_sound_two + 1
-                        tmp_sound_two = InStr(tmp_counter, tmp_res, ",")
-                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_sound_two - 1)))
+                        tmp_counter = tmp_commapos + 1
+                        tmp_commapos = InStr(tmp_counter, tmp_res, ",")
+                        tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter, tmp_commapos - 1)))
                         tmp_col_sixth = Trim(msfg1.TextMatrix(tmp_code, tmp_pos_colrefno))
-                        tmp_counter = tmp_sound_two + 1
-                        tmp_sound_two = InStr(tmp_counter, tmp_res, ",")
+                        tmp_counter = tmp_commapos + 1
+                        tmp_commapos = InStr(tmp_counter, tmp_res, ",")
                         tmp_pos_colrefno = Val(Trim(Mid(tmp_res, tmp_counter)))
                         tmp_col_seventh = Trim(msfg1.TextMatrix(tmp_code, tmp_pos_colrefno))
                     Else

@@ -70,7 +70,7 @@ Partial Module modFunction2
 		Dim strone_temp_4 As String
 		Dim str_font As String
 		Dim str_fsize As String
-		Dim reel As Boolean
+		Dim notruncate As Boolean
 		Dim rsForms As ADODB.Recordset
 		Dim lefttorightcol As Byte
 		Dim lengthcol As Byte
@@ -318,12 +318,12 @@ Partial Module modFunction2
 					limit1 = toval
 				End If
 				
-				reel = False
+				notruncate = False
 				
 				' In rows marked "C" in column 4, values are never truncated. An overlong value
 				' stops the whole run with message 824.
 				If UCase(Trim(MDIItax.MSFGforms.get_TextMatrix(i, 4))) = "C" Then
-					reel = True
+					notruncate = True
 				End If
 				
 				
@@ -381,7 +381,7 @@ Partial Module modFunction2
 					If Trim(pageinfo_new) <> "" Then
 						' Other fields longer than Length are cut to Length characters.
 						If Len(pageinfo_new) > Val(MDIItax.MSFGforms.get_TextMatrix(i, lengthcol)) Then
-							If reel = True Then
+							If notruncate = True Then
 								frmReport.Visible = False
 								MDIItax.Select()
 								

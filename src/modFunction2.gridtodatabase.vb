@@ -20,20 +20,20 @@ Partial Module modFunction2
 		Dim strformula, lef, rig, strtitle As String
 		Dim k As Byte
 		Dim curr As String
-		Dim lucknow, jammu, delhi As Integer
+		Dim lucknow, formulalen, nextsep As Integer
 		Dim s_file As String
 		Dim curschn As Integer
 		Dim r, jo, jj, jo1, pos As Integer
 		Dim two, one As String
 		Dim ind As Integer
-		Dim budmat, align, tovalue As String
+		Dim formulalist, align, tovalue As String
 		Dim control As String
 		Dim StrLFIELD As String
 		Dim grid As AxwingridCAERPV1.Axwingrid
 		Dim newindex, hold, hold1 As Integer
 		Dim ijo, index As Integer
 		Dim arr() As String
-		Dim pho As Integer
+		Dim commapos As Integer
 		Dim kkk As Integer
 		Dim cntform, cntrow As Integer
 		Dim retrival As Boolean
@@ -82,24 +82,24 @@ Partial Module modFunction2
 			
 			' The leading backslash puts one separator before every formula in column 30. For
 			' example "A\B" becomes "\A\B", so A and B are cut out in the same way.
-			budmat = "\" & Trim(msfg1.get_TextMatrix(cntform, 30))
+			formulalist = "\" & Trim(msfg1.get_TextMatrix(cntform, 30))
 			
 			' Column 32 is rebuilt on each pass from the results of the column 30 formulas: either
 			' "HIDE" or "\"-joined values.
 			msfg1.set_TextMatrix(cntform, 32, "")
 			
-			jammu = Len(budmat)
+			formulalen = Len(formulalist)
 			jo1 = 1
 			
-			' The loop variable is moved by hand to the next separator. It runs past jammu, and so
-			' ends, once delhi reaches jammu + 1.
-			For lucknow = pos To jammu
+			' The loop variable is moved by hand to the next separator. It runs past formulalen, and so
+			' ends, once nextsep reaches formulalen + 1.
+			For lucknow = pos To formulalen
 				
-				jo1 = InStr(jo1, budmat, "\")
-				delhi = InStr(jo1 + 1, budmat, "\")
-				If delhi = 0 Then delhi = jammu + 1
+				jo1 = InStr(jo1, formulalist, "\")
+				nextsep = InStr(jo1 + 1, formulalist, "\")
+				If nextsep = 0 Then nextsep = formulalen + 1
 				
-				strformula = Trim(Mid(budmat, jo1 + 1, (delhi - (jo1 + 1))))
+				strformula = Trim(Mid(formulalist, jo1 + 1, (nextsep - (jo1 + 1))))
 				align = ""
 				
 				If strformula <> "" And strformula <> "-" Then
@@ -124,8 +124,8 @@ Partial Module modFunction2
 					
 				End If
 				
-				If delhi = 0 Then Exit For
-				pos = delhi - 1
+				If nextsep = 0 Then Exit For
+				pos = nextsep - 1
 				lucknow = pos
 				jo1 = lucknow + 1
 				cntsch = cntsch + 1
@@ -214,11 +214,11 @@ Partial Module modFunction2
 						' "1,6,7,8,9" takes lef from column 1, rig from 6, two from 7, one from 8
 						' and strtitle from 9. Fewer than five commas-worth of fields raises an
 						' error.
-						pho = InStr(1, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, 1, pho - 1))) : lef = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule title
-						jj = pho + 1 : pho = InStr(jj, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, jj, pho - 1))) : rig = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule header
-						jj = pho + 1 : pho = InStr(jj, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, jj, pho - 1))) : two = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule subtotal
-						jj = pho + 1 : pho = InStr(jj, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, jj, pho - 1))) : one = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule subtotal as value added
-						jj = pho + 1 : pho = InStr(jj, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, jj))) : strtitle = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule Title
+						commapos = InStr(1, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, 1, commapos - 1))) : lef = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule title
+						jj = commapos + 1 : commapos = InStr(jj, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, jj, commapos - 1))) : rig = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule header
+						jj = commapos + 1 : commapos = InStr(jj, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, jj, commapos - 1))) : two = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule subtotal
+						jj = commapos + 1 : commapos = InStr(jj, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, jj, commapos - 1))) : one = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule subtotal as value added
+						jj = commapos + 1 : commapos = InStr(jj, StrSchTitle, ",") : r = Val(Trim(Mid(StrSchTitle, jj))) : strtitle = Trim(msfg1.get_TextMatrix(cntform, r)) 'for schedule Title
 						
 					Else
 						'string for schedule head
