@@ -15,7 +15,7 @@ Partial Module modFunction
 		Dim rw As Integer
 		Dim i As Integer
 		Dim times As Integer
-		Dim seadelay As Boolean
+		Dim duedatefound As Boolean
 		Dim duedate1 As String
 		Dim duedate2 As String = ""
 		Dim duedate3 As String = ""
@@ -125,18 +125,18 @@ Partial Module modFunction
 					duedate1 = duedate3
 				End If
 			End If
-			seadelay = True
+			duedatefound = True
 		Else
 			If aychange = True Then
 				If Trim(msfg1.TextMatrix(rw, 17)) <> "-" And Trim(msfg1.TextMatrix(rw, 17)) <> "" Then
 					duedate1 = Trim(msfg1.TextMatrix(rw, 17))
-					seadelay = True
+					duedatefound = True
 				End If
 			End If
 		End If
 
 		' If no label matches, times stays 0 and the first list item is selected.
-		If seadelay = True Then
+		If duedatefound = True Then
 			times = 0
 			If duedate1 <> "" And duedate1 <> "-" Then
 				For i = 0 To frmmain.lstDuedate.Items.Count - 1
