@@ -110,7 +110,6 @@ Err:
         If TempButton = VB6.MouseButtonConstants.RightButton Then
             '<====================================Change 3 Start==========================================>
             'Release Date: 11 February, 2015
-            'Bug ID 16183
             If UnlockWithMsg(Me, 1, False, False) = False Then Exit Sub
 
             ' The menu opens only on data rows, from row 8 up to but not including the last row.

@@ -98,7 +98,6 @@ evaluate_eh:
         'Detemines gruops whose values are not rounded to rupees.
         'called from SaveFileType8()
         'calls none
-        'for bug #1908
         'modifies on 9/4/2012
         On Error GoTo err_trap
 
@@ -279,7 +278,7 @@ err_trap:
             ElseIf UCase(Trim(MSFgTrialBal.get_TextMatrix(k, 18))) = "N" Then
                 celllock = "BLNKGRPLDGR"
                 If getArgColVal(celllock, MSFgTrialBal.get_TextMatrix(k, 21)) = "YES" And TureColor = False Then
-                    GetParentRowTrailBal(MSFgTrialBal, k, True) 'mymodification 4 bug #3121;
+                    GetParentRowTrailBal(MSFgTrialBal, k, True)
                 Else
                     MSFgTrialBal.Col = 0
                     MSFgTrialBal.Row = k
@@ -291,7 +290,7 @@ err_trap:
             ElseIf UCase(Trim(MSFgTrialBal.get_TextMatrix(k, 18))) = "Y" Then
                 celllock = "BLNKGRPLDGR"
                 If getArgColVal(celllock, MSFgTrialBal.get_TextMatrix(k, 21)) = "YES" And TureColor = False Then
-                    GetParentRowTrailBal(MSFgTrialBal, k, True) 'myModification 4 bug #3121 
+                    GetParentRowTrailBal(MSFgTrialBal, k, True)
                 Else
                     MSFgTrialBal.Col = 0
                     MSFgTrialBal.Row = k
@@ -374,7 +373,6 @@ err_trap:
                     MSFgTrialBal.Col = 1
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(0)
                 End If
-                'mymodification for bug #1284
                 'code to paint the last total that is "DIFFERENCE IN TRIAL BALANCE"  in red colour in case of diffrence
                 If UCase(Trim(MSFgTrialBal.get_TextMatrix(k, 4))) = "DIFFERENCE IN TRIAL BALANCE" And Trim(MSFgTrialBal.get_TextMatrix(k, 11)) = "9.4" Then
                     ' On the "9.4" difference row, red is used only when one of its four amount
@@ -428,7 +426,6 @@ err_trap:
         'Purpose: To converge the multirow into single rows
         'Output:    Normalise the group for grid
         'Called:    marrange and SaveFileType8
-        '9/4/2012 bug #1908
         On Error GoTo err_trap
         Dim k, i, j As Integer
         ' Nothing is copied or saved unless the grid has more than 8 rows.

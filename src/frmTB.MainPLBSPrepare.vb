@@ -92,7 +92,6 @@ Partial Friend Class frmTB
                     Dim Str_diff As String = Trim(MSFgTrialBal.get_TextMatrix(i, 8))
                     If Str_diff = "" Then Str_diff = Trim(MSFgTrialBal.get_TextMatrix(i, 9))
 
-                    'Date: 20110609 ;prob ID: 242
                     MsgWelrezo("312", "str_diff", Str_diff, "")
                     RoundOffToRs = OldTbRoundOffSetting
 
@@ -104,7 +103,6 @@ Partial Friend Class frmTB
                     ' A difference in columns 1 or 2 only, without a current-year amount, leads to
                     ' a question, and only when ShowMsg is set; answering No aborts.
                     If ShowMsg Then
-                        'Date: 20110609 ;prob ID: 244
                         If Trim(MSFgTrialBal.get_TextMatrix(i, 1)) <> "" Or Trim(MSFgTrialBal.get_TextMatrix(i, 2)) <> "" Then
                             Dim NodeText As String = Trim(MSFgTrialBal.get_TextMatrix(i, 1))
                             If NodeText = "" Then NodeText = Trim(MSFgTrialBal.get_TextMatrix(i, 2))
@@ -211,7 +209,6 @@ Partial Friend Class frmTB
         Call DepreciationCurrTaxBSPL(MSFgTrialBalAdj, sDeprResName, "|Depreciation|")
         Call DepreciationCurrTaxBSPL(MSFgTrialBalAdj, sCurrTaxResName, "|Provision for - Current tax|Provision for - Deferred Tax|")
 
-        'Date: 20110607 ;prob ID: 241
         Call SetSchColWidth()
 
         Call FileReadWrite(curdir1 & "\trialBal\PLdesign" & getCurBStype() & ".txt", True, 25, "", "RA", tempLenArr, "", MsfgPL, "", "", False, False, "MainPLBSPrepare", False, Nothing)
@@ -237,7 +234,6 @@ Partial Friend Class frmTB
             Call FilterRulesgridBasedCurstatus(MsfgBS, getrownum("BSRulesHeader", 0, MsfgBS, 1), getrownum("BSRulesEnd", 0, MsfgBS, 1))
         End If 'Date 20100805 TB Vertical Prepare.
 
-        'Date: 20110516 ;prob ID: 239
         If Doubledecimal = True Then
             ' The vertical filter stops one row above "Header"; the horizontal one runs to the
             ' last row.
@@ -262,7 +258,6 @@ Partial Friend Class frmTB
             MsfgPL.set_ColPosition(MsfgPL.Cols - 1, PLVerticalSeperatorCol)
         End If
 
-        'Issue 41788 && 43190
         If Not (Doubledecimal = True And ay_First_part >= "2022" And UCase(select_status) = "DOMESTIC COMPANY") Then
             If RoundOffToRs = True Then
                 Call TBGridDecOrRoundOff(MSFgTrialBalAdj, True, False)

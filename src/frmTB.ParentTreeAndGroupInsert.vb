@@ -167,7 +167,7 @@ Partial Friend Class frmTB
                 ' Empty cells are filled from the main grid. Column 4 is always overwritten with
                 ' the name, and column 6 is always appended to even when it has text. Columns 10
                 ' and 23 are handled after the loop.
-                If Trim(MSFgTrialBal.TextMatrix(FoundAt, i)) = "" Or i = 6 Or i = 4 Then '<!-- TFS 15206 -->
+                If Trim(MSFgTrialBal.TextMatrix(FoundAt, i)) = "" Or i = 6 Or i = 4 Then
                     If i = 4 Then
                         MSFgTrialBal.TextMatrix(FoundAt, i) = Trim(MDIItax.GrdTrBalMain(0).TextMatrix(CurrRow, i))
                     ElseIf i = 21 Then
@@ -459,9 +459,7 @@ ErrHandler:
                 '~~~ Finding the Index matching with the Indexword from the Grid
                 str_spl_row = Trim(MDIItax.GrdTrBalMain(0).TextMatrix(K, 11))
                 For ii = MSFgTrialBal.Rows - 1 To 8 Step -1
-                    '<START>  TFS15202
                     If Trim(MSFgTrialBal.TextMatrix(ii, 11)) = Trim(str_spl_row) Then
-                        '<END>  TFS15202
                         Ind_word = Trim(str_spl_row)
                         If Ind_word = "9" & ".1" Then
                             If specialflag = False Then
@@ -485,19 +483,16 @@ ErrHandler:
                                 If FromDeprVC Then Exit Sub
                             End If       'If specialflag = False Then
                         ElseIf Ind_word = "9" & ".2" Then
-                            '<start>  TFS13393
                             If FromDeprVC = False Then
                                 ' Row "9.2" carries columns 1 and 2 into 8 and 9 unchanged.
                                 MSFgTrialBal.TextMatrix(ii, 8) = MSFgTrialBal.TextMatrix(ii, 1)
                                 MSFgTrialBal.TextMatrix(ii, 9) = MSFgTrialBal.TextMatrix(ii, 2)
                             End If
-                            '<end>  TFS13393
                         End If
                         ' Only the first working-grid row with this index is updated.
                         Exit For
-                    End If       '<START>  TFS15202
+                    End If
                 Next ii
-                '<END>  TFS15202
             Else
                 ' The "9" rows are expected to sit together at the bottom, so the first
                 ' non-matching row after a match ends the scan.

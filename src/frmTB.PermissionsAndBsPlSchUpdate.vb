@@ -224,7 +224,6 @@ ErrHandler:
 
         If IsFormLoaded("frmTBMap", "") Then
             'to avoid form activated when it is activated explicitly 
-            'bug id:754
             AvoidfrmActivated = 1
             ' AvoidfrmActivated is 1 only around Select and is reset before Close.
             If frmTBMap.IsHandleCreated = False Then
@@ -253,7 +252,6 @@ ErrHandler:
 ErrHandler:
         Call msglog(Err.Description & Space(10) & "cmdhideNarration_Click", False, True)
     End Sub
-    'This is created as a part of issue number 6330
     Private Sub TBGridDecOrRoundOff(ByRef MsfgTBRoundOff As AxwingridCAERPV1.Axwingrid, Optional ByRef FlagRoundOff As Boolean = True, Optional ByRef PrevYearFlag As Boolean = False)
         On Error GoTo ErrHandler
         Dim OriginalFlag As Boolean
@@ -261,7 +259,6 @@ ErrHandler:
         ' this pass only.
         OriginalFlag = RoundOffToRs
         RoundOffToRs = FlagRoundOff   'This flag is taken as the module level variable which is used in the function DecimalRoundOff
-        'PT ID 8965 
         'if both TB grid & adj. entry contain data & if we click F9 during narration the narration is seen to add 
         'in grid of balance sheet instead of being added by adding a temp column. further as the gird is deleted in press
         msfgroundoff.Rows = 0
@@ -520,7 +517,6 @@ ErrHandler:
     End Sub
 
     Private Sub SchBSPLReNumber(ByRef MsfgCurr As AxwingridCAERPV1.Axwingrid, ByRef Sch_num As Integer, ByRef StrType As String, ByVal HeadingRow As Integer)
-        'for bug 2055,2058,2059,2060
 
         On Error GoTo errhand
 

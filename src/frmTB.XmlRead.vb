@@ -333,7 +333,7 @@ errHandler:
                                     ' target column. In hash mode it is a trial-balance column
                                     ' index, otherwise the header position.
                                     NmCol = Val(MsfgXmlRead.get_TextMatrix(XMRwCnt, MsfgXmlRead.Cols - 1))
-                                    str_name_temp = Replace_str(str_name_temp, "xml to normal", False) '#14422
+                                    str_name_temp = Replace_str(str_name_temp, "xml to normal", False)
                                 Else
                                     NmCol = Val(MsfgXmlRead.get_TextMatrix(XMRwCnt, MsfgXmlRead.Cols - 1)) 'From Cols -1(col), FilterName is picked and put in last column of xml grd
                                     ' This branch handles an attribute: the value is taken between
@@ -343,7 +343,7 @@ errHandler:
                                         tlly_lastpos_with_id = InStr(lngSecRetVal, arr_str(colcnt), """", VB.CompareMethod.Binary)
                                         tally_start_pos2 = InStr(tlly_lastpos_with_id + 1, arr_str(colcnt), """", VB.CompareMethod.Binary)
                                         str_name_temp = Trim(Mid(arr_str(colcnt), tlly_lastpos_with_id + 1, tally_start_pos2 - tlly_lastpos_with_id - 1))
-                                        str_name_temp = Replace_str(str_name_temp, "xml to normal", False) '#14422
+                                        str_name_temp = Replace_str(str_name_temp, "xml to normal", False)
 
                                     End If
                                 End If
@@ -498,13 +498,13 @@ errHandler:
                                 'in the name list. This will ensure that the coloumn name present in the ledger master can also be accepted along with
                                 'duplicate coloumns fetched from the tally table, separated by '\' symbol
                                 MsfgXmlRead.set_TextMatrix(i, MsfgXmlRead.Cols - 2, strDUpColName)
-                                MsfgXmlRead.set_TextMatrix(i, MsfgXmlRead.Cols - 1, lngCntDupName)  '#16643
+                                MsfgXmlRead.set_TextMatrix(i, MsfgXmlRead.Cols - 1, lngCntDupName)
                             Else
                                 strDupValue = Trim(MsfgXmlRead.get_TextMatrix(i, 4))
                                 lngCntDupName = 1 : lngCntDupName = lngCntDupName + 1
                                 strDUpColName = Mid(Trim(MsfgXmlRead.get_TextMatrix(i, 2)), InStrRev(Trim(MsfgXmlRead.get_TextMatrix(i, 2)), "\") + 1)
                                 MsfgXmlRead.set_TextMatrix(i, MsfgXmlRead.Cols - 2, strDUpColName)
-                                MsfgXmlRead.set_TextMatrix(i, MsfgXmlRead.Cols - 1, lngCntDupName)   '#16643
+                                MsfgXmlRead.set_TextMatrix(i, MsfgXmlRead.Cols - 1, lngCntDupName)
                             End If
                         End If
                     Next
