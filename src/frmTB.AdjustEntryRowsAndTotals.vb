@@ -13,11 +13,11 @@ Partial Friend Class frmTB
         ReDim LedgerPresent(Counter)
 
         j = Val(CStr(oldrow))
-        If TempEntryno <> CStr(msfgMain.TextMatrix(j, 1)) Then
+        If TempEntryno <> msfgMain.TextMatrix(j, 1) Then
             ' Data rows start at 8. If oldrow is not in this entry, the scan starts from the
             ' entry's first row instead. If the entry is not found, it stays at oldrow.
             For i = 8 To msfgMain.Rows - 1
-                If TempEntryno = CStr(msfgMain.TextMatrix(i, 1)) Then
+                If TempEntryno = msfgMain.TextMatrix(i, 1) Then
                     j = i
                     Exit For
                 End If
@@ -28,17 +28,17 @@ Partial Friend Class frmTB
         ' Rows with a blank column 1 are skipped rather than ending the scan. Only "E" rows add
         ' their column 4 and 6 ledgers.
         For i = j To msfgMain.Rows - 1
-            If CStr(msfgMain.TextMatrix(i, 1)) <> "" Then
-                If Temp = CStr(msfgMain.TextMatrix(i, 1)) Then
-                    If CStr(msfgMain.TextMatrix(i, 9)) = "E" Then
-                        If CStr(msfgMain.TextMatrix(i, 4)) <> "" Then
+            If msfgMain.TextMatrix(i, 1) <> "" Then
+                If Temp = msfgMain.TextMatrix(i, 1) Then
+                    If msfgMain.TextMatrix(i, 9) = "E" Then
+                        If msfgMain.TextMatrix(i, 4) <> "" Then
                             ReDim Preserve LedgerPresent(Counter)
-                            LedgerPresent(Counter) = CStr(msfgMain.TextMatrix(i, 4))
+                            LedgerPresent(Counter) = msfgMain.TextMatrix(i, 4)
                             Counter = Counter + 1
                         End If
-                        If CStr(msfgMain.TextMatrix(i, 6)) <> "" Then
+                        If msfgMain.TextMatrix(i, 6) <> "" Then
                             ReDim Preserve LedgerPresent(Counter)
-                            LedgerPresent(Counter) = CStr(msfgMain.TextMatrix(i, 6))
+                            LedgerPresent(Counter) = msfgMain.TextMatrix(i, 6)
                             Counter = Counter + 1
                         End If
                     End If
@@ -50,17 +50,17 @@ Partial Friend Class frmTB
 
         ' Same rule upwards, so rows of the entry above the start row are collected too.
         For i = j - 1 To 8 Step -1
-            If CStr(msfgMain.TextMatrix(i, 1)) <> "" Then
-                If Temp = CStr(msfgMain.TextMatrix(i, 1)) Then
-                    If CStr(msfgMain.TextMatrix(i, 9)) = "E" Then
-                        If CStr(msfgMain.TextMatrix(i, 4)) <> "" Then
+            If msfgMain.TextMatrix(i, 1) <> "" Then
+                If Temp = msfgMain.TextMatrix(i, 1) Then
+                    If msfgMain.TextMatrix(i, 9) = "E" Then
+                        If msfgMain.TextMatrix(i, 4) <> "" Then
                             ReDim Preserve LedgerPresent(Counter)
-                            LedgerPresent(Counter) = CStr(msfgMain.TextMatrix(i, 4))
+                            LedgerPresent(Counter) = msfgMain.TextMatrix(i, 4)
                             Counter = Counter + 1
                         End If
-                        If CStr(msfgMain.TextMatrix(i, 6)) <> "" Then
+                        If msfgMain.TextMatrix(i, 6) <> "" Then
                             ReDim Preserve LedgerPresent(Counter)
-                            LedgerPresent(Counter) = CStr(msfgMain.TextMatrix(i, 6))
+                            LedgerPresent(Counter) = msfgMain.TextMatrix(i, 6)
                             Counter = Counter + 1
                         End If
                     End If
@@ -147,10 +147,10 @@ err_Renamed:
         PicTB.Font = VB6.FontChangeName(PicTB.Font, msfgMain.CellFontName)
         ' Only entry and narration rows reposition the box and load the cell text. Other rows keep
         ' the previous position and text.
-        If CStr(msfgMain.TextMatrix(oldrow, 9)) = "E" Or CStr(msfgMain.TextMatrix(oldrow, 9)) = "N" Then
+        If msfgMain.TextMatrix(oldrow, 9) = "E" Or msfgMain.TextMatrix(oldrow, 9) = "N" Then
             txtinput.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(msfgMain.Left) + msfgMain.CellLeft + 36)
             txtinput.Width = VB6.TwipsToPixelsX(msfgMain.CellWidth)
-            txtinput.Text = CStr(msfgMain.TextMatrix(oldrow, oldcol))
+            txtinput.Text = msfgMain.TextMatrix(oldrow, oldcol)
         End If
 
         If DeleteFlg Then
@@ -158,7 +158,7 @@ err_Renamed:
         Else
             ' oldval is kept only when not deleting. LedgerAlreadyFound blanks this value from its
             ' list.
-            oldval = Trim(CStr(msfgMain.TextMatrix(oldrow, oldcol)))
+            oldval = Trim(msfgMain.TextMatrix(oldrow, oldcol))
         End If
 
         If txtsettings(txtinput.Text, PicTB, False, True) > VB6.PixelsToTwipsX(txtinput.Width) Then
@@ -215,8 +215,8 @@ err_Renamed:
 		' Commas are stripped before summing: "1,000" and "250.50" make "1250.5".
 		For i = TempRow To msfgMain.Rows - 1
             If Temp = Val(msfgMain.TextMatrix(i, 1)) Then
-                If CStr(msfgMain.TextMatrix(i, 9)) = "E" Then
-                    If Trim(CStr(msfgMain.TextMatrix(i, 7))) <> "" Or Trim(CStr(msfgMain.TextMatrix(i, 5))) <> "" Then
+                If msfgMain.TextMatrix(i, 9) = "E" Then
+                    If Trim(msfgMain.TextMatrix(i, 7)) <> "" Or Trim(msfgMain.TextMatrix(i, 5)) <> "" Then
                         AkCount = AkCount + 1
                         TempDebit = CStr(Val(TempDebit) + Val(Replace(msfgMain.TextMatrix(i, 5), ",", "")))
                         TempCredit = CStr(Val(TempCredit) + Val(Replace(msfgMain.TextMatrix(i, 7), ",", "")))
@@ -229,8 +229,8 @@ err_Renamed:
 
         For i = TempRow - 1 To 8 Step -1
             If Temp = Val(msfgMain.TextMatrix(i, 1)) Then
-                If CStr(msfgMain.TextMatrix(i, 9)) = "E" Then
-                    If Trim(CStr(msfgMain.TextMatrix(i, 7))) <> "" Or Trim(CStr(msfgMain.TextMatrix(i, 5))) <> "" Then
+                If msfgMain.TextMatrix(i, 9) = "E" Then
+                    If Trim(msfgMain.TextMatrix(i, 7)) <> "" Or Trim(msfgMain.TextMatrix(i, 5)) <> "" Then
                         AkCount = AkCount + 1
                         TempDebit = CStr(Val(TempDebit) + Val(Replace(msfgMain.TextMatrix(i, 5), ",", "")))
                         TempCredit = CStr(Val(TempCredit) + Val(Replace(msfgMain.TextMatrix(i, 7), ",", "")))
@@ -241,18 +241,18 @@ err_Renamed:
             End If
         Next i
  
-        If CStr(msfgMain.TextMatrix(TempRow, 9)) = "E" Then
+        If msfgMain.TextMatrix(TempRow, 9) = "E" Then
 
             ' A total is kept only when two or more lines carry amounts. The first narration row
             ' found becomes the total row if none exists yet.
             If AkCount > 1 Then
                 For i = TempRow To msfgMain.Rows - 1
                     If Temp = Val(msfgMain.TextMatrix(i, 1)) Then
-                        If CStr(msfgMain.TextMatrix(i, 9)) = "T" Then
+                        If msfgMain.TextMatrix(i, 9) = "T" Then
                             msfgMain.TextMatrix(i, 7) = CheckForDecimal(TempCredit, False, "")
                             msfgMain.TextMatrix(i, 5) = CheckForDecimal(TempDebit, False, "")
                             Exit For
-                        ElseIf CStr(msfgMain.TextMatrix(i, 9)) = "N" Then
+                        ElseIf msfgMain.TextMatrix(i, 9) = "N" Then
                             CreateNewAdjustEntryRow(msfgMain, i, "T", Temp)
                             msfgMain.TextMatrix(i, 7) = CheckForDecimal(TempCredit, False, "")
                             msfgMain.TextMatrix(i, 5) = CheckForDecimal(TempDebit, False, "")
@@ -264,7 +264,7 @@ err_Renamed:
                 ' With one line or none, the entry's total row is removed.
                 For i = TempRow To msfgMain.Rows - 1
                     If Temp = Val(msfgMain.TextMatrix(i, 1)) Then
-                        If CStr(msfgMain.TextMatrix(i, 9)) = "T" Then
+                        If msfgMain.TextMatrix(i, 9) = "T" Then
                             msfgMain.RemoveItem(i)
                             Exit For
                         End If
@@ -293,7 +293,7 @@ err_Renamed:
 		' other entry are dropped.
 		For i = msfgMain.Rows - 1 To 8 Step -1
 			If Val(msfgMain.TextMatrix(i, 1)) <> Val(CStr(temp)) Then
-				If CStr(msfgMain.TextMatrix(i, 9)) = "T" Then
+				If msfgMain.TextMatrix(i, 9) = "T" Then
 					msfgMain.RemoveItem(i)
 				End If
 			Else
@@ -322,8 +322,8 @@ err_Renamed:
 		For i = msfgMain.Rows - 1 To 8 Step -1
 			If Val(msfgMain.TextMatrix(i, 2)) = 0 Then
 				If Val(msfgMain.TextMatrix(i, 1)) <> Val(CStr(temp)) Then
-					If CStr(msfgMain.TextMatrix(i, 9)) = "E" Then
-						If CStr(msfgMain.TextMatrix(i, 4)) = "" And CStr(msfgMain.TextMatrix(i, 6)) = "" Then
+					If msfgMain.TextMatrix(i, 9) = "E" Then
+						If msfgMain.TextMatrix(i, 4) = "" And msfgMain.TextMatrix(i, 6) = "" Then
 							msfgMain.RemoveItem(i)
 						End If
 					End If
@@ -350,10 +350,10 @@ err_Renamed:
 		Dim i As Integer
 		
 		For i = msfgMain.Rows - 1 To 8 Step -1
-			If CStr(msfgMain.TextMatrix(i, 9)) = "N" Then
+			If msfgMain.TextMatrix(i, 9) = "N" Then
 				' Only the exact "Narration " text with its trailing space counts as a
 				' placeholder. HideAllNar hides every narration row, even when ShowNar is set.
-				If ((CStr(msfgMain.TextMatrix(i, 6)) = "Narration " Or Trim(CStr(msfgMain.TextMatrix(i, 6))) = "") And Not ShowNar) Or HideAllNar Then
+				If ((msfgMain.TextMatrix(i, 6) = "Narration " Or Trim(msfgMain.TextMatrix(i, 6)) = "") And Not ShowNar) Or HideAllNar Then
 					msfgMain.RowHeight(i) = 0
 				Else
 					msfgMain.RowHeight(i) = rowheight

@@ -111,8 +111,8 @@ Partial Friend Class frmTB
                     MsfgBS.RowSel = MsfgBS.Rows - 1
                     MsfgBS.ColSel = MsfgBS.Cols - 1
 
-                    MsfgBS.CellBackColor = System.Drawing.ColorTranslator.FromOle(CType(&HF0F0F0, Integer))
-                    MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(CType(&H80000008, Integer))
+                    MsfgBS.CellBackColor = System.Drawing.ColorTranslator.FromOle(&HF0F0F0)
+                    MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
                     MsfgBS.CellFontBold = True
 
                 Else
@@ -189,7 +189,7 @@ Partial Friend Class frmTB
                         MsfgBS.Row = MsfgBS.Rows - 1
                         MsfgBS.CellFontBold = True
                         MsfgBS.CellPictureAlignment = 2
-                        MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(CType(&H80000008, Integer))
+                        MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
                         ' The underline picture is drawn on the total cell and on the cell
                         ' directly above it.
                         MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
@@ -210,7 +210,7 @@ Partial Friend Class frmTB
                             MsfgBS.Row = MsfgBS.Rows - 1
                             MsfgBS.CellFontBold = True
                             MsfgBS.CellPictureAlignment = 2
-                            MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(CType(&H80000008, Integer))
+                            MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
                             MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
                             MsfgBS.Row = MsfgBS.Rows - 2
                             MsfgBS.CellPictureAlignment = 2
@@ -223,8 +223,8 @@ Partial Friend Class frmTB
                         MsfgBS.Col = 0
                         MsfgBS.ColSel = MsfgBS.Cols - 1
 
-                        MsfgBS.CellBackColor = System.Drawing.ColorTranslator.FromOle(CType(&HF0F0F0, Integer))
-                        MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(CType(&H80000008, Integer))
+                        MsfgBS.CellBackColor = System.Drawing.ColorTranslator.FromOle(&HF0F0F0)
+                        MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
 
                     End If
                 End If
@@ -315,8 +315,8 @@ Partial Friend Class frmTB
                 MsfgBS.Col = 0
                 MsfgBS.ColSel = MsfgBS.Cols - 1
 
-                MsfgBS.CellBackColor = System.Drawing.ColorTranslator.FromOle(CType(&HF0F0F0, Integer))
-                MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(CType(&H80000008, Integer))
+                MsfgBS.CellBackColor = System.Drawing.ColorTranslator.FromOle(&HF0F0F0)
+                MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
 
                 MsfgBS.Col = BSMainamtCol1
                 MsfgBS.CellFontBold = True

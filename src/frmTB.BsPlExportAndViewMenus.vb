@@ -299,14 +299,14 @@ Err1:
         Next i
 
         ' to make reminder of other wind screen disable initially
-        mnuBsPlViewArray.Item(CShort(menu_index(mnuBsPlViewArray, "BALANCESHEET"))).Enabled = True
+        mnuBsPlViewArray.Item(menu_index(mnuBsPlViewArray, "BALANCESHEET")).Enabled = True
         Toolbar3.Items(toolbar_index(Toolbar3, "TB")).Enabled = True
         Toolbar3.Items(toolbar_index(Toolbar3, "BS")).Enabled = True
         Toolbar1.Items(toolbar_index(Toolbar1, "TALLYRE")).Visible = False
         Toolbar1.Items(toolbar_index(Toolbar1, "NORMAL")).Visible = False
 
         ToolTip1.SetToolTip(PicBack, "Back to Trial Balance [F5]")
-        mnuBsPlViewArray.Item(CShort(menu_index(mnuBsPlViewArray, "PROFIT&LOSS"))).Enabled = False
+        mnuBsPlViewArray.Item(menu_index(mnuBsPlViewArray, "PROFIT&LOSS")).Enabled = False
         Toolbar3.Items(toolbar_index(Toolbar3, "PL")).Enabled = False
 
         ' The Excel export reads this value to choose which sheet to activate.
@@ -326,8 +326,8 @@ Err1:
 	''' </summary>
 	Private Sub mnuTBBsPl_Click()
 		On Error GoTo Err1
-        If mnuTbEditArray.Item(CShort(menu_index(mnuTbEditArray, "AUTOINSRTBLNKGRPS"))).Text = RemoveBlnkGrp_Cap Then
-            mnuTbEditArray.Item(CShort(menu_index(mnuTbEditArray, "AUTOINSRTBLNKGRPS"))).Text = InsertBlnkGrp_Cap
+        If mnuTbEditArray.Item(menu_index(mnuTbEditArray, "AUTOINSRTBLNKGRPS")).Text = RemoveBlnkGrp_Cap Then
+            mnuTbEditArray.Item(menu_index(mnuTbEditArray, "AUTOINSRTBLNKGRPS")).Text = InsertBlnkGrp_Cap
             mnuInBnkGrp_Click()
         End If
         mnuExitBsPl_Click()

@@ -122,7 +122,7 @@ ErrHandler:
                 MsfgBS.Row = i
                 MsfgBS.Col = 3
                 MsfgBS.Focus()
-                txtBSPL.Text = CStr(MsfgBS.TextMatrix(i, 0))
+                txtBSPL.Text = MsfgBS.TextMatrix(i, 0)
                 Exit For
             End If
         Next

@@ -141,21 +141,21 @@ ErrHandler:
             ' A heading parent is matched on column 4 and any other parent on column 22.
             ' PreviousAcCode holds that column number here and is overwritten with a row number by
             ' the search that follows.
-            If UCase(msfg.TextMatrix(CInt(ParentRow), 18)) = "H" Then
+            If UCase(msfg.TextMatrix(ParentRow, 18)) = "H" Then
                 'parent is hedaing
-                PreviousResName = msfg.TextMatrix(CInt(ParentRow), 4)
+                PreviousResName = msfg.TextMatrix(ParentRow, 4)
                 PreviousAcCode = 4
-                CurrentBsType = msfg.TextMatrix(CInt(ParentRow), 18)
+                CurrentBsType = msfg.TextMatrix(ParentRow, 18)
             Else
                 'parent is total or group
-                PreviousResName = msfg.TextMatrix(CInt(ParentRow), 22)
+                PreviousResName = msfg.TextMatrix(ParentRow, 22)
                 PreviousAcCode = 22
-                CurrentBsType = msfg.TextMatrix(CInt(ParentRow), 18)
+                CurrentBsType = msfg.TextMatrix(ParentRow, 18)
             End If
             'search grpacname in trial bal
             'if in trial bal grp acname already present then dont take it candidate for insertion
             PreviousAcCode = searchInGrid(MSFgTrialBal, PreviousResName, PreviousAcCode, CurrentBsType) 'from row n
-            AcCode = searchInGrid(MSFgTrialBal, msfg.TextMatrix(CInt(ParentRow), 4), 4, CurrentBsType, False, -1, PreviousAcCode) 'from row n
+            AcCode = searchInGrid(MSFgTrialBal, msfg.TextMatrix(ParentRow, 4), 4, CurrentBsType, False, -1, PreviousAcCode) 'from row n
             ' The group's code is in the trial balance but its reserved name is not. Inserting it
             ' again would also need its code written at a chosen row, so nothing is created and -1
             ' is returned.
@@ -169,7 +169,7 @@ ErrHandler:
             ' below 8 means the parent could not be created, and that result is passed back up
             ' unchanged.
             If PreviousAcCode < 8 Then
-                PreviousAcCode = createGroupLedger(msfg, msfg.TextMatrix(CInt(ParentRow), 19), CInt(ParentRow))
+                PreviousAcCode = createGroupLedger(msfg, msfg.TextMatrix(ParentRow, 19), ParentRow)
                 If PreviousAcCode < 8 Then Return PreviousAcCode
             End If
 
@@ -177,7 +177,7 @@ ErrHandler:
             'ledger above the same ledger in the present trial balance
             aplResnameRow = -1
             If PreviousAcCode >= 8 Then
-                EquivalntPrevLedgerAcCode = msfg.TextMatrix(CInt(Irow), 11)
+                EquivalntPrevLedgerAcCode = msfg.TextMatrix(Irow, 11)
                 ' Walks upward from Irow through the default chart while the row above stays at or
                 ' below row 8, looking for an earlier sibling. Siblings share everything before
                 ' the last dot of the column 11 code, so "1.02.03" and "1.02.01" match on "1.02".
@@ -193,7 +193,7 @@ ErrHandler:
                             ' A sibling only counts if it sits in the trial balance under a parent
                             ' whose column 19 name equals the default chart parent's name. The new
                             ' row is then placed next to that sibling instead of at the parent.
-                            If UCase(Trim(MSFgTrialBal.TextMatrix(GetParentRow(MSFgTrialBal, tmpRow, 8), 19))) = UCase(Trim(msfg.TextMatrix(CInt(ParentRow), 19))) Then
+                            If UCase(Trim(MSFgTrialBal.TextMatrix(GetParentRow(MSFgTrialBal, tmpRow, 8), 19))) = UCase(Trim(msfg.TextMatrix(ParentRow, 19))) Then
                                 aplResnameRow = tmpRow
                                 FoundPreviousRow = True
                                 Exit While
@@ -208,7 +208,7 @@ ErrHandler:
 
                 'now insert
                 'create the parent of previous code
-                If UCase(msfg.TextMatrix(CInt(Irow), 18)) <> "N" Then
+                If UCase(msfg.TextMatrix(Irow, 18)) <> "N" Then
                     If FoundPreviousRow And UCase(PrevResName) <> "N" Then
                         tmpRow = TOInsertGroupB(MSFgTrialBal, False)
                     Else
@@ -226,7 +226,7 @@ ErrHandler:
                 End If
 
                 For i = 0 To UBound(VarArrayCrtedLGrp)
-                    MSFgTrialBal.TextMatrix(CInt(tmpRow), CInt(VarArrayCrtedLGrp(i))) = Trim(msfg.TextMatrix(CInt(Irow), CInt(VarArrayCrtedLGrp(i))))
+                    MSFgTrialBal.TextMatrix(tmpRow, CInt(VarArrayCrtedLGrp(i))) = Trim(msfg.TextMatrix(Irow, CInt(VarArrayCrtedLGrp(i))))
                 Next i
                 ' A default value is written only when setPLRowNums returns False. An empty
                 ' formula result falls back to "FALSE".
@@ -243,12 +243,12 @@ ErrHandler:
 
                     If Trim(Defaultvalue) = "" Then Defaultvalue = FalseVal
 
-                    DefaultValueToGrid(MSFgTrialBal.TextMatrix(CInt(tmpRow), 4), tmpRow, False, Defaultvalue)
+                    DefaultValueToGrid(MSFgTrialBal.TextMatrix(tmpRow, 4), tmpRow, False, Defaultvalue)
                 End If
                 ' Tags the row as reserved-created and drops the blank group marker. This lets
                 ' "insert ledger below" work on it later.
-                MSFgTrialBal.TextMatrix(CInt(tmpRow), 21) = MSFgTrialBal.TextMatrix(CInt(tmpRow), 21) & "#RESERVED$CREATED|"
-                MSFgTrialBal.TextMatrix(CInt(tmpRow), 21) = Replace(MSFgTrialBal.TextMatrix(CInt(tmpRow), 21), "#BLNKGRPLDGR$YES|", "")
+                MSFgTrialBal.TextMatrix(tmpRow, 21) = MSFgTrialBal.TextMatrix(tmpRow, 21) & "#RESERVED$CREATED|"
+                MSFgTrialBal.TextMatrix(tmpRow, 21) = Replace(MSFgTrialBal.TextMatrix(tmpRow, 21), "#BLNKGRPLDGR$YES|", "")
             End If
             UpdateTreeView(MSFgTrialBal, tmpRow, 0, True)
             trailbal_appearence(tmpRow, False)
@@ -363,7 +363,7 @@ ErrHandler:
             Else
                 ' Balance sheet fixed asset balance is column 8 minus column 9. For example,
                 ' 150,000 and 20,000 give 130,000.
-                diffFixedAsset = val_clear_coma(MSFgTrialBal.TextMatrix(CInt(resRow), 8)) - val_clear_coma(MSFgTrialBal.TextMatrix(CInt(resRow), 9))
+                diffFixedAsset = val_clear_coma(MSFgTrialBal.TextMatrix(resRow, 8)) - val_clear_coma(MSFgTrialBal.TextMatrix(resRow, 9))
                 ' The check passes only when the fixed asset chart total equals that balance
                 ' exactly.
                 If Val(get_result_from_formula(frmmain.msfg1, "[ADD([MSGETVALF(FixedAssetChart,@1.02.00.00.00.00IN45)],[IF([GETSTR(OR,[GETVALF(@0.01.00.00.00.00IN14)]=Domestic Company|&|[MSGETVALF(FixedAssetChart,@1.00.00.00.00.00IN6)]=1)]=TRUE)?[MSGETVALF(FixedAssetChart,@1.05.00.00.00.00IN45)]:])]")) = Val(diffFixedAsset) Then _

@@ -210,7 +210,7 @@ ErrHandler:
                             Case "A"
                                 If UCase(Trim(Source)) <> Cond Then Exist = TrueVal
                             Case "N"
-                                If Not (CDbl(Val(Source)) = CDbl(Val(Cond))) Then
+                                If Not (Val(Source) = Val(Cond)) Then
                                     Exist = TrueVal
                                 End If
                             Case "D"

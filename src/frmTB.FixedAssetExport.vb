@@ -148,7 +148,7 @@ Partial Friend Class frmTB
             'Change_12.7.2019 ends
             rngcellanum2 = MDIItax.Msfg_reportmorcols.Rows
             FormatXlUsingSettingsTxt(CurExcelSheet, MDIItax.Msfg_reportmorcols.Rows, 0, sShortExcelFixAssetName, (filemodule.curdir1 & "\TrialBal\" & "TBsign.txt"), (MDIItax.Msfg_reportmorcols), 0, MDIItax.Msfg_reportmorcols.Rows - 1, sCIN_LLPIN, "")
-            CurExcelSheet.rows(CStr(rngcellanum2) & ":" & CStr(get_TextUsedRangeRowCol(CurExcelSheet, False, False, True, False) - get_TextUsedRangeRowCol(CurExcelSheet, True, False, False, False) + 1)).WrapText = False
+            CurExcelSheet.rows(rngcellanum2 & ":" & CStr(get_TextUsedRangeRowCol(CurExcelSheet, False, False, True, False) - get_TextUsedRangeRowCol(CurExcelSheet, True, False, False, False) + 1)).WrapText = False
 
             'Changes_3.7.2018 starts
             If filemodule.ay_First_part >= 2017 Then ' Change_08_07_2016

@@ -283,7 +283,7 @@ Partial Friend Class frmTB
             ' Without rupee rounding the divisor is scaled down, e.g. 100000 becomes 1000. Str was
             ' copied before this step, so the previous-year divisor stays unscaled.
             If Not RoundOffToRs Then Roundoffnumstr = Val(Roundoffnumstr) / 100
-            DevideByRounoffPlaces(CStr(Roundoffnumstr), Str)
+            DevideByRounoffPlaces(Roundoffnumstr, Str)
             Call TBGridDecOrRoundOff(MSFgTrialBalAdj, True, False)
             If bl = True Then
                 Call TBGridDecOrRoundOff(MSFgTrialBalAdj, True, True)

@@ -133,7 +133,7 @@ Partial Friend Class frmTB
                         ' level 0 of the parent row's tree is that parent's own name. A difference
                         ' means the ledger sits under another group than its tree records, so it
                         ' is moved.
-                        If getParentFromTallyTree(actualTreeMG, 1) <> CStr(getParentFromTallyTree(groupCube, 0)) Then
+                        If getParentFromTallyTree(actualTreeMG, 1) <> getParentFromTallyTree(groupCube, 0) Then
                             'search below source as string in 24 in msfgTrialBal
                             j = searchInGrid(MSFgTrialBal, actualTreeMG, 24, existPartInCurrentTree)
                             If j >= FIRST_ROW Then

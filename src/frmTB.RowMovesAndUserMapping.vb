@@ -375,7 +375,7 @@ err_Renamed:
 					' RemoveBlnkGrp_Cap, msfgcondn is cleared and mnuGrp_Click rebuilds the
 					' groups.
 					If UCase(VB.Trim(getGridname(msfg1))) = UCase(VB.Trim("MSFgTrialBal")) Then
-						If mnuTbEditArray.Item(CShort(modTB.menu_index(mnuTbEditArray, "AUTOINSRTBLNKGRPS"))).Text = RemoveBlnkGrp_Cap Then
+						If mnuTbEditArray.Item(modTB.menu_index(mnuTbEditArray, "AUTOINSRTBLNKGRPS")).Text = RemoveBlnkGrp_Cap Then
 							msfgcondn.Rows = 0
 							mnuGrp_Click()
 						End If
@@ -428,7 +428,7 @@ err_Renamed:
 
 		' Both branches show all rows first. Only when the caption is not RemoveBlnkGrp_Cap is
 		' msfgcondn cleared and mnuGrp_Click run.
-		If mnuTbEditArray.Item(CShort(modTB.menu_index(mnuTbEditArray, "AUTOINSRTBLNKGRPS"))).Text = RemoveBlnkGrp_Cap Then
+		If mnuTbEditArray.Item(modTB.menu_index(mnuTbEditArray, "AUTOINSRTBLNKGRPS")).Text = RemoveBlnkGrp_Cap Then
 			mnuviewall_Click()
 		Else
 			mnuviewall_Click()

@@ -144,7 +144,7 @@ Partial Friend Class frmTB
                                         MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) & " "
                                         brem = brem - 1
                                     End While
-                                    MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) & CStr(StrArr(v))
+                                    MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) & StrArr(v)
                                     MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchTypeCol) = typestr
                                     MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchTBIndexCol) = Trim(MSFgTrialBalAdj.TextMatrix(nextRow, 11)) & "*N"
                                     MsfgSch.Row = MsfgSch.Rows - 1
@@ -153,7 +153,7 @@ Partial Friend Class frmTB
                                 Next
                             ElseIf VB.UCase(Trim(TbShowOption)) = NarrationOptionAlongWithDesc Then
                                 ' Only the first narration line is appended with this option.
-                                MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) & CStr(StrArr(0))
+                                MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) & StrArr(0)
                             End If
                         End If
                         ' Negative handling applies only to depth-1 groups. The amount is passed
@@ -202,7 +202,7 @@ Partial Friend Class frmTB
             For v = 0 To UBound(StrArr)
                 MsfgSch.AddItem("")
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = ""
-                MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) & CStr(StrArr(v))
+                MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) = MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchDespCol) & StrArr(v)
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchTypeCol) = typestr
                 MsfgSch.TextMatrix(MsfgSch.Rows - 1, SchTBIndexCol) = Trim(MSFgTrialBalAdj.TextMatrix(TB_Row, 11)) & "*N"
                 MsfgSch.Row = MsfgSch.Rows - 1

@@ -376,7 +376,7 @@ ERR1:
         For kntrow = 0 To tempGrid.Rows - 1
             ' Both sides are trimmed, and the first matching row is returned. -1 means not found
             ' or an error.
-            If Trim(str_Renamed) = Trim(CStr(tempGrid.TextMatrix(kntrow, colnum))) Then
+            If Trim(str_Renamed) = Trim(tempGrid.TextMatrix(kntrow, colnum)) Then
                 chkExist = kntrow
                 Exit Function
             End If
