@@ -68,7 +68,7 @@ Partial Friend Class frmOptions
                                     ' An MDBMERGE rule on a non-.mdb file also falls through to
                                     ' the default handling.
                                     If VB.UCase(fs.GetExtensionName(CStr(fil.Name))) = "MDB" Then
-                                        Call Get_TblLst_Merge(fil.path, dest & "\" & fil.Name, CStr(MsfgMergeDP.get_TextMatrix(lto, 6)), CStr(MsfgMergeDP.get_TextMatrix(lto, 7)), CStr(MsfgMergeDP.get_TextMatrix(lto, 8)), shortcutpath, msgStr)
+                                        Call Get_TblLst_Merge(fil.path, dest & "\" & fil.Name, MsfgMergeDP.get_TextMatrix(lto, 6), MsfgMergeDP.get_TextMatrix(lto, 7), MsfgMergeDP.get_TextMatrix(lto, 8), shortcutpath, msgStr)
                                         BFileDone = 1
                                     End If
                                 ElseIf VB.Trim(VB.UCase(MsfgMergeDP.get_TextMatrix(lto, 5))) = "NOACTION" Then
@@ -91,7 +91,7 @@ Partial Friend Class frmOptions
                                     BFileDone = 1
                                 ElseIf VB.Trim(VB.UCase(MsfgMergeDP.get_TextMatrix(lto, 5))) = "FILEMERGE" Then
                                     If fs.FileExists(dest & "\" & fil.Name) Then
-                                        MergeTxtFile(fil.path, fil.Name, dest, CStr(MsfgMergeDP.get_TextMatrix(lto, 7)), CStr(MsfgMergeDP.get_TextMatrix(lto, 8)))
+                                        MergeTxtFile(fil.path, fil.Name, dest, MsfgMergeDP.get_TextMatrix(lto, 7), MsfgMergeDP.get_TextMatrix(lto, 8))
                                         BFileDone = 1
                                     End If
                                 ElseIf VB.Trim(VB.UCase(MsfgMergeDP.get_TextMatrix(lto, 5))) = "TXT_APPEND" Then
