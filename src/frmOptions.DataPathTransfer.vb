@@ -21,7 +21,7 @@ Partial Friend Class frmOptions
         Dim Date_files_path As String
         Dim FromYr As Integer, ToYr As Integer
         Dim FromPath As String, ToPath As String
-        Dim DstBkpPath As String, DatafoldersBackupPath As String
+        Dim DatafoldersBackupPath As String
         Dim dsty As String
         Dim Notshiftedfiles_source As String = ""
         Dim overwrittenFiles_destination As String = ""
@@ -145,8 +145,7 @@ Partial Friend Class frmOptions
                         If fs.FolderExists(BkupFolderNm) = False Then
                             fs.CreateFolder(BkupFolderNm)
                         End If
-                        DstBkpPath = fGetSpecialFolder(0, frmMain) & "\" & "Welrezo_DataFolders_Backup"  ' For backuping old source and destination data path files
-                        DatafoldersBackupPath = DstBkpPath
+                        DatafoldersBackupPath = fGetSpecialFolder(0, frmMain) & "\" & "Welrezo_DataFolders_Backup"  ' For backuping old source and destination data path files
                         ' If the backup folder already exists, a new timestamped one is created so
                         ' earlier backups are kept. Dots replace colons in the time because
                         ' Windows file names cannot contain ':'.
