@@ -306,9 +306,8 @@ Err_:
             frmmain.openSqlConnection(connstringnew, ConCommonMIS, "SQLConversion", False)
             SetMisConnection("")
         ElseIf SettingTypeChng = 2 Or SettingTypeChng = 5 Then ' SqlpcName changed.
-            Dim conStr2Get_MDFPath As String, conStr2Get_LDFPath As String
-            conStr2Get_MDFPath = GetCurSetting(frmmain.MsfgInter(0), "SVRNAME", 0, False, "", False)
-            SQLInstanceName = conStr2Get_MDFPath
+            Dim conStr2Get_LDFPath As String
+            SQLInstanceName = GetCurSetting(frmmain.MsfgInter(0), "SVRNAME", 0, False, "", False)
             ' Drop the instance part, e.g. "PC1\SQLEXPRESS" gives "PC1". This is compared
             ' case-insensitively with this machine's name.
             If InStr(1, SQLInstanceName, "\") > 0 Then
