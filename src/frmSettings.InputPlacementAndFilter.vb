@@ -341,11 +341,11 @@ err_Renamed:
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		On Error GoTo err_Renamed
 		
-		If KeyAscii = 27 Then
+		If KeyAscii = System.Windows.Forms.Keys.Escape Then
 			lstOpts.Visible = False
 		End If
 		
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Enter Then
 			' Enter commits the list choice the same way a left click does.
 			lstOpts_MouseUp(lstOpts, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 0, 0, 0, 0))
 		End If

@@ -256,7 +256,7 @@ ErrorHandler:
 
         ' Enter and Escape close the editor but still pass through the filters below, which reject
         ' them for the two numeric options.
-        If KeyAscii = 27 Or KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Or KeyAscii = System.Windows.Forms.Keys.Enter Then
             Me.txtoptInput.Visible = False
             MsfgOptionsGrid.Focus()
         End If
@@ -277,7 +277,7 @@ ErrorHandler:
                 KeyAscii = 0 'invalid
             End If
         ElseIf UCase(Trim(MsfgOptionsGrid.get_TextMatrix(MsfgOptionsGrid.Row, DataInGrid_stngNAME))) = "EFILE_PSWD_GTI" Then ' efile passwd is numeric only
-            If (KeyAscii >= System.Windows.Forms.Keys.D0 And KeyAscii <= System.Windows.Forms.Keys.D9) Or KeyAscii = 8 Then
+            If (KeyAscii >= System.Windows.Forms.Keys.D0 And KeyAscii <= System.Windows.Forms.Keys.D9) Or KeyAscii = System.Windows.Forms.Keys.Back Then
                 'allow numeric and backspace
             Else
                 KeyAscii = 0 'invalid
