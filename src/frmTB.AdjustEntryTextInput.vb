@@ -67,14 +67,14 @@ PROC_ERR:
         Dim KeyCode As Integer = eventArgs.KeyCode
         Dim ShiftKeyAlsOrjust As Integer = eventArgs.KeyData \ &H10000
         On Error GoTo PROC_ERR
-        If KeyCode = 13 Then 'ENTER KEY
+        If KeyCode = System.Windows.Forms.Keys.Enter Then 'ENTER KEY
             If AdjListTextEvent = True Then
                 lstAdjentry.Visible = False
                 AdjListTextEvent = False
             End If
             MsfgAdjEntry.Focus()
         End If
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             'down key
             If MsfgAdjEntry.TextMatrix(oldrow, 9) = "E" And InStr(1, "#" & MsfgAdjEntry.TextMatrix(3, oldcol) & "#", "#L#") > 0 Then
                 If lstAdjentry.Visible = True Then
@@ -92,7 +92,7 @@ PROC_ERR:
     Private Sub txtAdjentry_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtAdjentry.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo PROC_ERR
-        If KeyAscii = 27 Then 'Escape Key
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then 'Escape Key
             If AdjListTextEvent = True Then
                 lstAdjentry.Visible = False
                 AdjListTextEvent = False

@@ -318,7 +318,7 @@ err_Renamed:
 		' gives 2, Alt &H40000 gives 4.
 		Dim Shift As Integer = eventArgs.KeyData \ &H10000
 		On Error GoTo err_Renamed
-		If KeyCode = 13 Then
+		If KeyCode = System.Windows.Forms.Keys.Enter Then
 			AdjustmentEntryListToGrid(MsfgAdjEntry, lstAdjentry, txtAdjentry)
 		End If
 		Exit Sub
@@ -331,14 +331,14 @@ err_Renamed:
 		On Error GoTo err_Renamed
 		' Escape hides the list and text box, ends the edit, runs the leave handling and returns
 		' focus to the grid.
-		If KeyAscii = 27 Then
+		If KeyAscii = System.Windows.Forms.Keys.Escape Then
 			AdjListTextEvent = False
 			txtAdjentry.Visible = False
 			lstAdjentry.Visible = False
 			EditAdjustmentEntry(MsfgAdjEntry, True)
 			txtAdjentry_Leave(txtAdjentry, New System.EventArgs())
 			MsfgAdjEntry.Focus()
-		ElseIf KeyAscii <> 13 Then 
+		ElseIf KeyAscii <> System.Windows.Forms.Keys.Return Then 
 			' Typing in the list moves focus to the text box and re-sends the character there.
 			txtAdjentry.Focus()
 			txtAdjentry.SelectionLength = 0

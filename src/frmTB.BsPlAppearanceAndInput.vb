@@ -333,7 +333,7 @@ ErrHndl:
         On Error GoTo ErrHandler
         ' Enter (13) and Escape (27) both commit the edit through the same path as losing focus,
         ' so Escape does not discard the typed text.
-        If KeyCode = 13 Or KeyCode = 27 Then
+        If KeyCode = System.Windows.Forms.Keys.Enter Or KeyCode = System.Windows.Forms.Keys.Escape Then
             txtBSPL_Leave(txtBSPL, New System.EventArgs())
         End If
         ' A key event with no key code is dropped before it reaches the text box.

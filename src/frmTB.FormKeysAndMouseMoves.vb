@@ -43,7 +43,7 @@ Partial Friend Class frmTB
                 Toolbar2_ButtonClick(Toolbar2.Items(index), New System.EventArgs())
             End If
 
-        ElseIf KeyCode = 116 And (Shift = 0 Or Shift = 2) Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.F5 And (Shift = 0 Or Shift = 2) Then
 
             KeyCode = 0
             If FraTlyImport.Visible = False Then
@@ -150,7 +150,7 @@ Partial Friend Class frmTB
                 End If
                 Toolbar3_ButtonClick(Toolbar3.Items(index), New System.EventArgs())
             End If
-        ElseIf KeyCode = 27 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Escape Then
             If lbltooltip.Visible = True Then
                 pictooltip.Visible = False
                 lbltooltip.Visible = False
@@ -168,7 +168,7 @@ Partial Friend Class frmTB
 
                 MsfgCrDr.Visible = False
             End If
-        ElseIf KeyCode = 13 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Enter Then
 
             If fraDelTB.Visible = True Then
 
@@ -177,7 +177,7 @@ Partial Friend Class frmTB
                 PicUserBtns_Click(PicUserBtns(5), New System.EventArgs())
             End If
 
-        ElseIf KeyCode = 112 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.F1 Then
 
             Show_TB_BS_PL_Help()
 

@@ -393,7 +393,7 @@ ErrHandler:
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHandler
         ' Enter in the path box acts as a click on user button 4.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             PicUserBtns_Click(PicUserBtns.Item(4), New System.EventArgs())
         End If
         GoTo EventExitSub
