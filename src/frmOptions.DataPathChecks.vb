@@ -323,7 +323,7 @@ ErrHandler:
         End If
         If UCase(Trim(driveLetter)) = "C" Then
             ' 7 is MsgBoxResult.No. An error leaves the result True.
-            If modTB.MsgWelrezo("1480", "", "", "") = 7 Then
+            If modTB.MsgWelrezo("1480", "", "", "") = MsgBoxResult.No Then
                 IsDataPathDriveOk = False
                 Exit Function
             End If
