@@ -21,7 +21,7 @@ Partial Friend Class frmSettings
             errstr = "1490": ErrDescription = "": fsize = "": NewConStrMsg = ""
             ' A reply of 7 from the prompt about other running copies cancels the conversion
             ' before anything is created.
-            If MsgWelrezo(errstr, ErrDescription, fsize, NewConStrMsg) = 7 Then
+            If MsgWelrezo(errstr, ErrDescription, fsize, NewConStrMsg) = MsgBoxResult.No Then
                 SQLConversion = False
                 errinSettings = 1
                 Exit Function
