@@ -384,7 +384,7 @@ ErrHandler:
 
         If SchNew = "" Then
             '   There is no schedule with the no. in  "SchNew"
-            If MsgWelrezo("391", "", "", "") = 6 Then
+            If MsgWelrezo("391", "", "", "") = MsgBoxResult.Yes Then
                 SchNew = "*"
             Else
                 SchNew = SchOrgTB
@@ -392,7 +392,7 @@ ErrHandler:
         ElseIf SchNew = "*" Then
             ' With SchClash set, "*" is written without asking.
             If Not (SchClash) Then
-                If MsgWelrezo("392", "", "", "") = 6 Then
+                If MsgWelrezo("392", "", "", "") = MsgBoxResult.Yes Then
                     SchNew = "*"
                 Else
                     SchNew = SchOrgTB

@@ -496,7 +496,7 @@ err_Renamed:
 					TmpTitle = "link1"
 					TmpSub = MSFgTrialBal.get_TextMatrix(TempRow, 4)
 					trace = ""
-					If modTB.MsgWelrezo(TmpQz, TmpTitle, TmpSub, trace) = 6 Then 'vbYes
+					If modTB.MsgWelrezo(TmpQz, TmpTitle, TmpSub, trace) = MsgBoxResult.Yes Then
 						MSFGUserMapping.RemoveItem(ctr)
 					Else
 						AddedAlready = True

@@ -214,7 +214,7 @@ err_Renamed:
             MsgStr4 = ""
             choice = MsgWelrezo(CStr(msgstr1), MsgStr2, MsgStr3, MsgStr4)
             ' A reply of 6 is Yes.
-            If choice = 6 Then
+            If choice = MsgBoxResult.Yes Then
                 ' Loading the default template replaces the current layout, so it runs only after
                 ' confirmation.
                 LoadTrailBalTemplate(curdir1 & "\trialBal\Defaulttbt.txt", True, False, False, True)

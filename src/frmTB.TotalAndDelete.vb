@@ -281,7 +281,7 @@ ErrHandler:
             Call MsgWelrezo("344", "", "", "")
         Else
             ' Proceeds only on a result of 6, the value of MsgBoxResult.Yes.
-            If MsgWelrezo("345", "", "", "") = 6 Then
+            If MsgWelrezo("345", "", "", "") = MsgBoxResult.Yes Then
 
                 fraDelTB.Visible = False
                 If chkEntrDet.CheckState = CheckState.Checked Then 'if delete enter detail is checked then delete
