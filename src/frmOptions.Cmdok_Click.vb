@@ -788,7 +788,7 @@ Partial Friend Class frmOptions
 
         ' A checked box (CheckState 1) stores AutoRepairOption 2; unchecked or indeterminate
         ' stores 1.
-        If ChKDisableRepair.CheckState = 1 Then
+        If ChKDisableRepair.CheckState = System.Windows.Forms.CheckState.Checked Then
             AutoRepairOption = 2
         Else
             AutoRepairOption = 1

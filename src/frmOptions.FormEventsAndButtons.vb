@@ -129,9 +129,9 @@ ERR_Renamed:
 		' Any unchecked template clears "select all". When every template is checked, "select all"
 		' is checked again.
 		For i = 0 To chktempset.Count - 1
-			If chktempset(i).CheckState = 0 Then
+			If chktempset(i).CheckState = System.Windows.Forms.CheckState.Unchecked Then
 				sel = True
-                If Not chkselectall.CheckState = 0 Then chkselectall.CheckState = System.Windows.Forms.CheckState.Unchecked
+                If Not chkselectall.CheckState = System.Windows.Forms.CheckState.Unchecked Then chkselectall.CheckState = System.Windows.Forms.CheckState.Unchecked
 			End If
 		Next 
 		

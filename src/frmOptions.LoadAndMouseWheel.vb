@@ -176,9 +176,9 @@ Partial Friend Class frmOptions
             AutoRepair_Option_Get()
             ' Only AutoRepairOption 2 ticks the disable-repair box.
             If (AutoRepairOption = 2) Then
-                ChKDisableRepair.CheckState = 1
+                ChKDisableRepair.CheckState = System.Windows.Forms.CheckState.Checked
             Else
-                ChKDisableRepair.CheckState = 0
+                ChKDisableRepair.CheckState = System.Windows.Forms.CheckState.Unchecked
             End If
         End If
         SSTaboption.SelectedIndex = temptabno
