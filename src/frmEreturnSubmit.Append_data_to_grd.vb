@@ -598,10 +598,10 @@ Partial Friend Class frmEreturnSubmit
         If Len(Trim(Msfg_form26ASgrid.get_TextMatrix(AYcolno, slnocol))) = 7 Then
             For cmr = 0 To Msfg_form26ASgrid.Rows - 1
                 If UCase(Msfg_form26ASgrid.get_TextMatrix(cmr, 0)) = UCase("id=partc") Then
-                    Dim trsd As Integer
-                    trsd = getcolnum("Date of Deposit", Msfg_form26ASgrid, cmr, "", False) 'Date of  Deposit
-                    If trsd >= 0 Then
-                        Msfg_form26ASgrid.set_TextMatrix(cmr, trsd, "Date of  Deposit")
+                    Dim DepositDateCol As Integer
+                    DepositDateCol = getcolnum("Date of Deposit", Msfg_form26ASgrid, cmr, "", False) 'Date of  Deposit
+                    If DepositDateCol >= 0 Then
+                        Msfg_form26ASgrid.set_TextMatrix(cmr, DepositDateCol, "Date of  Deposit")
                         Exit For
                     End If
                 End If
