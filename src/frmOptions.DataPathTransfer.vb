@@ -22,7 +22,7 @@ Partial Friend Class frmOptions
         Dim FromYr As Integer, ToYr As Integer
         Dim FromPath As String, ToPath As String
         Dim DatafoldersBackupPath As String
-        Dim dsty As String
+        Dim DestFolderPath As String
         Dim Notshiftedfiles_source As String = ""
         Dim overwrittenFiles_destination As String = ""
         Dim strMsgSrcOverWritten As String = ""
@@ -106,9 +106,9 @@ Partial Friend Class frmOptions
                             System.Windows.Forms.Application.DoEvents()
                             sfolderpathfnm = Mid(sfolderpath, 1, InStr(1, sfolderpath, ",", CompareMethod.Binary) - 1) ' sfolderpathfnm = Other
                             Date_files_path = Old_Data_Path & "\" & sfolderpathfnm  ' Date_files_path = Sourcepath(TAXDATA)\Other
-                            dsty = New_Data_Path & "\" & sfolderpathfnm     ' Destination path(TAXDATA)\Other
+                            DestFolderPath = New_Data_Path & "\" & sfolderpathfnm     ' Destination path(TAXDATA)\Other
                             If fs.FolderExists(Date_files_path) Then  ' Sourcepath(TAXDATA) exist & it contains "Other" folder
-                                copy_folder(Date_files_path, dsty, pb, False, False)
+                                copy_folder(Date_files_path, DestFolderPath, pb, False, False)
                             End If
                             sfolderpath = Mid(sfolderpath, InStr(1, sfolderpath, ",", CompareMethod.Binary) + 1)
                             If pb.Value + 1 >= pb.Maximum Then

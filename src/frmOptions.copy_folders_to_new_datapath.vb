@@ -24,12 +24,12 @@ Partial Friend Class frmOptions
         Dim bfil As Byte
         Dim insec As Integer
         Dim BFileDone As Byte
-        Dim tts As String
+        Dim DestFilePan As String
         Dim filOLeXt As String
         Dim fldr As Object
         Dim SrchCol As String
         Dim lto As Integer
-        Dim folder1 As String
+        Dim SrcFilePan As String
 
         ' All three roots are created first, because every archive copy below writes straight into
         ' destOld or srcOld.
@@ -132,28 +132,28 @@ SkipFile:
                         ' ERR1, or when only the source value is blank.
                         If VB.UCase(fs.GetExtensionName(CStr(fil.Name))) = VB.UCase(VB.Trim(File_Extnsn)) Then
 
-                            folder1 = OpnFileToGetPan(CStr(fil.path), "", False)
-                            tts = OpnFileToGetPan(dest & "\" & fil.Name, "", False)
-                            If VB.Trim(folder1) = "ERR" Or VB.Trim(folder1) = "ERR1" Then
+                            SrcFilePan = OpnFileToGetPan(CStr(fil.path), "", False)
+                            DestFilePan = OpnFileToGetPan(dest & "\" & fil.Name, "", False)
+                            If VB.Trim(SrcFilePan) = "ERR" Or VB.Trim(SrcFilePan) = "ERR1" Then
                                 bfil = 1
                                 GoTo label33
                             End If
-                            If VB.Trim(tts) = "ERR" Or VB.Trim(tts) = "ERR1" Then
-                                If VB.Trim(tts) = "ERR1" Then
+                            If VB.Trim(DestFilePan) = "ERR" Or VB.Trim(DestFilePan) = "ERR1" Then
+                                If VB.Trim(DestFilePan) = "ERR1" Then
                                     bfil = 1
                                 End If
                                 GoTo label33
                             End If
-                            If Not VB.Trim(folder1) = "" And Not VB.Trim(tts) = "" Then
-                                If Not VB.Trim(VB.UCase(folder1)) = VB.Trim(VB.UCase(tts)) Then
+                            If Not VB.Trim(SrcFilePan) = "" And Not VB.Trim(DestFilePan) = "" Then
+                                If Not VB.Trim(VB.UCase(SrcFilePan)) = VB.Trim(VB.UCase(DestFilePan)) Then
                                     ' When the two values differ, the source is kept beside the
                                     ' destination with the value appended, spaces removed. For
                                     ' example, ABC.ext with "X Y" becomes ABC_XY.ext.
-                                    Call CopyFileNew(fil.path, dest & "\" & Mid(fil.Name, 1, InStrRev(fil.Name, ".") - 1) & "_" & Replace(folder1, " ", "") & "." & File_Extnsn, True, "copy_folders_to_new_datapath", 0)
+                                    Call CopyFileNew(fil.path, dest & "\" & Mid(fil.Name, 1, InStrRev(fil.Name, ".") - 1) & "_" & Replace(SrcFilePan, " ", "") & "." & File_Extnsn, True, "copy_folders_to_new_datapath", 0)
                                     bfil = 1
                                     GoTo label33
                                 End If
-                            ElseIf VB.Trim(tts) <> "" Then
+                            ElseIf VB.Trim(DestFilePan) <> "" Then
                                 bfil = 1
                             End If
 
