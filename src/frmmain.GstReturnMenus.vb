@@ -159,7 +159,7 @@ ERR_Renamed:
                     n = UBound(elem)
                 End If
                 For i = LBound(elem) To n
-                    val = CStr(elem(i))
+                    val = elem(i)
                     If Trim(val) <> "" Then
                         ' A "machine?path" entry is used only when the machine part matches
                         ' pcname() (case-insensitive), or when the path holds $DataPath$. Any

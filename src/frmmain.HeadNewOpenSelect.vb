@@ -268,7 +268,7 @@ ErrHand:
             ReadOnlyFile = ""
         Else
             If FileInUse Then
-                If CStr(curfile) = fopen Then
+                If curfile = fopen Then
                     MsgBoxvb6("File Already kept Open", MsgBoxStyle.Exclamation, ProductTitle)
                     If msgstr = "no" Then setflags_forfile_edit(False)
                     Exit Sub

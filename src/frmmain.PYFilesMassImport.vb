@@ -330,7 +330,7 @@ Partial Friend Class frmmain
 			CObj(Me.Controls.Item("PyMassImprtGrd")).AddItem(repstring, 0)
 
 			modTB.GetErrReportInXl(CType(Me.Controls.Item("PyMassImprtGrd"), Axwingrid), fname1, 0)
-			fname1 = CStr(afile.GetFileName(fname1))
+			fname1 = afile.GetFileName(fname1)
 			' Only the name without its extension goes into the message. With no dot in the name,
 			' no message is shown.
 			If InStr(1, fname1, ".") > 0 Then

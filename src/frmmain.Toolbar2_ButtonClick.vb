@@ -200,9 +200,9 @@ Partial Friend Class frmmain
                     ElseIf Len(str_forms) - Len(Replace(str_forms, ",", "")) = 1 Then
                         set_ret_visible_caption((Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1)))
                         If ay_First_part = 2017 Then
-                            mnuItrdata.Item(modTB.menu_index(mnuItrdata, CStr(Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1)))).Text = "Data Entry - ITR &" & GetNewITRNumCaption_1718(CStr(Trim(Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1))))
+                            mnuItrdata.Item(modTB.menu_index(mnuItrdata, Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1))).Text = "Data Entry - ITR &" & GetNewITRNumCaption_1718(Trim(Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1)))
                         Else
-                            mnuItrdata.Item(modTB.menu_index(mnuItrdata, CStr(Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1)))).Text = "Data Entry - ITR &" & Trim(Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1))
+                            mnuItrdata.Item(modTB.menu_index(mnuItrdata, Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1))).Text = "Data Entry - ITR &" & Trim(Mid(Trim(str_forms), 1, InStr(1, Trim(str_forms), ",") - 1))
                         End If
                     Else
                         If recommended_exist = "" Then

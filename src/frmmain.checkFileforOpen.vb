@@ -107,7 +107,7 @@ Partial Friend Class frmmain
                                     ' 6 is the Yes answer. The file is handed to a new TelvaNix.exe
                                     ' process instead of being opened here.
                                     If RetVal = 6 Then
-                                        Call ShellExecute(Me.Handle.ToInt32, "Open", CStr(curdir1 & "\TelvaNix.exe"), filename, "", SW_SHOWNORMAL)
+                                        Call ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\TelvaNix.exe", filename, "", SW_SHOWNORMAL)
                                     End If
                                 End If
                             Else
@@ -116,7 +116,7 @@ Partial Friend Class frmmain
                                     If RetVal = 6 Then
                                         ' The "#Type$GST|" prefix tells the new process to start
                                         ' in GST mode for this file.
-                                        Call ShellExecute(Me.Handle.ToInt32, "Open", CStr(curdir1 & "\TelvaNix.exe"), "#Type$GST|" & filename, "", SW_SHOWNORMAL)
+                                        Call ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\TelvaNix.exe", "#Type$GST|" & filename, "", SW_SHOWNORMAL)
                                     End If
                                 End If
                             End If
