@@ -247,7 +247,7 @@ ErrHandler:
                 setflags_forfile_edit(False)
             Else
                 t = MsgWelrezo(msgId:="630", MsgBox2:="Since the form for A.Y. 2014-15 is filed on the basis of old return, you cannot rectify the form manually.")
-                If t = 2 Then Exit Sub
+                If t = MsgBoxResult.Cancel Then Exit Sub
                 msfg1.set_TextMatrix(2, 4, "Rectified")
                 If msfg1.get_TextMatrix(6, 9) = "Defective" Then
                     defectd = True
@@ -257,7 +257,7 @@ ErrHandler:
                 DeleteFinaliseIdentity() 'CMMID: Form3CEB-A30
                 msfg1.set_TextMatrix(2, 19, "")
                 setflags_forfile_edit(False)
-                If t = 6 Then
+                If t = MsgBoxResult.Yes Then
                     ' -120 means no file is held open. The handle is closed before curfile is
                     ' cleared so that saveselect can write the return as a new file.
                     If Not openfnumber = -120 Then
@@ -283,7 +283,7 @@ ErrHandler:
                         curfile = fname
                     End If
                 Else
-                    If t = 7 Then
+                    If t = MsgBoxResult.No Then
                         setflags_forfile_edit(False)
                     End If
                 End If
@@ -342,7 +342,7 @@ ErrHandler:
                 setflags_forfile_edit(False)
             Else
                 t = MsgWelrezo(msgId:="1068", MsgBox2:="Since the form for A.Y. 2014-15 is filed on the basis of old return, you cannot rectify the form manually.")
-                If t = 2 Then Exit Sub
+                If t = MsgBoxResult.Cancel Then Exit Sub
                 msfg1.set_TextMatrix(6, 9, "Defective")
                 ' Remembers whether the return was Rectified before, so the rollback below keeps
                 ' that mark.
@@ -352,7 +352,7 @@ ErrHandler:
                 msfg1.set_TextMatrix(2, 4, "Rectified")
                 DeleteFinaliseIdentity() 'CMMID: Form3CEB-A30
                 msfg1.set_TextMatrix(2, 19, "")
-                If t = 6 Then
+                If t = MsgBoxResult.Yes Then
                     If Not openfnumber = -120 Then
                         fnum(0) = openfnumber
                         FileClose(fnum)
@@ -370,7 +370,7 @@ ErrHandler:
                         curfile = fname
                     End If
                 Else
-                    If t = 7 Then
+                    If t = MsgBoxResult.No Then
                         setflags_forfile_edit(False)
                     End If
                 End If

@@ -154,7 +154,7 @@ ERR_Renamed:
                 '''''block menu for unregistered users.
                 If CheckWebfeatureBlocked_new("CAERP_MENU_BLOCK", "3CDJSONDOWNLOAD", False, automation_method) Then Exit Sub
                 ' 6 is the Yes answer of the message box.
-                If MsgWelrezo("2469", "", "", "") = 6 Then
+                If MsgWelrezo("2469", "", "", "") = MsgBoxResult.Yes Then
                     filepath = CreatePathForChrom26asDown()
                     command_line = command_line & ChromeCmdlineformat(filepath, "ZIPPATH", "")
                     command_line = command_line & ChromeCmdlineformat(automation_method, "AUTOMATION_METHOD", "")

@@ -83,7 +83,7 @@ Partial Friend Class frmmain
                     If Not io_search_allowed Then
                         ' A reply of 7 (No) clears and hides the box and keeps the cell as output.
                         ' Any other reply converts the cell to input.
-                        If MsgWelrezo("171", "", "", "") = 7 Then
+                        If MsgWelrezo("171", "", "", "") = MsgBoxResult.No Then
 
                             ' Setting Text raises TextChanged again. placetxtflag is held True
                             ' around it so that nested call leaves at once.

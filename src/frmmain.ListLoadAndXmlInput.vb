@@ -375,7 +375,7 @@ err_common_click:
 			setflags_forfile_edit(False)
             ' Returns True only when MsgWelrezo returns 7. Every other path, including errors,
             ' returns False.
-            If MsgWelrezo("593", "msgmale | msgdt", txtmsg & "|" & fnstring, "") = 7 Then
+            If MsgWelrezo("593", "msgmale | msgdt", txtmsg & "|" & fnstring, "") = MsgBoxResult.No Then
                 popupmsg = True
                 Exit Function
             End If

@@ -192,7 +192,7 @@ err_picNext:
 
                     ' 6 is the Yes result of a VB message box. Any other answer skips online
                     ' validation.
-                    If retval = 6 Then
+                    If retval = MsgBoxResult.Yes Then
                         If pan_validation_in_chrome() Then
                             PicPANvalidation.Enabled = True
                             Exit Sub
@@ -204,7 +204,7 @@ err_picNext:
                 If getArgColVal("PAN4THCHAR", msfg1.get_TextMatrix(5, 4)) = "NOTMATCH" Then
                     retval = MsgWelrezo("517", "", "", "")
                     ' 7 is the No result. Declining here ends the check before online validation.
-                    If retval = 7 Then
+                    If retval = MsgBoxResult.No Then
                         PicPANvalidation.Enabled = True
                         Exit Sub
                     End If

@@ -141,7 +141,7 @@ ER:
             Case "CHANGE_CA_LOGIN_PW" : proc_stack &= ">ag" : CA_LoginToIncomeTax(18)
             Case "CA_ERETURN_SUB"
                 ' 7 is the No answer, so declining message 1126 cancels the submission.
-                If MsgWelrezo("1126", "", "", "") = 7 Then Exit Sub
+                If MsgWelrezo("1126", "", "", "") = MsgBoxResult.No Then Exit Sub
                 proc_stack &= ">ah" : CA_LoginToIncomeTax(19)
             Case "CA_DSC" : proc_stack &= ">ai" : CA_LoginToIncomeTax(24)
             Case "EXPORTCAPWD" : ExportCAPassword()

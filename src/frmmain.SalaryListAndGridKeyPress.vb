@@ -79,7 +79,7 @@ Partial Friend Class frmmain
                             ' A result of 7 is the No answer. No abandons the pick and keeps the
                             ' calculated cell, and any other answer converts the cell to an input
                             ' before the value is written.
-                            If MsgWelrezo("704", "", "", "") = 7 Then
+                            If MsgWelrezo("704", "", "", "") = MsgBoxResult.No Then
                                 placetxtflag = True
                                 txtinput.Text = ""
                                 placetxtflag = False
@@ -284,7 +284,7 @@ checkboxselect:
                             If Not outcolinx Then
                                 ' On No, IORetainOutput = 1 records that the calculated value was
                                 ' kept.
-                                If MsgWelrezo("704", "", "", "") = 7 Then
+                                If MsgWelrezo("704", "", "", "") = MsgBoxResult.No Then
                                     placetxtflag = True
                                     txtinput.Text = ""
                                     placetxtflag = False

@@ -333,7 +333,7 @@ bye:
                     ' $DataPath$ in the stored ITR-V path is expanded before the existence check.
                     ' A return of 7 from the prompt cancels the download.
                     If objFS.FileExists(Replace(msfg1.get_TextMatrix(2, 19), "$DataPath$", data_folder_path, , , CompareMethod.Text)) Then
-                        If MsgWelrezo("1054", "", "", "") = 7 Then
+                        If MsgWelrezo("1054", "", "", "") = MsgBoxResult.No Then
                             objFS = Nothing
                             ' The flag is 1 only while ERI_ITRV_Download_ID_Blank is reset. The
                             ' error handler also clears it, so it never stays at 1.

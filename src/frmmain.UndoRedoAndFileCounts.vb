@@ -247,7 +247,7 @@ ErrHand:
             If flagForStatic = True Then
                 'Check if running in Hidden mode for GST EC, EC and DB Operations
                 If ((Not GST_Software = 1 And Not bAppOTPRunning_saral = 1) Or (GST_Software = 1 And Not bAppOTPRunning_gst = 1)) And Not ExeRunningInHiddenMode = 4 And Not ExeRunningInHiddenMode = 8 Then
-                    If MsgWelrezo(6, "CommonMispath|CommonMisFolder", data_folder_path & "\otherdata\StaticMIS.mdb|" & data_folder_path & "\otherdata\", "") = 7 Then
+                    If MsgWelrezo(6, "CommonMispath|CommonMisFolder", data_folder_path & "\otherdata\StaticMIS.mdb|" & data_folder_path & "\otherdata\", "") = MsgBoxResult.No Then
                         endProg("CopyMISToUserpath", False, False)
                     End If
                 End If
@@ -255,7 +255,7 @@ ErrHand:
             Else
                 'Check if running in Hidden mode for GST EC, EC and DB Operations
                 If ((Not GST_Software = 1 And Not bAppOTPRunning_saral = 1) Or (GST_Software = 1 And Not bAppOTPRunning_gst = 1)) And Not ExeRunningInHiddenMode = 4 And Not ExeRunningInHiddenMode = 8 Then
-                    If MsgWelrezo(6, "CommonMispath|CommonMisFolder", DestinationPath_static & ", " & DestinationPath_common & "|" & data_folder_path & "\otherdata\", "") = 7 Then
+                    If MsgWelrezo(6, "CommonMispath|CommonMisFolder", DestinationPath_static & ", " & DestinationPath_common & "|" & data_folder_path & "\otherdata\", "") = MsgBoxResult.No Then
                         endProg("CopyMISToUserpath", False, False)
                     End If
                 End If
@@ -266,7 +266,7 @@ ErrHand:
             If Not flagForStatic Then
                 'Check if running in Hidden mode for GST EC, EC and DB Operations
                 If ((Not GST_Software = 1 And Not bAppOTPRunning_saral = 1) Or (GST_Software = 1 And Not bAppOTPRunning_gst = 1)) And Not ExeRunningInHiddenMode = 4 And Not ExeRunningInHiddenMode = 8 Then
-                    If MsgWelrezo(6, "CommonMispath|CommonMisFolder", data_folder_path & "\otherdata\" & MISMDBname & "|" & data_folder_path & "\otherdata\", "") = 7 Then
+                    If MsgWelrezo(6, "CommonMispath|CommonMisFolder", data_folder_path & "\otherdata\" & MISMDBname & "|" & data_folder_path & "\otherdata\", "") = MsgBoxResult.No Then
                         endProg("CopyMISToUserpath", False, False)
                     End If
                 End If

@@ -106,14 +106,14 @@ Partial Friend Class frmmain
                                     RetVal = MsgWelrezo("1674", "", "", "")
                                     ' 6 is the Yes answer. The file is handed to a new TelvaNix.exe
                                     ' process instead of being opened here.
-                                    If RetVal = 6 Then
+                                    If RetVal = vbYes Then
                                         Call ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\TelvaNix.exe", filename, "", SW_SHOWNORMAL)
                                     End If
                                 End If
                             Else
                                 If UCase(Trim(Fsoprocessfile.GetExtensionName(filename))) = UCase("wgst") Then
                                     RetVal = MsgWelrezo("1675", "", "", "")
-                                    If RetVal = 6 Then
+                                    If RetVal = vbYes Then
                                         ' The "#Type$GST|" prefix tells the new process to start
                                         ' in GST mode for this file.
                                         Call ShellExecute(Me.Handle.ToInt32, "Open", curdir1 & "\TelvaNix.exe", "#Type$GST|" & filename, "", SW_SHOWNORMAL)

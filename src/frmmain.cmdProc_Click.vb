@@ -211,7 +211,7 @@ Partial Friend Class frmmain
 				
 				' A result of 7, MsgBoxResult.No, closes the report, resets the flags and
 				' re-enables the button before leaving.
-				If MsgWelrezo(msg_no, "", "", "") = 7 Then
+				If MsgWelrezo(msg_no, "", "", "") = MsgBoxResult.No Then
 					Cursor.Current = Cursors.Arrow
 					
 					If IsFormLoaded("frmReport", "") Then
@@ -235,7 +235,7 @@ Partial Friend Class frmmain
 				End If
 			Else
 				If GotErr And goFlg = False And IGNFlag Then
-					If MsgWelrezo("2217", "", "", "") = 7 Then
+					If MsgWelrezo("2217", "", "", "") = MsgBoxResult.No Then
 						Cursor.Current = Cursors.Arrow
 						
 						If IsFormLoaded("frmReport", "") Then
@@ -256,7 +256,7 @@ Partial Friend Class frmmain
 					End If
 				Else
 					If GotErr And goFlg = False And IGNFlag = False Then
-						If MsgWelrezo("470", "", "", "") = 7 Then
+						If MsgWelrezo("470", "", "", "") = MsgBoxResult.No Then
 							Cursor.Current = Cursors.Arrow
 							
 							If IsFormLoaded("frmReport", "") Then
@@ -301,7 +301,7 @@ Partial Friend Class frmmain
 								msg_no = "2219"
 							End If
 							
-							If MsgWelrezo(msg_no, "FORM", full_name, "") = 7 Then
+							If MsgWelrezo(msg_no, "FORM", full_name, "") = MsgBoxResult.No Then
 								Cursor.Current = Cursors.Arrow
 								
 								If IsFormLoaded("frmReport", "") Then
@@ -442,7 +442,7 @@ Partial Friend Class frmmain
 					msg_no = "2219"
 				End If
 				
-				If MsgWelrezo(msg_no, "FORM", full_name, "") = 7 Then
+				If MsgWelrezo(msg_no, "FORM", full_name, "") = MsgBoxResult.No Then
 					
 					If IsFormLoaded("frmReport", "") Then
 						AvoidfrmActivated = 1

@@ -53,9 +53,9 @@ Partial Friend Class frmmain
                     ' Either setting being "NO" selects message 16, otherwise message 17; a return
                     ' of 7 (No) cancels before any online check.
                     If usemethod = "NO" Or Trim(paneno) = "NO" Then
-                        If (MsgWelrezo("16", "", "", "") = 7) Then Exit Sub
+                        If (MsgWelrezo("16", "", "", "") = MsgBoxResult.No) Then Exit Sub
                     Else
-                        If (MsgWelrezo("17", "", "", "") = 7) Then Exit Sub
+                        If (MsgWelrezo("17", "", "", "") = MsgBoxResult.No) Then Exit Sub
                     End If
                     If BlockOnlineFeatures("MENU", "") Then Exit Sub
                     ' When the Chrome check fails, control falls out of the Select without a
@@ -106,7 +106,7 @@ Partial Friend Class frmmain
                 ' From assessment year 2023 on, the user confirms first and no PAN is passed;
                 ' earlier years pass the PAN, spaces removed, between $UI% markers.
                 If ay_First_part >= 2023 Then
-                    If (MsgWelrezo("3126", "", "", "") = 7) Then Exit Sub
+                    If (MsgWelrezo("3126", "", "", "") = MsgBoxResult.No) Then Exit Sub
                     If ChromeVersionValid(1, False, proxy_net_dummy, False, "", False, False, False) Then
                         LoginToIT_Chrom("REFUNDSTATUS_IT", "", False, False, "", False, "", False)
                     End If
@@ -384,7 +384,7 @@ Partial Friend Class frmmain
                 ' When CheckLinkAadhaar reports "YES", the user must answer Yes (6) to message
                 ' 1575 before the login opens.
                 If UCase(CheckLinkAadhaar()) = "YES" Then
-                    If MsgWelrezo("1575", "", "", "") = 6 Then
+                    If MsgWelrezo("1575", "", "", "") = MsgBoxResult.Yes Then
                         LoginToIT_Chrom("LINK_AADHAAR", cmdline, False, False, "", False, "", False)
                     Else
                         Exit Sub

@@ -75,7 +75,7 @@ Partial Friend Class frmmain
                 If ThisFeatureApplicable("BILLING") = False Then Exit Sub
                 Call get_Permanent_info(MDIItax.MSFG_Pinfo)
                 If Trim(get_result_from_formula(MDIItax.MSFG_Pinfo, "[PINFOVAL(@5.25.00.00.00.00IN4)]")) = "" Then
-                    If MsgWelrezo("491") = 7 Then Exit Sub
+                    If MsgWelrezo("491") = MsgBoxResult.No Then Exit Sub
                     ' BillStart is 1 only while the nested permanent-info call runs. The field is
                     ' checked again afterwards, and billing stops if it is still blank.
                     BillStart = 1
