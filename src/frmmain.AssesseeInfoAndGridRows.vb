@@ -252,7 +252,7 @@ ERR1:
     Private Sub ChkBusiness_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ERR1
         ' Enter (13) moves focus to the next control, the same as Tab.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
         Exit Sub
@@ -514,7 +514,7 @@ ERR1:
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ERR1
         ' Enter (13) moves focus to the next control, the same as Tab.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
         GoTo EventExitSub
@@ -531,7 +531,7 @@ EventExitSub:
 
     Private Sub ChkLetout_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ERR1
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
         Exit Sub

@@ -14,21 +14,21 @@ Partial Friend Class frmmain
     Private Sub chkLongterm_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ErrHand
         ' Enter moves focus to the next control.
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "chkLongterm_KeyPress", False, True)
     End Sub
     Private Sub chkOthersource_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ErrHand
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "chkOthersource_KeyPress", False, True)
     End Sub
     Private Sub ChkProfession_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ErrHand
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "ChkProfession_KeyPress", False, True)
@@ -36,14 +36,14 @@ ErrHand:
 
     Private Sub chkSalary_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ErrHand
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "chkSalary_KeyPress", False, True)
     End Sub
     Private Sub ChkSelfoccupied_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ErrHand
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & Space(10) & "ChkSelfoccupied_KeyPress", False, True)
@@ -52,7 +52,7 @@ ErrHand:
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHand
 
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
         GoTo EventExitSub
 
 ErrHand:
@@ -67,14 +67,14 @@ EventExitSub:
 
     Private Sub chkShortterm_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ErrHand
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "chkShortterm_KeyPress", False, True)
     End Sub
     Private Sub chkSpecialbusiness_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ErrHand
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
         Exit Sub
 ErrHand:
         msglog(Err.Description & Space(10) & "chkSpecialbusiness_KeyPress", False, True)
@@ -284,12 +284,12 @@ ErrHand:
             ' Save_PincodeDetails saves the box that was picked.
             curtxt1 = CShort(curtxt)
 
-            If KeyAscii = 27 Then 'escape to exit without selecting dropdown
+            If KeyAscii = System.Windows.Forms.Keys.Escape Then 'escape to exit without selecting dropdown
                 lstPin(Index).Visible = False
                 txtname(CShort(curtxt)).Focus()
                 txtname(CShort(curtxt)).SelectionStart = Len(txtname(CShort(curtxt)).Text)
 
-            ElseIf KeyAscii = 13 Then
+            ElseIf KeyAscii = System.Windows.Forms.Keys.Return Then
                 ' Gridfocus stays True only while Text is set in code. ErrHand restores the
                 ' earlier value if anything fails in between.
                 Gridfocus = True
@@ -328,7 +328,7 @@ ErrHand:
                 txtname(CShort(curtxt)).Focus()
                 txtname(CShort(curtxt)).SelectionLength = 0
 
-                If KeyAscii <> 8 Then
+                If KeyAscii <> System.Windows.Forms.Keys.Back Then
                     SendKeysNew(Chr(KeyAscii), False)
                 Else
                     SendKeysNew("{BS}", False)

@@ -7,7 +7,7 @@ Partial Friend Class frmmain
 	''' </summary>
 	Public Sub FormKeyPressEvent(ByRef KeyAscii As Integer)
 		On Error GoTo loc_err
-		If KeyAscii = 27 Then
+		If KeyAscii = System.Windows.Forms.Keys.Escape Then
 			' The list grid is hidden before any early exit, so it closes even in the import modes
 			' checked next.
 			Call LSTGridVisibility(False)

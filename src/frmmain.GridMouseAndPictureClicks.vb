@@ -200,7 +200,7 @@ Errhand:
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		On Error GoTo Errhand
 		' Enter acts as Tab and moves to the next control.
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Return Then
 			SendKeysNew("{tab}", False)
 		End If
 		
@@ -235,7 +235,7 @@ Errhand:
 	Private Sub optmale_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles optmale.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		On Error GoTo Errhand
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Return Then
 			SendKeysNew("{tab}", False)
 		End If
 		

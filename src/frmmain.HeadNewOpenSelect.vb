@@ -12,7 +12,7 @@ Partial Friend Class frmmain
 
         ' Escape (ASCII 27) hides the tooltip and moves the salary list back, the same as losing
         ' focus does.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             pictooltip.Visible = False
             lbltooltip.Visible = False
             lstsalaryitems_position(0, lbltooltip)

@@ -189,7 +189,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         ' Enter is turned into Tab. KeyAscii is then zeroed for every key, so nothing can be typed
         ' into the combo.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
 
@@ -242,7 +242,7 @@ ErrorHandler:
     Public Sub cmbSelfOccupied_KeyPress(ByRef KeyAscii As Integer)
         On Error GoTo ErrorHandler
 
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
 
@@ -292,7 +292,7 @@ ErrorHandler:
     Private Sub cmbletout_KeyPress(ByRef KeyAscii As Integer)
 
         On Error GoTo ErrorHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
 
@@ -339,7 +339,7 @@ ErrorHandler:
     Private Sub cmbLongterm_KeyPress(ByRef KeyAscii As Integer)
 
         On Error GoTo ErrorHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
 
@@ -383,7 +383,7 @@ ErrorHandler:
     Private Sub cmbprofession_KeyPress(ByRef KeyAscii As Integer)
 
         On Error GoTo ErrorHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
 
@@ -417,7 +417,7 @@ ErrorHandler:
 
         ' Unlike the income combos, Enter keeps its code 13 here and is not marked handled. All
         ' other keys are blocked.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         Else
             KeyAscii = 0
@@ -450,7 +450,7 @@ ErrorHandler:
     Private Sub cmbSalary_KeyPress(ByRef KeyAscii As Integer)
 
         On Error GoTo ErrorHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
 
@@ -495,7 +495,7 @@ ErrorHandler:
     Private Sub cmbShortterm_KeyPress(ByRef KeyAscii As Integer)
 
         On Error GoTo ErrorHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}", False)
         End If
 

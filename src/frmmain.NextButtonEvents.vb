@@ -52,7 +52,7 @@ picNext_KeyDown_Err:
     Private Sub picNext_KeyPress(ByRef Index As Integer, ByRef KeyAscii As Integer)
         On Error GoTo picNext_KeyPress_Err
         ' Enter (13) clicks straight away, without the pressed icon.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             picNext_Click(picNext.Item(CShort(Index)), New System.EventArgs())
         End If
         Exit Sub

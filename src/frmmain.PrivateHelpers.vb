@@ -359,7 +359,7 @@ ErrHandler:
         Dim msg As String = ""
         On Error GoTo ErrHandler
         ' Enter moves on, except in the address, where it starts a new line.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             If Index <> 4 Then
                 KeyAscii = 0
                 SendKeysNew("{tab}", False)

@@ -33,14 +33,14 @@ Partial Friend Class frmmain
         If fullmode Then 'fullmode=true case
 
             'if code is escape
-            If KeyAscii = 27 Then
+            If KeyAscii = System.Windows.Forms.Keys.Escape Then
                 lstsalaryitems.Visible = False
                 If txtinput.Visible = True Then
                     txtinput.Focus()
                     txtinput.SelectionLength = 0
                 End If
 
-            ElseIf KeyAscii = 13 Then
+            ElseIf KeyAscii = System.Windows.Forms.Keys.Return Then
                 s_flag = True
                 str1 = checkfordatavalidity(Trim(msfg1.TextMatrix(rowsel, 11)), Trim(msfg1.TextMatrix(rowsel, 15)), -1)
                 ' A validity code starting with "W" means no pick is made: the box is cleared and
@@ -139,7 +139,7 @@ Partial Friend Class frmmain
                 End If
                 txtinput.Focus()
                 txtinput.SelectionLength = 0
-                If KeyAscii <> 8 Then
+                If KeyAscii <> System.Windows.Forms.Keys.Back Then
                     ' Parentheses (40 and 41) are dropped and not forwarded.
                     If KeyAscii <> 40 And KeyAscii <> 41 Then
                         SendKeysNew(Chr(KeyAscii), False)
@@ -205,7 +205,7 @@ Partial Friend Class frmmain
                             txtname(19).Focus()
                             txtname(19).SelectionLength = 0
                     End Select
-                    If KeyAscii <> 8 Then
+                    If KeyAscii <> System.Windows.Forms.Keys.Back Then
                         SendKeysNew(Chr(KeyAscii), False)
                     Else
                         SendKeysNew("{BS}", False)
@@ -368,7 +368,7 @@ checkboxselect:
         ' From here on, the only keys below "0" are "-", "+" and space.
         Dim presentrow As Integer = msfg1.Row
         Dim presentcol As Integer = msfg1.Col
-        If eventArgs.keyAscii = 27 Then 'Escape pressed
+        If eventArgs.keyAscii = System.Windows.Forms.Keys.Escape Then 'Escape pressed
             lstsalaryitems.Visible = False
             txtinput.Visible = False
             If lbltooltip.Visible Then
@@ -391,7 +391,7 @@ checkboxselect:
         End If
 
         Dim chk As Integer
-        If eventArgs.keyAscii <> 13 And eventArgs.keyAscii <> 27 Then
+        If eventArgs.keyAscii <> System.Windows.Forms.Keys.Return And eventArgs.keyAscii <> System.Windows.Forms.Keys.Escape Then
             ' An edit starts only if the column number appears in the row's column 11 text and
             ' checkwhetherinputposition returns that same column.
             If InStr(1, Trim(msfg1.TextMatrix(presentrow, 11)), CStr(presentcol)) > 0 Then

@@ -338,7 +338,7 @@ ErrHandler:
     Private Sub lstGrids_KeyPress(ByVal eventSender As Object, ByVal eventArgs As KeyPressEventArgs) Handles lstGrids.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             If UCase(Trim(lstGrids.Tag)) = "TAXPAYERTYPE" Then
                 ' Enter acts as a double-click only for the taxpayer type list. Enter on a
                 ' quarter/month list does nothing here.

@@ -72,7 +72,7 @@ ErrGentn:
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrGentn
         ' Esc (27) hides the tooltip.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             TxtTooltip.Visible = False
         End If
         GoTo EventExitSub
@@ -156,7 +156,7 @@ ErrGen:
         On Error GoTo ErrGentn
 
         ' Enter moves focus on by sending Tab.
-        If KeyAscii = 13 Then SendKeysNew("{tab}", False)
+        If KeyAscii = System.Windows.Forms.Keys.Return Then SendKeysNew("{tab}", False)
 
         GoTo EventExitSub
 ErrGentn:
