@@ -59,7 +59,7 @@ ErrHandler:
 		Dim qrtr As String
 		
 		On Error GoTo ErrHandler
-		If ChkArray(10).CheckState = 1 Then
+		If ChkArray(10).CheckState = System.Windows.Forms.CheckState.Checked Then
             qrtr = UCase(Trim(get_result_from_formula(msfg1, GetGlobalConstantValue("GetGSTCurMonth"))))
 			
 			For i = 0 To lst_qrmp.Items.Count - 1
@@ -236,10 +236,10 @@ ErrHandler:
                 msfg1.set_TextMatrix(2, 19, "")
                 ' A default filing date is applied only when the checkbox is unchecked and cell
                 ' (5,19) is blank, so a date the user entered is never replaced.
-                If chkfillingdate.CheckState <> 1 Then
+                If chkfillingdate.CheckState <> System.Windows.Forms.CheckState.Checked Then
                     If Trim(msfg1.get_TextMatrix(5, 19)) = "" Then
                         If defaultfillingdate Then
-                            chkfillingdate.CheckState = 1
+                            chkfillingdate.CheckState = System.Windows.Forms.CheckState.Checked
                             formtogrid(Me, msfg1)
                         End If
                     End If
@@ -331,10 +331,10 @@ ErrHandler:
                 ' Exclude Form3CEB If The Form Is Rectified Or Revised/Rectified
                 DeleteFinaliseIdentity(True)
                 msfg1.set_TextMatrix(2, 19, "")
-                If chkfillingdate.CheckState <> 1 Then
+                If chkfillingdate.CheckState <> System.Windows.Forms.CheckState.Checked Then
                     If Trim(msfg1.get_TextMatrix(5, 19)) = "" Then
                         If defaultfillingdate Then
-                            chkfillingdate.CheckState = 1
+                            chkfillingdate.CheckState = System.Windows.Forms.CheckState.Checked
                             formtogrid(Me, msfg1)
                         End If
                     End If

@@ -362,8 +362,8 @@ CheckNonResidentDone:
 			If UCase(Trim(msfg1.get_TextMatrix(2, 24))) = "NO" Then GoTo CheckDone 'REVAMPED ON 27072023                         that mean has not been switched on
 			' ChkArray(3) is only switched on, never off, and only when it is enabled and
 			' unchecked.
-			If ChkArray(3).Enabled = True And ChkArray(3).CheckState = 0 Then
-				ChkArray(3).CheckState = 1
+			If ChkArray(3).Enabled = True And ChkArray(3).CheckState = System.Windows.Forms.CheckState.Unchecked Then
+				ChkArray(3).CheckState = System.Windows.Forms.CheckState.Checked
 			End If
 		End If
 		
@@ -444,10 +444,10 @@ ErrHandler:
 		If bzchk = False Then GoTo CheckNonResidentDone
 		
 		' ChkArray(3) is turned on only when the profession box itself has just been checked.
-		If ChkArray(5).CheckState <> 1 Then GoTo CheckNonResidentDone
+		If ChkArray(5).CheckState <> System.Windows.Forms.CheckState.Checked Then GoTo CheckNonResidentDone
 		If UCase(Trim(msfg1.get_TextMatrix(2, 24))) = "NO" Then GoTo CheckNonResidentDone 'REVAMPED ON 27072023                         that mean has not been switched on
-		If ChkArray(3).Enabled = True And ChkArray(3).CheckState = 0 Then
-			ChkArray(3).CheckState = 1
+		If ChkArray(3).Enabled = True And ChkArray(3).CheckState = System.Windows.Forms.CheckState.Unchecked Then
+			ChkArray(3).CheckState = System.Windows.Forms.CheckState.Checked
 		End If
 CheckNonResidentDone:
 		setflags_forfile_edit(False)
