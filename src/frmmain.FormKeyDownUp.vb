@@ -10,7 +10,7 @@ Partial Friend Class frmmain
     Public Sub FormKeyDownEvent(ByRef KeyCode As Integer, ByRef Shift As Integer)
         On Error GoTo errHandler
         Dim elect_cal_val As Integer
-        Dim dummy_count As Integer
+        Dim wait_count As Integer
         Dim ITR_shorts As Boolean
         ' Every key is ignored while one of these import modes is active, including the grid
         ' hand-off below.
@@ -51,14 +51,14 @@ Partial Friend Class frmmain
                 System.Windows.Forms.Application.DoEvents()
                 msfgfocus.Focus()
                 System.Windows.Forms.Application.DoEvents()
-                dummy_count = 0
+                wait_count = 0
                 ' The wait is capped at about 1000 passes, so the key handler ends even if
                 ' focus_flag never turns True.
                 Do While focus_flag = False
-                    If dummy_count > 1000 Then
+                    If wait_count > 1000 Then
                         Exit Do
                     Else
-                        dummy_count = dummy_count + 1
+                        wait_count = wait_count + 1
                     End If
                 Loop
                 proc_stack = proc_stack & ">ap"

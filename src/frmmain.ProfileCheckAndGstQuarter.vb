@@ -222,7 +222,7 @@ ErrHandler: msglog(Err.Description & "chkGSTQuarter_Click", False, True)
 
     Sub Quarter_chkboxVsblty()
         On Error GoTo ErrHandler
-        Dim dummy As String
+        Dim FormName As String
         Dim arrFrm As System.Windows.Forms.Form
         If UCase(Trim(Label1(28).Text)) = UCase(Trim("Regular Supplier")) Then
             ' Before 2020 only option 9 is offered, in 2020 both, after 2020 only option 10, moved
@@ -249,9 +249,9 @@ ErrHandler: msglog(Err.Description & "chkGSTQuarter_Click", False, True)
                     ChkArray(10).Top = ChkArray(9).Top
                 End If
             End If
-            dummy = "frmmain"
+            FormName = "frmmain"
             arrFrm = Me
-            resolutionsetings(dummy, arrFrm, True)
+            resolutionsetings(FormName, arrFrm, True)
         Else
             ChkArray(9).Visible = False
             ChkArray(10).Visible = False

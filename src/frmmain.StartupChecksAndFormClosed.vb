@@ -10,10 +10,10 @@ Partial Friend Class frmmain
     Public Function can_change_filetype(ByVal filetype As String, Optional ByRef reqoptionselected As Boolean = False) As Boolean
         On Error GoTo errHandler
         Dim comment_by_tk As String
-        Dim dummy As String
+        Dim RetTypeText As String
         Dim revisedreturn_optchg As Boolean
         comment_by_tk = ""
-        dummy = ""
+        RetTypeText = ""
         ' An updated return that already has a value in (1,26) cannot be switched to anything.
         ' Without that value, it may only stay an updated return.
         If Trim(msfg1.TextMatrix(2, 3)) = "Updated Return" Then
@@ -36,10 +36,10 @@ Partial Friend Class frmmain
             comment_by_tk = "fill revised return"
         ElseIf UCase(Trim(filetype)) = "RECTIFIED" Then
             comment_by_tk = "file rectification return"
-            dummy = "Rectified return"
+            RetTypeText = "Rectified return"
         ElseIf UCase(Trim(filetype)) = "DEFECT RECTIFIED" Then
             comment_by_tk = "file 'Return u/s 139(9)'"
-            dummy = "'Return u/s 139(9)'"
+            RetTypeText = "'Return u/s 139(9)'"
         ElseIf UCase(Trim(filetype)) = "UPDATED RETURN" Then
             comment_by_tk = "file updated return"
         End If
@@ -81,7 +81,7 @@ Not_applicable_for_older_years:
                 If UCase(Trim(filetype)) = "UPDATED RETURN" Then
                     MsgWelrezo("2547", "", "", "")
                 Else
-                    MsgWelrezo("1350", "RetType", dummy, "")
+                    MsgWelrezo("1350", "RetType", RetTypeText, "")
                 End If
                 Exit Function
             Else
