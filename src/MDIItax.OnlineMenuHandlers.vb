@@ -3,7 +3,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 
 ' Members of the main frame that only its own pieces call, and the handlers of its menu items.
-' As in MDIItax.6.vb, a click hands its work on by index or Tag and an
+' As in MDIItax.MenuClicks.vb, a click hands its work on by index or Tag and an
 ' error is logged with the handler's name.
 Partial Friend Class MDIItax
     Inherits System.Windows.Forms.Form

@@ -8,11 +8,11 @@ Imports Microsoft.Win32
 ' of an Excel export and the registry read of Surrender_reg.
 Partial Module ModFilter
 
-    ' d.bDriveType of an IDE drive; ModFilter.24 tests bDriveType = 1.
+    ' d.bDriveType of an IDE drive; ModFilter.DueDateAndSystemInfo tests bDriveType = 1.
     Private Const IDE_BUS As Byte = 1
 
     ' Key of the company's values under HKEY_LOCAL_MACHINE, beside SOFTWARE\Welrezo\DotnetFrameWork
-    ' (modFilter.25).
+    ' (ModFilter.ComboLoadingAndStrings).
     Private Const RegKey As String = "SOFTWARE\Welrezo"
 
     ' The surrender code read by Surrender_reg.

@@ -480,7 +480,7 @@ Partial Module ModYrch
         'columns 17,31,34 in 5.2 file ay 08-09 .we found this column values added by older version since
         'it is common for all versions version look into the matter ......
         ' And binds first: AY 2018 always, AY 2019 only for files older than "5.2.4", as the
-        ' row-4 layout check in modFunction.28 (AY 2017 and earlier always, 2018 below "5.2.4").
+        ' row-4 layout check in modFunction.getfromfile (AY 2017 and earlier always, 2018 below "5.2.4").
         If Val(Mid(frmmain.txtname(2).Text, 1, 4)) = 2018 Or Val(Mid(frmmain.txtname(2).Text, 1, 4)) = 2019 And fversion < "5.2.4" Then
             msfg1.set_TextMatrix(4, 17, "")
             msfg1.set_TextMatrix(4, 31, "")

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 ' The data-file names and settings keys of the MIS jobs, read under the name the callers use
-' (frmmain.36 calls it as modFunction4.GST_saral_Variables).
+' (frmmain.loadInitialize calls it as modFunction4.GST_saral_Variables).
 Partial Module modFunction4
 
     ''' <summary>

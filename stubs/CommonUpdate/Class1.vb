@@ -33,7 +33,7 @@ Namespace CommonUpdate
 
     End Class
 
-    ' Namespaces the program imports (frmmain.84.vb, modFunction.56.vb); it uses no type in them.
+    ' Namespaces the program imports (frmmain.OnlineLoginAndSqlConnection.vb, modFunction.SqlConversionAndSubtableChecks.vb); it uses no type in them.
     Namespace ServiceReferenceUP
     End Namespace
 

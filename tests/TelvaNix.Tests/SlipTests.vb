@@ -54,8 +54,8 @@ Public Class SlipTests
     <Fact>
     Public Sub save_Data_Path_TheStartAfterADataPathChangeReadsTheNewPath()
         ' Tools → Options moves this install from its data path to a new one (datapathsetting,
-        ' then save_Data_Path, frmOptions.3.vb); the program then starts again and reads the
-        ' data-path list with no path or id given (frmmain.36.vb).
+        ' then save_Data_Path, frmOptions.Cmdok_Click.vb); the program then starts again and reads the
+        ' data-path list with no path or id given (frmmain.loadInitialize.vb).
         InstallFolder.Prepare()
         Dim listFile As String = Path.Combine(Path.GetDirectoryName(CStr(TelvaNix.modFunction3.CommonObj.get_regFilePath_fromDll()).Replace("\"c, "/"c)), "CAERP_DPList.txt")
         Directory.CreateDirectory(Path.GetDirectoryName(listFile))
@@ -64,7 +64,7 @@ Public Class SlipTests
         dpList.Rows = 0
         Dim old As String = InstallFolder.NewFolder("olddp")
         Dim newdp As String = InstallFolder.NewFolder("newdp")
-        ' This install's row as the start writes it (frmmain.36.vb, a path from the user's settings).
+        ' This install's row as the start writes it (frmmain.loadInitialize.vb, a path from the user's settings).
         Dim startRow As New Collection
         startRow.Add(old)
         startRow.Add("")
@@ -81,7 +81,7 @@ Public Class SlipTests
             Dim dpInfo As New Collection
             TelvaNix.modTB.GetCompInfoFromGrid(dpList, "DP", dp, dpId, dpInfo)
             Assert.Equal(newdp, dp)
-            ' The old path keeps its row, for the search of all data paths (modFunction3.57.vb).
+            ' The old path keeps its row, for the search of all data paths (modFunction3.Form3cdLinkNavigation.vb).
             Assert.Equal(2, dpList.Rows)
         Finally
             ' The list as the next start is to find it: none, as a first start finds it.

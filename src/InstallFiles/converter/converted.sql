@@ -1,5 +1,5 @@
 -- converter\converted.mdb: the empty import database that XML/JSON/PDF import copies to the
--- user folder (modFunction2.38, 2.82, frmblankforms.*). The import maps are the maker's content
+-- user folder (modFunction2.importfromxml, modFunction2.PdfImport, frmblankforms.*). The import maps are the maker's content
 -- and are not shipped. The import helpers fill details, Not_Imported and Invalidfiles.
 CREATE TABLE VersionDetails (batchno TEXT, versionKey TEXT);
 INSERT INTO VersionDetails (batchno) VALUES ('1449');

@@ -1,7 +1,7 @@
 -- dbmain\Others_<yy><yy>.mdb, one per assessment year (ConOtherAY): year-change and conversion
 -- definitions and the year's form layouts. Their rows are the maker's content and are not
 -- shipped: the tables are empty. The build adds the VersionDetails.batchno that
--- check_mdb_version (ModFilter.42) expects for the year.
+-- check_mdb_version (ModFilter.MdbVersionCheck) expects for the year.
 CREATE TABLE VersionDetails (batchno TEXT, versionKey TEXT);
 
 CREATE TABLE yearchdel (action TEXT, windowname TEXT, category TEXT, listtext TEXT,
@@ -22,13 +22,13 @@ CREATE TABLE listitemsfrm1 (mainfieldname TEXT, [index] TEXT, fieldname TEXT, in
   Forms TEXT, From_Year NUMERIC, To_Year NUMERIC, VCDone TEXT, BatchNum REAL, Extra1 TEXT,
   Extra2 TEXT, Extra3 TEXT, Extra4 TEXT, Extra5 TEXT);
 -- The 3CD list of the same layout, from 2007-2008 on (CheckAndCreateExtraFieldsToDBOthers,
--- frmmain.87).
+-- frmmain.DbFieldsAndAutoRegistration).
 CREATE TABLE listitemsfrm3cd (mainfieldname TEXT, [index] TEXT, fieldname TEXT, input TEXT,
   category TEXT, inputvalidation TEXT, formulaflow TEXT, condition TEXT, single TEXT, status TEXT,
   Forms TEXT, From_Year NUMERIC, To_Year NUMERIC, VCDone TEXT, BatchNum REAL, Extra1 TEXT,
   Extra2 TEXT, Extra3 TEXT, Extra4 TEXT, Extra5 TEXT);
 
--- Form layouts read by dataforforms_30 (modFunction2.29) and RecreateMIS (modFunction2.72).
+-- Form layouts read by dataforforms_30 (modFunction2.PdfPagesAndFormsData) and RecreateMIS (modFunction2.OtherRecreateDetails).
 CREATE TABLE Form1 (slno NUMERIC, Label2d TEXT, Forms TEXT, mistable TEXT, miscol TEXT,
   missubcol TEXT, misdatatype TEXT, misorder NUMERIC);
 CREATE TABLE Form10B (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
@@ -41,10 +41,10 @@ CREATE TABLE FormBB (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero 
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_BB TEXT);
 -- Per-form settings that frmforms_table_get reads (modFunction2); the rows are the maker's.
 CREATE TABLE frmforms (form_name TEXT COLLATE NOCASE, DATA TEXT, LIST TEXT, LBLTABLE TEXT, DOTFILE TEXT, PDFFILE TEXT, PROCEDURE_NUM TEXT, XMLTEMPLATE TEXT, REF_TABLE TEXT);
--- Further form layouts that the code names (empty, as above): Form 29C and 10BB (frmmain.81 reads
--- the XML_ column of the e-return, modFunction4.76 the paper form), 10E (frmmain.21), 67
--- (frmmain.11), and the GST returns (OtherForms_showClick_event, OtherFormEReturnGeneration;
--- FORMGSTR3 is also made with the _LIA, _SETOFF and _REF columns, frmmain.9).
+-- Further form layouts that the code names (empty, as above): Form 29C and 10BB (frmmain.OtherFormEReturns reads
+-- the XML_ column of the e-return, modFunction4.OtherFormsAndItrSwitch the paper form), 10E (frmmain.ExportAndFormMenus), 67
+-- (frmmain.OtherFormsAndFileSubmenus), and the GST returns (OtherForms_showClick_event, OtherFormEReturnGeneration;
+-- FORMGSTR3 is also made with the _LIA, _SETOFF and _REF columns, frmmain.GstReturnMenus).
 CREATE TABLE Form29C (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_29C TEXT);
 CREATE TABLE FORM10BB (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_10BB TEXT);
 CREATE TABLE Form10E (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);

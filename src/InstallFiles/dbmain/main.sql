@@ -1,6 +1,6 @@
 -- dbmain\main<yy><yy>.mdb, one per assessment year: the tax-form definitions (con). Their rows
 -- are the maker's encrypted content and are not shipped: the tables are empty. The build adds
--- the VersionDetails.batchno that check_mdb_version (ModFilter.42) expects for the year.
+-- the VersionDetails.batchno that check_mdb_version (ModFilter.MdbVersionCheck) expects for the year.
 CREATE TABLE VersionDetails (batchno TEXT, versionKey TEXT);
 
 CREATE TABLE mainwindow (fieldname TEXT, [index] TEXT, display TEXT, fieldtype TEXT, input TEXT,
@@ -17,7 +17,7 @@ CREATE TABLE subwindow (fieldname TEXT, [index] TEXT, display TEXT, fieldtype TE
   subfieldname TEXT, subtomain TEXT, subwindowformulaflow TEXT, defaultmap TEXT, grp TEXT,
   mapdescrip TEXT, restrictions TEXT, treeindex TEXT, treeview TEXT);
 
--- Read in UNION ALL with ulistitem / ulistitemsub of UserList.mdb (modFunction.49, ModYrch.16
+-- Read in UNION ALL with ulistitem / ulistitemsub of UserList.mdb (modFunction.NextSourceAndListRecords, ModYrch.gotochildwindowwhileopen
 -- ...): same columns in the same order.
 CREATE TABLE listitems ([index] TEXT, fieldname TEXT, input TEXT, category TEXT,
   inputvalidation TEXT, formulaflow TEXT, condition TEXT, single TEXT, status TEXT, subwindow TEXT,

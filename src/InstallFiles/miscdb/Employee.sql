@@ -1,4 +1,4 @@
--- miscdb\Employee.mdb: the employer master of Form 16 (FrmForm16.2), copied to the user folder.
+-- miscdb\Employee.mdb: the employer master of Form 16 (frmform16.RecordButtonsAndFormEvents), copied to the user folder.
 -- Fields 0 to 8 are read and written by position into txtemployernam(0..8) (5 is skipped).
 CREATE TABLE detail (name TEXT, address TEXT, tan TEXT, pan TEXT, tds_circle TEXT,
   designation_of_employee TEXT, person_name TEXT, person_fathers_name TEXT, person_designation TEXT,

@@ -1,5 +1,5 @@
 -- miscdb\Pincodes.mdb: one table per range of the first two PIN digits, named as Get_PincodeTbl
--- (modFunction3.60) returns them; read by modFunction3.62 / 3.68. The PIN data is not shipped.
+-- (modFunction3.ErrorRowsAndPincodeList) returns them; read by modFunction3.PincodeLookup / modFunction3.SavePathsAndDscChecks. The PIN data is not shipped.
 CREATE TABLE VersionDetails (versionKey TEXT);
 CREATE TABLE [11-17] (pin_cd TEXT, locality_cd TEXT, [Locality name] TEXT, post_office_cd TEXT, [Post Office name] TEXT, district_cd TEXT, district_name TEXT, state_cd TEXT, [state name] TEXT);
 CREATE TABLE [18-21] (pin_cd TEXT, locality_cd TEXT, [Locality name] TEXT, post_office_cd TEXT, [Post Office name] TEXT, district_cd TEXT, district_name TEXT, state_cd TEXT, [state name] TEXT);

@@ -1,5 +1,5 @@
 -- miscdb\RptTemplate.mdb: report scratch tables, copied to the user folder and filled by the
--- program (modFunction.42, modFunction2.30, frmSal1.4; revised and BankName by modFunction2.31).
+-- program (modFunction.gridtodatabaseonepage, modFunction2.ReportGridToDatabase, frmSal1.picprint_Click; revised and BankName by modFunction2.AssesseeInfoAndZipExtract).
 -- yearChange is made there by SELECT INTO.
 CREATE TABLE assesseeinfo (Name TEXT, fname TEXT, address TEXT, gender TEXT, scitizen TEXT,
   aadhaar TEXT, opted_tax_section TEXT, Post TEXT, pincode TEXT, DOB TEXT, Status TEXT,

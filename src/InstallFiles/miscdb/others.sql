@@ -1,12 +1,12 @@
 -- miscdb\others.mdb (conothers). The program's definitions kept here (the MIS formula rows,
 -- statuses, form and challan layouts, bill settings) are the maker's content and are not
--- shipped: the tables are empty. Only the batch number that check_mdb_version (ModFilter.42)
+-- shipped: the tables are empty. Only the batch number that check_mdb_version (ModFilter.MdbVersionCheck)
 -- compares is given; with another one the file is copied again at every open.
 CREATE TABLE VersionDetails (batchno TEXT, versionKey TEXT);
 INSERT INTO VersionDetails (batchno) VALUES ('1450');
 
 -- MIS column definitions: column 0 is AssesseeKey, every other column is one MIS field
--- (CREATE_TABLE_MIS, modFilter.17). Formula for CA-ERP, FormulaGST for GST (frmSplash).
+-- (CREATE_TABLE_MIS, ModFilter.MisTableCreation). Formula for CA-ERP, FormulaGST for GST (frmSplash).
 CREATE TABLE Formula (AssesseeKey TEXT);
 CREATE TABLE FormulaGST (AssesseeKey TEXT);
 
@@ -25,7 +25,7 @@ CREATE TABLE upd_set (Description TEXT, Status TEXT, default_values TEXT, Asstye
 CREATE TABLE [234_upd_set] (Description TEXT, Status TEXT, default_values TEXT, Asstyear TEXT,
   inputvalidation TEXT, windowname TEXT, in_dex TEXT, colnum TEXT, Ordercol NUMERIC);
 
--- Challan layouts (dataforchallan, modFunction.47).
+-- Challan layouts (dataforchallan, modFunction.dataforchallan).
 CREATE TABLE FbtChallan (r NUMERIC, slno NUMERIC, label2d TEXT, formula2d TEXT,
   replaceforzero TEXT, textname TEXT, textnameformula TEXT, sortcol TEXT, ControlName TEXT,
   ControlType TEXT, ControlValue TEXT);
@@ -36,7 +36,7 @@ CREATE TABLE SelfChallan (r NUMERIC, slno NUMERIC, label2d TEXT, formula2d TEXT,
   replaceforzero TEXT, textname TEXT, textnameformula TEXT, sortcol TEXT, ControlName TEXT,
   ControlType TEXT, ControlValue TEXT);
 
--- Form layouts read by dataforforms_30 (modFunction2.29) under the names the code gives.
+-- Form layouts read by dataforforms_30 (modFunction2.PdfPagesAndFormsData) under the names the code gives.
 CREATE TABLE FormBill (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
 CREATE TABLE Comp_head (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
@@ -49,9 +49,9 @@ CREATE TABLE Form29B_1516 (slno NUMERIC, label2d TEXT, formula2d TEXT, replacefo
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_29B TEXT);
 CREATE TABLE Form3CEB_1516 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT,
   coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT, XML_F3CEB TEXT);
--- Form 16 (FrmForm16.2) and its part B, one layout for a range of years (frmform16.4
--- cmdform16partb_Click); Form 29C and 10BB of 2015-2016 (modFunction4.76, frmmain.81); the
--- TDS export of each assessment year, WinTDS_<yy><yy> (frmMain.76).
+-- Form 16 (frmform16.RecordButtonsAndFormEvents) and its part B, one layout for a range of years (frmform16.QuarterAndPartBBoxes
+-- cmdform16partb_Click); Form 29C and 10BB of 2015-2016 (modFunction4.OtherFormsAndItrSwitch, frmmain.OtherFormEReturns); the
+-- TDS export of each assessment year, WinTDS_<yy><yy> (frmmain.XmlExportAndTrackChanges).
 CREATE TABLE Form16 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
 CREATE TABLE Form16AA (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
 CREATE TABLE Form16_partB_1819 (slno NUMERIC, label2d TEXT, formula2d TEXT, replaceforzero TEXT, coma TEXT, sortcol TEXT, GetPR TEXT, Schedules TEXT, Flex_table TEXT, forms TEXT);
