@@ -11,13 +11,13 @@ Partial Friend Class MDIItax
     ''' </summary>
     Public Sub mnucancelirn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnucancelirn.Click
         Dim Index As Integer = mnucancelirn.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The action comes from the item's Tag, not its Index. Reordering these items keeps
         ' behaviour, but editing a Tag changes it. mnupswd routes through the same call, so tags
         ' from both menus reach one dispatcher.
         Call mnu_einvce_online(CStr(mnucancelirn(Index).Tag))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ' This log call passes False as an extra argument, which most handlers here do not. Keep
         ' it when copying the pattern.
         Call msglog(Err.Description & Space(10) & "mnucancelirn_Click", False)
@@ -25,72 +25,72 @@ Err_Renamed:
 
     Public Sub mnupswd_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnupswd.Click
         Dim Index As Integer = mnupswd.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Call mnu_einvce_online(CStr(mnupswd(Index).Tag))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "mnupswd_Click")
     End Sub
 
     Public Sub Mnu_everifyReturn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Mnu_everifyReturn.Click
         Dim Index As Integer = Mnu_everifyReturn.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The Index is forwarded as-is, so the item order in this menu must match the order
         ' frmmain expects. Inserting or moving an item shifts every later action.
         frmmain.Mnu_everifyReturn_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Mnu_everifyReturn_Click")
     End Sub
 
     Public Sub mnu_GST_array_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_GST_array.Click
         Dim Index As Integer = mnu_GST_array.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnu_GST_array_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu_GST_array_Click")
     End Sub
 
     Public Sub mnu_gst_e_way_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_gst_e_way.Click
         Dim Index As Integer = mnu_gst_e_way.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Call mnu_gst_e_way_all_Click(CStr(mnu_gst_e_way(Index).Tag))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "mnu_gst_e_way_Click")
     End Sub
 
     Public Sub mnu_Representative_Array_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_Representative_Array.Click
         Dim Index As Integer = mnu_Representative_Array.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnu_Representative_Array_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu_Representative_Array_Click")
     End Sub
 
     Public Sub mnuGSTLedgers_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTLedgers.Click
         Dim Index As Integer = mnuGSTLedgers.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuGSTLedgers_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuGSTLedgers_Click")
     End Sub
 
     Public Sub mnuGSTotherreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTotherreg.Click
         Dim Index As Integer = mnuGSTotherreg.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuGSTotherreg_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuGSTotherreg_Click")
     End Sub
 
     Public Sub mnuGSTpasswrdSub_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTpasswrdSub.Click
         Dim Index As Integer = mnuGSTpasswrdSub.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The tag is upper-cased before matching, so menu tags may be in any case here. An
         ' unmatched tag does nothing and raises no error.
         Select Case UCase(mnuGSTpasswrdSub(Index).Tag)
@@ -110,7 +110,7 @@ Err_Renamed:
 
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ' The extra argument 1 matches the one in mnu_gstereturnfiledstatus_Click. Keep the two
         ' handlers' log calls consistent.
         msglog(Err.Description & Space(10) & "mnuGSTpasswrdSub_Click", , 1)
@@ -118,91 +118,91 @@ Err_Renamed:
 
     Public Sub mnuGSTpayment_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTpayment.Click
         Dim Index As Integer = mnuGSTpayment.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuGSTpayment_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuGSTpayment_Click")
     End Sub
 
     Public Sub mnuGSTService_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTService.Click
         Dim Index As Integer = mnuGSTService.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuGSTService_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuGSTService_Click")
     End Sub
 
     Public Sub mnuGSTusrsrvcs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTusrsrvcs.Click
         Dim Index As Integer = mnuGSTusrsrvcs.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuGSTusrsrvcs_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuGSTusrsrvcs_Click")
     End Sub
 
     Public Sub mnuhelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuhelp.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuHelp_Click()
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuhelp_Click")
     End Sub
 
     Public Sub mnuHelpArray_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuHelpArray.Click
         Dim Index As Integer = mnuHelpArray.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The marker is appended before the delegate call, so it is already in proc_stack if that
         ' call fails. Nothing here removes it, so each click adds another marker.
         proc_stack = proc_stack & ">eg"
         frmmain.mnuHelpArray_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuHelpArray_Click")
     End Sub
 
     Public Sub mnuintimations_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuintimations.Click
         Dim Index As Integer = mnuintimations.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuintimations_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuintimations_Click")
     End Sub
 
     Public Sub mnuITRArray_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuITRArray.Click
         Dim Index As Integer = mnuITRArray.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuITRArray_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuITRArray_Click")
     End Sub
 
     Public Sub mnuITRMIS_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuITRMIS.Click
         Dim Index As Integer = mnuITRMIS.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         proc_stack = proc_stack & ">eh"
         frmmain.mnuITRMIS_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuITRMIS_Click")
     End Sub
 
     Public Sub mnuItrXMLimport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuItrXMLimport.Click
         Dim Index As Integer = mnuItrXMLimport.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuItrXMLimport_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuItrXMLimport_Click")
     End Sub
 
     Public Sub mnuOnlineArray_CA_addca_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray_CA_addca.Click
         Dim Index As Integer = mnuOnlineArray_CA_addca.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' The tag "ADDCA_3CA/3CB" maps to the feature id "ADDCA_3CA_3CB", with an underscore in
         ' place of the slash. A tag edit needs the matching Case label changed. The Exit Sub
@@ -216,78 +216,78 @@ Err_Renamed:
 
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_CA_addca_Click")
     End Sub
 
     Public Sub mnuOnlineArray_CA_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray_CA.Click
         Dim Index As Integer = mnuOnlineArray_CA.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         proc_stack = proc_stack & ">ei"
         frmmain.mnuOnlineArray_CA_Click(index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_CA_Click")
     End Sub
 
     Public Sub mnuOnlineArray_Chrome_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray_Chrome.Click
         Dim Index As Integer = mnuOnlineArray_Chrome.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuOnlineArray_Chrome_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_Chrome_Click")
     End Sub
 
     Public Sub mnuOnlineArray_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray.Click
         Dim Index As Integer = mnuOnlineArray.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuOnlineArray_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_Click")
     End Sub
 
 
     Public Sub mnuOnlineArray_download_XML_PDF_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray_download_XML_PDF.Click
         Dim Index As Integer = mnuOnlineArray_download_XML_PDF.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuOnlineArray_download_XML_PDF_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_download_XML_PDF_Click")
     End Sub
 
     Public Sub mnuOnlineArray_Others_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray_Others.Click
         Dim Index As Integer = mnuOnlineArray_Others.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuOnlineArray_Others_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_Others_Click")
     End Sub
 
     Public Sub mnuOnlineArray_Password_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray_Password.Click
         Dim Index As Integer = mnuOnlineArray_Password.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuOnlineArray_Password_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_Password_Click")
     End Sub
 
     Public Sub mnuOnlineArray26AS_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray26AS.Click
         Dim Index As Integer = mnuOnlineArray26AS.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuOnlineArray26AS_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray26AS_Click")
     End Sub
 
     Public Sub mnuOnlineArray26ASNxtYr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArray26ASNxtYr.Click
         Dim Index As Integer = mnuOnlineArray26ASNxtYr.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The flag is set before the call so the callee sees it during the call. It is not reset
         ' in this handler.
         frm26_import_clk_avoid = True
@@ -295,33 +295,33 @@ Err_Renamed:
         ' runs.
         frmmain.mnuHelpArray_Click_event(UCase(mnuOnlineArray26ASNxtYr(Index).Tag))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray26ASNxtYr_Click")
     End Sub
 
 
     Public Sub mnuOnlineCA_UDIN_Array_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineCA_UDIN_Array.Click
         Dim Index As Integer = mnuOnlineCA_UDIN_Array.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         proc_stack = proc_stack & ">ej"
         frmmain.mnuOnlineCA_UDIN_Array_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineCA_UDIN_Array_Click")
     End Sub
 
     Public Sub mnuOtherArray_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOtherArray.Click
         Dim Index As Integer = mnuOtherArray.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuOtherArray_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOtherArray_Click")
     End Sub
 
     Public Sub mnuPermission_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuPermission.Click
         Dim Index As Integer = mnuPermission.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' Unlike the password and CA handlers, this Select compares the Tag without UCase, so the
         ' tag must be spelled exactly in upper case. Any other tag leaves permissions unchanged.
@@ -334,16 +334,16 @@ Err_Renamed:
                 SetPermissionFor_WelrezoFolders(False)
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuPermission_Click")
     End Sub
 
     Public Sub mnuProcessingStatusArray_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuProcessingStatusArray.Click
         Dim Index As Integer = mnuProcessingStatusArray.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuProcessingStatusArray_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuProcessingStatusArray_Click")
     End Sub
 
@@ -351,7 +351,7 @@ Err_Renamed:
     Public Sub mnusharefolders_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnusharefolders.Click
 
         Dim Index As Integer = mnusharefolders.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The Tag is matched case-sensitively here. An unknown tag skips sharing silently.
         Select Case mnusharefolders(Index).Tag
             Case "SHARE_MANUAL"
@@ -360,63 +360,63 @@ Err_Renamed:
                 ShareWelrezoFolders(False)
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnusharefolders_Click")
     End Sub
 
     Public Sub mnusubtools_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnusubtools.Click
         Dim Index As Integer = mnusubtools.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         proc_stack = proc_stack & ">ek"
         frmmain.mnusubtools_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnusubtools_Click")
     End Sub
 
     Public Sub mnusubviews_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnusubviews.Click
         Dim Index As Integer = mnusubviews.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnusubviews_Click(index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & " mnusubviews_Click")
     End Sub
 
     Public Sub mnutbform26asarray_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnutbform26asarray.Click
         Dim Index As Integer = mnutbform26asarray.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' Clicking a sub-item only copies its Tag onto mnutbform26as to record the choice. Nothing
         ' else runs here.
         mnutbform26as.Tag = mnutbform26asarray(Index).Tag
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & " mnutbform26asarray_Click")
     End Sub
 
 
     Public Sub mnuToolsOthers_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuToolsOthers.Click
         Dim Index As Integer = mnuToolsOthers.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         proc_stack = proc_stack & ">el"
         frmmain.mnuToolsOthers_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuToolsOthers_Click")
     End Sub
     Public Sub MnuTrialBalanceView_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuTrialBalanceView.Click
         Dim Index As Integer = MnuTrialBalanceView.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.MnuTrialBalanceView_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "MnuTrialBalanceView_Click")
     End Sub
     
     Public Sub mnu_gstereturnfiledstatus_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_gstereturnfiledstatus.Click
         Dim GSTRformslist As String
         Dim Index As Integer = mnu_gstereturnfiledstatus.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The Tag is matched case-sensitively. A tag other than these two falls through and does
         ' nothing.
         Select Case mnu_gstereturnfiledstatus(Index).Tag
@@ -435,7 +435,7 @@ Err_Renamed:
                 frmmain.efilingStatusExporToExcel()
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu_gstereturnfiledstatus_Click", , 1)
     End Sub
 

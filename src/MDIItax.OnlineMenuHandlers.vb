@@ -10,9 +10,9 @@ Partial Friend Class MDIItax
 
     ''' <summary>The whole text of a report file left by a helper program; "" when it can't be read.</summary>
     Private Function ReadNetstatResult(ByVal FilePath As String) As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Return My.Computer.FileSystem.ReadAllText(FilePath)
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ReadNetstatResult", False, True)
         Return ""
     End Function
@@ -22,7 +22,7 @@ Err_Renamed:
     ''' export, reset and deletion of the stored e-Way Bill passwords.
     ''' </summary>
     Private Sub mnu_gst_e_way_all_Click(ByVal Tag As String)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Select Case UCase(Trim(Tag))
             Case "E_WAY_LOGIN", "E_WAY_REGISTER"
                 If BlockOnlineFeatures(UCase(Trim(Tag))) Then Exit Sub
@@ -35,7 +35,7 @@ Err_Renamed:
                 If CanEditInserverCopy("DELETEPASSWORD") Then frmmain.DeleteEfilingPassword(True, False)
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu_gst_e_way_all_Click")
     End Sub
 
@@ -45,7 +45,7 @@ Err_Renamed:
     ''' and Help opens at its bookmark.
     ''' </summary>
     Private Sub mnu_einvce_online(ByVal Tag As String)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Select Case UCase(Trim(Tag))
             Case "MNUEINVOICELOGIN", "MNUEINVOICEUPLOAD", "MNUEINVOICEVIEW", "DOWNLOADEINVOICEPDF", "CANCELIRNONLINE", "CANCELIRNBULK"
                 If BlockOnlineFeatures(UCase(Trim(Tag))) Then Exit Sub
@@ -58,7 +58,7 @@ Err_Renamed:
                 CheckAndShell(curdir1 & "\ST Help\WinHelp.exe", GetGlobalConstantValue("EInvoice_Help_Bookmark", ""))
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu_einvce_online")
     End Sub
 
@@ -69,28 +69,28 @@ Err_Renamed:
 
     Public Sub mnuOnlineArrayAis_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOnlineArrayAis.Click
         Dim Index As Integer = mnuOnlineArrayAis.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuOnlineArrayAis_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArrayAis_Click")
     End Sub
 
     Public Sub mnu3cdJSONimport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu3cdJSONimport.Click
         Dim Index As Integer = mnu3cdJSONimport.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnu3cdJSONimport_Click(Index)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu3cdJSONimport_Click")
     End Sub
 
     Public Sub mnu_sub_gst_udin_arr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_sub_gst_udin_arr.Click
         Dim Index As Integer = mnu_sub_gst_udin_arr.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         frmmain.mnuHelpArray_Click_event(UCase(mnu_sub_gst_udin_arr(Index).Tag))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu_sub_gst_udin_arr_Click")
     End Sub
 
@@ -101,7 +101,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub mnuOnlineArrayAisChallan_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _mnuOnlineArrayAis_4.Click, _mnuOnlineArrayAis_5.Click
         Dim strtag, task As String, cmdline As String = "", usemethod As String = ""
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If eventSender Is _mnuOnlineArrayAis_4 Then strtag = "ADVANCE TAX" : task = "AIS_ADVANCE_TAX" Else strtag = "SELF-ASSESSMENT TAX PAID" : task = "AIS_SELFASSESMNT_TAX"
         If BlockOnlineFeatures("AIS_EXCEL") Then Exit Sub
         If Trim(frmmain.txtname(3).Text) = "" Then MsgWelrezo("1857", "", "", "") : Exit Sub
@@ -113,7 +113,7 @@ Err_Renamed:
         cmdline = cmdline & ChromeCmdlineformat(frmmain.CreatePathForChrom26asDown(), "ZIPPATH", "") & ChromeCmdlineformat(task, "AIS_OR_TIS", "") & ChromeCmdlineformat(usemethod, "AUTOMATION_METHOD", "")
         LoginToIT_Chrom("AIS_PDF", cmdline)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArrayAisChallan_Click")
     End Sub
 
@@ -124,7 +124,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub mnueproceeding_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _mnueproceeding_0.Click, _mnueproceeding_1.Click, _mnueproceeding_2.Click, _mnueproceeding_3.Click
         Dim dmexe As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Select Case UCase(CType(eventSender, System.Windows.Forms.ToolStripMenuItem).Tag)
             Case "DWNLDALLEPROCEED"
                 If BlockOnlineFeatures("E_PROCEEDINGS") Then Exit Sub
@@ -143,19 +143,19 @@ Err_Renamed:
                 frmmain.mnuOnlineArray_Others_Click(menu_index(mnuOnlineArray_Others, "E_PROCEEDINGS"))
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnueproceeding_Click")
     End Sub
 
     ''' <summary>Views - Deferred Tax Calculator: the calculator of the income-tax site in the browser.</summary>
     Public Sub mnuDefTaxCalculator_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _mnusubviews_40.Click
         Dim url As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         url = GetHTTPpart("") & GC_DefrdTaxCal
         If CheckIncometaxwebsiteBlocked(url) Then Exit Sub
         ShellExecute(Me.Handle.ToInt32, "Open", url, "", "", 1)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuDefTaxCalculator_Click")
     End Sub
 
@@ -164,11 +164,11 @@ Err_Renamed:
     ''' program: the status check of every assessee whose return was filed elsewhere.
     ''' </summary>
     Public Sub mnu_ITRStatus_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_ITRStatus.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If BlockOnlineFeatures("NONEFILINGSTATUS") Then Exit Sub
         mass_nonefiling_check_chrome()
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu_ITRStatus_Click")
     End Sub
 
@@ -178,14 +178,14 @@ Err_Renamed:
     ''' the reminder that the all-assessees download gives after 90 days.
     ''' </summary>
     Public Sub mnu_processingStatus_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_processingStatus.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If Not CanEditInserverCopy("EFILINGSTATUSALL", False) Then Exit Sub
         If BlockOnlineFeatures("EFILINGSTATUSALL") Then Exit Sub
         frmmain.ChkAndUnload_frmEreturnSubmitform()
         SaveCompInfoToGrid(Msfg_UserInfo, "REDOWNLOAD_PROCESING_STATUS", VB6.Format(Today, "dd-MMM-yyyy"), "", Nothing, False, False, False)
         mass_Efiling_Check_chrome(False, False, "", True)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu_processingStatus_Click")
     End Sub
 
