@@ -10,7 +10,7 @@ Partial Friend Class frmmain
     Private Sub periodic_backup_settings()
         ' Any error logs and leaves the sub, so settings after the failing step stay unset until
         ' the next run.
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim fld_val, filecnt_val, date_val, mypath, backup_path As String
         Dim Fs3 As New FileSystemObjectClass
         Dim backupfreq_val As String : backupfreq_val = ""
@@ -64,12 +64,12 @@ Partial Friend Class frmmain
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "periodic_backup_settings")
     End Sub
 
     Private Sub chkuser_list_settings()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim CompPath As String
         Dim Fs2 As Scripting.FileSystemObject
         Dim TIPOFDAY_val As String = ""
@@ -85,12 +85,12 @@ Err_Renamed:
         End If
         Fs2 = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "chkuser_list_settings")
     End Sub
 
     Public Sub createfieldsmis(ByRef Db_name As String, ByRef MISBelow1213 As Boolean, ByRef TempConMIS As ADODB.Connection)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim varr1 As String
         Dim cntr As Integer
         Dim dattyp As String
@@ -262,7 +262,7 @@ Err_Renamed:
 
         Fs = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "createfieldsmis")
         close_recordsetcommon(RsMisTemp)
         close_recordsetcommon(Fld_list_tmp)

@@ -7,7 +7,7 @@ Partial Friend Class frmmain
     Inherits System.Windows.Forms.Form
 
     Public Sub mnu_GST_array_Click(ByRef Index As Integer)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
 
         ' The menu item's Tag picks the action, and a tag that matches no case does nothing.
@@ -30,13 +30,13 @@ Partial Friend Class frmmain
         End Select
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & Space(10) & "mnu_GST_array_Click")
 
     End Sub
 
     Public Sub mnu_Representative_Array_Click(ByRef Index As Integer)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim Result As String
         Select Case MDIItax.mnu_Representative_Array.Item(Index).Tag
 
@@ -81,7 +81,7 @@ Err_Renamed:
         End Select
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & Space(10) & "mnu_Representative_Array_Click")
     End Sub
 
@@ -90,50 +90,50 @@ Err_Renamed:
         ' The index is read before On Error is set, so a failure here is not logged by msglog.
         Dim Index As Integer = mnu9genannualreport.GetIndex(eventSender)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         GSTR9Annualreturn(UCase(Trim(mnu9genannualreport(Index).Tag)))
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         msglog((Err.Description) & Space(10) & "mnu9genannualreport_Click")
 
     End Sub
 
     Public Sub mnucon_input_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnucon_input.Click
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         mnuinputconv_click(msfg1, "MAIN")
         Exit Sub
-Error_Renamed:
+ErrHandler:
         msglog((Err.Description) & Space(10) & "mnucon_input_Click")
     End Sub
 
     Public Sub mnucon_output_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnucon_output.Click
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         mnuconoutput_click(msfg1, "MAIN")
         Exit Sub
-Error_Renamed:
+ErrHandler:
         msglog((Err.Description) & Space(10) & "mnucon_output_Click")
     End Sub
     Private Sub mnuabout_Click()
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         frmAbout.ShowDialog()
         ' Dispose only if the dialog did not leave the form loaded.
         If IsFormLoaded("frmAbout") = False Then frmAbout.Dispose()
         Exit Sub
-Error_Renamed:
+ErrHandler:
         msglog((Err.Description) & Space(10) & "mnuabout_Click")
     End Sub
 
     Public Sub mnuadvtaxchallan_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuadvtaxchallan.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         mnuadvtaxchallan_Click_event()
 
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & "mnuadvtaxchallan_Click")
 
     End Sub
@@ -142,7 +142,7 @@ Err_Renamed:
     ''' shows nothing.
     ''' </summary>
     Private Function mnuadvtaxchallan_Click_event(Optional ByRef Online As Boolean = False) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim taxtype As String
         Dim CompulsoryHeader As Byte
         CompulsoryHeader = compulsory()
@@ -174,14 +174,14 @@ Err_Renamed:
             Return True
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & "mnuadvtaxchallan_Click_event")
     End Function
 
 
     Private Sub mnudebate_issues_Click()
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim PersonalFolder As String
 
@@ -220,22 +220,22 @@ Err_Renamed:
 
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & Space(10) & "mnudebate_issues_Click")
     End Sub
 
     Public Sub mnudivtaxchallan_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         mnudivtaxchallan_Click_event()
 
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & "mnudivtaxchallan_Click")
     End Sub
     Private Function mnudivtaxchallan_Click_event(Optional ByRef Online As Boolean = False) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim taxtype As String
         Dim CompulsoryHeader As Byte
         CompulsoryHeader = compulsory()
@@ -260,22 +260,22 @@ Err_Renamed:
             Return True
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & "mnudivtaxchallan_Click_event")
     End Function
 
     Public Sub mnuFbtSelf_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFbtSelf.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         mnuFbtSelf_Click_event()
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & Space(10) & "mnuFbtSelef_Cick")
     End Sub
     Public Function mnuFbtSelf_Click_event(Optional ByRef Online As Boolean = False) As Boolean
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim CompulsoryHeader As Byte
         CompulsoryHeader = compulsory()
 
@@ -298,11 +298,11 @@ Err_Renamed:
             Return True
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description) & Space(10) & "mnuFbtSelf_Click_event")
     End Function
     Private Sub mnuUtilities_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim anotherdp As String
         Dim params As String
         Dim IsNetWork As String
@@ -361,11 +361,11 @@ Err_Renamed:
         CheckAndShellExecute(Me, "open", "Autorepair.exe", params, "", 1, False, 0)
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuUtilities_Click")
     End Sub
     Public Sub mnuform10IE_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuform10IE.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim res As String
         Dim formname As String = ""
         If BlockOnlineFeatures("FORMS_10IE") = True Then Exit Sub
@@ -392,13 +392,13 @@ Err_Renamed:
 
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         msglog((Err.Description) & Space(10) & "mnuform10IE_Click")
     End Sub
 
     Public Sub mnuform29bcereturn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuform29bcereturn.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         If check_Form29B29CBlock() Then Exit Sub
 
@@ -482,7 +482,7 @@ Err_Renamed:
         mnuform29bcereturn.Enabled = True
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         Avoidformloadforvarref = 0
 
@@ -491,13 +491,13 @@ Err_Renamed:
         msglog((Err.Description) & Space(10) & "mnuform29bcereturn_Click")
     End Sub
     Public Sub mnuform3CDeR_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuform3CDeR.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         mnuform3CDeR_Click_Event()
 
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         msglog((Err.Description) & Space(10) & "mnuform3CDeR_Click")
     End Sub
@@ -505,7 +505,7 @@ Err_Renamed:
     Public Sub mnuForm3CEB_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuForm3CEB.Click
         ' The index is read before On Error is set, so a failure here is not logged by msglog.
         Dim Index As Integer = mnuForm3CEB.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' The 3CEB applicability check runs before any tag is looked at, so it covers all three
         ' items.
@@ -537,7 +537,7 @@ Err_Renamed:
 
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         msglog((Err.Description) & Space(10) & "mnuForm3CEB_Click")
     End Sub

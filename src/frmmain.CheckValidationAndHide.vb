@@ -5,7 +5,7 @@ Partial Friend Class frmmain
 	
 	Sub checkforValidation()
 		' Any error is logged with the routine name and the rest of the formatting is skipped.
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 Dim validationtype As String
 		
 		
@@ -60,7 +60,7 @@ Dim validationtype As String
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
 		 
 msglog(Err.Description & Space(10) & "checkforValidation", False, True)
     End Sub

@@ -9,7 +9,7 @@ Partial Friend Class frmmain
 	Inherits System.Windows.Forms.Form
 
     Private Sub Createfields_Old_MIS_OTP()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim objfso As New Scripting.FileSystemObject
         Dim z As Integer
         Dim inparr(25) As String
@@ -48,12 +48,12 @@ Partial Friend Class frmmain
             ConOldMIS.Close()
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Createfields_Old_MIS_OTP", False)
     End Sub
 
     Private Sub EmployeeMdbRelatedOTP()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim localEmployeeMDB As New ADODB.Connection
         coladd()
         ' If Employee.mdb cannot be opened, the routine returns without adding columns and logs
@@ -66,13 +66,13 @@ Err_Renamed:
         If localEmployeeMDB.State = 1 Then localEmployeeMDB.Close()
         localEmployeeMDB = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "EmployeeMdbRelatedOTP", False, True)
         close_adodbconnection_common(localEmployeeMDB)
     End Sub
 
     Private Sub CheckAndCreateExtraFieldsToDBOthers(ByRef StrNewCols As String, Optional ByVal filePath As String = "")
-        On Error GoTo err_renamed
+        On Error GoTo ErrHandler
         Dim I As Integer, mxtable As String = "", mcol() As String
         Dim mblift_flg As Boolean, J As Integer, K As Integer
         Dim rs As ADODB.Recordset, agency_other_flg As Boolean
@@ -179,7 +179,7 @@ Err_Renamed:
         OthersLocalAppdataCn = Nothing
         objfso = Nothing
         Exit Sub
-err_renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "CheckAndCreateExtraFieldsToDBOthers", False, True)
         close_recordsetcommon(rs)
         close_adodbconnection_common(OthersCn)
@@ -221,7 +221,7 @@ errhand:
     ''' marked FINISHED. A file with no such rows returns True. An error returns False.
     ''' </summary>
     Public Function readDownloadGrd(ByVal filename1 As String) As Boolean
-        On Error GoTo err_renamed
+        On Error GoTo ErrHandler
         Dim fso As Scripting.FileSystemObject, i As Integer
         Dim inparr(25) As String, iSKRunning As Byte
         Dim mblast_dwnld_flg As Boolean, mbfinished As Boolean
@@ -270,7 +270,7 @@ errhand:
         miFileCounter = 0
         readDownloadGrd = mbfirst_dnld_flg
         Exit Function
-err_renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "readDownloadGrd")
         If miFileCounter <> 0 Then FileClose(miFileCounter)
         Exit Function
@@ -331,7 +331,7 @@ errhand:
     End Function
 
     Public Sub Toolbar0_ButtonClick(ByVal Button As System.Windows.Forms.ToolStripButton)
-        On Error GoTo err_renamed
+        On Error GoTo ErrHandler
         Select Case UCase(Trim(Button.Tag))
             Case "ERETUPLOAD"
                 PicUpload_Click()
@@ -347,7 +347,7 @@ errhand:
                 End If
         End Select
         Exit Sub
-err_renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Toolbar0_ButtonClick" & Space(10))
     End Sub
 

@@ -5,7 +5,7 @@ Partial Friend Class frmmain
 	Inherits System.Windows.Forms.Form
 
     Public Function OpenFileInReadOnlyMode(ByRef filename As String, ByVal bAction As Byte) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim objFileSystemObject As New Scripting.FileSystemObject
         Dim copyto_filename As String
         ' bAction 1 asks the user and copies the file locally. On success the ByRef filename is
@@ -44,12 +44,12 @@ Partial Friend Class frmmain
         End If
         objFileSystemObject = Nothing
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog((Err.Description & Space(10) & "OpenFileInReadOnlyMode"), False, True)
     End Function
 	
 	Private Function ShowPasswordForm(ByVal sPassword As String, ByVal sHint As String, ByVal sAnswer As String, Optional ByRef sFilename As String = "", Optional ByRef sindex As String = "", Optional ByRef MsgString As String = "") As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 		
         Dim caniE_this_time As Boolean
 		
@@ -165,7 +165,7 @@ err_Renamed:
 
         caniE = caniE_this_time
         Exit Function
-err_Renamed:
+ErrHandler:
         Avoidformloadforvarref = 0
         caniE = caniE_this_time
         msglog((Err.Description & Space(10) & "ShowPasswordForm"), False, True)
@@ -174,7 +174,7 @@ err_Renamed:
     Private Function commondilog(ByRef tflag As Boolean, ByRef aychange As Boolean) As String
         Dim file_path As String
         Dim dlgResult As System.Windows.Forms.DialogResult
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         CommonDialog1Open.FileName = ""
         Dim fInfo As New Scripting.FileSystemObject
 
@@ -258,7 +258,7 @@ err_cancel:
         commondilog = CommonDialog1Open.FileName & "///\\\" & CStr(CommonDialog1Open.FilterIndex)
 
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog((Err.Description & Space(10) & "commondilog"), False, True)
     End Function
 	
@@ -270,7 +270,7 @@ err_Renamed:
         Dim totalsubwindowcolumns_copy As Integer
         Dim rowsel_copy As Integer
         Dim colsel_copy As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' The special FBT sub-window state is swapped for the main-grid values (5 columns,
         ' rowselmain and colselmain) for the whole save. specialFBT_flag_copy records that a swap
         ' happened, and the saved values are put back on every exit: failed validation, normal end
@@ -346,7 +346,7 @@ err_Renamed:
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         If specialFBT_flag_copy = 1 Then
             specialFBT_flag = specialFBT_flag_saved
             totalsubwindowcolumns = totalsubwindowcolumns_copy
@@ -524,7 +524,7 @@ err_Renamed:
     End Sub
 	
 	Public Sub minimizeselect()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Recalculates with the same row rule as saving, so totals are current before the main
         ' window is minimized.
         If ay_First_part >= 2015 And fullmode = False Then
@@ -543,7 +543,7 @@ err_Renamed:
         'UPGRADE_WARNING: Form property MDIItax.WindowState has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
         MDIItax.WindowState = System.Windows.Forms.FormWindowState.Minimized
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog((Err.Description & Space(10) & "minimizeselect"), False, True)
     End Sub
 End Class

@@ -8,7 +8,7 @@ Inherits System.Windows.Forms.Form
     Sub dl_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles dl.Click
 
         'deletes sources thru DEL button in screens
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim rwno As Integer
         Dim oldrwno As Integer
         Dim rows As Integer
@@ -282,7 +282,7 @@ outofdividendtotal:
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         ' The error is logged with the procedure name and not raised. Any grid changes made before
         ' the failure remain.
         strtemp = Err.Description & Space(10) & "dl_Click"

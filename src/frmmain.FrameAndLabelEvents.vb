@@ -17,23 +17,23 @@ Partial Friend Class frmmain
         ' below.
         Dim X As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' lbl78reg_MouseMove raises the label to Fixed3D as a hover highlight. Moving onto the
         ' surrounding frame clears it back to no border.
         lbl78reg.BorderStyle = 0
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "fraDetail_MouseMove", False, True)
     End Sub
 
     Private Sub fraGSTdetail_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles fraGSTdetail.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         LSTGridVisibility(False)
         If lst_qrmp.Visible Then
             lst_qrmp.Visible = False
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "fraGSTdetail_Click", False, True)
     End Sub
 
@@ -42,10 +42,10 @@ Err_Renamed:
         Dim Shift As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         lbl78reg.BorderStyle = 0
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "frame2_MouseMove", False, True)
     End Sub
 
@@ -54,20 +54,20 @@ Err_Renamed:
         Dim Shift As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         lblxmlhelp.BorderStyle = 0
         lbl78reg.BorderStyle = 0
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "frame3_MouseMove", False, True)
     End Sub
 
     Private Sub frastatusdetails_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles frastatusdetails.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         LSTGridVisibility(False)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "frastatusdetails_Click", False, True)
     End Sub
 
@@ -76,18 +76,18 @@ Err_Renamed:
         Dim Shift As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         lbl78reg.BorderStyle = 0
         lblxmlhelp.BorderStyle = 0
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "frastatusDetails_MouseMove", False, True)
     End Sub
 
     Private Sub Label1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Label1.Click
         ' GetIndex runs before On Error, so a sender outside the array is not logged.
         Dim Index As Integer = Label1.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Select Case Index
             ' Label 32 acts as a link that does the same as clicking the first separate-window
             ' picture.
@@ -97,7 +97,7 @@ Err_Renamed:
                 LSTGridVisibility(False)
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "Label1_Click", False, True)
     End Sub
 
@@ -107,7 +107,7 @@ Err_Renamed:
         Dim X As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsY(eventArgs.Y)
         Dim Index As Integer = Label1.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Select Case Index
             Case 32
                 ' The cursor is loaded from the icon file once and then reused. A missing
@@ -116,7 +116,7 @@ Err_Renamed:
                 Label1(Index).Cursor = linkCursor
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "Label1_MouseMove", False, True)
     End Sub
 
@@ -125,38 +125,38 @@ Err_Renamed:
         Dim Shift As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         lbl78reg.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "lbl78Reg_MouseMove", False, True)
     End Sub
 
     Private Sub lblreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lblreg.Click
         Dim Index As Integer = lblreg.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If Index = 1 Then
             Show_help(Me, "", "", "", GetGlobalConstantValue("SWUnreg_Help", ""))
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "lblreg_Click", False, True)
     End Sub
 
     Private Sub lblunregcopy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lblunregcopy.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The comparison is exact and case-sensitive under the default binary compare, so any
         ' other text on the label opens no help.
         If lblunregcopy.Text = "Unregistered Copy" Then
             Show_help(Me, "", "", "", GetGlobalConstantValue("SWUnreg_Help", ""))
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "lblunregcopy_Click", False, True)
     End Sub
 
     Private Sub lblxmlhelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lblxmlhelp.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' Only setup option 2 checks feature availability. Other options open the document
         ' directly.
         If InstalledSetupOption = 2 Then
@@ -170,7 +170,7 @@ Err_Renamed:
             CheckAndShellExecute(Me, "Open", curdir1 & "\Price\NewFeatures.pdf", "", "", 1, True, 0)
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & "lblXmlHelp", False, True)
     End Sub
 
@@ -179,10 +179,10 @@ Err_Renamed:
         Dim Shift As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = Microsoft.VisualBasic.Compatibility.VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         lblxmlhelp.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & "lblXmlHelp_MouseMove", False, True)
     End Sub
     Sub lbl78reg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lbl78reg.Click
@@ -205,7 +205,7 @@ Err_Renamed:
 
     Private Sub chkShowAll_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkShowAll.CheckStateChanged
         Dim Index As Integer = chkShowAll.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' CheckStateChanged also fires when the check state is set while the form is loading. The
         ' flag stops the grid filtering and the warning writes from running then.
         If IsInitializing Then Exit Sub
@@ -301,7 +301,7 @@ Err_Renamed:
         ' This runs for every box, including when the year check above skipped all changes.
         SetErrandWarningCount()
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "chkShowAll_Click", False, True)
     End Sub
 

@@ -22,7 +22,7 @@ Partial Friend Class frmmain
     ''' </summary>
     Public Sub mnuformBA_Wtx_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuformBA_Wtx.Click
         Dim Index As Integer = mnuformBA_Wtx.GetIndex(eventSender)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Select Case UCase(mnuformBA_Wtx(Index).Tag)
             Case "PAPERRET"
                 ' A True result means the wealth-tax window was opened to produce this return, so
@@ -37,7 +37,7 @@ Partial Friend Class frmmain
                 mnuformBA_ereturn("", 0)
         End Select
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuformBA_Wtx_Click", False, True)
     End Sub
 
@@ -47,7 +47,7 @@ ERR_Renamed:
     ''' </summary>
     Private Function GotoSplSWAndGenRet_4VC(ByVal SW_ID As String, ByVal RetID As String) As Boolean
         Dim bNotApplicable As Boolean
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         ' SW_ID and RetID are trimmed and upper-cased, so callers may pass any case or padding.
         SW_ID = UCase(Trim(SW_ID))
         RetID = UCase(Trim(RetID))
@@ -97,7 +97,7 @@ ERR_Renamed:
         ' fbtflag is cleared so the next call starts from 0.
         fbtflag = 0
         Exit Function
-ERR_Renamed:
+ErrHandler:
         ' Any runtime error clears the request code and returns False.
         SplSWGenRetFromMainWndw_4VC = 0
         msglog(VB.Err.Description & Space(10) & "GotoSplSWAndGenRet_4VC", False, True)
@@ -105,18 +105,18 @@ ERR_Renamed:
 
     Public Sub mnuformlineITR_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuformlineITR.Click
         Dim Index As Integer = mnuformlineITR.GetIndex(eventSender)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Select Case UCase(mnuformlineITR(Index).Tag)
             Case "TAXAUDITDATAENTRY"
                 Form3CDToolBarMenuClick()
         End Select
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuformlineITR_Click", False, True)
     End Sub
 
 	Private Sub MnuPYCurrFileOpen_Click(ByRef sTag As String)
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		Dim elem(), res, val As String
 		Dim n As Integer
 		Dim flag As Byte
@@ -205,12 +205,12 @@ ERR_Renamed:
 EXITHERE:
         myFileSys = Nothing
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "MnuPYCurrFileOpen_Click")
     End Sub
 
     Public Sub mnuGSTLedgers_Click(ByRef Index As Integer)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim sweblink As String
         ' The Tag is read from MDIItax's menu array, not from this form.
         sweblink = UCase(Trim(CStr(MDIItax.mnuGSTLedgers(Index).Tag)))
@@ -225,12 +225,12 @@ ERR_Renamed:
         End Select
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTLedgers_Click")
     End Sub
     Public Sub mnuGSTmonth_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTmonth.Click
         Dim Index As Integer = mnuGSTmonth.GetIndex(eventSender)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         ' txtname(12) must be filled before any month window opens.
         If Trim(txtname(12).Text) = "" Then
             MsgWelrezo("1670")
@@ -276,12 +276,12 @@ ERR_Renamed:
         End Select
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTmonth_Click")
     End Sub
 
     Public Sub mnuGSTotherreg_Click(ByRef Index As Integer)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Select Case UCase(Trim(CStr(MDIItax.mnuGSTotherreg(Index).Tag)))
             Case "APP_FILL_CLARFCTN"
                 GST_OnlineMenuloginBasedonId("GST_APP_FILL_CLARFCTN")
@@ -292,12 +292,12 @@ ERR_Renamed:
         End Select
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTotherreg_Click")
     End Sub
 
     Public Sub mnuGSTpayment_Click(ByRef Index As Integer)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Select Case UCase(Trim(CStr(MDIItax.mnuGSTpayment(Index).Tag)))
             Case "CREATECHALLAN"
                 GST_OnlineMenuloginBasedonId("GST_CREATECHALLAN")
@@ -308,13 +308,13 @@ ERR_Renamed:
         End Select
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTpayment_Click")
     End Sub
 
     Public Sub mnuGSTR_1A_ereturnArr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTR_1A_ereturnArr.Click
         Dim Index As Integer = mnuGSTR_1A_ereturnArr.GetIndex(eventSender)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim sweblink As String
         sweblink = UCase(Trim(CStr(Me.mnuGSTR_1A_ereturnArr(Index).Tag)))
         ' The item is disabled while the shared handler runs, which blocks a second click on it
@@ -323,25 +323,25 @@ ERR_Renamed:
         mnuGSTRereturnArr_Click_Event("GSTR1A", sweblink)
         mnuGSTR_1A_ereturnArr(Index).Enabled = True
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTR_1A_ereturnArr_Click")
     End Sub
     Public Sub mnuGSTR2ereturnArr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTR2ereturnArr.Click
         Dim Index As Integer = mnuGSTR2ereturnArr.GetIndex(eventSender)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim sweblink As String
         sweblink = UCase(Trim(CStr(Me.mnuGSTR2ereturnArr(Index).Tag)))
         mnuGSTR2ereturnArr(Index).Enabled = False
         mnuGSTRereturnArr_Click_Event("GSTR2", sweblink)
         mnuGSTR2ereturnArr(Index).Enabled = True
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTR2ereturnArr_Click")
     End Sub
 
     Public Sub mnuGSTR3ereturnArr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTR3ereturnArr.Click
         Dim Index As Integer = mnuGSTR3ereturnArr.GetIndex(eventSender)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim sweblink As String
         ' A result of 0 offers the framework download and exits before the menu item is disabled.
         If CheckDotnetFrameworkVersion = 0 Then
@@ -375,33 +375,33 @@ ERR_Renamed:
 
         Me.mnuGSTR3ereturnArr(Index).Enabled = True
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTR3ereturnArr_Click")
         Me.mnuGSTR3ereturnArr(Index).Enabled = True
     End Sub
     Public Sub mnuGSTR4ereturnArr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTR4ereturnArr.Click
         Dim Index As Integer = mnuGSTR4ereturnArr.GetIndex(eventSender)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim sweblink As String
         sweblink = UCase(Trim(CStr(Me.mnuGSTR4ereturnArr(Index).Tag)))
         mnuGSTR4ereturnArr(Index).Enabled = False
         mnuGSTRereturnArr_Click_Event("GSTR4", sweblink)
         mnuGSTR4ereturnArr(Index).Enabled = True
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTR4ereturnArr_Click")
     End Sub
 
     Public Sub mnuGSTR5ereturnArr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTR5ereturnArr.Click
         Dim Index As Integer = mnuGSTR5ereturnArr.GetIndex(eventSender)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim sweblink As String
         sweblink = UCase(Trim(CStr(Me.mnuGSTR5ereturnArr(Index).Tag)))
         mnuGSTR5ereturnArr(Index).Enabled = False
         mnuGSTRereturnArr_Click_Event("GSTR5", sweblink)
         mnuGSTR5ereturnArr(Index).Enabled = True
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(VB.Err.Description & Space(10) & "mnuGSTR5ereturnArr_Click")
     End Sub
 #End Region

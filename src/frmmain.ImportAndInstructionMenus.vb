@@ -6,7 +6,7 @@ Partial Friend Class frmmain
 	
     Public Sub mnuGSTR6ereturnArr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGSTR6ereturnArr.Click
 		Dim Index As Integer = mnuGSTR6ereturnArr.GetIndex(eventSender)
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		Dim cal_code As String
 		' The Tag is trimmed and upper-cased so the match does not depend on case or stray spaces.
 		cal_code = UCase(Trim(mnuGSTR6ereturnArr(Index).Tag))
@@ -15,21 +15,21 @@ Partial Friend Class frmmain
         modFunction4.mnuGSTRereturnArr_Click_Event("GSTR6", cal_code, "", False)
 		mnuGSTR6ereturnArr(Index).Enabled = True
 		Exit Sub
-ERR_Renamed: 
+ErrHandler: 
         msglog(Err.Description & Space(10) & "mnuGSTR6ereturnArr_Click", False, True)
         mnuGSTR6ereturnArr(Index).Enabled = True
     End Sub
 	
     Public Sub mnuGStRinstructions_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGStRinstructions.Click
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         ShellExecute(Me.Handle.ToInt32, "Open", "http://software-vendor.example/CAERP_Instructions.htm", "", "", 1)
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuGStRinstructions_Click", False, True)
     End Sub
     Public Sub mnuGSTusrsrvcs_Click(ByRef Index As Integer)
         Dim retval As Boolean
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim cal_code As String
 
         cal_code = UCase(Trim(MDIItax.mnuGSTusrsrvcs(Index).Tag))
@@ -82,12 +82,12 @@ ERR_Renamed:
         End If
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuGSTusrsrvcs_Click", False, True)
     End Sub
 	
     Public Sub mnuItrXMLimport_Click(ByRef Index As Integer)
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
         Dim cal_code As Object
         ' The converter database is copied before the Tag is looked at, so the copy also happens
         ' when no case matches.
@@ -110,12 +110,12 @@ ERR_Renamed:
         End Select
         Exit Sub
 
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuItrXMLimport_Click", False, True)
     End Sub
 	
     Public Sub mnu3cdJSONimport_Click(ByRef Index As Integer)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim cal_code As Object
         Dim filepath As String = ""
         Dim automation_method As String = ""
@@ -169,14 +169,14 @@ ERR_Renamed:
         End Select
         Exit Sub
 
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnu3cdJSONimport_Click", False, True)
     End Sub
 	
     Public Sub mnuOnlineArray_Chrome_Click(ByRef Index As Integer)
         Dim retval As Boolean
         Dim AadhaarMobileNoLinked As String
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Call ChromeVersionValid(1, False, retval, False, "", False, False, False)
         If retval Then
             Exit Sub
@@ -230,17 +230,17 @@ ERR_Renamed:
         End Select
         Exit Sub
 
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_Chrome_Click", False, True)
     End Sub
 	
     Public Sub mnuOpenpath_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOpenpath.Click
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         ' The Tag of mnuOther records which menu item was chosen.
         mnuOther.Tag = mnuOpenpath.Name
         Exit Sub
 
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOpenpath_Click", False, True)
     End Sub
     ''' <summary>
@@ -248,7 +248,7 @@ ERR_Renamed:
     ''' </summary>
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining Or System.Runtime.CompilerServices.MethodImplOptions.NoOptimization)>
     Public Sub mnuITRMIS_Click(ByRef Index As Integer)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim cal_code As String
         Dim command_line As String
 
@@ -285,7 +285,7 @@ ERR_Renamed:
         End Select
         Exit Sub
 
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuITRMIS_Click", False, True)
         ITRMISRecreation = False
     End Sub

@@ -26,7 +26,7 @@ Partial Friend Class frmmain
         Dim flg_4S_sw As Boolean
         Dim flg_5A_FA As Byte
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         itr_form_validation = ""
 
         message = ""
@@ -186,7 +186,7 @@ Partial Friend Class frmmain
 
         Exit Function
 ' The result keeps whatever was assigned before the error, and message may be left part built.
-Err_Renamed:
+ErrHandler:
         frow = i_start
         Call msglog(Err.Description & Space(10) & "itr_form_validation", False, True)
 
@@ -202,7 +202,7 @@ Err_Renamed:
         Dim tmpstr As String
         Dim strlen As Integer
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         strlen = Len(headindex)
         hstart = -1
@@ -223,7 +223,7 @@ Err_Renamed:
         hend = k - 1
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "find_hstart_hend", False, True)
     End Sub
 
@@ -237,7 +237,7 @@ Err_Renamed:
         Dim kolnum As Integer
         Dim is_data_present As Boolean
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         is_data_present = False
         If arrindexposition(Mid(headindex, 1, 1)) = -1 Then Exit Function
@@ -279,7 +279,7 @@ Jump:
         End If
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "is_datapresent_in_source", False, True)
     End Function
 
@@ -289,7 +289,7 @@ Err_Renamed:
         Dim j, k As Integer
         Dim rowtext As String
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         is_income_otherthan_exceptions = False
 
         If arrindexposition(Mid(headindex, 1, 1)) = -1 Then Exit Function
@@ -329,37 +329,37 @@ Err_Renamed:
         Next
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "is_income_otherthan_exceptions", False, True)
     End Function
 
     Public Sub mnusubEReturn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnusubEReturn.Click
         Dim Index As Integer = mnusubEReturn.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' The item's Tag holds the form number, which is appended to "Form" to name the return
         ' form.
         XMLITRForms("Form" & mnusubEReturn(Index).Tag, False, "")
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "mnusubEReturn_Click", False, True)
     End Sub
 
     Public Sub mnusubPaperReturn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnusubPaperReturn.Click
         Dim Index As Integer = mnusubPaperReturn.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ShowITRForms("Form" & mnusubPaperReturn(Index).Tag, False, 0, "DOC", 0, False, "", 0, 0)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "mnusubPaperReturn_Click", False, True)
     End Sub
 
     Private Sub set_popupitr_visibleproperty(ByRef filled_form_no As String, ByRef recommended_form_no As String)
         Dim k As Integer
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' Items 2 to 11 are shown only if their Tag is in str_forms. str_forms is searched as
         ' ",tag,", so its last entry matches only if the list ends with a comma.
@@ -412,14 +412,14 @@ Err_Renamed:
         mnuTBItr1(1).Tag = recommended_form_no
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "set_popupitr_visibleproperty", False, True)
 
     End Sub
 
     Private Sub set_ret_visible_caption(ByRef form_num As String)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' Here the menus are only ever made visible, never hidden.
         If GST_Software <> 1 Then
@@ -439,7 +439,7 @@ Err_Renamed:
         End If
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "set_ret_visible_caption", False, True)
     End Sub
 

@@ -12,7 +12,7 @@ Partial Friend Class frmmain
     Inherits System.Windows.Forms.Form
 
     Sub ITRDataEntry(Optional ByRef SetXYForPopup As Boolean = False, Optional ByRef ITROpened As Boolean = False)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         If ProcessBeforeToolBarClick(1) = False Then Exit Sub
         Dim ctrl1Text As String
         ' Strips "FORM" in any case and trims. For example, "Form ITR-2" becomes "ITR-2".
@@ -44,13 +44,13 @@ Partial Friend Class frmmain
             toolbar_enterdetailsclick(False, ITROpened, "")
         End If
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ITRDataEntry", False, True)
     End Sub
 
 
     Private Sub Form26AS(Optional ByRef is26ASview As Byte = 0)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim strURL As String
         Dim UsebrowserFlag As Boolean = False
         Dim winHWND As String = ""
@@ -118,7 +118,7 @@ ERR_Renamed:
             End If
         End If
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Form26AS", False, True)
     End Sub
     Function can_continue_in_Webview() As Boolean
@@ -157,34 +157,34 @@ ERR_Renamed:
 
 
     Public Sub mnuOnlineArray_Click(ByRef Index As Integer)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         ' The menu item's Tag selects the action, so Tags must stay unique across these arrays.
         mnuHelpArray_Click_event(MDIItax.mnuOnlineArray.Item(Index).Tag)
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineArray_Click", False, True)
     End Sub
 
     Public Sub mnuOnlineCA_UDIN_Array_Click(ByRef Index As Integer)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         proc_stack += ">aa"
         mnuHelpArray_Click_event(MDIItax.mnuOnlineCA_UDIN_Array.Item(Index).Tag)
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOnlineCA_UDIN_Array_Click", False, True)
     End Sub
 
     Public Sub mnuOtherArray_Click(ByRef Index As Integer)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         mnuHelpArray_Click_event(MDIItax.mnuOtherArray.Item(Index).Tag)
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuOtherArray_Click", False, True)
     End Sub
 
     Private Sub mnuExporttoTds_Click()
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         If InstalledSetupOption = 2 Then
             If ChkFeatureAvailable(Me, "OTHERS", True, False) = False Then Exit Sub
         End If
@@ -211,14 +211,14 @@ ERR_Renamed:
         DeleteFileNew(data_folder_path & "\OtherData\ConExportTDSLock.txt", "mnuExporttoTds_Click", "")
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuExporttoTds_Click", False, True)
     End Sub
 
 
     Public Sub PrepareXMLFiles(ByRef msfg As AxwingridCAERPV1.Axwingrid)
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim errmessage As String
         Dim ref_yr As String
         Dim FileOK As Boolean
@@ -404,7 +404,7 @@ ERR_Renamed:
                 ShellExecute(Handle.ToInt32, "OPEN", ImportDataFolder, "", "", 1)
             End If
 
-            On Error GoTo ERR_Renamed
+            On Error GoTo ErrHandler
         End If
 
         If ans <> "" Then
@@ -429,7 +429,7 @@ ERR_Renamed:
         Call imgclosefile_ClickEvent()
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         ExportDataToTDS = 0
         can_pro = False
         Timer1.Enabled = OldTimerFlag

@@ -8,7 +8,7 @@ Partial Friend Class frmmain
     Public WithEvents cmdclose As System.Windows.Forms.Button
 
     Private Sub lst_qrmp_ItemCheck(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ItemCheckEventArgs) Handles lst_qrmp.ItemCheck
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim s, str_QRMP As String
         Dim i, cnt_chk As Integer
         Dim multicheck, avoid_changes, avoid_grid_qtr_mon As Boolean
@@ -175,7 +175,7 @@ Partial Friend Class frmmain
             setflags_forfile_edit(False)
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ' Restores Gridfocus to its value on entry, because an error may occur after it was set
         ' True.
         Gridfocus = qrmp_msg
@@ -185,7 +185,7 @@ Err_Renamed:
 
     Private Sub lst_qrmp_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lst_qrmp.Leave
         Dim s, f As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' When avoid_list_event is 1, the list is left as it is.
         If avoid_list_event = 1 Then Exit Sub
         f = "frmmsg"
@@ -207,17 +207,17 @@ Err_Renamed:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         s = Err.Description & Space(10) & "lst_qrmp_LostFocus"
         msglog(s, False, True)
     End Sub
 
     Private Sub lstDuedate_DropDown(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstDuedate.DropDown
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The lock check runs on every dropdown.
         If UnlockWithMsg(Me, 1, False, False) = False Then Exit Sub
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "lstDuedate_DropDown", False, True)
     End Sub
 
@@ -226,19 +226,19 @@ Err_Renamed:
     End Sub
 
     Public Sub cmdclose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdclose.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' Passing True keeps BackTo_DataEntry and FromItr from being reset, so the two lines below
         ' can still read them.
         cmdclose_Click_Event(True)
         If BackTo_DataEntry Then BackToRespectiveDataEntry()
         If FromItr = 1 Then BackToITR()
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "cmdclose", False, True)
     End Sub
 
     Public Sub cmdclose_Click_Event(Optional ByRef avoid_BackTo_DataEntry_Zero As Boolean = False)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         chkShowAll(2).CheckState = System.Windows.Forms.CheckState.Unchecked
         MDIItax.mnuOnlineArray_Chrome(menu_index(MDIItax.mnuOnlineArray_Chrome, "ERETURN")).Enabled = True
         MDIItax.mnuOnlineArray_Chrome(menu_index(MDIItax.mnuOnlineArray_Chrome, "ERETURN")).Checked = False
@@ -273,7 +273,7 @@ Err_Renamed:
         If avoid_BackTo_DataEntry_Zero = False Then BackTo_DataEntry = False
         If avoid_BackTo_DataEntry_Zero = False Then FromItr = 0
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "cmdclose_Click_Event", False, True)
     End Sub
 End Class

@@ -13,7 +13,7 @@ Partial Friend Class frmmain
 	Private Sub createfieldsbillinfo()
 
 
-		On Error GoTo error_Renamed
+		On Error GoTo ErrHandler
 		Dim tblName As String
 		Dim difyear As String
 
@@ -35,7 +35,7 @@ Partial Friend Class frmmain
 
 			If OpenDBConnection_Common(billinfocon, (filemodule.data_folder_path & "\OtherData\Billinfo.mdb"), False, False, -1, True, 0, False, False, "createfieldsbillinfo") = False Then
 
-				GoTo Exit_Renamed
+				GoTo Proc_Exit
 			End If
 
 			rsDes.CursorLocation = 3
@@ -143,19 +143,19 @@ Partial Friend Class frmmain
 
 		Exit Sub
 
-error_Renamed:
+ErrHandler:
 		msglog((Err.Description & Space(10) & "createfieldsbillinfo"), False, True)
 		modFunction3.close_recordsetcommon(rsSrc, 0, 0, False)
 		modFunction3.close_recordsetcommon(rsDes, 0, 0, False)
 		modFunction3.close_adodbconnection_common(billinfocon, True)
 		Exit Sub
-Exit_Renamed:
+Proc_Exit:
 	End Sub
 
 
 	Private Function CREATE_TABLE_BILLINFO(ByRef Table_name As String, ByRef conbillinfo As ADODB.Connection) As String
 
-		On Error GoTo error_Renamed
+		On Error GoTo ErrHandler
 		Dim Rs_qry As New ADODB.Recordset
 
 		Rs_qry.Open("select * from " & Table_name, conbillinfo, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
@@ -164,7 +164,7 @@ Exit_Renamed:
 		Rs_qry.Close()
 		Rs_qry = Nothing
 		Exit Function
-error_Renamed:
+ErrHandler:
 		' Only a missing-table error with the Jet message creates the table; with another message
 		' under this number the result stays empty.
 		If Err.Number = -2147217865 Then 'For Table invalid
@@ -199,7 +199,7 @@ error_Renamed:
 	End Function
 
 	Private Sub LoadRecentFileToGrid(ByRef RecentFile As String, ByRef msfgMain As AxwingridCAERPV1.Axwingrid)
-		On Error GoTo error_Renamed
+		On Error GoTo ErrHandler
 		Dim FileNo As Integer
 		Dim OpenFileNo As Integer
 		Dim i As Integer
@@ -230,7 +230,7 @@ error_Renamed:
 		Call AddToRecentMenu(MDIItax.MsfgRecent)
 		Array.Clear(str, 0, str.Length)
 		Exit Sub
-error_Renamed:
+ErrHandler:
 		msglog((Err.Description & Space(10) & "LoadRecentFileToGrid"), False, True)
 		If OpenFileNo <> 0 Then
 			FileClose(OpenFileNo)
@@ -239,7 +239,7 @@ error_Renamed:
 
 	Private Sub AddToRecentMenu(ByRef msfgMain As AxwingridCAERPV1.Axwingrid)
 
-		On Error GoTo error_Renamed
+		On Error GoTo ErrHandler
 
 		Dim CountMe As Integer
 		Dim i As Integer
@@ -284,13 +284,13 @@ error_Renamed:
 		End If
 
 		Exit Sub
-error_Renamed:
+ErrHandler:
 		msglog((Err.Description & Space(10) & "AddToRecentMenu"), False, True)
 
 	End Sub
 
 	Public Sub SaveToRecentGrid(ByRef filename As String, ByRef filePath As String, ByRef msfgMain As AxwingridCAERPV1.Axwingrid)
-		On Error GoTo error_Renamed
+		On Error GoTo ErrHandler
 
 		Dim i As Integer
 
@@ -327,14 +327,14 @@ error_Renamed:
 		Call AddToRecentMenu(MDIItax.MsfgRecent)
 
 		Exit Sub
-error_Renamed:
+ErrHandler:
 		msglog((Err.Description & Space(10) & "SaveToRecentGrid"), False, True)
 
 
 	End Sub
 
 	Public Sub XMLITRForms(ByVal sFormname As String, Optional ByRef advrecreate As Boolean = False, Optional ByRef AssNamPAN As String = "")
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 
 		Dim ReuturnType As Byte
 		frmforms_form_name = sFormname
@@ -370,14 +370,14 @@ error_Renamed:
 
 
 		Exit Sub
-Err_Renamed:
+ErrHandler:
 		msglog((Err.Description & Space(10) & "XMLITRForms"), False, True)
 	End Sub
 
 
 	Public Sub EnterITRForms(ByVal sFormname As String, ByVal ItrInvalidMsg As Boolean, Optional ByRef AvoidRefTableName As Boolean = False, Optional ByRef FromConvertedData As Boolean = False)
 
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 
 		frmforms_form_name = sFormname
 
@@ -386,7 +386,7 @@ Err_Renamed:
 		Call form1_type_forms_enterdetails_click_event(ItrInvalidMsg, FromConvertedData)
 		Exit Sub
 
-Err_Renamed:
+ErrHandler:
 		msglog((Err.Description & Space(10) & "EnterITRForms"), False, True)
 	End Sub
 
@@ -394,7 +394,7 @@ Err_Renamed:
 	Public Sub ShowITRForms(ByVal sFormname As String, Optional ByRef AvoidRefTableName As Boolean = False, Optional ByRef Normal_Show As Byte = 0, Optional ByRef FormType As String = "DOC", Optional ByRef Specialxmlflag As Byte = 0, Optional ByVal from3cddataentry As Boolean = False, Optional ByRef RefTblName As String = "", Optional ByRef frm3cdunloaddone As Byte = 0, Optional ByRef AvoidDepreciationPF As Byte = 0)
 
 		Dim retflag As Byte
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		frmforms_form_name = sFormname
 		If AvoidRefTableName = False Then ref_table_name = get_ref_table_name("")
 		retflag = form1_type_forms_show_click_event(FormType, Normal_Show, Specialxmlflag, False, "", from3cddataentry, RefTblName, frm3cdunloaddone, AvoidDepreciationPF)
@@ -405,11 +405,11 @@ Err_Renamed:
 
 		Exit Sub
 
-Err_Renamed:
+ErrHandler:
 		msglog((Err.Description & Space(10) & "ShowITRForms"), False, True)
 	End Sub
 	Private Sub B4InstallingSaralTax(ByRef MessageString As String, Optional ByVal filetoopen As String = "")
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		If MsgBoxvb6(MessageString, MsgBoxStyle.YesNo Or MsgBoxStyle.Information, "Welrezo's Update") = MsgBoxResult.Yes Then
 			' EndPrgFor is 3 only while the exit handler runs, and back to 0 if it returns.
 			EndPrgFor = 3
@@ -418,7 +418,7 @@ Err_Renamed:
 			EndPrgFor = 0
 		End If
 		Exit Sub
-Err_Renamed:
+ErrHandler:
 		msglog((Err.Description & Space(10) & "B4InstallingSaralTax"), False, True)
 
 	End Sub

@@ -176,7 +176,7 @@ Partial Friend Class frmmain
 	End Sub
 	
 	Sub ChkAndUnload_frmEreturnSubmitform()
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		
 		If IsFormLoaded("frmVbBrowserPopUp") Then
 			If frmVbBrowserPopUp.IsHandleCreated = False Then
@@ -199,7 +199,7 @@ Partial Friend Class frmmain
 			End If
 		End If
 		Exit Sub
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "ChkAndUnload_frmEreturnSubmitform")
 	End Sub
 	
@@ -217,7 +217,7 @@ ERR_Renamed:
 		Dim chk, AppPath As String
         Dim globalconstname As String
 		
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		' With setup option 2, no update status is shown at all.
 		If InstalledSetupOption = 2 Then Exit Sub
 		chk = ""
@@ -358,7 +358,7 @@ ERR_Renamed:
 		
 		Exit Sub
 		
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "SetUpdateStatus")
 		
 	End Sub
@@ -371,7 +371,7 @@ ERR_Renamed:
 		Dim hline(25) As String
 		Dim OthersMain As ADODB.Connection
 		
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		
 		OthersMain = New ADODB.Connection
         ChkAndReplace_SKTSANfile(curdir1 & "\miscdb\OthersMain.mdb")
@@ -393,7 +393,7 @@ ERR_Renamed:
 		Array.Clear(hline, 0, hline.Length)
 		Exit Sub
 		
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "ReloadFilesForMinorUpdate")
 		close_adodbconnection_common(OthersMain, True)
 	End Sub
@@ -402,12 +402,12 @@ ERR_Renamed:
     ''' Clicking the picture does the same as the update menu item.
     ''' </summary>
     Private Sub PicDownloadUpdate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicDownloadUpdate.Click
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
 
         mnuUpDate_click()
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "PicDownloadUpdate_Click")
     End Sub
 

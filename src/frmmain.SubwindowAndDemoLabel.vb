@@ -8,7 +8,7 @@ Partial Friend Class frmmain
     'Sub and Functions used for Opening Menu Win.Form
     '-------------------------------------------------------------------------------------------------------------------------------------'
     Sub openmenusubwindow(ByVal subwindowkey As String, ByRef subwindowname As String, Optional ByRef allowprint As Boolean = False, Optional ByRef Permanent_Info As Byte = 0, Optional ByRef FromYear As String = "", Optional ByRef ForAutoOpen As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim rssubwindow As New ADODB.Recordset
         Dim subwindow_split_main As String
         Dim oldfullmode As Boolean
@@ -238,7 +238,7 @@ exitsub:
         fs = Nothing
         totalsubwindowcolumns = 5
         Exit Sub
-err_Renamed:
+ErrHandler:
         Dim errmsg As String
         errmsg = Err.Description
         SpecialErrorMsgLog(errmsg, "openmenusubwindow",

@@ -319,18 +319,18 @@ err_Renamed:
 
     Private Sub Toolbar_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Toolbar.Click
         Dim Index As Integer = Toolbar.GetIndex(eventSender)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Any toolbar button first hides the list grid.
         LSTGridVisibility(False)
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Toolbar_Click", False, True)
     End Sub
 
     Private Sub txtdummy_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtdummy.KeyDown
         Dim KeyCode As Integer = eventArgs.KeyCode
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If KeyCode = System.Windows.Forms.Keys.Down Or KeyCode = System.Windows.Forms.Keys.PageDown Then 'DOWN ARROW
             ' Down or PageDown moves into the first input box only from the header row.
             If msfg1.Row <= 0 Then
@@ -347,13 +347,13 @@ err_Renamed:
         If KeyCode = 0 Then eventArgs.SuppressKeyPress = True
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "txtdummy_KeyDown", False, True)
     End Sub
 
     Private Sub txtdummy_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtdummy.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If KeyAscii = System.Windows.Forms.Keys.Enter Then
             If msfg1.Row <= 0 Then 'IF HEADER IS SELECTED THEN
                 nextinputbox((msfg1), txtinput, 0, 1, False, False, False)
@@ -365,7 +365,7 @@ err_Renamed:
         End If
 
         GoTo AfterErrHandling
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "txtdummy_KeyPress", False, True)
 ' The error handler falls through to here, so the key character is written back even after an
 ' error.
@@ -377,25 +377,25 @@ AfterErrHandling:
     End Sub
 
     Private Sub txtdummy_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtdummy.Leave
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         txtdummy.Visible = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "txtdummy_LostFocus", False, True)
     End Sub
 
     Private Sub txtfildate_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtfildate.Enter
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "txtfildate_GotFocus", False, True)
     End Sub
 
     Private Sub txtfildate_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtfildate.KeyDown
         Dim KeyCode As Integer = eventArgs.KeyCode
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         pictooltip.Visible = False
         lbltooltip.Visible = False
         ' The context-menu key returns before setflags_forfile_edit is called.
@@ -415,7 +415,7 @@ err_Renamed:
         End If
         If KeyCode = 0 Then eventArgs.SuppressKeyPress = True
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "txtfildate_KeyDown", False, True)
     End Sub
 

@@ -13,7 +13,7 @@ Partial Friend Class frmmain
     ''' Every early exit must re-enable it, because those paths skip the re-enable at the end.
     ''' </summary>
     Public Sub Toolbar1_ButtonClick(ByVal Button As System.Windows.Forms.ToolStripButton, Optional ByRef SetXYForPopup As Boolean = False, Optional ByRef NotThismenu As Boolean = False)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim Selectedstr As String
         Dim returnvar As String
         Dim strtoolbutname As String
@@ -231,7 +231,7 @@ Partial Friend Class frmmain
 
 ' Errors are logged, not raised, and the button is re-enabled unless the toolbar has been
 ' disposed.
-Err_Renamed:
+ErrHandler:
         msglog((Err.Description & Space(10) & "Toolbar1_ButtonClick"), False, True)
 
         If Toolbar.Item(1).IsDisposed = False Then

@@ -12,7 +12,7 @@ Partial Friend Class frmmain
         Dim recommended_exist As Object
 		
         temp_str_enable = Nothing
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         ' The button is disabled while its menu is open, so another click cannot re-enter this
         ' handler; the code below re-enables it on normal exit and in the error handler.
@@ -374,7 +374,7 @@ Partial Friend Class frmmain
             Toolbar(2).Items(Button.Owner.Items.IndexOf(CType(Button, System.Windows.Forms.ToolStripItem))).Enabled = True
         End If
         Exit Sub
-err_Renamed: 
+ErrHandler: 
         ' State set by a handler is cleared so the next click starts clean, and the button is
         ' re-enabled after the error is logged.
         specialFBT_flag = 0

@@ -12,7 +12,7 @@ Partial Friend Class frmmain
     ''' totalsubwindowcolumns back to 5.
     ''' </summary>
     Function OpenWealthTax() As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         OpenWealthTax = True
         specialFBT_flag = 1
         special_sw_name = "WTX"
@@ -24,11 +24,11 @@ Partial Friend Class frmmain
             Exit Function
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "OpenWealthTax", False, True)
     End Function
     Function Open3CEB() As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Open3CEB = True
         specialFBT_flag = 1
         special_sw_name = "92E"
@@ -40,7 +40,7 @@ err_Renamed:
             Exit Function
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Open3CEB", False, True)
     End Function
     ''' <summary>
@@ -48,7 +48,7 @@ err_Renamed:
     ''' instead.
     ''' </summary>
     Public Sub toolbar_enterdetailsclick(Optional ByRef FromAdv_recreate As Boolean = False, Optional ByRef ITROpened As Boolean = False, Optional ByRef AssNamPAN As String = "")
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If fbtflag = 11 Then
             cleargrid(My.Forms.MDIItax.MSFG_TMP_Forms)
             My.Forms.MDIItax.MSFG_TMP_Forms.Tag = ""
@@ -86,7 +86,7 @@ err_Renamed:
         End If
         Exit Sub
 ' Resets the entry flags so a failed open does not leave them set.
-err_Renamed:
+ErrHandler:
         specialFBT_flag = 0
         special_sw_name = ""
         fbtflag = 0
@@ -94,7 +94,7 @@ err_Renamed:
         msglog(Err.Description & Space(10) & "toolbar_enterdetailsclick", False, True)
     End Sub
     Public Sub fbt()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' fbtflag becomes 3 only when compulsory() returns 1 and popupmsg() returns False.
         If compulsory() = 1 Then
             If popupmsg() Then
@@ -103,11 +103,11 @@ err_Renamed:
             fbtflag = 3
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & "fbt", False, True)
     End Sub
     Private Function advnextyear(ByRef Index As String) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim FoundRow As Integer
         getheadstartrows(msfg1, False)
         ' Searches column 10; a result of 0 means not found.
@@ -118,11 +118,11 @@ err_Renamed:
         End If
         advnextyear = True
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "advnextyear", False, True)
     End Function
     Private Sub Toolbar3_ButtonClick(ByVal Button As System.Windows.Forms.ToolStripButton)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' ProcessBeforeToolBarClick can cancel the click; only the first button is handled.
         If Not Me.ProcessBeforeToolBarClick(3) Then
             Exit Sub
@@ -133,19 +133,19 @@ err_Renamed:
 
         End Select
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Toolbar3_ButtonClick", False, True)
     End Sub
     Private Sub picQuarterHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles picQuarterHelp.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call CheckAndShell(curdir1 & "\ST Help\WinHelp.exe", GetGlobalConstantValue("QuaterOption_Help", ""), False, AppWinStyle.NormalFocus, -1, "")
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "picQuarterHelp_Click", False, True)
     End Sub
     Public Sub PicSeparateWindow_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicSeparateWindow.Click
         Dim Index As Integer = PicSeparateWindow.GetIndex(eventSender)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim WindowType As String
         WindowType = UCase(Trim(CStr(PicSeparateWindow(Index).Tag)))
         ' The picture's Tag picks the blank-form mode: 22 for name, 23 for address.
@@ -168,7 +168,7 @@ err_Renamed:
             bAvoid_Name_Address = 0
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "PicSeparateWindow_Click", False, True)
     End Sub
     ''' <summary>
@@ -176,7 +176,7 @@ err_Renamed:
     ''' acknowledgement number or e-filing row is found.
     ''' </summary>
     Private Sub PicUpload_Click()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim AckNo As String
         Dim msgstr As String = ""
         Dim Ret_Filetype As String = ""
@@ -221,27 +221,27 @@ err_Renamed:
         End If
         MsgWelrezo("1327", "sDate|msgstr|Ret_Filetype", Trim(msfg1.TextMatrix(5, 26)) & "|" & msgstr & "|" & Ret_Filetype, "")
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "PicUpload_Click", False, True)
         ' rsEfiling may still be Nothing here if the error came before it was created.
         close_recordsetcommon(rsEfiling, 0, 0, False)
     End Sub
     Private Sub PicState_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicState.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' curtxt is a String, so 19 is stored as "19" under Option Strict Off.
         curtxt = 19
         listloadstate("XML_converter", "", True, 19, False)
         lstsalaryitems.BringToFront()
         lstsalaryitems.Focus()
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "PicState_Click", False, True)
     End Sub
     Private Sub PicTraining_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicTraining.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         mnuHelpArray_Click_event("TRAININGVIDEO")
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "PicTraining_Click", False, True)
     End Sub
     ''' <summary>
@@ -249,7 +249,7 @@ err_Renamed:
     ''' then hides the row and recounts.
     ''' </summary>
     Private Sub Delete_Warning()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim FormName_ForWarningDeletion As String
         Dim Replace_Code As String
         FormName_ForWarningDeletion = get_FormName_ForWarningDeletion(FrmXML.Tag)
@@ -274,7 +274,7 @@ err_Renamed:
         ' Counts must be recalculated after the row is hidden.
         SetErrandWarningCount()
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Delete_Warning", False, True)
     End Sub
 End Class

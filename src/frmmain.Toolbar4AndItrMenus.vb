@@ -207,7 +207,7 @@ merror:
 
 
     Private Function DbMainIsMissing(ByRef asstyr As String) As Boolean
-        On Error GoTo err_renamed
+        On Error GoTo ErrHandler
         Dim dbfilename As String
         Dim fso As New Scripting.FileSystemObject
         If Trim(asstyr) <> "" Then
@@ -218,7 +218,7 @@ merror:
             If Not fso.FileExists(dbfilename) Then Return True
         End If
         Exit Function
-err_renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "DbMainIsMissing")
     End Function
 	

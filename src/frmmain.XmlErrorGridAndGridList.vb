@@ -211,12 +211,12 @@ ErrHandler:
     Private Sub Label1_DoubleClick(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles Label1.DoubleClick
         Dim Index As Integer = Label1.GetIndex(eventSender)
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If Not caniE Or Not (Index = 11) Then Exit Sub
         Label1_DblClick_event()
 
         Exit Sub
-err_Renamed:
+ErrHandler:
 
         msglog(Err.Description & Space(10) & "label1_DblClick", False, True)
 
@@ -224,7 +224,7 @@ err_Renamed:
 
     Private Sub Label1_DblClick_event()
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         GetGrids(Me, lstGrids, True)
         GetGrids(MDIItax, lstGrids, False)
@@ -238,7 +238,7 @@ err_Renamed:
         lstGrids.Tag = "OFFICEGRIDEXPORT"
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Label1_DblClick_event", False, True)
 
     End Sub
