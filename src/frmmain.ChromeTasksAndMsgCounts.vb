@@ -294,7 +294,7 @@ ErrorHandler:
 err1:
         msglog(Err.Description & Space(10) & "Open_GSTR_Prvfile", False, True)
     End Sub
-    Public Sub listloadstate(ByRef table As String, ByRef text_Renamed As String, ByRef keyf4 As Boolean, ByRef txtBox As Integer, Optional ByRef avoid_show As Boolean = False)
+    Public Sub listloadstate(ByRef table As String, ByRef searchText As String, ByRef keyf4 As Boolean, ByRef txtBox As Integer, Optional ByRef avoid_show As Boolean = False)
         On Error GoTo err1
         If ay_First_part >= CDbl("2050") Then
             Exit Sub
@@ -305,15 +305,15 @@ err1:
         Dim adors As New Recordset
         adors.CursorLocation = CursorLocationEnum.adUseClient
         ' Quotes are doubled so the typed text stays inside the LIKE literal.
-        text_Renamed = Replace(text_Renamed, "'", "''")
-        If Trim(text_Renamed) = "" Then
+        searchText = Replace(searchText, "'", "''")
+        If Trim(searchText) = "" Then
             adors.Open("Select [List_Items] from " & table & " where Description='State' order by List_Items ", ConOtherAY, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
         Else
-            adors.Open("Select [List_Items] from " & table & " where List_Items like '" & text_Renamed & "%' and Description='State' order by List_Items ", ConOtherAY, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
+            adors.Open("Select [List_Items] from " & table & " where List_Items like '" & searchText & "%' and Description='State' order by List_Items ", ConOtherAY, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
         End If
         If adors.BOF = False And adors.EOF = False Then adors.MoveFirst()
         ' With empty text, the list is filled only when keyf4 is True.
-        If Trim(text_Renamed) <> "" Then
+        If Trim(searchText) <> "" Then
             Do Until adors.EOF
                 lstsalaryitems.Items.Add(adors.Fields("List_Items").Value)
                 adors.MoveNext()

@@ -6,7 +6,7 @@ Partial Friend Class frmmain
     Public WithEvents txtXmlInput As System.Windows.Forms.TextBox
     Public WithEvents Label4 As System.Windows.Forms.Label
 
-	Private Sub listload(ByRef table As String, ByRef text_Renamed As String, ByRef keyf4 As Boolean, ByRef txtBox As Integer)
+	Private Sub listload(ByRef table As String, ByRef searchText As String, ByRef keyf4 As Boolean, ByRef txtBox As Integer)
 		On Error GoTo listload_Error
 		
 		Dim data_RCVD_ As ADODB.Recordset
@@ -18,16 +18,16 @@ Partial Friend Class frmmain
 		
 		' Apostrophes are removed from the caller's string too, because it is passed ByRef. The
 		' doubling on the next line therefore finds nothing left to double.
-		text_Renamed = Replace(text_Renamed, "'", "")
+		searchText = Replace(searchText, "'", "")
 		' Prefix match on the "list" column. The table name is inserted exactly as given.
-		data_RCVD_.Open("select * from " & table & " where list like '" & Replace(Trim(text_Renamed), "'", "''") & "%'", condue, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
+		data_RCVD_.Open("select * from " & table & " where list like '" & Replace(Trim(searchText), "'", "''") & "%'", condue, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
 		
 		If data_RCVD_.BOF = False And data_RCVD_.EOF = False Then
 			data_RCVD_.MoveFirst()
 		End If
         ' When the text is empty, rows are listed only when keyf4 is True. Otherwise the list
         ' stays empty and hidden.
-        If Trim(text_Renamed) <> "" Then
+        If Trim(searchText) <> "" Then
             Do While data_RCVD_.EOF = False
                 lstsalaryitems.Items.Add(data_RCVD_.Fields("list").Value)
                 data_RCVD_.MoveNext()

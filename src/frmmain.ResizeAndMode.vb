@@ -244,10 +244,10 @@ errHandler:
     ''' Gives the pixel width of the text in the grid's current cell font. If an error is logged it
     ''' returns 0.
     ''' </summary>
-    Public Function contentwidth(ByRef text_Renamed As String, ByVal msfg1 As AxwingridCAERPV1.Axwingrid) As Integer
+    Public Function contentwidth(ByRef cellText As String, ByVal msfg1 As AxwingridCAERPV1.Axwingrid) As Integer
         On Error GoTo errHandler
 
-        Return CommonObj.setcontentwidth_fromDll(text_Renamed, msfg1.CellFontName, msfg1.CellFontSize, msfg1.CellFontBold, msfg1.CellFontItalic)
+        Return CommonObj.setcontentwidth_fromDll(cellText, msfg1.CellFontName, msfg1.CellFontSize, msfg1.CellFontBold, msfg1.CellFontItalic)
 errHandler:
         msglog(Err.Description & Space(10) & "contentwidth_EH", False, True)
     End Function

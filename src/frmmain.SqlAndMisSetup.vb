@@ -166,7 +166,7 @@ errhandler:
         msglog(Err.Description & Space(10) & "WinWebMsg_Emergency_Check", False, True)
     End Sub
 
-    Function Update_Each_MISExtraTables(ByVal extraTabl As String, ByVal Name_Renamed As String, ByVal PAN As String, ByVal Asskey As String, Optional ByVal bPanPresentinFile As Boolean = False, Optional ByRef MsgAction As Byte = 0)
+    Function Update_Each_MISExtraTables(ByVal extraTabl As String, ByVal AssName As String, ByVal PAN As String, ByVal Asskey As String, Optional ByVal bPanPresentinFile As Boolean = False, Optional ByRef MsgAction As Byte = 0)
 
         Dim rs, rs1 As ADODB.Recordset
         On Error GoTo errhandler
@@ -233,7 +233,7 @@ errhandler:
 
 
         End If
-        rs.Fields("NAME").Value = Name_Renamed
+        rs.Fields("NAME").Value = AssName
         rs.Fields("PAN").Value = PAN
         ' rsUpdating is 1 only while Update runs, so the error handler can tell that an edit was
         ' pending.

@@ -276,7 +276,7 @@ L2:
 	End Sub
 
 	Public Sub mnurevisedreturn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurevisedreturn.Click
-		Dim cancheckfoireturn_Renamed As Boolean
+		Dim selectrevised As Boolean
 		On Error GoTo PROC_ERR
 
 		' When compulsory is 0 the menu does nothing.
@@ -285,14 +285,14 @@ L2:
 		End If
 		Newfileonmenuclick = False
 		proc_stack = proc_stack & ">ci"
-		If Not can_change_filetype("Revised", cancheckfoireturn_Renamed) Then
+		If Not can_change_filetype("Revised", selectrevised) Then
 			Exit Sub
 		End If
 		Dim st As String
 		' Row 2, column 3 holds the return type. The file is switched when it is not already
 		' Revised or when can_change_filetype allowed it. Otherwise, before 2022 only instructions
 		' are shown, and from 2022 nothing happens.
-		If UCase(Trim(msfg1.get_TextMatrix(2, 3))) <> "REVISED" Or cancheckfoireturn_Renamed Then
+		If UCase(Trim(msfg1.get_TextMatrix(2, 3))) <> "REVISED" Or selectrevised Then
 			DeleteFinaliseIdentity(True, False)
 			ForRevisedReturn = 1
 		Else
