@@ -8,12 +8,6 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 Partial Friend Class frmmain
 	Inherits System.Windows.Forms.Form
 
-    '    UPGRADE_WARNING: Array has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="ois-Vbup2004"'
-    '    UPGRADE_WARNING: Lower bound of array ChkArray was changed from 0 to 1. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="rhs1-Vbup1020"'
-    '    UPGRADE_WARNING: Array has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="ois-Vbup2004"'
-    '    UPGRADE_WARNING: Lower bound of array mnuGSTR2ereturnArr was changed from 0 to 1. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="rhs1-Vbup1020"'
-    '    UPGRADE_WARNING: Array has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="ois-Vbup2004"'
-    '    UPGRADE_WARNING: Lower bound of array txtname was changed from 0 to 1. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="rhs1-Vbup1020"'
     ''' <summary>
     ''' Looks for the DP ID list file whose first non-empty line has an ID column equal to
     ''' DPidfromcompinfo, returns True when found, and tidies the other list files. Returns False
@@ -48,7 +42,6 @@ Partial Friend Class frmmain
         Dim fileopenflg_OK As Integer
         Dim Checkpcnamechnagetxt_and_setDP As Boolean
 
-        ' UPGRADE_WARNING: Couldn't resolve default property of object matchdpid. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         matchdpid = False
         targetfile = ""
         targetdp_path = ""
@@ -393,7 +386,6 @@ ErrHandler:
 
             ' Only folders holding telvanix.exe are followed.
             If fso.FolderExists(dpuser) And fso.FileExists(dpuser & "\telvanix.exe") = True Then
-                ' UPGRADE_WARNING: Couldn't resolve default property of object get_winmanrf_path(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 cal_welrezo_rf_pth = get_winmanrf_path(dpuser & "\Ulist.txt")
             End If
 
@@ -610,7 +602,6 @@ ErrHandler:
 
         ServerIP = Replace(ServerIP, "http", "https", 1, , CompareMethod.Text)
 
-        'UPGRADE_NOTE: Object httpRequest may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
         Dim httpRequest As MSXML2.XMLHTTP
         httpRequest = New MSXML2.XMLHTTP
 
@@ -623,7 +614,6 @@ ErrHandler:
         Else
             CheckForInternet2 = False
         End If
-        'UPGRADE_NOTE: Object httpRequest may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
         httpRequest = Nothing
 LABLEXIT:
         Exit Function

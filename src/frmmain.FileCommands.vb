@@ -432,7 +432,6 @@ ErrHandler:
 		Loop 
 		
 		If printflag = 1 Then
-			'UPGRADE_WARNING: Couldn't resolve default property of object conRpt. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             conRpt.Execute("Delete * from reportmorecolumns where space='True'")
 
             ' The report database connection is closed before the external tool runs and reopened
@@ -540,7 +539,6 @@ err_Renamed:
             End If
         End If
         Processformula_calledproc = ""
-        'UPGRADE_WARNING: Form property MDIItax.WindowState has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
         MDIItax.WindowState = System.Windows.Forms.FormWindowState.Minimized
         Exit Sub
 ErrHandler:

@@ -394,9 +394,7 @@ errpopup:
     End Sub
 	
     Private Sub txtname_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles txtname.MouseDown
-        'UPGRADE_ISSUE: MouseButtonConstants property eventArgs.Button was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="ECAB9524-8313-410B-AACD-3FC056C0D020"'
         Dim Button As Integer = eventArgs.Button \ &H100000
-        'UPGRADE_ISSUE: ShiftConstants property eventArgs.Shift was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="5DAC7A7B-B826-4EAF-8D86-ED4FF48DABD1"'
         Dim Shift As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
@@ -415,7 +413,6 @@ err_popup:
 
     Private Sub txtXmlInput_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtXmlInput.KeyDown
         Dim KeyCode As Integer = eventArgs.KeyCode
-        'UPGRADE_ISSUE: ShiftConstants property eventArgs.Shift was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="5DAC7A7B-B826-4EAF-8D86-ED4FF48DABD1"'
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
         Dim Rw As Integer
         On Error GoTo err_KeyDown

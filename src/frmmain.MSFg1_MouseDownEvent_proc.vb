@@ -71,12 +71,8 @@ Partial Friend Class frmmain
 		' picks the path: M, N, K or B give numeric validation, D gives date checks, and L gives
 		' locked-list handling. W skips the locked-list check when the list is hidden.
 		Format = checkfordatavalidity(Trim(msfg1.TextMatrix(rowsel, 11)), Trim(msfg1.TextMatrix(rowsel, 15)), -1)
-		'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-		'UPGRADE_WARNING: Couldn't resolve default property of object format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 		If Mid(Trim(Format), 1, 1) = "M" Or Mid(Trim(Format), 1, 1) = "N" Or Mid(Trim(Format), 1, 1) = "K" Then
 			FormatCode = 1
-			'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-			'UPGRADE_WARNING: Couldn't resolve default property of object format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 		ElseIf Mid(Trim(Format), 1, 1) = "B" Then 
 			FormatCode = 1
 		Else
@@ -100,7 +96,6 @@ Partial Friend Class frmmain
 					Exit Sub
 				End If
 			End If
-			'UPGRADE_WARNING: Couldn't resolve default property of object format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 			If Mid(Trim(Format), 1, 1) = "K" And Mid(Trim(Format), 1, 2) <> "KS" And Mid(Trim(Format), 1, 2) <> "KA" Then
 				txtdummy.Text = msfg1.TextMatrix(rowsel, colsel)
 				evalrs(txtdummy)
@@ -110,9 +105,7 @@ Partial Friend Class frmmain
 		End If
 		
 		'Check Wether Date Is Valid Date Or Not , If Yes Then Changes The Shape Of Date -03/05/03
-		'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
 		If Mid(Trim(Format), 1, 1) = "D" Then
-			'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 			Formatteddate = datevalidity(Trim(msfg1.TextMatrix(rowsel, colsel)), 0, 0)
 			
 			' An empty cell skips all date checks.
@@ -137,8 +130,6 @@ Partial Friend Class frmmain
 						' header "Y-..." gives Y. A header without "-" makes the Mid length -1,
 						' which raises an error and ends in the handler.
 						wrongdate = (Mid(msfg1.TextMatrix(0, 3), 1, InStr(1, msfg1.TextMatrix(0, 3), "-", CompareMethod.Binary) - 1))
-						'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-						'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 						If Mid(Trim(Format), 1, 2) = "DS" Then
 							If CDate(Formatteddate) < DateSerial(CInt(wrongdate), 4, 1) Then
 								' The message is shown only when GetMsg_SpacesCol returns an empty
@@ -153,8 +144,6 @@ Partial Friend Class frmmain
 								Exit Sub
 							End If
 						Else
-							'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-							'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 							If Mid(Trim(Format), 1, 2) = "DU" Then
 								If CDate(Formatteddate) < DateSerial(wrongdate - 1, 4, 1) Or CDate(Formatteddate) > DateSerial(CInt(wrongdate), 3, 31) Then
 									' A DU date of 1 or 2 April Y passes this outer check and is
@@ -175,8 +164,6 @@ Partial Friend Class frmmain
 									End If
 								End If
 							Else
-								'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-								'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 								If Mid(Trim(Format), 1, 2) = "DV" Then
 									If CDate(Formatteddate) < DateSerial(wrongdate - 1, 4, 1) Or CDate(Formatteddate) > DateSerial(CInt(wrongdate), 4, 30) Then
 										If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("144", "", "", "")
@@ -186,8 +173,6 @@ Partial Friend Class frmmain
 										Exit Sub
 									End If
 								Else
-									'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-									'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 									If Mid(Trim(Format), 1, 2) = "DX" Then
 										If CDate(Formatteddate) < DateSerial(CInt(wrongdate), 4, 1) Or CDate(Formatteddate) > DateSerial(CInt(wrongdate), 5, 31) Then
 											If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("145", "y", wrongdate, "")
@@ -197,8 +182,6 @@ Partial Friend Class frmmain
 											Exit Sub
 										End If
 									Else
-										'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-										'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										If Mid(Trim(Format), 1, 2) = "DY" Then
 											If CDate(Formatteddate) < DateSerial(CInt(wrongdate), 6, 1) Then
 												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("146", "year1", wrongdate, "")
@@ -211,8 +194,6 @@ Partial Friend Class frmmain
 												' form, before it is copied back to the input.
 												Formatteddate = VB6.Format(Formatteddate, "dd-mm-yy")
 											End If
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										ElseIf Mid(Trim(Format), 1, 2) = "DC" Then 
 											If CDate(Formatteddate) < DateSerial(wrongdate - 1, 4, 1) Or CDate(Formatteddate) > DateSerial(CInt(wrongdate), 3, 31) Then
 												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("149", "y-1 | y+1", wrongdate - 1 & "|" & wrongdate, "")
@@ -221,11 +202,7 @@ Partial Friend Class frmmain
 												txtinput.SelectionLength = Len(txtinput.Text)
 												Exit Sub
 											End If
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										ElseIf Mid(Trim(Format), 1, 2) = "DQ" Then 
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 											If Year(CDate(Formatteddate)) <= 1900 Then
 												MsgWelrezo("148", "", "", "")
 												txtinput.Focus()
@@ -233,19 +210,13 @@ Partial Friend Class frmmain
 												txtinput.SelectionLength = Len(txtinput.Text)
 												Exit Sub
 											End If
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 											If CheckDateWithinMaxlimit(msfg1, Format, Formatteddate, "", False) = False Then
 												txtinput.Focus()
 												txtinput.SelectionStart = 0
 												txtinput.SelectionLength = Len(txtinput.Text)
 												Exit Sub
 											End If
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										ElseIf Mid(Trim(Format), 1, 2) = "DB" Then 
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 											If Year(CDate(Formatteddate)) <= 1000 Then
 												MsgWelrezo("1088", "", "", "")
 												txtinput.Focus()
@@ -253,16 +224,12 @@ Partial Friend Class frmmain
 												txtinput.SelectionLength = Len(txtinput.Text)
 												Exit Sub
 											End If
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 											If CheckDateWithinMaxlimit(msfg1, Format, Formatteddate, "", False) = False Then
 												txtinput.Focus()
 												txtinput.SelectionStart = 0
 												txtinput.SelectionLength = Len(txtinput.Text)
 												Exit Sub
 											End If
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										ElseIf Mid(Trim(Format), 1, 2) = "DZ" Then 
 											If CDate(Formatteddate) < DateSerial(wrongdate - 1, 4, 1) Or CDate(Formatteddate) > DateSerial(wrongdate + 1, 3, 31) Then
 												If GetMsg_SpacesCol(msfg1, True, "", "") = "" Then MsgWelrezo("149", "y-1 | y+1", wrongdate - 1 & "|" & wrongdate + 1, "")
@@ -271,8 +238,6 @@ Partial Friend Class frmmain
 												txtinput.SelectionLength = Len(txtinput.Text)
 												Exit Sub
 											End If
-											'UPGRADE_WARNING: Mid has been upgraded to Mid, Mid, Mid. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q289822.htm'
-											'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 										ElseIf Mid(Trim(Format), 1, 2) = "DW" Or Mid(Trim(Format), 1, 2) = "DE" Then 
 											Dim DateSplitstring As String
 											' DW and DE do not use the column 3 header. The year
@@ -317,7 +282,6 @@ Partial Friend Class frmmain
 		
 		If lstsalaryitems.Visible = True Then
 			'IF Listbox Is visible then ignore other code lostfocus
-			'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 			If Mid(Trim(Format), 1, 1) = "L" And ThisColHasControl(msfg1.TextMatrix(rowsel, 10), "P", colsel, "", False) Then
 				If Trim(msfg1.TextMatrix(rowsel, colsel)) <> "" Then
 					' The recordset index is the first character of column 8. A non-digit makes
@@ -341,11 +305,9 @@ Partial Friend Class frmmain
 				End If
 			End If
 			
-			'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 		ElseIf Mid(Trim(Format), 1, 1) <> "W" Then 
 			'The Below Checking Is To Check Whether There Is No Recordset For The Col Which Is Locked List Then Focus Will Not Go To The
 			'Listbox,Will Remain In The Cell Only
-			'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 			If Mid(Trim(Format), 1, 1) = "L" And ThisColHasControl(msfg1.TextMatrix(rowsel, 10), "P", colsel, "", False) Then
 				If LockedListFocusIfEmpty(msfg1, txtinput, lstsalaryitems, rowsel, colsel, rssalaryitems(CInt(Mid(msfg1.TextMatrix(rowsel, 8), 1, 1))), False, "", False) = True Then Exit Sub
 			End If
@@ -381,7 +343,6 @@ Partial Friend Class frmmain
 		checkforaddrow(msfg1, 0) 'when user clicks the up or down arrow and some formula adds a row which previously did not exist.
 		
 		If changeflag = True Then
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 			Inpvaldn_basedonFormula(msfg1, rowsel, True, False, False, -1, "")
 			' bk records that Inpvaldn_basedonFormula already ran for the edited row, so the
 			' dropdown and expand or collapse branches do not run it a second time.
@@ -434,7 +395,6 @@ Partial Friend Class frmmain
 						msfg1.TextMatrix(msfg1.Row, 16) = UCase(Mid(Trim(msfg1.TextMatrix(msfg1.Row, 16)), 1, 2)) & " " & userxlpath
 					Else
 						'If pressed on the Salary Item Column then calling the List Box
-						'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 						If InStr(1, UCase(msfg1.TextMatrix(rowsel, 10)), "P") > 0 Then
 							'Find Whether this is a Locked Column or not ,  IF Yes then Call the lock_list box.
 							If ThisColHasControl(msfg1.TextMatrix(rowsel, 10), "P", msfg1.Col, "", False) Then
@@ -449,7 +409,6 @@ Partial Friend Class frmmain
 									If changeflag = True Then
 										txtinput.Visible = False
 										If bk = False Then
-											'UPGRADE_WARNING: Couldn't resolve default property of object msfg1. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 											Inpvaldn_basedonFormula(msfg1, rowselbeforemousepress, True, False, False, -1, "")
 										End If
 										
@@ -462,7 +421,6 @@ Partial Friend Class frmmain
 									msfg1.CellPicture = WingridCellPicture(curdir1 & "\icons\cmb2.ico", 0, 0, 0, 0)
 									
 									
-									'UPGRADE_WARNING: Couldn't resolve default property of object rssalaryitems(). Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 									selectfromlist(msfg1, "", lstsalaryitems, rssalaryitems(salaryitemindex), rowsel, colsel, False, False, False, False)
 									displaylistbox()
 									'set the focus in the list box.
@@ -477,12 +435,10 @@ Partial Friend Class frmmain
 									' it after this handler sees no button.
 									eventArgs.button = 0
 									
-									'UPGRADE_WARNING: Couldn't resolve default property of object Format. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 									Exit Sub
 								End If
 							End If
 						End If
-						'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 						If InStr(1, UCase(msfg1.TextMatrix(rowsel, 10)), "C") > 0 Then
 							If ThisColHasControl(msfg1.TextMatrix(rowsel, 10), "C", msfg1.Col, "", False) Then
 								If msfg1.CellPicture <> "" Then
@@ -534,7 +490,6 @@ Partial Friend Class frmmain
 		'Expand or Collapse the Entries
 		If colsel = 0 And eventArgs.button = VB6.MouseButtonConstants.LeftButton Then
 			If changeflag Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1. Click for more: 'ms-help://MS.VSCC.1033/MSDN_7_3_99_VS/KB/q368308.htm'
 				If bk = False Then Inpvaldn_basedonFormula(msfg1, rowselbeforemousepress, True, False, False, -1, "")
 				Processformula_calledproc = "frmmainMSFg1_MouseDown3"
 				processformula(msfg1, rowselbeforemousepress, False, False, False, False, False, False, "", 0)

@@ -123,20 +123,14 @@ Partial Friend Class frmmain
 		' The timer stays off for the whole run and is switched back on both at the end and in the
 		' error handler.
 		Timer1.Enabled = False
-		'UPGRADE_ISSUE: Control PbarMassImport cannot be used as intrinsic controls, affected by control array: 'Visible'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 		PbarMassImport(1).Visible = False 
 		CmdCancelMI.Text = "Cancel Import"
-		'UPGRADE_ISSUE: Control Label2 cannot be used as intrinsic controls, affected by control array: 'Visible'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 		Label2(3).Visible = True
-		'UPGRADE_ISSUE: Control Label2 cannot be used as intrinsic controls, affected by control array: 'Visible'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 		Label2(5).Visible = True
-		'UPGRADE_ISSUE: Control Label2 cannot be used as intrinsic controls, affected by control array: 'Text'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 		Label2(3).Text = "Mass import of previous year files going on"
-		'UPGRADE_ISSUE: Control Label2 cannot be used as intrinsic controls, affected by control array: 'Text'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 		Label2(5).Text = "Note: You can minimise this window and work on other programs. After completion of the process, this window will be maximised."
 		
 		For i = 0 To Toolbar.Count - 1
-			'UPGRADE_WARNING: Couldn't resolve default property of object Toolbar(i).Visible. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 			Toolbar.Item(i).Visible = False
 		Next 
 		If filemodule.GST_Software = 0 Then
@@ -236,7 +230,6 @@ Partial Friend Class frmmain
 		Next 
 		
 		For i = 0 To Toolbar.Count - 1
-			'UPGRADE_WARNING: Couldn't resolve default property of object Toolbar(i).Visible. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 			Toolbar.Item(i).Visible = True
 		Next 
 		If frapanel.Visible = True Then
@@ -249,9 +242,7 @@ Partial Friend Class frmmain
 		' The retry pass runs only when the report has data rows and the run was not stopped with
 		' importall 4.
 		If CBool((CObj(Me.Controls.Item("PyMassImprtGrd")).rows > 1) And Not (filemodule.importall = 4)) Then
-			'UPGRADE_ISSUE: Control PbarMassImport cannot be used as intrinsic controls, affected by control array: 'Maximum'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 			PbarMassImport(0).Maximum = CObj(Me.Controls.Item("PyMassImprtGrd")).rows - 1
-			'UPGRADE_ISSUE: Control PbarMassImport cannot be used as intrinsic controls, affected by control array: 'Value'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 			PbarMassImport(0).Value = 0
 			' Sorting is skipped when there is only one data row. Otherwise rows 1 to the last are
 			' sorted by text, ignoring case.
@@ -377,11 +368,8 @@ Partial Friend Class frmmain
 		filemodule.ExcelReportShown = False
 		Timer1.Enabled = True
 		filemodule.can_pro = False
-		'UPGRADE_ISSUE: Control PbarMassImport cannot be used as intrinsic controls, affected by control array: 'Visible'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 		PbarMassImport(1).Visible = True
-		'UPGRADE_ISSUE: Control Label2 cannot be used as intrinsic controls, affected by control array: 'Visible'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 		Label2(3).Visible = False
-		'UPGRADE_ISSUE: Control Label2 cannot be used as intrinsic controls, affected by control array: 'Visible'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 		Label2(5).Visible = False
 		Exit Sub
 es: 
@@ -392,7 +380,6 @@ es:
 		filemodule.can_pro = False
 		FraMassImport.Visible = False
 		For i = 0 To Toolbar.Count - 1
-			'UPGRADE_WARNING: Couldn't resolve default property of object Toolbar(i).Visible. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 			Toolbar.Item(i).Visible = True
 		Next 
 		If frapanel.Visible = True Then
