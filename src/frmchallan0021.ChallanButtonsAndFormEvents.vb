@@ -394,10 +394,10 @@ ErrHandler:
         On Error GoTo ErrHandler
         If Isfrmchallan0021Load = 0 Then Exit Sub
         If IsInitializing Then Exit Sub
-        ' The aa flag stops re-entry while resolutionsetings and the size changes below raise
+        ' The resizing flag stops re-entry while resolutionsetings and the size changes below raise
         ' Resize again.
-        If aa Then Exit Sub
-        aa = True
+        If resizing Then Exit Sub
+        resizing = True
         Dim r As Rectangle
         Dim aspectRatio As Integer
         r = Screen.PrimaryScreen.Bounds
@@ -411,7 +411,7 @@ ErrHandler:
         fradetail.Height = Me.ClientRectangle.Height
         Shape1.Height = fradetail.Height
         Shape1.Width = fradetail.Width
-        aa = False
+        resizing = False
         Exit Sub
 ErrHandler:
         Call msglog(Err.Description & Space(10) & "frmchallan0021_Unload", False, True) 'append err to msg file

@@ -6,7 +6,7 @@ Partial Friend Class frmchallan0021
     Inherits System.Windows.Forms.Form
 
     ' True while Resize is laying the window out, so the Resize events that raises return at once.
-    Private aa As Boolean
+    Private resizing As Boolean
 
     ''' <summary>
     ''' Fills the lists of the window from the list items (listitems of the year database) that
