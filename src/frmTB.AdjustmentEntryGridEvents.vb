@@ -108,14 +108,11 @@ Err:
         msfgMain.Row = r
         msfgMain.Col = C
         If TempButton = VB6.MouseButtonConstants.RightButton Then
-            '<====================================Change 3 Start==========================================>
-            'Release Date: 11 February, 2015
             If UnlockWithMsg(Me, 1, False, False) = False Then Exit Sub
 
             ' The menu opens only on data rows, from row 8 up to but not including the last row.
             If Not msfgMain.MouseRow < 8 Then
                 If msfgMain.MouseRow < msfgMain.Rows - 1 Then
-                    '<====================================Change 3 End============================================>
                     msfgMain.Row = msfgMain.MouseRow
                     msfgMain.Col = msfgMain.MouseCol
                     ShowPopupMenu(MousePosition.X, MousePosition.Y, Me, mnuadjEntry, False)
