@@ -936,7 +936,6 @@ closefile:
         frmforms_form_name = ""
         ref_table_name = ""
         Call cleargrid(frmmain.msfgfocus)
-        '3101
         CheckFor_ITRData_Entered_new()
 
         oldformslist = Nothing

@@ -38,7 +38,6 @@ Partial Friend Class frmmain
         End If
 
         Dim start As Integer = 0
-        'CR-MST-206
         For cnt = 0 To msfgxmlerr.Cols - 1
             ' The message comes from the first column whose row-0 header is ERROR or WARNING in
             ' any case. With no such column or an empty cell, errmsg stays "" and only the hiding
@@ -202,10 +201,8 @@ ErrHandler:
             lbltooltip.Text = Space(2) & tooltip
             If txt IsNot Nothing Then
                 If OtherThanMainwindow <> 0 Then
-                    'CR-MST-206
                     pictooltip.Top = VB6.TwipsToPixelsY(frametop + VB6.PixelsToTwipsY(txt.Top) + VB6.PixelsToTwipsY(txt.Height) + 10)
                 Else
-                    'CR-MST-206
                     pictooltip.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(fradetail.Top) + VB6.PixelsToTwipsY(Frame3.Top) + VB6.PixelsToTwipsY(txt.Top) + VB6.PixelsToTwipsY(txt.Height) + 10)
                 End If
                 pictooltip.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(txt.Left))

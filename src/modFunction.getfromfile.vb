@@ -1381,7 +1381,7 @@ EndOfRead:
         colselmain = 0
         rptcolorder_text = ""
         cst_text = ""
-        foldersign_text = ""  '-------  code for 11,305,C -- 'reInitialisation added for defect id 161,232,D ,1
+        foldersign_text = ""  '-------  code for 11,305,C -- 'reInitialisation added
         ponditem_text = ""
         fld_sign = ""
         strTemp1 = ""
