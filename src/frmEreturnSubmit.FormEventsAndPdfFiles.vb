@@ -67,7 +67,7 @@ errHandler:
         close_recordsetcommon(rsMis)
     End Sub
     Private Sub frmEreturnSubmit_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         tmrDialogboxfill.Enabled = False
         tmrDialogboxfill.Tag = ""
         ' A pending error-page timer is stopped and its handler run once now, before the form goes
@@ -86,7 +86,7 @@ errHandler:
             ' call only.
             On Error Resume Next
             Call Web.ExecWB(SHDocVw.OLECMDID.OLECMDID_CLOSE, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
-            On Error GoTo err_Renamed
+            On Error GoTo ErrHandler
         End If
 
         If IsExeRunning("fillpath.exe", curdir1 & "\SupportPrg\fillpath") = True Then
@@ -102,7 +102,7 @@ errHandler:
                 Web.Visible = False
             End If
 
-            On Error GoTo err_Renamed
+            On Error GoTo ErrHandler
 
             If bERITried = 0 And ereturnclosed = False Then
                 Call UncheckCurDate(1, False)
@@ -137,7 +137,7 @@ errHandler:
 
         Call Me.Dispose()
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "FrmEret_FrmEreturnSubmit_Unload")
 
     End Sub
@@ -145,13 +145,13 @@ err_Renamed:
         If eventSender.Checked Then
 
             Dim Index As Int16 = OptAnnual.GetIndex(eventSender)
-            On Error GoTo err_Renamed
+            On Error GoTo ErrHandler
             If IsInitializing = True Then Exit Sub
             ' The annual choice makes import option 0 available again.
             OptImport(0).Enabled = True
 
             Exit Sub
-err_Renamed:
+ErrHandler:
             Call msglog(Err.Description & Space(10) & "OptAnnual_Click")
         End If
     End Sub
@@ -159,7 +159,7 @@ err_Renamed:
         If eventSender.Checked Then
 
             Dim Index As Int16 = OptQuater.GetIndex(eventSender)
-            On Error GoTo err_Renamed
+            On Error GoTo ErrHandler
             If IsInitializing = True Then Exit Sub
             ' Choosing index 1 disables import option 0. If it was selected, the export choice
             ' moves to index 2 after the message.
@@ -173,7 +173,7 @@ err_Renamed:
             End If
 
             Exit Sub
-err_Renamed:
+ErrHandler:
             Call msglog(Err.Description & Space(10) & "OptQuater_Click")
         End If
     End Sub
