@@ -10,7 +10,7 @@ Partial Friend Class frmOptions
 	''' deleted, and a ShiftedTo.txt marker is left in the old path.
 	''' </summary>
 	Public Function transfer_to_new_datapath(ByRef Old_Data_Path As String, ByRef New_Data_Path As String, ByRef pb As System.Windows.Forms.ProgressBar, ByRef ShowMessage As Boolean, Optional ByRef bDontOverWrite As Byte = 0) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim fldr As Object
         Dim str_list As String
@@ -94,7 +94,7 @@ Partial Friend Class frmOptions
                     pb.Value = pb.Value + 1
 
                     ' New_Data_Path must exist here, because GetFolder raises an error for a
-                    ' missing folder and control passes to err_Renamed. An empty destination gets
+                    ' missing folder and control passes to ErrHandler. An empty destination gets
                     ' a plain copy and delete with no backups. Any other destination goes through
                     ' the backup-and-merge branch.
                     If fs.GetFolder(New_Data_Path).Size = 0 Then
@@ -353,7 +353,7 @@ Partial Friend Class frmOptions
         Exit Function
 ' Any error stops all remaining steps, including the marker file and the log update. Execution
 ' resumes here, DP_Transfering is cleared, and the error is logged.
-err_Renamed:
+ErrHandler:
         DP_Transfering = False
         msglog(Err.Description & Space(10) & "transfer_to_new_datapath", False, True)
 
@@ -365,7 +365,7 @@ err_Renamed:
 	''' </summary>
 	Public Sub delete_empty_subfolders(ByRef fldr As String)
 		
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 			
 		Dim f As Object
 		Dim sf As Object
@@ -387,7 +387,7 @@ err_Renamed:
         sf1 = Nothing
 		Exit Sub
 		
-err_Renamed:
+ErrHandler:
         f = Nothing
         sf = Nothing
         sf1 = Nothing
@@ -400,7 +400,7 @@ err_Renamed:
     Private Function CheckGridChanges(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal sCode As String, colnum As Byte) As String
 
         CheckGridChanges = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
 
         For i = 0 To msfg1.Rows - 1
@@ -411,28 +411,28 @@ err_Renamed:
         Next
 
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "CheckGridChanges", False, True)
 
     End Function
 	'=======================================================================
 	
     Private Sub cmbassementyeardata_DropDown(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbassementyeardata.DropDown
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         TimerAsstYrScroll.Enabled = True
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "cmbassementyeardata", False, True)
     End Sub
 	Private Sub TimerAsstYrScroll_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TimerAsstYrScroll.Tick
 
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' The timer runs once: the first tick disables it again until the next drop-down.
         TimerAsstYrScroll.Enabled = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "TimerAsstYrScroll_Timer", False, True)
 
     End Sub

@@ -9,7 +9,7 @@ Partial Friend Class frmOptions
 	
 	Private Sub frmOptions_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
 		
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		
 		If AvoidfrmActivated = 1 Then Exit Sub
 		' The check runs once per load. Clearing the flag stops later activations from repeating
@@ -29,7 +29,7 @@ Partial Friend Class frmOptions
 		
 		Exit Sub
 		
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "Form_Activate", False, True)
 	End Sub
 	
@@ -39,7 +39,7 @@ ERR_Renamed:
 		Dim isclosedincode As Boolean
 		
 		
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
 		
         isclosedincode = False
 		
@@ -86,7 +86,7 @@ ERR_Renamed:
         eventArgs.Cancel = Cancel
         eventArgs.Cancel = Cancel
         Exit Sub
-ERR_Renamed:
+ErrHandler:
 		msglog(Err.Description & Space(10) & "Form_QueryUnload_EH", False, True)
 		If isclosedincode = True Then form_closed_in_code = False
         eventArgs.Cancel = Cancel
@@ -95,7 +95,7 @@ ERR_Renamed:
 	Private Sub chkselectall_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkselectall.CheckStateChanged
 		
 		
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		
 		If IsInitializing = True Then Exit Sub
 		
@@ -110,7 +110,7 @@ ERR_Renamed:
 		End If
 		
 		Exit Sub
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "chkselctall_Click", False, True)
 	End Sub
 	
@@ -120,7 +120,7 @@ ERR_Renamed:
 		Dim i As Integer
 		Dim sel As Boolean
 		
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		
 		If IsInitializing = True Then Exit Sub
 		
@@ -137,7 +137,7 @@ ERR_Renamed:
 		
 		If sel = False Then chkselectall.CheckState = System.Windows.Forms.CheckState.Checked
 		Exit Sub
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "chktempset_Click", False, True)
 	End Sub
 	
@@ -149,7 +149,7 @@ ERR_Renamed:
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
 		Dim isclosedincode As Boolean
 		isclosedincode = True
         form_closed_in_code = True
@@ -161,14 +161,14 @@ ERR_Renamed:
 		
 		isclosedincode = False
 		Exit Sub
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmdCancel_MouseDown", False, True)
 		If isclosedincode = True Then form_closed_in_code = False
     End Sub
 
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdcancel.Click
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim iscloseincode As Boolean
         iscloseincode = True
         form_closed_in_code = True
@@ -180,7 +180,7 @@ ERR_Renamed:
 
         iscloseincode = False
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "cmdCancel_Click", False, True)
         If iscloseincode = True Then form_closed_in_code = False
 
@@ -188,7 +188,7 @@ ERR_Renamed:
 
     Private Sub cmdcreatfolder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdcreatfolder.Click
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
 
         Dim VData As String
         Dim invalid As String
@@ -221,7 +221,7 @@ ERR_Renamed:
 
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "cmdcreatfolder_Click", False, True)
     End Sub
 

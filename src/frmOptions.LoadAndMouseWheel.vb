@@ -4,7 +4,7 @@ Partial Friend Class frmOptions
     Inherits System.Windows.Forms.Form
 
     Sub form_load_manual()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         set_loadedformslist(Me.Name)
         txtdatapath.AutoSize = False
@@ -190,7 +190,7 @@ Partial Friend Class frmOptions
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmoptions_form_load_manual")
     End Sub
 

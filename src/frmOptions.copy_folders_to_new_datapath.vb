@@ -13,7 +13,7 @@ Partial Friend Class frmOptions
     ''' </summary>
     Public Sub copy_folders_to_new_datapath(ByRef sor As String, ByRef dest As String, ByRef srcOld As String, ByRef destOld As String, ByRef pb As ProgressBar, Optional ByRef Restore As Boolean = False, Optional ByRef DPMergeChk As Boolean = False, Optional ByRef shortcutpath As String = "", Optional ByRef msgStr As String = "", Optional ByRef STDataPathShift As Boolean = False, Optional ByRef bDontOverWrite As Byte = 0)
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim o As Object
         Dim fol As Object
@@ -243,7 +243,7 @@ label33:
         Exit Sub
 ' Any error ends processing of this folder's remaining files and subfolders. An error raised
 ' inside a recursive call is handled there, and the parent goes on with its next subfolder.
-err_Renamed:
+ErrHandler:
         o = Nothing
         fol = Nothing
         fils = Nothing
