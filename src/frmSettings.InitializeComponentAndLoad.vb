@@ -292,7 +292,7 @@ Partial Friend Class frmSettings
 
     Private Sub frmSettings_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
         Dim flgalloptionsvisible As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim mi As Int32
         Dim StrMessage As String
         Dim tempowscheck, tempaowscheck, xtemp As Integer
@@ -360,7 +360,7 @@ Partial Friend Class frmSettings
         MsfgOptionsGrid.FixedRows = 3
         Exit Sub
 
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Form_Activate_frmSettings", False, True)
         ' A failure during the close clears form_closed_in_code again, so callers do not treat the
         ' form as closed by code.
@@ -368,7 +368,7 @@ err_Renamed:
     End Sub
 
     Private Sub checkandsetmdfldfpath()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim sqldesfilepath, sqlmdffilepath As String
         Dim strssql_mdf, strssql_ldf As String
         sqlmdffilepath = ""
@@ -391,22 +391,22 @@ err_Renamed:
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "checkandsetmdfldfpath", False, True)
     End Sub
     Public Sub frmSettings_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         form_load_manual()
         ' Set only after form_load_manual returns without error, so a failed load leaves Activated
         ' inert.
         frmSettings_loadcompleted = 1
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Form_Load_frmSettings", False, True)
     End Sub
     Private Sub copyGrid(ByRef Fgrid As AxwingridCAERPV1.Axwingrid, ByRef Tgrid As AxwingridCAERPV1.Axwingrid)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         'this routine will copy a fixed to no-fixed grid
         Dim i, j As Int32
         Dim CheckStr As String 'variable to check if line is empty
@@ -434,11 +434,11 @@ err_Renamed:
         If CheckStr = "" Then Tgrid.Rows = Tgrid.Rows - 1
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "copyGrid_frmSettings", False, True)
     End Sub
     Private Sub HideOtherOptions()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim tmpa As Integer
         tmpa = 1
         ProcessHideFormula(MsfgOptionsGrid, tmpa)
@@ -446,7 +446,7 @@ err_Renamed:
         MsfgOptionsGrid.set_RowHeight(tmpa, 0)
         MsfgOptionsGrid.set_RowHeight(0, 0)
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "HideOtherOptions", False, True)
     End Sub
 End Class

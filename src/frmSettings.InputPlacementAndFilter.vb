@@ -8,7 +8,7 @@ Partial Friend Class frmSettings
 	'used to disable reporting locks error if it has already been reported in txtOptInputLostFocusEvent
 
 	Private Sub txtOptInputLostFocusEvent()
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim OptTypeCol, OptNameCol, OptdispsetCol, OptUserPrevCol As Integer
 		Dim lockstatus As Boolean
 		
@@ -121,7 +121,7 @@ Partial Friend Class frmSettings
 		
 		Exit Sub
 ' Any error is logged and the edit stops where it failed, so earlier cell changes stay.
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "txtOptInputLostFocusEvent", False, True)
 	End Sub
 
@@ -157,7 +157,7 @@ err_Handler:
 		'purpose: to replace the text box in the current cell of the options msf grid (msfgOptionsGrid)
 		'Inputs:-
 		'controlType:    (text box or list box)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' No editor is placed over a hidden row.
 		If msfGrid.get_RowHeight(msfGrid.Row) = 0 Then Exit Sub
 		
@@ -229,7 +229,7 @@ err_Handler:
 			txtoptInput.SelectionLength = 0
 		End If
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "placeControlInOptGrid", False, True)
 	End Sub
 	
@@ -238,7 +238,7 @@ err_Renamed:
 		'grpType=0 means Income tax and showing all.....grpType=-1 indicated unknown grptype
 		'grpType=1 means Wealth tax.......based on this it will hide the remaining group controls of other taxes
 		'grptype =2 means Interest calculator
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim tmpIsCombo As Boolean
 		Dim msfg_lastColNum, msfg_TypeColNum As Integer
@@ -333,13 +333,13 @@ err_Renamed:
 		End With
 		
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
         msglog(Err.Description & Space(10) & "setrowheight_ForHideRowformula", False, True)
 	End Sub
 	
 	Private Sub lstOpts_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles lstOpts.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		If KeyAscii = System.Windows.Forms.Keys.Escape Then
 			lstOpts.Visible = False
@@ -350,7 +350,7 @@ err_Renamed:
 			lstOpts_MouseUp(lstOpts, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 0, 0, 0, 0))
 		End If
 		GoTo EventExitSub
-err_Renamed: 
+ErrHandler: 
         msglog(Err.Description & Space(10) & "lstOpts_KeyPress", False, True)
 EventExitSub: 
 		eventArgs.KeyChar = Chr(KeyAscii)
@@ -360,21 +360,21 @@ EventExitSub:
 	End Sub
 	
 	Private Sub txtoptInput_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtoptInput.Enter
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		txtoptInput.SelectionStart = Len(txtoptInput.Text)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
         msglog(Err.Description & Space(10) & "txtoptInput_GotFocus", False, True)
 	End Sub
 
 	Private Sub MsfgOptionsGrid_Scroll(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MsfgOptionsGrid.Scroll
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' The editors sit at fixed cell coordinates, so they are hidden once scrolling moves the
 		' cells.
 		txtoptInput.Visible = False
 		lstOpts.Visible = False
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
         msglog(Err.Description & Space(10) & "MsfgOptionsGrid_Scroll", False, True)
 	End Sub
     Public Sub filterRows(ByVal grpType As Integer, ByVal windowname As String, ByRef askuser As Byte)

@@ -18,7 +18,7 @@ Partial Friend Class frmSettings
         Dim Colvalue_row As Integer
         Dim vbresp As MsgBoxResult
         Dim l_dispmessage, s_message, l_messagecode, line_id As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim ConnControl As Integer
         ch = 3 ' Option Value Column
         pwdcolumn = 4
@@ -187,7 +187,7 @@ L1:
             Call setrowheight_ForHideRowformula(grpTypeDisplayed, True)
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         line_id = Err.Description & Space(10) & "lstOpts_MouseUp"
         Call msglog(line_id, False, True)
     End Sub
@@ -197,7 +197,7 @@ Err_Renamed:
         Dim n_itemwidth As Integer
         Dim n_largestitemwidth As Integer
         Dim c As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         popupfrm = lstsalaryitems.FindForm
         lstsalaryitems.Font = VB6.FontChangeName(lstsalaryitems.Font, "Arial")
         lstsalaryitems.Font = VB6.FontChangeSize(lstsalaryitems.Font, CDec("9"))
@@ -268,13 +268,13 @@ Err_Renamed:
             lstsalaryitems.SetSelected(0, True)
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "placeListBox", False, True)
     End Sub
     Private Sub ProcessHideFormula(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef colhideRow As Integer)
         Dim j As Integer
         Dim hidestr As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         For j = 0 To msfg1.Cols - 1
             hidestr = UCase(Trim(msfg1.TextMatrix(colhideRow, j)))
             'if hide is there then hide the column
@@ -293,23 +293,23 @@ Err_Renamed:
             If msfg1.ColWidth(j) > 1000 Then msfg1.ColWidth(j) = msfg1.ColWidth(j) - 100
         Next
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "ProcessHideFormula_frmSettings", False, True)
     End Sub
     Private Sub MsfgOptionsGrid_EnterCell(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MsfgOptionsGrid.EnterCell
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' Comparing first means the colours are assigned only when something has changed them.
         If System.Drawing.ColorTranslator.ToOle(MsfgOptionsGrid.ForeColorSel) <> 225 Then MsfgOptionsGrid.ForeColorSel = System.Drawing.ColorTranslator.FromOle(225)
         If System.Drawing.ColorTranslator.ToOle(MsfgOptionsGrid.BackColorSel) <> &HFFE1E1 Then MsfgOptionsGrid.BackColorSel = System.Drawing.ColorTranslator.FromOle(&HFFE1E1)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MsfgOptionsGrid_EnterCell", False, True)
     End Sub
     Private Function ValidateSettings(ByVal setfocusBack As Boolean, ByRef txtdata As String) As String
         Dim validationstr As String
         Dim Returnstr As String
         Dim l_valDatacol As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The result is the text of a Boolean, and callers convert it with CBool. Empty validation
         ' data from column 12 counts as valid.
         ValidateSettings = True
@@ -330,11 +330,11 @@ Err_Renamed:
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "ValidateSettings", False, True)
     End Function
     Private Sub MsfgOptionsGrid_MouseDownEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseDownEvent) Handles MsfgOptionsGrid.MouseDownEvent
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim tempUcaseOptionName As String
 
         Dim l_helpColumn As Integer
@@ -376,11 +376,11 @@ Err_Renamed:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MsfgOptionsGrid_MouseDown", False, True)
     End Sub
     Private Sub MsfgOptionsGrid_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MsfgOptionsGrid.DblClick
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim l_helpColumn As Integer
 
         l_helpColumn = 11
@@ -391,7 +391,7 @@ Err_Renamed:
             placeControlInOptGrid(MsfgOptionsGrid, (MsfgOptionsGrid.TextMatrix(MsfgOptionsGrid.Row, l_helpColumn)))
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MsfgOptionsGrid_MouseDown", False, True)
     End Sub
 
