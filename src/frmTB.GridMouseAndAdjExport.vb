@@ -81,14 +81,14 @@ ErrHandler:
         ' Leaving the grid bounds cancels any drag in progress and resets the cursor.
         If PixelsToTwipsX(eventArgs.X) < 0 Or PixelsToTwipsX(eventArgs.X) > PixelsToTwipsX(MSFgTrialBal.Width) Or PixelsToTwipsY(eventArgs.Y) < 0 Or PixelsToTwipsY(eventArgs.Y) > PixelsToTwipsY(MSFgTrialBal.Height) Then
             picdrag.Visible = False
-            MouseDown_Renamed = False
-            DragDrop_Renamed = False
+            IsMouseDown = False
+            IsDragDrop = False
             ExitRowColChange = False
             MSFgTrialBal.SetMouseIcon("")
         Else
             ' A drag moves only while the button is held and the row has changed or a drag is
             ' already running. Header row 0 is never a target.
-            If (((MSFgTrialBal.MouseRow <> MSFgTrialBal.Row) Or DragDrop_Renamed) And MouseDown_Renamed) And MSFgTrialBal.MouseRow <> 0 Then
+            If (((MSFgTrialBal.MouseRow <> MSFgTrialBal.Row) Or IsDragDrop) And IsMouseDown) And MSFgTrialBal.MouseRow <> 0 Then
                 ExitRowColChange = True
                 picdrag.Visible = True
                 MSFgTrialBal.SetMouseIcon(curdir1 & "\Icons\hwe.cur")

@@ -164,7 +164,7 @@ Partial Friend Class frmTB
                         MSFgTrialBal.Col = 6
                     End If
                 ElseIf MSFgTrialBal.Col = 0 Then
-                    MouseDown_Renamed = True
+                    IsMouseDown = True
                     picdrag.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(picL.Left) + VB6.PixelsToTwipsX(picL.Width))
                     ShiftRow = MSFgTrialBal.Row
                     ShiftIndex = MSFgTrialBal.get_TextMatrix(ShiftRow, 11)
@@ -185,9 +185,9 @@ ErrHandler:
 		
 		' Drag and redirect flags are cleared first, so an error later in this handler cannot
 		' leave them set.
-		MouseDown_Renamed = False
+		IsMouseDown = False
 		
-		DragDrop_Renamed = False
+		IsDragDrop = False
 		
 		ExitRowColChange = False
 		

@@ -144,8 +144,8 @@ Partial Friend Class frmTB
     Private Const UMDisp As Byte = 2
     Private Const UMTargetIndex As Byte = 3
 
-    Private MouseDown_Renamed As Boolean
-    Private DragDrop_Renamed As Boolean
+    Private IsMouseDown As Boolean
+    Private IsDragDrop As Boolean
     ''' <summary>
     ''' Row positions, unlike the Adj column positions below. AdjVCHNO is also 8, but it is a
     ''' column, so the two must not be swapped. Rows 0 to 2 and 5 to 7 have no name here.
