@@ -3,7 +3,7 @@ Partial Friend Class frmTB
 	
 
     Private Function LedgerAlreadyFound(ByRef TempEntryno As String, ByRef LedgerPresent() As String, ByRef msfgMain As AxwingridCAERPV1.Axwingrid, Optional ByRef TempSearch As String = "") As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim Counter As Integer
         Dim Temp As String
@@ -86,20 +86,20 @@ Partial Friend Class frmTB
             End If
         Next i
         Exit Function
-err_Renamed:
+ErrHandler:
         MsgLog(Err.Description & Space(10) & "LedgerAlreadyFound", False, True)
         Exit Function
     End Function
     Public Sub makeinvisible()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         lstAdjentry.Visible = False
         txtAdjentry.Visible = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         MsgLog(Err.Description & Space(10) & "makeinvisible", False, True)
     End Sub
     Private Sub AdjustEntryPlaceTextBox(ByRef msfgMain As AxwingridCAERPV1.Axwingrid, ByRef txtinput As System.Windows.Forms.TextBox, ByRef TempLostFocusFlag As Boolean, ByRef DeleteFlg As Boolean)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim j As Integer
         Dim Temp As String
 
@@ -194,7 +194,7 @@ err_Renamed:
         txtinput.Focus()
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         MsgLog(Err.Description & Space(10) & "AdjustEntryPlaceTextBox", False, True)
     End Sub
 	''' <summary>
@@ -202,7 +202,7 @@ err_Renamed:
 	''' non-numeric entry number gives 0 and nothing is done.
 	''' </summary>
 	Private Sub GetTotalRow(ByRef msfgMain As AxwingridCAERPV1.Axwingrid, ByVal TempRow As Integer, Optional ByRef TempDebit As String = "", Optional ByRef TempCredit As String = "")
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim i As Integer
 		Dim Temp As Integer
@@ -277,11 +277,11 @@ err_Renamed:
         End If
 		
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		MsgLog(Err.Description & Space(10) & "GetTotalRow", False, True)
 	End Sub
 	Private Sub RemoveTotalRow(ByRef msfgMain As AxwingridCAERPV1.Axwingrid, ByVal TempRow As Integer, Optional ByRef ShowTotal As Boolean = False)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim i As Integer
 		Dim temp As Integer
@@ -306,11 +306,11 @@ err_Renamed:
 		Next i
 		
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		MsgLog(Err.Description & Space(10) & "RemoveTotalRow", False, True)
 	End Sub
 	Private Sub RemoveBlankLedgerRow(ByRef msfgMain As AxwingridCAERPV1.Axwingrid, ByVal TempRow As Integer, Optional ByRef AddLedger As Boolean = False)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim i As Integer
 		Dim temp As Integer
@@ -340,12 +340,12 @@ err_Renamed:
 		Next i
 		
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		MsgLog(Err.Description & Space(10) & "RemoveBlankLedgerRow", False, True)
 	End Sub
 	Private Sub HideNarration(ByRef msfgMain As AxwingridCAERPV1.Axwingrid, Optional ByRef ShowNar As Boolean = False, Optional ByRef HideAllNar As Boolean = False)
 		
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim i As Integer
 		
@@ -362,7 +362,7 @@ err_Renamed:
 		Next i
 		
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		MsgLog(Err.Description & Space(10) & "HideNarration", False, True)
 	End Sub
 End Class

@@ -8,7 +8,7 @@ Partial Friend Class frmTB
 	'BS PL viewing arrangement
 	
 	Private Sub MsfgBS_KeyDownEvent(ByVal eventSender As Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyDownEvent) Handles MsfgBS.KeyDownEvent
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim curr_row As Integer
 		
 		
@@ -68,12 +68,12 @@ Partial Friend Class frmTB
 			End If
 		End If
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MsfgBS_KeyDown", False, True)
 	End Sub
 	
 	Private Sub MsfgPL_KeyDownEvent(ByVal eventSender As Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyDownEvent) Handles MsfgPL.KeyDownEvent
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim curr_row As Integer
 		
 		
@@ -132,12 +132,12 @@ err_Renamed:
 			End If
 		End If
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MsfgPL_KeyDown", False, True)
 	End Sub
 	
 	Private Sub MsfgSch_KeyDownEvent(ByVal eventSender As Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyDownEvent) Handles MsfgSch.KeyDownEvent
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		If lblgtooltip.Visible = True Then
 			lblgtooltip.Visible = False
 		End If
@@ -162,12 +162,12 @@ err_Renamed:
 		End If
 		
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MsfgSch_KeyDown", False, True)
 	End Sub
 	
 	Private Sub ProcessHideFormula_NonTB(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef colhideRow As Integer)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim tmpstr As String
 		Dim colcnt As Integer
 		For colcnt = 0 To msfg1.Cols - 1
@@ -187,12 +187,12 @@ err_Renamed:
 			End If
 		Next colcnt
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "ProcessHideFormula_NonTB_frmTB", False, True)
 	End Sub
 	
 	Sub linked_ledgers(ByRef index_tree As String)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim col As Integer
 		Dim curr_row As Integer
 		MsfgLedgers.Cols = 3
@@ -254,13 +254,13 @@ err_Renamed:
 			MsfgLedgers.Cols = 0
 		End If
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "linked_ledgers", False, True)
 	End Sub
 	
 	
 	Private Function cmdadjclose_Click_Event(Optional ByRef ShowMsg As Boolean = True) As Boolean
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim errmsg As String
 		errmsg = ""
 		' Any error trapped below still returns True, because the result is set here before any
@@ -307,7 +307,7 @@ err_Renamed:
 			End If
 		End If
 		Exit Function
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmdadjclose_Click_Event", False, True)
 		Exit Function
 	End Function
@@ -317,18 +317,18 @@ err_Renamed:
 		' Modifier bits divided down to VB6 Shift values: Shift &H10000 gives 1, Ctrl &H20000
 		' gives 2, Alt &H40000 gives 4.
 		Dim Shift As Integer = eventArgs.KeyData \ &H10000
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		If KeyCode = System.Windows.Forms.Keys.Enter Then
 			AdjustmentEntryListToGrid(MsfgAdjEntry, lstAdjentry, txtAdjentry)
 		End If
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "lstAdjentry_KeyDown", False, True)
 	End Sub
 	
 	Private Sub lstAdjentry_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles lstAdjentry.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' Escape hides the list and text box, ends the edit, runs the leave handling and returns
 		' focus to the grid.
 		If KeyAscii = System.Windows.Forms.Keys.Escape Then
@@ -352,7 +352,7 @@ err_Renamed:
 		End If
 		
 		GoTo EventExitSub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "lstAdjentry_KeyPress", False, True)
 EventExitSub: 
 		' A key code of 0 marks the key as handled.
@@ -368,17 +368,17 @@ EventExitSub:
 		Dim Shift As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
 		Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
 		Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		AdjustmentEntryListToGrid(MsfgAdjEntry, lstAdjentry, txtAdjentry)
 		' Cleared after a mouse pick so stale search text is not left behind.
 		txtAdjentry.Text = ""
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "lstAdjentry_MouseUp", False, True)
 	End Sub
 	
 	Private Sub MsfgClosingEntry_KeyDownEvent(ByVal eventSender As Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyDownEvent) Handles MsfgClosingEntry.KeyDownEvent
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		If lblgtooltip.Visible = True Then
 			lblgtooltip.Visible = False
 		End If
@@ -387,23 +387,23 @@ err_Renamed:
 		' Runs only when the form-level handler did not take the key.
 		Call AdjustmentEntryKeyDown(MsfgClosingEntry, eventArgs.keyCode, eventArgs.shift)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MsfgClosingEntry_KeyDown", False, True)
 	End Sub
 	
 	Private Sub MsfgClosingEntry_KeyPressEvent(ByVal eventSender As Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyPressEvent) Handles MsfgClosingEntry.KeyPressEvent
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		AdjustmentEntryKeyPress(MsfgClosingEntry, eventArgs.keyAscii)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MsfgClosingEntry_KeyPress", False, True)
 	End Sub
 	
 	Private Sub MsfgClosingEntry_MouseDownEvent(ByVal eventSender As Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseDownEvent) Handles MsfgClosingEntry.MouseDownEvent
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		AdjustmentEntryMouseDown(MsfgClosingEntry, eventArgs.button, eventArgs.shift, eventArgs.x, eventArgs.y)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MsfgClosingEntry_MouseDown", False, True)
 	End Sub
 End Class

@@ -3,7 +3,7 @@ Option Explicit On
 Partial Friend Class frmTB
 	Inherits System.Windows.Forms.Form
     Private Function FrmTBExportGridToExecl(ByRef g1 As AxwingridCAERPV1.Axwingrid, ByRef sheetnum As Integer, ByRef xlapp As Object, ByRef xlWB As Object, ByRef xlSH As Object, Optional ByRef MergeFirstRow As Boolean = False) As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim i As Integer
         Dim excelcellname As String
@@ -97,13 +97,13 @@ Partial Friend Class frmTB
         FrmTBExportGridToExecl = ExcelRowNum
         xlSH.Cells.NumberFormat = "General"
         Exit Function
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "FrmTBExportGridToExecl", False, True)
     End Function
 
 
     Private Sub GetExcelColNum(ByRef colnum As Integer, ByRef ExcelStr As String)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' Input is 1-based and the letters are appended to ExcelStr, so pass an empty string. For
         ' example, 27 gives AA and 52 gives AZ.
@@ -124,7 +124,7 @@ Err_Renamed:
             ExcelStr = ExcelStr & Chr(64 + colnum)
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "GetExcelColNum", False, True)
 
     End Sub

@@ -17,7 +17,7 @@ Partial Friend Class frmTB
         '   Module          :   frmTB
         '   DESCRIPTION     :   This procedure works on Keydown event of form which captures all key combinations
         '======================================================================================================
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim curtoolbarCaption As String
 
         Dim index As Integer
@@ -186,7 +186,7 @@ Partial Friend Class frmTB
         ' disposed form.
         If Me.IsDisposed Then KeyCode = 0
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "FormKeyDownEvent", False, True)
     End Sub
 
@@ -195,69 +195,69 @@ err_Renamed:
         '   Module          :   frmTB
         '   DESCRIPTION     :   This procedure works on Keyup event of form which captures all key combinations
         '======================================================================================================
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         'REPEAT Command
         If KeyCode = System.Windows.Forms.Keys.Tab And (Shift = 2 Or Shift = 3) Then
             KeyCode = 0
             Shift = 0
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "FormKeyUpEvent", False, True)
     End Sub
 
     Private Sub MsfgSch_KeyUpEvent(ByVal sender As Object, ByVal e As AxwingridCAERPV1.__wingrid_KeyUpEvent) Handles MsfgSch.KeyUpEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' keyCode is passed ByRef, so a key zeroed by FormKeyUpEvent is returned to the grid as 0.
         FormKeyUpEvent(e.keyCode, e.shift)
         If (e.keyCode = 0) Then Exit Sub
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "MSFgSch_KeyUpEvent", False, True)
     End Sub
 
     Private Sub MsfgPL_KeyUpEvent(ByVal sender As Object, ByVal e As AxwingridCAERPV1.__wingrid_KeyUpEvent) Handles MsfgPL.KeyUpEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         FormKeyUpEvent(e.keyCode, e.shift)
         If (e.keyCode = 0) Then Exit Sub
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "MSFgPL_KeyUpEvent", False, True)
     End Sub
 
     Private Sub MsfgLedgers_KeyUpEvent(ByVal sender As Object, ByVal e As AxwingridCAERPV1.__wingrid_KeyUpEvent) Handles MsfgLedgers.KeyUpEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         FormKeyUpEvent(e.keyCode, e.shift)
         If (e.keyCode = 0) Then Exit Sub
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "MSFgledgers_KeyUpEvent", False, True)
     End Sub
 
     Private Sub MsfgClosingEntry_KeyUpEvent(ByVal sender As Object, ByVal e As AxwingridCAERPV1.__wingrid_KeyUpEvent) Handles MsfgClosingEntry.KeyUpEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         FormKeyUpEvent(e.keyCode, e.shift)
         If (e.keyCode = 0) Then Exit Sub
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "MsfgClosingEntry_KeyUpEvent", False, True)
     End Sub
 
     Private Sub msfgCompany_KeyDownEvent(ByVal sender As Object, ByVal e As AxwingridCAERPV1.__wingrid_KeyDownEvent) Handles msfgCompany.KeyDownEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         FormKeyDownEvent(e.keyCode, e.shift)
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "msfgCompany_KeyDownEvent", False, True)
     End Sub
 
     Private Sub msfgCompany_KeyUpEvent(ByVal sender As Object, ByVal e As AxwingridCAERPV1.__wingrid_KeyUpEvent) Handles msfgCompany.KeyUpEvent
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         FormKeyUpEvent(e.keyCode, e.shift)
         If (e.keyCode = 0) Then Exit Sub
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "msfgCompany_KeyUpEvent", False, True)
     End Sub
 
@@ -339,7 +339,7 @@ err_Renamed:
 
 
     Public Function SchEmptyAmountMakeZero(ByVal TBArgVal As String, ByVal TBamountCol As Integer) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim stracolval As String
         Dim SchRowNum As Long
 
@@ -368,7 +368,7 @@ err_Renamed:
 
         Exit Function
 
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "SchEmptyAmountMakeZero", False, True)
         Exit Function
     End Function

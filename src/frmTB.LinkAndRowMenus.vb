@@ -26,11 +26,11 @@ Partial Friend Class frmTB
         ' The grid's mouse events take twips, as in VB6.
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         MSFgTrialBal_MouseUpEvent(MSFgTrialBal, New AxwingridCAERPV1.__wingrid_MouseUpEvent(Button, Shift, X, Y))
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "picL_MouseUp", False, True)
     End Sub
 #End Region
@@ -41,10 +41,10 @@ Err_Renamed:
         Dim Shift As Integer = Control.ModifierKeys \ &H10000
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         MSFgTrialBal_MouseUpEvent(MSFgTrialBal, New AxwingridCAERPV1.__wingrid_MouseUpEvent(Button, Shift, X, Y))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "picT_MouseUp", False, True)
     End Sub
 #End Region
@@ -55,10 +55,10 @@ Err_Renamed:
         Dim Shift As Integer = Control.ModifierKeys \ &H10000
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         MSFgTrialBal_MouseUpEvent(MSFgTrialBal, New AxwingridCAERPV1.__wingrid_MouseUpEvent(Button, Shift, X, Y))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "picR_MouseUp", False, True)
     End Sub
 #End Region
@@ -69,10 +69,10 @@ Err_Renamed:
         Dim Shift As Integer = Control.ModifierKeys \ &H10000
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         MSFgTrialBal_MouseMoveEvent(MSFgTrialBal, New AxwingridCAERPV1.__wingrid_MouseMoveEvent(Button, Shift, X, Y))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "picB_MouseDown", False, True)
     End Sub
 #End Region
@@ -83,10 +83,10 @@ Err_Renamed:
         Dim Shift As Integer = Control.ModifierKeys \ &H10000
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         MSFgTrialBal_MouseMoveEvent(MSFgTrialBal, New AxwingridCAERPV1.__wingrid_MouseMoveEvent(Button, Shift, X, Y))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "picR_MouseDown", False, True)
     End Sub
 #End Region
@@ -97,7 +97,7 @@ Err_Renamed:
     'and remove from Trial Balance entries if index is alternative
 
     Private Sub delete_linked(ByRef strt As Integer, ByRef ed As Integer)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim temp As Integer
         Dim TempIndex As String
         Dim TempArray As String = ""
@@ -144,14 +144,14 @@ Err_Renamed:
 
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "delete_linked", False, True)
     End Sub
 #End Region
 
 #Region "mnuDeleteAllLink_Click(Routine to delete all links for the whole Trial Balance Maping"
     Private Sub mnuDeleteAllLink_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim index As Integer
         Dim indx As Integer
         Dim Temppexitrowcol As Boolean
@@ -184,7 +184,7 @@ Err_Renamed:
 
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "mnuDeleteAllLink_Click", False, True)
 
     End Sub
@@ -192,7 +192,7 @@ Err_Renamed:
 
 #Region "mnuInsertDefLink_Click(Routine to Insert Defalult Linkage Update the End User Mapping)"
     Private Sub mnuInsertDefLink_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If MsgWelrezo("372", "", "", "") = vbYes Then
             ' If the menu currently offers Hide, the P.Y. figures are shown and are toggled off
             ' first. This test only works while the menu text matches HidePYStr exactly.
@@ -205,7 +205,7 @@ Err_Renamed:
         End If
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "mnuInsertDefLink_Click", False, True)
     End Sub
 #End Region
@@ -216,7 +216,7 @@ Err_Renamed:
     ''' Callers do both.
     ''' </summary>
     Private Sub DeleteAllLink()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim index As Integer
         ' Both exit paths restore the saved Redraw and flag rather than forcing them, so a caller
         ' that had them off keeps them off.
@@ -240,7 +240,7 @@ Err_Renamed:
         MSFgTrialBal.Redraw = tempset
         ExitRowColChange = tempexitrowchange
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MSFgTrialBal.Redraw = tempset
         ExitRowColChange = tempexitrowchange
         MsgLog(Err().Description + Space(10) + "DeleteAllLink", False, True)
@@ -254,7 +254,7 @@ Err_Renamed:
     ''' SkipEditMsg to avoid a second prompt.
     ''' </summary>
     Private Sub mnucutrow_Click(Optional ByRef SkipEditMsg As Boolean = False)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If SkipEditMsg = False Then
             If AskMessageBeforeEdit(MSFgTrialBal.Row, MSFgTrialBal.Col, "") = False Then Exit Sub
         End If
@@ -285,7 +285,7 @@ Err_Renamed:
 
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "mnucutrow_Click", False, True)
     End Sub
 #End Region
@@ -296,7 +296,7 @@ Err_Renamed:
     ''' BLNKGRPLDGR set to YES skip the adjustment-entry check.
     ''' </summary>
     Private Sub mnudeleterow_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim Counter As Integer
         Dim i As Integer
@@ -415,7 +415,7 @@ Err_Renamed:
         MSFgTrialBal.Focus()
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ExitRowColChange = temp
         MsgLog(Err().Description + Space(10) + "mnudeleterow_Click", False, True)
     End Sub
@@ -423,14 +423,14 @@ Err_Renamed:
 
 #Region "mnuInsertLedgerBelow_Click(User Defined Intry into ledger)"
     Private Sub mnuInsertLedgerBelow_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' Nothing is inserted unless the edit prompt is accepted.
         If AskMessageBeforeEdit(MSFgTrialBal.Row, MSFgTrialBal.Col, "") = False Then Exit Sub
         ToInsertLedger(MSFgTrialBal, False)
         MSFgTrialBal.Focus()
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "mnuInsertLedgerBelow_Click", False, True)
     End Sub
 #End Region
@@ -438,10 +438,10 @@ Err_Renamed:
 #Region "mnuPasterow_Click(Paste The row to invoke macro tb_paste)"
     Private Sub mnuPasterow_Click()
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         PasteRowTB(False, False, False, 0, False, Nothing)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "mnuPasterow_Click", False, True)
     End Sub
 #End Region
@@ -452,7 +452,7 @@ Err_Renamed:
     ''' original.
     ''' </summary>
     Private Sub ReturnIndexIfSameGroup(ByVal TempOriginal As String, ByRef TempNewIndex As String)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim pDash1 As String
         Dim pDash2 As String
         pDash1 = TempOriginal
@@ -464,7 +464,7 @@ Err_Renamed:
         ' For example, "A1.2" and "A1.5" both give "A1.", so TempNewIndex becomes "A1.2".
         If pDash1 = pDash2 Then TempNewIndex = TempOriginal
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MsgLog(Err().Description + Space(10) + "ReturnIndexIfSameGroup", False, True)
     End Sub
 #End Region

@@ -10,7 +10,7 @@ Partial Friend Class frmTB
         Dim i, TBIndexCol, ArgCol, SchOrgNumCol As Integer
         Dim FindInArgColRetVal, NarrOpt As String
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Txtnarration.Text = ""
         ' Option 1 is the default and is reset on every open. A saved option overrides it only
         ' when it is WITHDESC or END.
@@ -201,7 +201,7 @@ Partial Friend Class frmTB
         ' literally.
         lblNarrTitle.Text = Replace(lblNarrTitle.Text, "&", "&&")
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         ' Errors are only logged with the procedure name and are not raised further, so the frame
         ' may be left partly set up.
         msglog(Err.Description & Space(10) & "MnuNarrationBSPL_Click", False, True)
@@ -211,7 +211,7 @@ ERR_Renamed:
     Private Sub MnuNarrationTB_Click()
         Dim FindInArgColRetVal As String
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Txtnarration.Text = ""
         Optnarration(1).Checked = True
 
@@ -254,7 +254,7 @@ ERR_Renamed:
         Txtnarration.Focus()
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "MnuNarrationTB_Click", False, True)
 
     End Sub

@@ -18,7 +18,7 @@ Partial Friend Class frmTB
 
         ' An error is logged with the routine name and the routine returns. Rows already moved
         ' stay moved.
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim i, SrcIndex, DestIndex As Integer, var As String
         SrcIndex = GetAcountRow(MSFgTrialBal, Srcname, SrcAcountNature, "", False, False)
         DestIndex = GetAcountRow(MSFgTrialBal, Destname, DestAcountNature, "", False, False)
@@ -47,12 +47,12 @@ Partial Friend Class frmTB
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ShiftRowsVersionConv", False, True)
     End Sub
     Private Sub deleteAndPutHeaderForOldFiles()
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim i, sno As Integer, txt_c3, txt_c4, txt_c24 As String
         For i = 8 To MSFgTrialBal.Rows - 1
             If UCase(Trim(MSFgTrialBal.TextMatrix(i, 18))) = "H" Then
@@ -83,13 +83,13 @@ Err_Renamed:
             End If
         Next
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "deleteAndPutHeaderForOldFiles", False, True)
     End Sub
 
     Private Sub AddBlnkLedInSch()
         Dim I As Integer, indx As Integer, picked As Integer, schStyle As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         I = 0
         schStyle = UCase(GetOptionsGridValue(OptGrdSchStyle))
@@ -125,7 +125,7 @@ Err_Renamed:
             I = I + 1
         Loop
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "AddBlnkLedInSch", False, True)
 
     End Sub
@@ -133,7 +133,7 @@ Err_Renamed:
     Private Function FindTotalRowInTB(ByVal msfgTB As AxwingridCAERPV1.Axwingrid) As Integer
 
         Dim i As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         FindTotalRowInTB = -1
         ' Scans upward to row 8, so the lowest "TOTAL" in column 6 wins. Returns -1 when there is
         ' none.
@@ -144,7 +144,7 @@ Err_Renamed:
             End If
         Next
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "FindTotalRowInTB", False, True)
     End Function
     '************************************************************************************
@@ -202,7 +202,7 @@ OpenParentGrd_Err:
     Private Sub renamPLapprIfLdgrRenamed(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByRef oldrw As Integer, ByRef tempStr As String)
 
         Dim ArrEntries() As String, entriesCount As Integer, a, dr, cr, ChngName, NewName, argStr As String, i, j As Integer, AccntIndx As Integer, ind As Byte
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         dr = ""
         cr = ""
         argStr = getArgColVal(ADJENTRYAMT, msfg.TextMatrix(oldrw, 21))
@@ -274,14 +274,14 @@ OpenParentGrd_Err:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "renamPLapprIfLdgrRenamed", False, True)
     End Sub
 
     Private Function AdjEntryDataExists() As Boolean
 
         Dim a As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         With MsfgClosingEntry
             For a = 8 To .Rows - 1
                 ' A column 4 or 6 holding only "NARRATION" (any case) is not data. The function
@@ -293,13 +293,13 @@ Err_Renamed:
             Next
         End With
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "AdjEntryDataExists", False, True)
     End Function
 
     Private Function vbEsc_event(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByRef txtBox As TextBox, ByRef KeyAscii As Integer, ByRef validationRow As Integer, ByRef oldow As Integer, ByRef oldcol As Integer) As Boolean
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim argStr As String
         ' Keys.Escape is 27, the ESC character code, so it compares directly with KeyAscii. The
         ' function returns True only for Escape.
@@ -322,13 +322,13 @@ Err_Renamed:
             vbEsc_event = True
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "vbEsc_event", False, True)
     End Function
 
     Private Sub putDeleteArg(ByRef msfGrd As AxwingridCAERPV1.Axwingrid, ByRef schCols As String, ByRef argCols As String, ByRef StrtRow As Integer)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim schColsArr() As String, strStart As Integer, r, c, strEnd As Integer, argColsArr() As String, schColsArrUb As Integer, argColsArrUb As Integer, str As String
         schColsArr = Split(schCols, ",")
         ' Split of an empty string yields one empty element, so an empty list gets an upper bound
@@ -358,7 +358,7 @@ Err_Renamed:
         Next
         Erase schColsArr, argColsArr
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "putDeleteArg", False, True)
     End Sub
 #End Region

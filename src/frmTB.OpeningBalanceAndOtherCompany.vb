@@ -328,7 +328,7 @@ ErrorHandler:
 	End Sub
 	
     Private Sub frmTB_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 		'If any of the child Tab (Tab Utility) is open then avoid
 		If IsFormLoaded("FRMTBMAP", "") = True Then
 			If frmTBMap.Visible = False Then
@@ -336,7 +336,7 @@ ErrorHandler:
 			End If
 		End If
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(VB.Err.Description & Space(10) & "Form_Deactivate", False, True)
     End Sub
 	

@@ -14,7 +14,7 @@ Partial Friend Class frmTB
     ''' totals keep whatever was summed so far.
     ''' </summary>
     Private Sub PL_total(ByRef strt_sec As Integer, ByRef end_sec As Integer, ByRef total_dr As Double, ByRef total_cr As Double, ByRef Prevtotal_dr As Double, ByRef Prevtotal_cr As Double)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         total_dr = 0
         total_cr = 0
@@ -42,7 +42,7 @@ Partial Friend Class frmTB
             Next i
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "PL_total", False, True)
     End Sub
 
@@ -50,7 +50,7 @@ err_Renamed:
     '----Added to newly develop PL Schedule. - 19.02.07
     Private Function PL_BS_Sch(ByVal TB_Row As Integer, ByVal SchOrg_Num As Integer, ByVal typestr As String, ByVal typeCol As String, ByVal StrAmount As String, ByVal ShowNegative As String, ByVal StrOldAmount As String) As Integer
         Dim RetRecount_Row As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim str As String
         Dim wingridrow As Integer
         Dim sMainHead As String
@@ -306,7 +306,7 @@ err_Renamed:
 
         PL_BS_Sch = RetRecount_Row
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "PL_BS_Sch", False, True)
         ' Returns the row reached before the failure, or 0 when the error came before the level
         ' routine ran.

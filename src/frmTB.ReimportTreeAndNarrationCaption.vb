@@ -10,7 +10,7 @@ Partial Friend Class frmTB
     Private Sub createRenameReorderReimportedRows()
         ' On an error the rest of both passes is skipped, and changes already made stay in the
         ' grid.
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Const FIRST_ROW As Integer = 8
         Dim groupUnderRe, actualTreeMG, existPartInCurrentTree As String
         Dim tempLedgerDestRow As String, groupDestInd, grpDestRow, ledgerDestRow As Integer
@@ -159,7 +159,7 @@ Partial Friend Class frmTB
             End If
         Next x
         Exit Sub
-error_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "createRenameReorderReimportedRows", False, True)
     End Sub
     ''' <summary>
@@ -167,7 +167,7 @@ error_Renamed:
     ''' level. Example: "Cash" at 3.2 under "Assets" at 3 gives "Assets±Cash".
     ''' </summary>
     Public Function buildTreeActual(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByRef row As Integer) As String
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         i = row
         If InStr(1, msfg.get_TextMatrix(i, 11), ".") > 0 Then
@@ -177,11 +177,11 @@ error_Renamed:
             buildTreeActual = msfg.get_TextMatrix(i, 4)
         End If
         Exit Function
-error_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "buildTreeActual", False, True)
     End Function
     Private Function destMatch(ByVal actualTreeMG As String, ByRef currentParticular As String) As Integer
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         'build  tree for each index   and  match    particular as tree and that index as other argument  
         Dim rowsfx As String
         Dim i As Integer
@@ -198,7 +198,7 @@ error_Renamed:
             End If
         Next i
         Exit Function
-error_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "destMatch", False, True)
     End Function
     ''' <summary>
@@ -207,7 +207,7 @@ error_Renamed:
     ''' on error.
     ''' </summary>
     Private Function searchInGrid(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal searchFor As String, ByVal col As Integer, Optional ByVal Group As String = "", Optional ByRef reverseSearch As Boolean = False, Optional ByRef searchFrom_row As Integer = -1, Optional ByRef exceptThisRow As Integer = -1, Optional ByRef rowarg As String = "") As Integer
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Const BIG_INDEX As Integer = -1
         searchInGrid = BIG_INDEX
         Dim idx, i, j, startRow, sNarrow As Integer
@@ -263,7 +263,7 @@ error_Renamed:
             End If
         Next idx
         Exit Function
-error_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "searchInGrid", False, True)
     End Function
     ''' <summary>
@@ -273,7 +273,7 @@ error_Renamed:
     Public Function getParentFromTallyTree(ByVal tree As String, ByRef Level As Integer) As String
         Dim i As Integer
         getParentFromTallyTree = ""
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Dim tempTree As String = "±" & tree
         For i = 0 To Level
             If tempTree = "" Then
@@ -284,12 +284,12 @@ error_Renamed:
             End If
         Next
         Exit Function
-error_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "getParentFromTallyTree", False, True)
     End Function
 	
 	Private Sub PicBack_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicBack.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
         ' While the adjustment frame is open, Back only closes the frame and leaves the form open.
         If fraAdjEntry.Visible = True Then
@@ -318,7 +318,7 @@ error_Renamed:
 
 		Exit Sub
 		
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "PicBack_Click", False, True)
 	End Sub
 	
@@ -333,7 +333,7 @@ err_Renamed:
 	End Sub
 	
 	Private Sub MakeNAMnuInvisible()
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' Follows frmmain: disabled there means disabled here, and this never re-enables the item.
 		' BigFirmLic above zero hides it regardless.
 		If frmmain.mnumiscsub(menu_index((frmmain.mnumiscsub), "CREATEBILLS")).Enabled = False Then
@@ -343,7 +343,7 @@ err_Renamed:
             mnumiscsub(menu_index((mnumiscsub), "CREATEBILLS")).Visible = False
 		End If
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "MakeNAMnuInvisible", False, True)
 	End Sub
 	
@@ -353,7 +353,7 @@ err_Renamed:
         If eventSender.Checked Then
 
             Dim Index As Integer = Optnarration.GetIndex(eventSender)
-            On Error GoTo err_Renamed
+            On Error GoTo ErrHandler
             ' IsInitializing suppresses the check while the form sets up.
             If IsInitializing Then Exit Sub
             If Index = 0 Then
@@ -365,7 +365,7 @@ err_Renamed:
                 End If
             End If
             Exit Sub
-err_Renamed:
+ErrHandler:
             Call msglog(Err.Description & Space(10) & "Optnarration_Click", False, True)
         End If
 	End Sub
@@ -375,7 +375,7 @@ err_Renamed:
     ''' </summary>
     Private Sub GetNarrationStringArr(ByRef NarrString As String, ByRef arr() As String, ByVal NarrOption As String)
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' NarrString is ByRef, so with WITHDESC the caller's text comes back on one trimmed line.
         If NarrOption = NarrationOptionAlongWithDesc Then NarrString = Trim(Replace(NarrString, vbCrLf, " "))
             Dim index, cnt, nolines As Integer
@@ -406,12 +406,12 @@ err_Renamed:
             arr(UBound(arr)) = arr(UBound(arr)) & ")"
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "GetNarrationStringArr", False, True)
     End Sub
 
     Private Sub SetNarrationCaption(ByRef NarrType As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If UCase(NarrType) = "LEDGER" Then
             Optnarration(0).Text = "With the Account &description"
             Optnarration(1).Text = "&Below the Account description"
@@ -425,7 +425,7 @@ err_Renamed:
             Optnarration(2).Visible = True
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "SetNarrationCaption", False, True)
     End Sub
 End Class

@@ -23,7 +23,7 @@ Partial Friend Class frmTB
 	Private Sub CopyToAnotherRow(ByRef FromRow As Integer, ByRef ToRow As Integer, ByVal newindex As String, ByRef NewGroupName As String, ByRef SameGroup As Boolean, Optional ByRef BringAllCols As Boolean = False, Optional ByRef msfgTB2 As AxwingridCAERPV1.Axwingrid = Nothing)
 		'modified for the changes in grid coloumn
 
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim ctr As Integer
 		Dim msfg1 As AxwingridCAERPV1.Axwingrid
 		If msfgTB2 Is Nothing Then
@@ -257,7 +257,7 @@ Partial Friend Class frmTB
 			End If
 		End If
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "CopyToAnotherRow", False, True)
 
 	End Sub
@@ -272,7 +272,7 @@ err_Renamed:
 		'i.e current first sub line gets the parent index used by other lines in the group.
 		'that is how it is updated in main form
 		'this procedure is called in the update grid property
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim n, sIndex As Integer
 		Dim tmpstring As String
 		Dim tmprow As String
@@ -387,13 +387,13 @@ err_Renamed:
 			End If
 		End If 'If ToRow <= 8 Then
 		Exit Function
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "MoveRowInGrid", False, True)
 
 	End Function
 
 	Private Sub mnuInsertGroupA_Click()
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		Dim Ans_Renamed As String = ""
 		' The insert goes ahead only if AskMessageBeforeEdit allows editing the current cell.
@@ -403,12 +403,12 @@ err_Renamed:
 
 		TOInsertGroupA(MSFgTrialBal, False)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "mnuInsertGroupA_Click", False, True)
 	End Sub
 
 	Private Sub mnuInsertGroupB_Click()
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		Dim Ans_Renamed As String = ""
 
@@ -418,13 +418,13 @@ err_Renamed:
 		TOInsertGroupB(MSFgTrialBal, False)
 
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "mnuInsertGroupB_Click", False, True)
 
 	End Sub
 
 	Private Sub mnuLockGroup_Click()
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		' Both branches show all rows first. Only when the caption is not RemoveBlnkGrp_Cap is
 		' msfgcondn cleared and mnuGrp_Click run.
@@ -437,12 +437,12 @@ err_Renamed:
 		End If
 
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "mnuLockGroup_Click", False, True)
 	End Sub
 
 	Private Sub mnuInsertSubGroupB_Click()
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		Dim Ans_Renamed As String = ""
 
@@ -453,7 +453,7 @@ err_Renamed:
 		TOInsertSubGroupB(MSFgTrialBal, False)
 		MSFgTrialBal.Focus()
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "mnuInsertSubGroupB_Click", False, True)
 	End Sub
 
@@ -472,7 +472,7 @@ err_Renamed:
 		Dim TmpTitle As String
 		Dim TmpSub As String
 
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		If MSFGUserMapping.Rows = 0 Then
@@ -528,7 +528,7 @@ err_Renamed:
 			MSFGUserMapping.set_TextMatrix(MSFGUserMapping.Rows - 1, 3, MSFgTrialBal.get_TextMatrix(TempRow, 15))
 		End If
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "SaveUserMappingToGrid", False, True)
 
 	End Sub
@@ -544,7 +544,7 @@ err_Renamed:
 		Dim MSFgTemp As AxwingridCAERPV1.Axwingrid
 		Dim I_Renamed As Integer
 		Dim III As Integer
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		' Lines already mapped (col 15 filled) or with col 18 "H" return -1 at once.
 		GetUserMappingFromGrid = -1
@@ -592,7 +592,7 @@ err_Renamed:
 			End If
 		Next I_Renamed
 		Exit Function
-err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "GetUserMappingFromGrid", False, True)
 		Exit Function
 
@@ -607,7 +607,7 @@ err_Renamed:
 		Dim match() As String
 		Dim ctr As Integer
 		'non intelligent search
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 
 		If InStr(1, TempFind, "|") = 0 Then
@@ -628,7 +628,7 @@ err_Renamed:
 		InstrMatch = True
 		match = Nothing
 		Exit Function
-err_Renamed: 
+ErrHandler: 
 				Call msglog(Err.Description & Space(10) & "InstrMatch", False, True)
 	End Function
 End Class

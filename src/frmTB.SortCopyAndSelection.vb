@@ -109,7 +109,7 @@ quicksort_Err:
 
         Dim xlapp, NewBook, xlSheet As Object
         Dim row, ExcelBegCol, rowlast, i As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         CreateExcelappObject(xlapp)
 
@@ -142,7 +142,7 @@ quicksort_Err:
 
         xlapp.Visible = True
         Exit Sub
-Err_Renamed:
+ErrHandler:
         If xlapp IsNot Nothing Then xlapp.Visible = True
         msglog((Err.Description & Space(10) & "ExportLedgerLinkedToXl"), False, True)
     End Sub

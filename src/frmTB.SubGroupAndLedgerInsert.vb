@@ -10,7 +10,7 @@ Partial Friend Class frmTB
 #Region "Narration Filter"
 
     Public Sub FilterRulesgridBasedOnAY(ByRef msfg_rules As AxwingridCAERPV1.Axwingrid, ByVal headrow As Integer, ByVal EndRow As Integer)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim NewColFromAYRule As String
         Dim NewColToAYRule As String
         Dim i As Integer
@@ -57,7 +57,7 @@ Partial Friend Class frmTB
 
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "FilterRulesgridBasedOnAY", False, True)
 
     End Sub
@@ -65,7 +65,7 @@ err_Renamed:
 
 #Region "Insert New Sub Group/Ledger"
     Private Sub InsertNewSubGrp(ByVal msfgTB As AxwingridCAERPV1.Axwingrid, ByVal SrcRow As Integer, ByVal Grpname As String, ByVal Arguments As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim FindRow As Integer
         Dim i As Integer
         Dim AcNo As String
@@ -125,7 +125,7 @@ err_Renamed:
             msfgTB.TextMatrix(FindRow, 21) = Replace(msfgTB.TextMatrix(FindRow, 21), "#BLNKGRPLDGR$YES|", "")
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "InsertNewSubGrp", False, True)
     End Sub
     Private Sub InsertNewSubLdgr(ByVal msfgTB As AxwingridCAERPV1.Axwingrid, ByVal SrcRow As Integer, ByVal Grpname As String, ByVal formula As String, ByVal SrcAcountNature As String, Optional ByRef Arguments As String = "", Optional ByRef ForFixedAsset As Boolean = False)
@@ -140,7 +140,7 @@ err_Renamed:
         Dim TypCol As Integer
         Dim AcRow As Integer
         Dim FoundVal As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         msfgTB.Row = SrcRow
         ' ToInsertLedger places the new ledger directly below SrcRow, so every later write targets
@@ -315,14 +315,14 @@ err_Renamed:
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "InsertNewSubLdgr", False, True)
 
     End Sub
 
     Private Function TOInsertGroupA(ByVal msfgTB As AxwingridCAERPV1.Axwingrid, Optional ByRef AvoidDesignChange As Boolean = False) As Integer
         Dim AcRow As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim AcLevel As Integer
         Dim OldCol As Integer
         Dim NewName As String
@@ -367,14 +367,14 @@ err_Renamed:
             Return AcRow
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "TOInsertGroupA", False, True)
     End Function
 #End Region
 
 #Region "NegateAcount"
     Private Sub NegateAcount(ByVal msfgTB As AxwingridCAERPV1.Axwingrid, ByVal SrcRow As Integer, Optional ByRef Arguments As String = "")
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim grp As String
         Dim temp As String
@@ -407,7 +407,7 @@ err_Renamed:
             Next i
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "NegateAcount", False, True)
     End Sub
 #End Region

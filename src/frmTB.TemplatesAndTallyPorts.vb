@@ -4,7 +4,7 @@ Partial Friend Class frmTB
 	Inherits System.Windows.Forms.Form
 
     Private Function CheckMouseRightConditionBSpL(ByRef MsfgBSPL As AxwingridCAERPV1.Axwingrid, ByRef indexCol As Integer, ByRef ArgCol As Integer, ByRef DescCol As Integer, Optional ByRef strtag As String = "", Optional ByRef BeforeClick As Boolean = False, Optional ByRef Cur_SchCol As Integer = -1) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim str As String
         Dim tbindex As Integer
         Dim tbdesc As String
@@ -176,12 +176,12 @@ possible:
             CheckMouseRightConditionBSpL = False
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         str = Err.Description & Space(10) & "CheckMouseRightConditionBSpL"
         msglog(str, False, True)
     End Function
     Private Sub SetTallyManualTBCaption()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' This switches the menu entry and toolbar tooltip between re-import for a Tally trial
         ' balance and import for a manual one. Exactly one of the two menu items is visible.
         If TallyTB Then
@@ -194,13 +194,13 @@ err_Renamed:
             Toolbar1.Items.Item(toolbar_index(Toolbar1, "TALLYRE")).ToolTipText = "Import from Tally [Ctrl+R]"
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         Dim st As String
         st = Err.Description & Space(10) & "SetTallyManualTBCaption"
         msglog(st, False, True)
     End Sub
     Private Sub mnuOpenTemplete_Click(ByRef Index As Integer)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim choice As Integer
         Dim msgstr1, MsgStr2, MsgStr3, MsgStr4 As String
@@ -223,7 +223,7 @@ err_Renamed:
             OpenTemplate()
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Dim Stemp As String
         Stemp = Err.Description & Space(10) & "mnuOpenTemplete_Click"
         msglog(Stemp, False, True)
@@ -231,7 +231,7 @@ Err_Renamed:
     End Sub
     Private Sub OpenTemplate()
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim d As Scripting.FileSystemObject
         d = New Scripting.FileSystemObject
         Dim choice As DialogResult
@@ -251,12 +251,12 @@ Err_Renamed:
 
         ' This is set after the filter so the file box opens showing the template pattern.
         CommonDialog1Open.FileName = "*.tbt"
-        On Error GoTo Err_Renamed1
+        On Error GoTo AfterDialog
         choice = CommonDialog1Open.ShowDialog
 ' Execution reaches this label both after a normal return and after an error from the dialog.
-Err_Renamed1:
+AfterDialog:
         If choice = System.Windows.Forms.DialogResult.Cancel Then Exit Sub
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         ' The extension check ignores case: "C:\T\a.TBT" gives "tbt". A name without a dot is
         ' compared as a whole.
@@ -271,14 +271,14 @@ Err_Renamed1:
         End If
         d = Nothing
         Exit Sub
-err_Renamed:
+ErrHandler:
         Dim Stemp As String
         Stemp = Err.Description & Space(10) & "OpenTemplate"
         msglog(Stemp, False, True)
         Exit Sub
     End Sub
     Private Sub CmdRefresh_Click()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim Stemp As String
         Dim UsedSerialPorts As String
         ' The stored port list is read before the refresh so that ports added by this refresh can
@@ -312,12 +312,12 @@ err_Renamed:
             msfgCompany.Focus()
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         Stemp = Err.Description & Space(10) & "CmdRefresh_Click_frmTB"
         msglog(Stemp, False, True)
     End Sub
     Private Sub SaveUsedPorts(ByRef UsedPorts As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim strporst As String
         Dim i As Integer
         Dim Stemp As String
@@ -332,12 +332,12 @@ err_Renamed:
         ' New ports are appended after the stored list, so existing entries keep their order.
         Call SaveSetting("TelvaNix", "PCWiseSetting", "TLYUSEDPORTS", UsedPorts & strporst)
         Exit Sub
-err_Renamed:
+ErrHandler:
         Stemp = Err.Description & Space(10) & "SaveUsedPorts"
         msglog(Stemp, False, True)
     End Sub
     Private Sub LoadTlyLinkGrid()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim Stemp As String
         With msfgCompany
             .Cols = 6
@@ -363,7 +363,7 @@ err_Renamed:
             .CellFontBold = True
         End With
         Exit Sub
-err_Renamed:
+ErrHandler:
         Stemp = Err.Description & Space(10) & "LoadTlyLinkGrid_frmTB"
         msglog(Stemp, False, True)
     End Sub

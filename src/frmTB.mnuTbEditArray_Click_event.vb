@@ -5,7 +5,7 @@ Partial Friend Class frmTB
 	Inherits System.Windows.Forms.Form
 	
 	Private Sub mnuTbEditArray_Click_event(ByRef strtag As String)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' This tag does nothing and returns before the unlock prompt.
 		If UCase(strtag) = "INSERTBLANKLEDGER" Then Exit Sub
 		Dim j As Short
@@ -296,7 +296,7 @@ Partial Friend Class frmTB
 		Exit Sub
 ' Errors are logged with the method name and not raised again. Any state changed before the
 ' failure, such as Redraw, stays as it was.
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "mnuTbEditArray_Click_event", False, True)
 	End Sub
 End Class
