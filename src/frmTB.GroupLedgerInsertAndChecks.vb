@@ -200,13 +200,13 @@ err_handler:
         Call msglog(Err.Description & Space(10) & "SearchParticularsInTbGrid", False, True)
     End Function
 
-    Private Function CheckMaxLimitTb(ByVal text_Renamed As System.Windows.Forms.TextBox, ByVal key As Integer, ByRef RoundOffToRsFlg As Boolean) As Boolean
+    Private Function CheckMaxLimitTb(ByVal txtAmount As System.Windows.Forms.TextBox, ByVal key As Integer, ByRef RoundOffToRsFlg As Boolean) As Boolean
         On Error GoTo err_handler
         CheckMaxLimitTb = True
         ' Key 46 is the dot. It is allowed once, and never while RoundOffToRsFlg is True.
         If key = 46 Then
             If RoundOffToRsFlg = False Then
-                If InStr(1, text_Renamed.Text, ".") <> 0 Then
+                If InStr(1, txtAmount.Text, ".") <> 0 Then
                     CheckMaxLimitTb = False
                 End If
             Else
@@ -221,27 +221,27 @@ err_handler:
             Else
 
                 ' The length of the existing text is checked before the new key is added.
-                If Len(text_Renamed.Text) > 15 Then
+                If Len(txtAmount.Text) > 15 Then
                     CheckMaxLimitTb = False
                 Else
-                    If InStr(1, text_Renamed.Text, ".") > 0 Then
+                    If InStr(1, txtAmount.Text, ".") > 0 Then
                         ' SelectionStart is 0-based and InStr is 1-based, so this is true only
                         ' when the caret is after the dot. In "123.4" the dot is at 4, and carets
                         ' 0 to 3 fall to the integer-part check below.
-                        If Not text_Renamed.SelectionStart < InStr(1, text_Renamed.Text, ".") Then
+                        If Not txtAmount.SelectionStart < InStr(1, txtAmount.Text, ".") Then
                             ' Mid from the dot includes the dot, so ".1" has length 2 and takes
                             ' one more digit, while ".12" has length 3 and refuses any further
                             ' digit.
-                            If Not Len(Mid(text_Renamed.Text, InStr(1, text_Renamed.Text, "."))) < 3 Then
+                            If Not Len(Mid(txtAmount.Text, InStr(1, txtAmount.Text, "."))) < 3 Then
                                 CheckMaxLimitTb = False
                             End If
                         Else
-                            If Len(Mid(text_Renamed.Text, 1, InStr(1, text_Renamed.Text, ".") - 1)) > 12 Then
+                            If Len(Mid(txtAmount.Text, 1, InStr(1, txtAmount.Text, ".") - 1)) > 12 Then
                                 CheckMaxLimitTb = False
                             End If
                         End If
                     Else
-                        If Len(text_Renamed.Text) > 12 Then
+                        If Len(txtAmount.Text) > 12 Then
                             CheckMaxLimitTb = False
                         End If
                     End If

@@ -395,9 +395,9 @@ ErrHandler:
 	Private Sub mnuInsertGroupA_Click()
 		On Error GoTo ErrHandler
 
-		Dim Ans_Renamed As String = ""
+		Dim LeadCode As String = ""
 		' The insert goes ahead only if AskMessageBeforeEdit allows editing the current cell.
-		If AskMessageBeforeEdit((MSFgTrialBal.Row), (MSFgTrialBal.Col), Ans_Renamed) = False Then
+		If AskMessageBeforeEdit((MSFgTrialBal.Row), (MSFgTrialBal.Col), LeadCode) = False Then
 			Exit Sub
 		End If
 
@@ -410,10 +410,10 @@ ErrHandler:
 	Private Sub mnuInsertGroupB_Click()
 		On Error GoTo ErrHandler
 
-		Dim Ans_Renamed As String = ""
+		Dim LeadCode As String = ""
 
 
-		If AskMessageBeforeEdit((MSFgTrialBal.Row), (MSFgTrialBal.Col), Ans_Renamed) = False Then Exit Sub
+		If AskMessageBeforeEdit((MSFgTrialBal.Row), (MSFgTrialBal.Col), LeadCode) = False Then Exit Sub
 
 		TOInsertGroupB(MSFgTrialBal, False)
 
@@ -444,9 +444,9 @@ ErrHandler:
 	Private Sub mnuInsertSubGroupB_Click()
 		On Error GoTo ErrHandler
 
-		Dim Ans_Renamed As String = ""
+		Dim LeadCode As String = ""
 
-		If AskMessageBeforeEdit((MSFgTrialBal.Row), (MSFgTrialBal.Col), Ans_Renamed) = False Then
+		If AskMessageBeforeEdit((MSFgTrialBal.Row), (MSFgTrialBal.Col), LeadCode) = False Then
 			Exit Sub
 		End If
 
@@ -542,7 +542,7 @@ ErrHandler:
 		'Returns the row no in the Trial Balance directory form
 		Dim shortno As Integer
 		Dim MSFgTemp As AxwingridCAERPV1.Axwingrid
-		Dim I_Renamed As Integer
+		Dim MapRow As Integer
 		Dim III As Integer
 		On Error GoTo ErrHandler
 
@@ -566,31 +566,31 @@ ErrHandler:
 		'UPGRADE_WARNING: Couldn't resolve default property of object MSFgTemp.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		shortno = CShort(MSFgTemp.get_TextMatrix(1, 6)) 'long name
 
-		For I_Renamed = 1 To MSFGUserMapping.Rows - 1
+		For MapRow = 1 To MSFGUserMapping.Rows - 1
 			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-			If VB.Trim(MSFGUserMapping.get_TextMatrix(I_Renamed, 4)) <> "" Then
+			If VB.Trim(MSFGUserMapping.get_TextMatrix(MapRow, 4)) <> "" Then
 				'UPGRADE_WARNING: Couldn't resolve default property of object MsfgTrialBal.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-				If UCase(VB.Trim(MSFgTrialBal.get_TextMatrix(Rowid, 4))) = UCase(VB.Trim(MSFGUserMapping.get_TextMatrix(I_Renamed, 0))) Then
+				If UCase(VB.Trim(MSFgTrialBal.get_TextMatrix(Rowid, 4))) = UCase(VB.Trim(MSFGUserMapping.get_TextMatrix(MapRow, 0))) Then
 					'UPGRADE_WARNING: Couldn't resolve default property of object MsfgTrialBal.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-					If UCase(VB.Trim(MSFgTrialBal.get_TextMatrix(Rowid, 20))) = UCase(VB.Trim(MSFGUserMapping.get_TextMatrix(I_Renamed, 1))) Then
+					If UCase(VB.Trim(MSFgTrialBal.get_TextMatrix(Rowid, 20))) = UCase(VB.Trim(MSFGUserMapping.get_TextMatrix(MapRow, 1))) Then
 						' All tree rows are scanned without an early exit. With duplicate
 						' descriptions the last match wins, and UpdateTBGrd may run more than
 						' once.
 						For III = 0 To MSFgTemp.Rows - 1
 							'UPGRADE_WARNING: Couldn't resolve default property of object MSFgTemp.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 							'UPGRADE_WARNING: Couldn't resolve default property of object MSFgTemp.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-							If VB.Trim(MSFgTemp.get_TextMatrix(III, shortno)) = VB.Trim(MSFGUserMapping.get_TextMatrix(I_Renamed, 3)) Then 'Description
+							If VB.Trim(MSFgTemp.get_TextMatrix(III, shortno)) = VB.Trim(MSFGUserMapping.get_TextMatrix(MapRow, 3)) Then 'Description
 								If NoMaping Then
 									GetUserMappingFromGrid = III
 								Else
-									Call UpdateTBGrd(MSFgTrialBal, frmTBMap.MSFgTree, Rowid, MSFGUserMapping.get_TextMatrix(I_Renamed, 2), III, False, False, -1, False, False)
+									Call UpdateTBGrd(MSFgTrialBal, frmTBMap.MSFgTree, Rowid, MSFGUserMapping.get_TextMatrix(MapRow, 2), III, False, False, -1, False, False)
 								End If
 							End If
 						Next III
 					End If
 				End If
 			End If
-		Next I_Renamed
+		Next MapRow
 		Exit Function
 ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "GetUserMappingFromGrid", False, True)

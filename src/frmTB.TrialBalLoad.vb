@@ -367,7 +367,7 @@ ERR1:
     End Function
 
     'This function checks if the string is available in the grid
-    Public Function chkExist(ByRef str_Renamed As String, ByRef tempGrid As AxwingridCAERPV1.Axwingrid, ByRef colnum As Integer) As Integer
+    Public Function chkExist(ByRef strText As String, ByRef tempGrid As AxwingridCAERPV1.Axwingrid, ByRef colnum As Integer) As Integer
         On Error GoTo ERR1
         Dim NotFound As Integer
         Dim kntrow As Integer
@@ -376,7 +376,7 @@ ERR1:
         For kntrow = 0 To tempGrid.Rows - 1
             ' Both sides are trimmed, and the first matching row is returned. -1 means not found
             ' or an error.
-            If Trim(str_Renamed) = Trim(tempGrid.TextMatrix(kntrow, colnum)) Then
+            If Trim(strText) = Trim(tempGrid.TextMatrix(kntrow, colnum)) Then
                 chkExist = kntrow
                 Exit Function
             End If

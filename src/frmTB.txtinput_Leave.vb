@@ -22,7 +22,7 @@ Partial Friend Class frmTB
 		COMSAVE = MSFgTrialBal.Col
 		ROWSAVE = MSFgTrialBal.Row
 		
-		Dim like_Renamed As String
+		Dim strInput As String
 		Dim tmp_bs As String
 		Dim savesortdtl As Boolean
 		Dim pl_app_conv As Boolean
@@ -58,16 +58,16 @@ Partial Friend Class frmTB
 			If MSFgTrialBal.TextMatrix(4, oldcol) = "N" Then 'new pro
 				' Val keeps only the leading number, e.g. "1,234" gives 1 and "abc" gives 0. A
 				' result of 0 leaves the cell blank.
-				like_Renamed = Val(txtinput.Text)
+				strInput = Val(txtinput.Text)
 				If oldcol = oldDebitVal Or oldcol = oldCreditVal Then
 					' The comparison runs before the cell is overwritten, so it sees the stored
 					' amount.
-					If MSFgTrialBal.TextMatrix(oldrow, oldcol) <> CheckForDecimal(like_Renamed, False, "") Then
+					If MSFgTrialBal.TextMatrix(oldrow, oldcol) <> CheckForDecimal(strInput, False, "") Then
 						frmmain.msfg1.TextMatrix(5, 12) = "XITR"
 					End If
 				End If
-				If like_Renamed <> "0" Then
-					MSFgTrialBal.TextMatrix(oldrow, oldcol) = CheckForDecimal(like_Renamed, False, "")
+				If strInput <> "0" Then
+					MSFgTrialBal.TextMatrix(oldrow, oldcol) = CheckForDecimal(strInput, False, "")
 				Else
 					MSFgTrialBal.TextMatrix(oldrow, oldcol) = ""
 				End If
@@ -121,7 +121,7 @@ Partial Friend Class frmTB
             ElseIf MSFgTrialBal.TextMatrix(3, oldcol) <> "" Then
                 If MSFgTrialBal.TextMatrix(4, oldcol) = "A" Then
 
-                    like_Renamed = Trim(txtinput.Text)
+                    strInput = Trim(txtinput.Text)
 
                     If oldcol = 6 Or (MSFgTrialBal.ColWidth(4) > 0 And oldcol = 4) Then
                         ' A row marked blank compares against an empty name, so any name typed
@@ -132,29 +132,29 @@ Partial Friend Class frmTB
                             tmpoldVal = UCase(MSFgTrialBal.TextMatrix(oldrow, 4))
                         End If
 
-                        If tmpoldVal <> UCase(like_Renamed) Then
+                        If tmpoldVal <> UCase(strInput) Then
 
-                            If Trim(like_Renamed) <> "" Then
-                                intIndex2 = CheckForSameString(like_Renamed, 4, MSFgTrialBal.TextMatrix(oldrow, 18), oldrow, "")
+                            If Trim(strInput) <> "" Then
+                                intIndex2 = CheckForSameString(strInput, 4, MSFgTrialBal.TextMatrix(oldrow, 18), oldrow, "")
                                 ' -1 from CheckForSameString means no other row already uses this
                                 ' name.
                                 If intIndex2 = -1 Then
                                     ' Adjustment entries are renamed only when the row had a
                                     ' previous name.
                                     If Trim(oldval) <> "" Then
-                                        ReplaceLedgerAdjustEntry(MsfgClosingEntry, oldval, like_Renamed, oldrow, False)
+                                        ReplaceLedgerAdjustEntry(MsfgClosingEntry, oldval, strInput, oldrow, False)
                                     End If
                                     If getArgColVal("BLNKGRPLDGR", MSFgTrialBal.TextMatrix(oldrow, 21)) = "YES" Then
                                         If MSFgTrialBal.TextMatrix(oldrow, 18) = "Y" Then
                                             pl_app_conv = True
                                         End If
                                     End If
-                                    renamPLapprIfLdgrRenamed(MSFgTrialBal, oldrow, like_Renamed)
+                                    renamPLapprIfLdgrRenamed(MSFgTrialBal, oldrow, strInput)
 
                                     If MSFgTrialBal.ColWidth(26) > 0 Then
                                         If MSFgTrialBal.TextMatrix(oldrow, 18) = "Y" Then
                                             LoadParentGrid = 1
-                                            RenameGrpNameInParentlink(oldrow + 1, Trim(like_Renamed), MSFgTrialBal.TextMatrix(oldrow, 11))
+                                            RenameGrpNameInParentlink(oldrow + 1, Trim(strInput), MSFgTrialBal.TextMatrix(oldrow, 11))
                                         End If
                                     End If
 
@@ -168,8 +168,8 @@ Partial Friend Class frmTB
 
                                     ' Column 6 holds the column 3 prefix plus the name, and column
                                     ' 4 holds the bare name. Both must stay in step.
-                                    MSFgTrialBal.TextMatrix(oldrow, 6) = MSFgTrialBal.TextMatrix(oldrow, 3) & Trim(like_Renamed)
-                                    MSFgTrialBal.TextMatrix(oldrow, 4) = Trim(like_Renamed)
+                                    MSFgTrialBal.TextMatrix(oldrow, 6) = MSFgTrialBal.TextMatrix(oldrow, 3) & Trim(strInput)
+                                    MSFgTrialBal.TextMatrix(oldrow, 4) = Trim(strInput)
 
                                     ' Once the row has a real name it loses the blank marker.
                                     MSFgTrialBal.TextMatrix(oldrow, 21) = Replace(MSFgTrialBal.TextMatrix(oldrow, 21), "#BLNKGRPLDGR$YES|", "")
@@ -208,8 +208,8 @@ Partial Friend Class frmTB
                                             MsgWelrezo("327", "", "", "")
                                             MSFgTrialBal.TextMatrix(oldrow, oldcol) = MSFgTrialBal.TextMatrix(oldrow, 3) & MSFgTrialBal.TextMatrix(oldrow, 4)
                                         Else
-                                            MSFgTrialBal.TextMatrix(oldrow, oldcol) = MSFgTrialBal.TextMatrix(oldrow, 3) & Trim(like_Renamed)
-                                            MSFgTrialBal.TextMatrix(oldrow, 4) = Trim(like_Renamed)
+                                            MSFgTrialBal.TextMatrix(oldrow, oldcol) = MSFgTrialBal.TextMatrix(oldrow, 3) & Trim(strInput)
+                                            MSFgTrialBal.TextMatrix(oldrow, 4) = Trim(strInput)
 
                                             ' The blank marker is appended only once.
                                             If InStr(1, MSFgTrialBal.TextMatrix(oldrow, 21), "#BLNKGRPLDGR$YES|") = 0 Then
@@ -217,8 +217,8 @@ Partial Friend Class frmTB
                                             End If
                                         End If
                                     Else
-                                        MSFgTrialBal.TextMatrix(oldrow, oldcol) = MSFgTrialBal.TextMatrix(oldrow, 3) & Trim(like_Renamed)
-                                        MSFgTrialBal.TextMatrix(oldrow, 4) = Trim(like_Renamed)
+                                        MSFgTrialBal.TextMatrix(oldrow, oldcol) = MSFgTrialBal.TextMatrix(oldrow, 3) & Trim(strInput)
+                                        MSFgTrialBal.TextMatrix(oldrow, 4) = Trim(strInput)
                                         If InStr(1, MSFgTrialBal.TextMatrix(oldrow, 21), "#BLNKGRPLDGR$YES|") = 0 Then
                                             MSFgTrialBal.TextMatrix(oldrow, 21) = MSFgTrialBal.TextMatrix(oldrow, 21) & "#BLNKGRPLDGR$YES|"
                                         End If
@@ -243,12 +243,12 @@ Partial Friend Class frmTB
                                 End If
                             End If
                         Else
-                            If Trim(like_Renamed) = "" Then
+                            If Trim(strInput) = "" Then
                                 trailbal_appearence(oldrow, False)
                             End If
                         End If
                     Else
-                        MSFgTrialBal.TextMatrix(oldrow, oldcol) = like_Renamed
+                        MSFgTrialBal.TextMatrix(oldrow, oldcol) = strInput
                     End If
                 ElseIf MSFgTrialBal.TextMatrix(4, oldcol) = "L" Then
                 End If
