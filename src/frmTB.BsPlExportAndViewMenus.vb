@@ -22,7 +22,7 @@ Partial Friend Class frmTB
 		On Error GoTo Err1
 		
 		Dim ShtName, Heading As String
-		Dim I, i_Renamed, TBLastRow As Integer
+		Dim I, TBLastRow As Integer
 		Dim sOptPrevYrPrint, sOptPrevYrView As String
 		Dim sOptPrevYrPrintEdit, sOptPrevYrViewEdit As String
 		Dim NoSchedule As String
