@@ -77,12 +77,10 @@ PROC_ERR:
 		Dim tmppath, retpath As String
 		tmppath = txtdatapath.Text
 		If isNetworkfold(tmppath) <> "" Then 'if tempath <> mdf folder then check in Mapped drives
-			''UPGRADE_NOTE: Title was upgraded to a new argument 'ByRef Title'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="1CACFDD2-F318-481D-AC07-F841B1DC2BB1"'
 			retpath = BrowseFolder(fdBrowse, "Browse For Data Folder", "", tmppath, 0)
 		Else
 			retpath = CommonObj.GetGivenPathUNCname_InDll(tmppath)
 			If retpath <> "" Then 'check tmpath in Mapped drives
-				''UPGRADE_NOTE: Title was upgraded to a new argument 'ByRef Title'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="1CACFDD2-F318-481D-AC07-F841B1DC2BB1"'
 				retpath = BrowseFolder(fdBrowse, "Browse For Data Folder", "", retpath, 0)
 			Else 'if retpath is empty go for drivemapping if possible
 				retpath = BrowseFolder(fdBrowse, "Browse For Data Folder", "", "\\" & pcname(), 1)
