@@ -22,7 +22,6 @@ Partial Friend Class frmTB
 		' Rows 1 and 2 each hold two captions split at the first backslash: row 1 the older
 		' captions, row 2 the newer.
 		For i = 1 To MsfgBsProfit.Rows - 1
-			'UPGRADE_WARNING: Couldn't resolve default property of object MsfgBsProfit.TextMatrix(i, 1). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			txt = Trim(MsfgBsProfit.TextMatrix(i, 1))
 			If InStr(1, txt, "\") > 0 Then
 				If i = 1 Then

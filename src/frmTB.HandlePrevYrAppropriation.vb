@@ -15,7 +15,6 @@ Partial Friend Class frmTB
         Dim grpName As String
         Dim AppropPL, PLgrpName As String
         Dim strtxt As String
-        'UPGRADE_NOTE: Len-... was changed to PriorYrDiff_Len. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
         Dim PriorYrDiff_Len As Integer
         If prevYrFigExist(MDIItax.GrdTrBalMain(0)) Then
             grpName = GetResNamePLApp()

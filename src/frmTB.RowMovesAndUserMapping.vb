@@ -45,33 +45,19 @@ Partial Friend Class frmTB
 		Else
 			newindent = Space(3 * leve)
 		End If
-		'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.Row. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		If BringAllCols = False Then
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 11, newindex)
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 3, newindent)
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 4, msfg1.get_TextMatrix(FromRow, 4))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 6, newindent & msfg1.get_TextMatrix(FromRow, 4))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 8, msfg1.get_TextMatrix(FromRow, 8))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 9, msfg1.get_TextMatrix(FromRow, 9))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 18, msfg1.get_TextMatrix(FromRow, 18))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 20, NewGroupName)
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			Call find_nature(msfg1.get_TextMatrix(ToRow, 20), ToRow, msfg1)
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 2, msfg1.get_TextMatrix(FromRow, 2))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 1, msfg1.get_TextMatrix(FromRow, 1))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 24, msfg1.get_TextMatrix(FromRow, 24))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 25, msfg1.get_TextMatrix(FromRow, 25))
 
 			' NARRTEXT is the only key written with set rather than append, so it starts column 21
@@ -80,64 +66,51 @@ Partial Friend Class frmTB
 			' new row was created with.
 			newindent = getArgColVal("NARRTEXT", msfg1.get_TextMatrix(FromRow, 21))
 			If newindent <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, "#NARRTEXT$" & newindent & "|")
 			End If
 			newindent = getArgColVal("NARROPT", msfg1.get_TextMatrix(FromRow, 21))
 			If newindent <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#NARROPT$" & newindent & "|")
 			End If
 			newindent = getArgColVal(SCHCUSTNOPRINT, msfg1.get_TextMatrix(FromRow, 21))
 			If newindent <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#SCHCUSTNOPRINT$" & newindent & "|")
 			End If
 			'October,14th 2008-To reflect the changes to Adjustment entry
 			newindent = getArgColVal("DONTDELETE", msfg1.get_TextMatrix(FromRow, 21))
 			If newindent <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#DONTDELETE$" & newindent & "|")
 			End If
 			'Dec 4th 2008-Show zero in Qty grid
 			newindent = getArgColVal("SHOWZERO", msfg1.get_TextMatrix(FromRow, 21))
 			If newindent <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#SHOWZERO$" & newindent & "|")
 			End If
 			' ACTUALINDEX records the source's old index from col 11 whenever the current cell
 			' text of msfg1 differs from that of MSFgTrialBal.
 			If msfg1.Text <> MSFgTrialBal.Text Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#ACTUALINDEX$" & msfg1.get_TextMatrix(FromRow, 11) & "|")
 			End If
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 19, msfg1.get_TextMatrix(FromRow, 19))
 
 			' The created marker is matched case-insensitively anywhere in col 21 and copied as
 			' one whole token.
 			If InStr(1, msfg1.get_TextMatrix(FromRow, 21), iscreated, CompareMethod.Text) > 0 Then  'The row created using mnuAppend_Click   etc
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & iscreated)
 			End If
 
 			newindent = getArgColVal("HIDEIFZERO", msfg1.get_TextMatrix(FromRow, 21))
 			If newindent <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#HIDEIFZERO$" & newindent & "|")
 			End If
 			newindent = getArgColVal(ADJENTRYAMT, msfg1.get_TextMatrix(FromRow, 21))
 			If newindent <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#ADJENTRYAMT$" & newindent & "|")
 			End If
 
 			'Aug 17 2010-Created for handling of Blank Group File
 			newindent = getArgColVal("BLNKGRPLDGR", msfg1.get_TextMatrix(FromRow, 21))
 			If newindent <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#BLNKGRPLDGR$" & newindent & "|")
 			End If
 
@@ -145,12 +118,10 @@ Partial Friend Class frmTB
 			'May 21,2010-Added so as to handle moving of line from P&L to BS
 			SameGroupAs = True
 			If NewGroupName = "A" Or NewGroupName = "L" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				If msfg1.get_TextMatrix(FromRow, 20) = "A" Or msfg1.get_TextMatrix(FromRow, 20) = "L" Then
 					SameGroupAs = False
 				End If
 			ElseIf NewGroupName = "I" Or NewGroupName = "E" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				If msfg1.get_TextMatrix(FromRow, 20) = "I" Or msfg1.get_TextMatrix(FromRow, 20) = "E" Then
 					SameGroupAs = False
 				End If
@@ -161,32 +132,19 @@ Partial Friend Class frmTB
 				' of the destination's parent row equals the source's, trimmed and
 				' case-insensitive.
 				If ConvertHorztoVertic = False Then
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.Row. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-					'UPGRADE_WARNING: Couldn't resolve default property of object GetParentRow(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-					'UPGRADE_WARNING: Couldn't resolve default property of object GetParentRow(msfg1, ToRow, 8).TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					If UCase(VB.Trim(msfg1.get_TextMatrix(GetParentRow(msfg1, ToRow, 8), 10))) <> UCase(VB.Trim(msfg1.get_TextMatrix(FromRow, 10))) Then
 						SameGroupAs = True
 					End If
 				End If
 				If SameGroupAs = False Then
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 22, msfg1.get_TextMatrix(FromRow, 22))
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 27, msfg1.get_TextMatrix(FromRow, 27))
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 10, msfg1.get_TextMatrix(FromRow, 10))
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 23, msfg1.get_TextMatrix(FromRow, 23))
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 13, msfg1.get_TextMatrix(FromRow, 13))
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 14, msfg1.get_TextMatrix(FromRow, 14))
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 15, msfg1.get_TextMatrix(FromRow, 15))
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 16, msfg1.get_TextMatrix(FromRow, 16))
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 17, msfg1.get_TextMatrix(FromRow, 17))
 
 					If InStr(1, msfg1.get_TextMatrix(FromRow, 21), "#DEFAULT$YES|", CompareMethod.Text) > 0 Then
@@ -197,34 +155,24 @@ Partial Friend Class frmTB
 				' above set SameGroupAs back to True.
 				newindent = getArgColVal(AffectGRP, msfg1.get_TextMatrix(FromRow, 21))
 				If newindent <> "" Then
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.set_TextMatrix(ToRow, 21, msfg1.get_TextMatrix(ToRow, 21) & "#AffectGP$" & newindent & "|")
 				End If
 			End If
 		Else
 			'filling up entire defn of the row
 			For ctr = 0 To msfg1.Cols - 1
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				msfg1.set_TextMatrix(ToRow, ctr, msfg1.get_TextMatrix(FromRow, ctr))
 			Next 
 		End If
 		' SameGroup copies these columns regardless of the side check above and of BringAllCols.
 		If SameGroup Then
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 10, msfg1.get_TextMatrix(FromRow, 10))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 23, msfg1.get_TextMatrix(FromRow, 23))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 15, msfg1.get_TextMatrix(FromRow, 15))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 16, msfg1.get_TextMatrix(FromRow, 16))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 17, msfg1.get_TextMatrix(FromRow, 17))
 			'Line moved within the Grp...Otherwise pasted by grp.
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 22, msfg1.get_TextMatrix(FromRow, 22))
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 27, msfg1.get_TextMatrix(FromRow, 27))
 		Else
 			frmmain.msfg1.set_TextMatrix(5, 12, "XITR")
@@ -234,8 +182,6 @@ Partial Friend Class frmTB
 		If msfg1.get_ColWidth(26) > 0 Then
 
 			LoadParentGrid = 1
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-			'UPGRADE_WARNING: Couldn't resolve default property of object GetParentRow(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msfg1.set_TextMatrix(ToRow, 26, msfg1.get_TextMatrix(GetParentRow(msfg1, ToRow, 8), 4))
 		End If
 		If UCase(VB.Trim(getGridname(msfg1))) = "MSFGTRIALBAL" Then
@@ -252,7 +198,6 @@ Partial Friend Class frmTB
 			' For a ledger carrying ALTNAME, ReplaceLedgerAdjustEntry is run on MsfgClosingEntry
 			' with the ledger name and that ALTNAME value.
 			If InStr(1, VB.Trim(msfg1.get_TextMatrix(ToRow, 21)), "#ALTNAME$", CompareMethod.Text) > 0 Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object MsfgClosingEntry. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				Call ReplaceLedgerAdjustEntry(MsfgClosingEntry, VB.Trim(msfg1.get_TextMatrix(ToRow, 4)), getArgColVal("ALTNAME", VB.Trim(msfg1.get_TextMatrix(ToRow, 21))), ToRow, True)
 			End If
 		End If
@@ -286,70 +231,54 @@ ErrHandler:
 		If ToRow <= 8 Then
 		Else 'now that item has to be included in the group, its under 9 rows restrict haz to be a condition.
 			'it should not be a parent row of a group in filling a parent item in another group
-			'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			If msfg1.get_TextMatrix(FromRow, 18) = "N" Then
 				' Inserting above the source pushes it down one row, so FromRow follows it. After
 				' the removal the moved line sits at ToRow.
 				If FromRow > ToRow Then
 					FromRow = FromRow + 1
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.Row. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					'Since child lines are hidden, find change row function is from shelter rather than msfg1.Row
 					Call CopyToAnotherRow(FromRow, ToRow, newindex, NewGroupName, SameGroup, BringAllCols, msfg1)
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.RemoveItem(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.RemoveItem(FromRow)
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.Row. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.Row = ToRow
 				ElseIf FromRow < ToRow Then
 					' Inserting below the source leaves it in place. Removing it lifts the new row
 					' to ToRow - 1.
 					Call CopyToAnotherRow(FromRow, ToRow, newindex, NewGroupName, SameGroup, BringAllCols, msfg1)
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.RemoveItem(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.RemoveItem(FromRow)
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.Row. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					msfg1.Row = ToRow - 1
 				Else
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(), msfg1.TextMatrix(ToRow, 11) may be selected for the purpose of 'Step back'. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					If msfg1.get_TextMatrix(FromRow, 11) & "." <> newindex & "." Then
 						'The user can be moving from one parent to another parent can be  anbefore the child
 						FromRow = FromRow + 1
 						' Same position: the line moves only when its index changes. The insert
 						' lands on the source row, which is why FromRow was moved down one.
 						Call CopyToAnotherRow(FromRow, ToRow, newindex, NewGroupName, SameGroup, BringAllCols, msfg1)
-						'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.RemoveItem(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						msfg1.RemoveItem(FromRow)
-						'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.Row. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						msfg1.Row = ToRow
 					End If
 				End If
 			Else
-				'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				If msfg1.get_TextMatrix(FromRow, 18) = "Y" Then
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					tmpstring = msfg1.get_TextMatrix(FromRow, 11) & "."
 					sIndex = FromRow
 					For n = FromRow + 1 To msfg1.Rows - 1
-						'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						tmprow = msfg1.get_TextMatrix(n, 11)
 						' Children are the rows right after the parent whose index starts with the
 						' parent's index plus ".". The dot keeps "1.10" out of group "1.1". The
 						' scan stops at the first row that does not match, so only a contiguous
 						' block moves.
 						If tmpstring = Mid(tmprow, 1, Len(tmpstring)) Then
-							'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 							sIndex = n
 						Else
 							Exit For
 						End If
 					Next n
-					'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					tmprow = msfg1.get_TextMatrix(FromRow, 11)
 					n = FromRow
 					' The parent and then each child move one at a time. The part of each index
 					' after the parent's index is kept under newindex: parent "2.3" moved to "4"
 					' turns child "2.3.1" into "4.1".
 					Do While n <= sIndex
-						'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						tmpstring = msfg1.get_TextMatrix(n, 11)
 						tmpstring = Mid(tmpstring, Len(tmprow) + 1)
 						' Moving up: each insert at ToRow pushes the rest of the block down one,
@@ -359,12 +288,10 @@ ErrHandler:
 						If FromRow >= ToRow Then
 							FromRow = FromRow + 1
 							Call CopyToAnotherRow(FromRow, ToRow, newindex & tmpstring, NewGroupName, SameGroup, BringAllCols, msfg1)
-							'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.RemoveItem(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 							msfg1.RemoveItem(FromRow)
 							ToRow = ToRow + 1
 						ElseIf FromRow < ToRow Then
 							Call CopyToAnotherRow(FromRow, ToRow, newindex & tmpstring, NewGroupName, SameGroup, BringAllCols, msfg1)
-							'UPGRADE_WARNING: Couldn't resolve default property of object msfg1.RemoveItem(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 							msfg1.RemoveItem(FromRow)
 							sIndex = sIndex - 1
 							n = n - 1
@@ -474,16 +401,11 @@ ErrHandler:
 
 		On Error GoTo ErrHandler
 
-		'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		If MSFGUserMapping.Rows = 0 Then
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			MSFGUserMapping.Rows = 1
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Cols. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			MSFGUserMapping.Cols = 6
 		End If
-		'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		For ctr = MSFGUserMapping.Rows - 1 To 1 Step -1
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			If VB.Trim(MSFGUserMapping.get_TextMatrix(ctr, 0)) <> "" Then
 				'in case of line is found in the mapping remaining in the form after removing from the tree
 				'May 23,2008-UPPER was Replaced by UCASE
@@ -510,21 +432,11 @@ ErrHandler:
 			End If
 		Next ctr
 
-		'UPGRADE_WARNING: Couldn't resolve default property of object AddedAlready. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		If Not AddedAlready Then
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			MSFGUserMapping.Rows = MSFGUserMapping.Rows + 1
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			MSFGUserMapping.set_TextMatrix(MSFGUserMapping.Rows - 1, 0, MSFgTrialBal.get_TextMatrix(TempRow, 4))
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			MSFGUserMapping.set_TextMatrix(MSFGUserMapping.Rows - 1, 1, MSFgTrialBal.get_TextMatrix(TempRow, 20))
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			MSFGUserMapping.set_TextMatrix(MSFGUserMapping.Rows - 1, 2, MSFgTrialBal.get_TextMatrix(TempRow, 10))
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.Rows. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			MSFGUserMapping.set_TextMatrix(MSFGUserMapping.Rows - 1, 3, MSFgTrialBal.get_TextMatrix(TempRow, 15))
 		End If
 		Exit Sub
@@ -548,37 +460,27 @@ ErrHandler:
 
 		' Lines already mapped (col 15 filled) or with col 18 "H" return -1 at once.
 		GetUserMappingFromGrid = -1
-		'UPGRADE_WARNING: Couldn't resolve default property of object MsfgTrialBal.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		If VB.Trim(MSFgTrialBal.get_TextMatrix(Rowid, 15)) <> "" Then
-			'UPGRADE_WARNING: Exit statement was Upgraded to a Return statement and has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="9B7D5ADD-D8FE-4819-A36C-6DEDAF088CC7"'
 			Exit Function
 		End If
 
-		'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		If VB.Trim(MSFgTrialBal.get_TextMatrix(Rowid, 18)) = "H" Then
-			'UPGRADE_WARNING: Exit statement was Upgraded to a Return statement and has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="9B7D5ADD-D8FE-4819-A36C-6DEDAF088CC7"'
 			Exit Function
 		End If
 
 		' Tree cell (1,6) names the column to compare. A non-numeric value raises an error, which
 		' is logged, and the result stays -1.
 		MSFgTemp = frmTBMap.MSFgTree
-		'UPGRADE_WARNING: Couldn't resolve default property of object MSFgTemp.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		shortno = CShort(MSFgTemp.get_TextMatrix(1, 6)) 'long name
 
 		For MapRow = 1 To MSFGUserMapping.Rows - 1
-			'UPGRADE_WARNING: Couldn't resolve default property of object MSFGUserMapping.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			If VB.Trim(MSFGUserMapping.get_TextMatrix(MapRow, 4)) <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object MsfgTrialBal.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				If UCase(VB.Trim(MSFgTrialBal.get_TextMatrix(Rowid, 4))) = UCase(VB.Trim(MSFGUserMapping.get_TextMatrix(MapRow, 0))) Then
-					'UPGRADE_WARNING: Couldn't resolve default property of object MsfgTrialBal.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					If UCase(VB.Trim(MSFgTrialBal.get_TextMatrix(Rowid, 20))) = UCase(VB.Trim(MSFGUserMapping.get_TextMatrix(MapRow, 1))) Then
 						' All tree rows are scanned without an early exit. With duplicate
 						' descriptions the last match wins, and UpdateTBGrd may run more than
 						' once.
 						For III = 0 To MSFgTemp.Rows - 1
-							'UPGRADE_WARNING: Couldn't resolve default property of object MSFgTemp.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-							'UPGRADE_WARNING: Couldn't resolve default property of object MSFgTemp.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 							If VB.Trim(MSFgTemp.get_TextMatrix(III, shortno)) = VB.Trim(MSFGUserMapping.get_TextMatrix(MapRow, 3)) Then 'Description
 								If NoMaping Then
 									GetUserMappingFromGrid = III
