@@ -15,7 +15,7 @@ Partial Module modFunction
         ' cursor check runs only while it is still False.
         Dim htmlcursorreq As Boolean
         Dim displaytooltip As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim tempstr As String
         Dim tempstrmonth As String
         Dim tempgrpid As String
@@ -174,13 +174,13 @@ Partial Module modFunction
         End If
         Exit Sub
 ' Errors are logged with the routine name and not raised, so a failed pointer event ends quietly.
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "grid_mousemove_event", False, True)
     End Sub
     '05-Mar-2013
 
     Sub textbox_click_event(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef txtinput As System.Windows.Forms.TextBox)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' This applies only to column 1 list cells whose grid text has no colon.
         If colsel = 1 Then
             If InStr(1, DefaultListCheck(msfg1, rowsel, 1, 0), "LIST") > 0 And InStr(1, msfg1.get_TextMatrix(rowsel, colsel), ":") = 0 Then
@@ -194,7 +194,7 @@ err_Renamed:
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "textbox_click_event", False, True)
     End Sub
 

@@ -10,7 +10,7 @@ Partial Module modFunction
     ''' </summary>
     Public Sub gen_SlNo(ByRef msfg1 As AxWingrid, ByRef categ As String, ByRef colnum As Integer)
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim trow As Integer
         Dim lno As Integer
@@ -27,7 +27,7 @@ Partial Module modFunction
             trow = trow + 1
         Loop
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "gen_SlNo", False, True)
     End Sub
 
@@ -36,7 +36,7 @@ err_Renamed:
     ''' then an output cell of the row, then later rows, and last the next grid.
     ''' </summary>
     Public Sub nextinputbox(ByVal msfg1 As AxWingrid, ByVal txtinput As System.Windows.Forms.TextBox, ByVal rw As Integer, ByVal col As Integer, Optional ByRef bFrmformsGridChange As Boolean = False, Optional ByRef listitemshown As Boolean = False, Optional ByVal FromMouseUp As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim traverseflag As Boolean
         Dim ioflag As String = ""
@@ -343,7 +343,7 @@ err_Renamed:
             txtinput_leaveEvents(procname, txtinput, listitemshown, False)
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         filemodule.dontgolostfocus = False
         msglog(Err.Description & " nextinputbox ", False, True)
     End Sub
@@ -354,7 +354,7 @@ err_Renamed:
     ''' next grid. On the last grid it does nothing more.
     ''' </summary>
     Private Sub f1_nextibox(ByRef msfg1 As AxWingrid, ByRef txtinput As System.Windows.Forms.TextBox, Optional ByRef bFrmformsGridChange As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If Not filemodule.traverseflag Then
             ' Processformula_calledproc names this caller only for the duration of the
             ' processformula call.
@@ -381,7 +381,7 @@ err_Renamed:
             nextinputbox(frmforms.MSFGform1.Item((GetGridIndex(msfg1, "", "") + 1)), txtinput, 1, 0, False, False, False)
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "f1_nextibox", False, True)
 
     End Sub

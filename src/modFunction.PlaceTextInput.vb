@@ -3,7 +3,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 Partial Module modFunction
     Public Sub placetxtinput(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal txtinput As System.Windows.Forms.TextBox, ByVal row As Integer, ByVal col As Integer)
         Dim PinCode_Flag As Byte
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim finalcont As String
         Dim temp As String
         Dim GbForm As Object = msfg1.FindForm()
@@ -250,7 +250,7 @@ Partial Module modFunction
         End If
         txtinput.SelectionLength = 0
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " placetxtinput ", False, True)
     End Sub
     ''' <summary>

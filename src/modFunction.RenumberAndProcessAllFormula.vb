@@ -6,7 +6,7 @@ Partial Module modFunction
     ''' ends the run, so the group must be contiguous.
     ''' </summary>
     Public Sub renumberthesources(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal row As Integer)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim s, nstr As String
         Dim tmprow As Integer
         Dim pos1 As Integer
@@ -76,7 +76,7 @@ Partial Module modFunction
             End If
         Next
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " renumberthesources ", False, True)
     End Sub
 
@@ -85,7 +85,7 @@ err_Renamed:
     ''' no sub-window and nothing changes.
     ''' </summary>
     Public Sub deletesubwindow(ByRef frmidx As Integer, ByRef frm As Object)
-        On Error GoTo ErrorHandler_Renamed
+        On Error GoTo ErrHandler
         If frmidx = 0 Then
             Return
         End If
@@ -119,7 +119,7 @@ err_Renamed:
         colsel = colselmain
 
         Exit Sub
-ErrorHandler_Renamed:
+ErrHandler:
         msglog(Err.Description & " deletesubwindow ", False, True)
 
     End Sub
@@ -129,19 +129,19 @@ ErrorHandler_Renamed:
     ''' text is left as is.
     ''' </summary>
     Public Sub changefieldname(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal row As Integer, ByVal col As Integer)
-        On Error GoTo ErrorHandler_Renamed
+        On Error GoTo ErrHandler
         If Trim(msfg1.TextMatrix(row, col)) = "Heavy Vehicle" Then
             msfg1.TextMatrix(row, col) = "Light Vehicle"
         ElseIf Trim(msfg1.TextMatrix(row, col)) = "Light Vehicle" Then
             msfg1.TextMatrix(row, col) = "Heavy Vehicle"
         End If
         Exit Sub
-ErrorHandler_Renamed:
+ErrHandler:
         msglog(Err.Description & " changefieldname ", False, True)
     End Sub
     'provide ForInterITR3cd value if u r calling this function in different form or in middle of detail calculation for itr-3 other than calculation form...
     Public Sub process_all_formula(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal code As String, Optional ByRef ForInterITR3cd As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim j As Integer
         Dim isfull, outform, cod As Boolean
         Dim m, cend, tflg As Integer
@@ -399,7 +399,7 @@ ErrorHandler_Renamed:
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         avoid_pf_all = 0
         SpecialErrorMsgLog(Err.Description, "process_all_formula-1", "Trow=" & tflg & ",Tcol=" & m & ",frow=" & frow & ",Formula=" & code, msfg1, True, False, False, False, -1) : Array.Clear(form, 0, form.Length)
     End Sub

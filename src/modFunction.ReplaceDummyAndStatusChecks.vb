@@ -61,7 +61,7 @@ err1:
 		Dim StrStatus As String
 		Dim flgexit As Byte
 		Get_status_chr = ""
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		rschr = New Recordset
 		StrStatus = UCase(Trim(givenstatus))
 		' While flgexit is 1, a failed query closes the program; after it, errors are only logged.
@@ -91,7 +91,7 @@ err1:
 		rschr = Nothing
 
 		Exit Function
-err_Renamed:
+ErrHandler:
 		If flgexit = 1 Then
 			MsgLog(Err.Description & Space(10) & "Get_status_chr", False, True)
 			CloseTelvanix(True, """" & curfile & """", True)
@@ -109,7 +109,7 @@ err_Renamed:
 		Dim bname As String
 		Dim first_slsh, sec_slsh As Integer
 		Dim timeCnt As Byte
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		If rstnew.EOF = True Then
 			Exit Function
@@ -151,7 +151,7 @@ err_Renamed:
 			are_empty = True
 		End If
 		Exit Function
-err_Renamed:
+ErrHandler:
 		' Resume re-runs the failing statement, up to three retries one second apart. timeCnt is
 		' local, so the count restarts on each call.
 		If from_vc = True And ay_First_part >= 2018 Then
@@ -169,7 +169,7 @@ err_Renamed:
 	End Function
 	Public Sub subwindow_formula_process(ByRef ArrInd As Integer, ByRef row As Integer, ByRef col As Integer)
 		Dim rtn_check As String
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		' subwindowtomain and processformula work from the shared rowsel and colsel, so these are
 		' set first.
@@ -181,7 +181,7 @@ err_Renamed:
 		processformula(frmmain.msfg1, rowsel, False, False, False, False, False, False, "", 0)
 		Processformula_calledproc = ""
 		Exit Sub
-err_Renamed:
+ErrHandler:
 		MsgLog(Err.Description & Space(10) & "subwindow_formula_process", False, True)
 	End Sub
 
@@ -191,7 +191,7 @@ err_Renamed:
 
 		Dim pymassgrd As AxwingridCAERPV1.Axwingrid
 
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		' Builds the expected year range from the first four characters. For example, "2024" gives
 		' "2023-2024".
@@ -225,7 +225,7 @@ err_Renamed:
 		End If
 
 		Exit Function
-err_Renamed:
+ErrHandler:
 		MsgLog(Err.Description & Space(10) & "validate_yrch", False, True)
 
 	End Function

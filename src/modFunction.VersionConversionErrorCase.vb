@@ -11,7 +11,7 @@ Partial Module modFunction
 
 
     Private Sub VChead_Prcoessformula(ByVal headstart As String)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Processformula_calledproc = "VChead_Prcoessformula"
 
         Dim rowcnt As Integer = 20
@@ -53,20 +53,20 @@ Partial Module modFunction
 
         Processformula_calledproc = ""
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "VCheadPrcoessformula", False, True)
     End Sub
     Private Sub UNLOAD_SUBGRID(ByVal num As Integer)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         frmmain.MSFGsw.Unload(CShort(num))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "UNLOAD_SUBGRID", False, True)
     End Sub
 
     Private Sub FBT_Import_error_correction(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef VersionCon_FileSave As Byte)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim fld As String, secondind() As String, rowind As Integer, ytext() As String, ltext() As String, i As Integer, ind2 As Integer, flag1 As Boolean, row As Integer
         ReDim secondind(3), ltext(3), ytext(3)
@@ -143,12 +143,12 @@ Err_Renamed:
 
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "FBT_Import_error_correction", False, True)
     End Sub
 
     Private Function chk_ayear_folder_db_exist(ByRef cur_ayear As String, ByRef cur_status As String) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim fn As New Scripting.FileSystemObject, dbfullname As String
 
@@ -162,12 +162,12 @@ Err_Renamed:
         End If
         fn = Nothing
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "chk_ayear_folder_db_exist", False, True)
     End Function
 
     Private Function GetSubwindowversion(ByRef MSFGsw As AxwingridCAERPV1.Axwingrid) As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         GetSubwindowversion = ""
         Dim cur_version As String, temp1 As String = MSFGsw.get_TextMatrix(0, 20)
@@ -262,14 +262,14 @@ Err_Renamed:
         End If
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "subGetSubwindowversion", False, True)
     End Function
 
 
     Public Sub DoVersionconversionErrCase(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByRef VersionCon_FileSave As Byte, _
                                             ByRef ErrWhileMinorVerConv As Byte)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim ind, i As Integer
         Dim whereto_run, currversion, prevversion As String
@@ -427,7 +427,7 @@ Err_Renamed:
         msfg1.set_TextMatrix(5, WM_CLOSE, msfg1.get_TextMatrix(5, WM_CLOSE) & "#VCFianliseErrCorDone$" & prevversion & "," & lastchar & "|")
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "DoVersionconversionErrCase", False, True)
     End Sub
 End Module

@@ -6,7 +6,7 @@ Partial Module modFunction
 	''' recalculated or queued.
 	''' </summary>
 	Private Sub Versionconversion_ProcessFormula(ByRef rsvmc As ADODB.Recordset, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef proID As Integer, ByRef pending_process() As String, ByRef wtx_processs_pending As String, ByRef VersionCon_FileSave As Byte)
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim ty_exp As String
 		Dim tempar() As String
@@ -321,7 +321,7 @@ Partial Module modFunction
 		End If
 		Exit Sub
 		
-Err_Renamed:
+ErrHandler:
 		'Added to optimize opening process time
 		If ay_First_part < 2022 Then
 		Else

@@ -12,7 +12,7 @@ Imports System.Runtime.InteropServices
 
 Partial Module modFunction
     Public Sub dataforchallan(ByVal MSFGforms As AxwingridCAERPV1.Axwingrid, ByRef AdvSelf As Integer, Optional ByRef online_challan As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim rsForm As New ADODB.Recordset
         ' A client-side cursor is what lets RecordCount give the real row count for sizing the
         ' grid and lets Sort work below.
@@ -120,7 +120,7 @@ Partial Module modFunction
         ' were already filled.
         AddmsfgformsToDictnry(MSFGforms, "", -1)
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " dataforchallan ", False, True)
         ' Closing here releases the recordset that the jump past the normal Close left open.
         close_recordsetcommon(rsForm, 0, 0, True)

@@ -7,7 +7,7 @@ Partial Module modFunction
 	Public Sub textbox_KeyDown_event(ByRef KeyCode As Integer, ByRef Shift As Integer, ByRef frm As Object, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef txtinput As System.Windows.Forms.TextBox)
 		' Any runtime error, including the string-parsing failures under F4, ends up here. It is
 		' logged with the routine name, and KeyCode keeps whatever value it had at that point.
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 
 		Dim subwind_name As String
 		Dim linesingrd As Integer
@@ -411,7 +411,7 @@ Partial Module modFunction
 		' This keeps normal exit from running the error handler.
 		Exit Sub
 
-ERR_Renamed:
+ErrHandler:
 		msglog(Err.Description & Space(10) & "textbox_keydown_event", False, True)
 
 

@@ -6,13 +6,13 @@ Imports Scripting
 Partial Module modFunction
     Private Sub unfoldwhenaddemployers(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByRef RowNo As Integer)
         ' Errors are logged, not raised to the caller.
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         frmmain.lstsalaryitems.Visible = False
         frmmain.txtinput.Visible = False
         ' Starts at the row below RowNo; RowNo itself is left unchanged.
         foldunfold(msfg1, RowNo + 1, "+", 1)
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " unfoldwhenaddemployers ", False, True)
     End Sub
 
