@@ -4,7 +4,7 @@ Imports ADODB
 Partial Module modFunction2
 	
 	Private Function CheckForFlexRowsLimt(ByVal msfg As AxwingridCAERPV1.Axwingrid, ByVal FormName As String) As Boolean
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim len2 As Integer
 		Dim lentemp As Integer
 		Dim temp As String
@@ -57,7 +57,7 @@ Partial Module modFunction2
 		End If
 		Exit Function
 ' The result stays as set before the error, so it is True unless an earlier check already failed.
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "CheckForFlexRowsLimt", False, True)
 	End Function
 End Module

@@ -15,7 +15,7 @@ Partial Module modFunction2
    ByRef ImportCol As Integer, ByRef txtinput As TextBox, ByRef IsflexibleRow As Boolean, Optional ByRef WindowType As String = "MAIN", _
    Optional ByRef identificationstr As String = "$%TDSXMLIMPORT$%", Optional ByRef importOutPutCell As Byte = 0, Optional ByRef IssubwindowList As Byte = 0, Optional ByRef InputTextIfListNotSelected As Boolean = True, _
       Optional ByRef ImportIDcol As Integer = -1, Optional IgnoreFirstColBlank As Boolean = False, Optional ByRef err_desc As String = "") As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim i, kk As Integer
         Dim valueArr() As String
@@ -221,7 +221,7 @@ Partial Module modFunction2
             End If
         End If
         Return ValidateFurther
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "checkAndInputData")
     End Function
     ''' <summary>
@@ -231,7 +231,7 @@ Err_Renamed:
     ''' </summary>
     Private Function CheckAndSelectFromList(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByVal ComplusorlyList As Byte, ByVal sListText As String, ByVal importrow As Integer, _
     ByVal ImportCol As Integer, ByVal txtinput As TextBox, ByRef ItemImported As Boolean, ByVal WindowType As String) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim listvar As WinListBox
         Dim i, mindex, kk As Integer
         Dim lblvar As Label
@@ -360,7 +360,7 @@ Err_Renamed:
             End If
         End If
         Return ItemFound
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "CheckAndSelectFromList")
         Return ComplusorlyList = 1
     End Function

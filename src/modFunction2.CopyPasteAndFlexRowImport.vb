@@ -12,7 +12,7 @@ Partial Module modFunction2
     ''' </summary>
     Public Function KeyPress_Copypaste(ByRef KeyAscii As Integer, ByRef frm As Object, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef txtinput As System.Windows.Forms.TextBox, Optional ByRef FromTxtBox As Boolean = False, Optional ByRef trow As Integer = -1, Optional ByRef tCol As Integer = -1) As Boolean
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         KeyPress_Copypaste = False
         If KeyAscii = 3 Then 'Ctrl + C
@@ -74,7 +74,7 @@ Partial Module modFunction2
         End If
         Exit Function
         '********************************************************************************************************************************
-ERR_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "KeyPress_Copypaste", False, True)
     End Function
 
@@ -88,7 +88,7 @@ ERR_Renamed:
     Public Sub ITRImportFlexRows(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef subwindow_name As String, ByRef xlWB As Object, ByRef pb As System.Windows.Forms.ProgressBar, ByRef txtTextbox As System.Windows.Forms.TextBox, ByRef ErrOcc As Boolean, Optional ByVal flex_cat As String = "")
 
 10:     Dim xlWS As Object, i, I1, extraRows As Integer
-20:     On Error GoTo ERR_Renamed
+20:     On Error GoTo ErrHandler
         ' Column 11 lists target grid columns separated by commas. Blank entries are skipped
         ' without using up a sheet column, so "2,,5" fills grid column 2 from sheet column 1 and
         ' grid column 5 from sheet column 2.
@@ -198,13 +198,13 @@ ERR_Renamed:
 990:    filemodule.colsel = tmprow 'reset original selected row and column
 1000:   Exit Sub
         '*************************************************************************************
-ERR_Renamed:
+ErrHandler:
 1010:   SpecialErrorMsgLog(Err.Description, "ITRImportFlexRows", "ColNumber=" & filemodule.colsel & " rowsel=" & filemodule.rowsel & " subwindow_name=" & subwindow_name & _
       " ErrOcc=" & ErrOcc & " flex_cat=" & flex_cat & ",Erl=" & Erl(), msfg1, True, False, False, False, -1)
     End Sub
 
     Public Sub LoadSubtableTogrid(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByRef subwindowname As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim err_str As String
         Dim subfrmcol As Integer
@@ -259,7 +259,7 @@ ERR_Renamed:
 
         Exit Sub
         '*************************************************************************************
-err_Renamed:
+ErrHandler:
         'error code
         err_str = Err.Description
         If retry_count = 1 Then
@@ -283,7 +283,7 @@ err_Renamed:
     Public Function CreateTempPath_ForZipExtraction() As String
         'Purpose: Create a temp folder in local Drive for unzipping files
         'to avoid error in recursive zip searching
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim fso As New Scripting.FileSystemObject
         Dim i As Integer, root_name As String
@@ -314,13 +314,13 @@ err_Renamed:
 LastLine:
         ' Error trapping goes back to the handler, so a failure while creating the folder is
         ' logged rather than ignored.
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         'Create path
         CreateTempPath_ForZipExtraction = root_name
         CreateFolderNew(root_name, "CreateTempPath_ForZipExtraction")
         Exit Function
         '*************************************************************************************
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "CreateTempPath_ForZipExtraction", False, True)
     End Function
 

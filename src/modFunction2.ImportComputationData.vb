@@ -8,7 +8,7 @@ Imports ADODB
 Partial Module modFunction2
     Public Sub ImportComputationData(ByRef MsfgComputationDet As winhidegrid, ByRef IsNewFile As Byte, ByRef ValCol As Integer, ByRef pgBar As System.Windows.Forms.ProgressBar, Optional ByRef MsfgConvrtFormula As Axwingrid = Nothing)
         Dim result As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim val_of_categ As String
         Dim val_val As String
         Dim rsdeletion As ADODB.Recordset
@@ -216,7 +216,7 @@ Partial Module modFunction2
             IncrmtProgressBar(pgBar, 1, Nothing)
         Next
         Exit Sub
-err_Renamed:
+ErrHandler:
         ' Any error ends the whole import at that row. It is logged, and the deletion recordset is
         ' closed.
         msglog(Err.Description & Space(10) & "ImportComputationData", False, True)

@@ -7,7 +7,7 @@ Imports System.Data.SqlClient
 Partial Module modFunction2
 
     Public Sub ImportFromXl_mnuClick(ByRef Form1 As Object, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef txtinput As System.Windows.Forms.TextBox, ByRef txtdummy As System.Windows.Forms.TextBox, ByRef lstsalaryitems As WinListBox, ByRef Prg1 As System.Windows.Forms.ProgressBar, ByVal OverWrite As Boolean, Optional ByRef sRow As Integer = -1, Optional ByRef fromDataEntryMain As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Every exit path below, including the error handler, resets this flag to 0, so any new
         ' early exit must reset it too.
         Mult_cell_Auto_proc = 1
@@ -107,7 +107,7 @@ Partial Module modFunction2
         Mult_cell_Auto_proc = 0
         Exit Sub
 
-err_Renamed:
+ErrHandler:
         Mult_cell_Auto_proc = 0
         msglog(Err.Description & Space(10) & "ImportFromXl_mnuClick", False, True)
         If iTag > 0 AndAlso iTag <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(CShort(iTag))
@@ -122,7 +122,7 @@ err_Renamed:
         Dim iRow As Integer
         Dim iStart As Integer, iEnd As Integer
         GetXlShName_FirstOrTheOnlyCatInSw = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         For iRow = 0 To msfg1.Rows - 1
             iStart = InStr(1, msfg1.get_TextMatrix(iRow, 20), xlsplchr, CompareMethod.Text)
             If iStart > 0 Then
@@ -136,7 +136,7 @@ err_Renamed:
         Next
         Exit Function
 
-err_Renamed:
+ErrHandler:
         Dim functionname As String = Err.Description & Space(10) & "GetXlShName_FirstOrTheOnlyCatInSw"
         Dim ask As Boolean = False
         Dim bytemode As Boolean = True
@@ -149,7 +149,7 @@ err_Renamed:
         Dim iRow As Integer
         Dim iStart As Integer, iEnd As Integer
         GetXlShName_GivenCat = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         iRow = sRow
         ' Rows whose column 9 is "0" are skipped upward to reach their category row. If none is
@@ -179,7 +179,7 @@ err_Renamed:
         End While
         Exit Function
 
-err_Renamed:
+ErrHandler:
         Dim functionname As String = Err.Description & Space(10) & "GetXlShName_GivenCat"
         Dim ask As Boolean = False
         Dim bytemode As Boolean = True

@@ -13,7 +13,7 @@ Partial Module modFunction2
     ''' </summary>
     Public Function IsChromeBrowserExeRunning(Optional ByRef ChromeExeProcessID As Integer = 0, Optional ByRef PCNamestr As String = "", Optional ByRef chrombrowserprocessid As Integer = 0, Optional ByRef chromeDriverProcessId As Integer = 0, Optional ByRef isSWclose As Byte = 0) As Boolean
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim chromeDriveropen1 As Boolean
 
@@ -72,7 +72,7 @@ Partial Module modFunction2
                             If check_condition_cdbl(cur_processid, Trim(msfgtemp_grid.TextMatrix(j, 6)), "EQUAL") OrElse check_condition_cdbl(pricecalc_exe_processid, Trim(msfgtemp_grid.TextMatrix(j, 6)), "EQUAL") Then
                                 If UCase(Trim(msfgtemp_grid.TextMatrix(j, 4))) = "CHROMBROWSER.EXE" Then
                                     ' Under Option Strict Off this text is converted to Integer;
-                                    ' text that does not convert jumps to err_Renamed.
+                                    ' text that does not convert jumps to ErrHandler.
                                     chrombrowserprocessid = Trim(msfgtemp_grid.TextMatrix(j, 5))
                                     chromeDriverProcessId = 0
 
@@ -277,7 +277,7 @@ Partial Module modFunction2
             End If
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         ' The error is logged and the return value stays as set before the error (False unless
         ' already set True). ByRef outputs may be partly filled.
         msglog(Err.Description & Space(10) & "IsChromeBrowserExeRunning", False, True)

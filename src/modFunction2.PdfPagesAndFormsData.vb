@@ -1,7 +1,7 @@
 Partial Module modFunction2
 
     Public Sub DeletePdfPage(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal form_name As String, ByRef filePath As String, ByVal WinTmppath As String, ByRef pageObj As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim pageNo As Integer
         Dim pg_Str As String
         ' The list is comma-bracketed and built from the highest page down. Example: form "1" with
@@ -49,11 +49,11 @@ Partial Module modFunction2
             CutPdfPage(filePath, pg_Str, WinTmppath, pageObj)
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "DeletePdfPage", False, True)
     End Sub
     Public Function ChkForDeletePdfPage(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal lbl As String, ByVal ValueRange As Integer) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim schfrm As String
         Dim dotCnt As Integer
         ' Set before anything can fail, so an error reports False and the page is kept.
@@ -66,11 +66,11 @@ err_Renamed:
             ChkForDeletePdfPage = True
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ChkForDeletePdfPage", False, True)
     End Function
     Public Function dataforforms_30(ByVal MSFGforms As AxwingridCAERPV1.Axwingrid, ByRef tablnam As String, ByRef CurConOthers As ADODB.Connection, Optional ByRef OthertthanItr_XMLSortColName As String = "", Optional ByVal GetPR As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim RSopen As Byte
         Dim Err_Description As String
         Dim rs_w As ADODB.Recordset
@@ -169,7 +169,7 @@ err_Renamed:
         Call AddmsfgformsToDictnry(MSFGforms, "", -1)
         dataforforms_30 = True
         Exit Function
-err_Renamed:
+ErrHandler:
         Err_Description = Err.Description
         SpecialErrorMsgLog(Err_Description, "dataforforms_30", "tablnam=" & tablnam & ",ref_table_name=" & ref_table_name & ",sortname=" & sortname & ",GetPR=" & CStr(GetPR) & ",exprt2tds=" & CStr(ExportDataToTDS) & ",HiddenMode=" & CStr(ExeRunningInHiddenMode) & ",importall=" & CStr(importall) & ",ITRMIS=" & CStr(ITRMISRecreation) & ",RSopen=" & RSopen & ",RetryCount=" & RetryCount, MSFGforms, True, False, False, False, -1)
         If close_and_open_con_again("dataforforms_30", Err_Description, RSopen, RetryCount, CurConOthers, False, True, False, "") Then Resume
@@ -181,7 +181,7 @@ err_Renamed:
     ''' and returns the new string.
     ''' </summary>
     Public Function setdatafornextsource_form1(ByVal str_Renamed As String, ByVal empchangepos As String, ByVal in_dex As String) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim frontstring As String
         Dim counter As Integer
         Dim endstring As String
@@ -248,7 +248,7 @@ err_Renamed:
         Next counter
         setdatafornextsource_form1 = str_Renamed
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " setdatafornextsource_form1 ", False, True)
     End Function
 

@@ -9,7 +9,7 @@ Partial Module modFunction2
     'Started on: 08/08/2012 as 'Recreate_MIS'
     Public Sub Recreate_MIS(ByVal recreateAssyr As String, ByVal IsCommonmdb As Byte)
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim mispath As String, Temp_MISDB As ADODB.Connection, sql1 As String
         Dim Shortyr As String, IntMIS As String, fso As New Scripting.FileSystemObject
         Dim recnt As Integer, recnt1 As Integer, number_of_rows As Integer, listfile As Integer
@@ -718,7 +718,7 @@ Partial Module modFunction2
         Exit Sub
 ' Errors are logged and open objects are closed. The resume list is left in place, so the next run
 ' resumes from it.
-err_Renamed:
+ErrHandler:
         Call modFunction.msglog(Err.Description + Space(10) + "Recreate_MIS", False, True)
         If listfile <> 0 Then FileClose(listfile)
         frmmain.FraMassImport.Visible = False

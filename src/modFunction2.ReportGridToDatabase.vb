@@ -9,7 +9,7 @@ Partial Module modFunction2
 	''' a column.
 	''' </summary>
 	Public Sub report_grid_to_db(ByRef MSFG_report As AxwingridCAERPV1.Axwingrid, ByRef Msfg_reportmorcols As AxwingridCAERPV1.Axwingrid, Optional ByVal bForPrintMoreCol As Byte = 0)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' Both tables are cleared even when bForPrintMoreCol is nonzero, so in that case report is
 		' left empty and only reportmorecolumns is refilled.
 		conRpt.Execute("delete from report")
@@ -84,7 +84,7 @@ Partial Module modFunction2
 		End If
 		rs_Renamed = Nothing
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
         ' Each Update has already written its row, so rows saved before a failure stay in the
         ' tables.
         printflag = 3
@@ -163,7 +163,7 @@ Error_Encountered:
     ''' 7) holds non-blank text.
     ''' </summary>
     Public Function rowwithvalues(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal rw As Integer) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim DontSetZero As Boolean
         Dim colno As Integer
         rowwithvalues = False
@@ -239,7 +239,7 @@ Error_Encountered:
         End If
         Exit Function
 ' An error, such as a listed column outside the grid, returns whatever was found so far.
-err_Renamed:
+ErrHandler:
         MsgLog(Err.Description & " rowwithvalues ", False, True)
     End Function
 

@@ -13,7 +13,7 @@ Partial Module modFunction2
 	''' reports back through ExitProc and TxtBoxPlaced.
 	''' </summary>
 	Public Sub ShowPopUpMnu_GridRytClk(ByRef frm As Object, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef txtinput As System.Windows.Forms.TextBox, ByRef trow As Integer, ByRef tCol As Integer, ByRef crow As Integer, Optional ByVal FromMenuKey As Boolean = False, Optional ByRef TxtBoxPlaced As Boolean = False, Optional ByRef ExitProc As Boolean = False, Optional ByVal multipleRowselected As Boolean = False)
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Dim chkcolpos As Integer
         Dim flag As Boolean
         Dim Gridfocus_IsTrue As Boolean
@@ -456,7 +456,7 @@ Partial Module modFunction2
 
 ' The error is only logged with the routine name. Gridfocus is restored, and ExitProc and
 ' TxtBoxPlaced are left unchanged.
-error_Renamed:
+ErrHandler:
         Gridfocus = Gridfocus_IsTrue
         Dim ErrStr As String
 
