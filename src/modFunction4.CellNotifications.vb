@@ -9,7 +9,7 @@ Partial Module modFunction4
     ''' only when ShowMsg is True and the text is not blank.
     ''' </summary>
     Public Function GetMsg_SpacesCol(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, Optional ByVal ShowMsg As Boolean = True, Optional ByVal mindate As String = "", Optional ByVal maxdate As String = "") As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         GetMsg_SpacesCol = ""
         Dim str_year As String
         Dim col_no As Integer
@@ -39,7 +39,7 @@ Partial Module modFunction4
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         GetMsg_SpacesCol = ""
         modFunction.msglog(Err.Description & Space(10) & "GetMsg_SpacesCol", False, True)
     End Function
@@ -48,7 +48,7 @@ Err_Renamed:
     ''' for assessment years before 2020.
     ''' </summary>
     Public Sub save_ereturn_stage_and_browser(ByVal stage As String, Optional ByVal browser As String = "", Optional ByRef fromchromecloseevent As Boolean = False, Optional ByRef appendstage As Boolean = False)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim sng_savedstage As String = ""
         Dim stage_only As String = ""
         Dim stage_temp As String
@@ -118,7 +118,7 @@ Err_Renamed:
             setflags_forfile_edit(False)
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "save_ereturn_upload_browser", False, True)
 
     End Sub

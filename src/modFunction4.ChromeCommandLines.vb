@@ -4,7 +4,7 @@ Partial Module modFunction4
 
         ' On an error the log is written and the function returns whatever tags were appended
         ' before the failure.
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim locality, fullname, emailid, AltEmailid, Mob_contactnum As String
         Dim splitAdd2, splitAdd1, splitAdd0 As String
         Dim FlatNo As String
@@ -148,13 +148,13 @@ Partial Module modFunction4
 
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "CmdlineForNewUserRegChrome")
 
     End Function
     Public Function ChromeCmdlineformat(ByRef value As String, ByRef key As String, Optional ByRef schema_error As String = "") As String
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' Each value sits between two identical tags, and only the key is trimmed and uppercased.
         ' For example, key "pan" with value "X1" gives "$PAN%X1$PAN%". A value that itself
@@ -163,7 +163,7 @@ Err_Renamed:
 
         Exit Function
 
-Err_Renamed:
+ErrHandler:
         schema_error &= Space(10) & "$%$ Proc: ChromeCmdlineformat   Error :" & Err.Description & " $%$"
         Call msglog(Err.Description & Space(10) & "ChromeCmdlineformat")
     End Function
@@ -171,7 +171,7 @@ Err_Renamed:
 
     Public Function BlockFeature_onQuertrcase(ByVal GSTRtag As String, Optional ByVal Menu_tag As String = "") As Boolean
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim msgbox_flag As Boolean
         Dim CurMonth As String
         Dim rowno As Integer
@@ -221,14 +221,14 @@ Err_Renamed:
         ' Unless a block was raised, the function returns False, and it also returns False after a
         ' logged error.
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "BlockFeature_onQuertrcase")
     End Function
     ''' <summary>
     ''' Each processed file name is appended to DownloadXML_PDF_FileName, separated by new lines.
     ''' </summary>
     Public Sub MoveFileToOrgPath_XMLorPDF(ByRef filename As String, Optional ByVal TempPwd As String = "", Optional ByRef DownloadXML_PDF_FileName As String = "")
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim fs As New Scripting.FileSystemObject
         Dim new_path, file_name As String
 
@@ -259,7 +259,7 @@ Err_Renamed:
 
         fs = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "FrmEret_MoveFileToOrgPath_XMLorPDF")
     End Sub
 End Module

@@ -6,7 +6,7 @@ Imports ADODB
 Imports System.Security.Cryptography
 Partial Module modFunction4
     Public Sub ClearAckNo_VC(ByRef VersionCon_FileSave As Byte)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' The number moves only when cell (5,26) is blank and (1,26) holds a value.
         If Trim(frmmain.msfg1.TextMatrix(5, 26)) = "" Then
             If Trim(frmmain.msfg1.TextMatrix(1, 26)) <> "" Then
@@ -19,7 +19,7 @@ Partial Module modFunction4
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "ClearAckNo_VC", False, True)
     End Sub
     Public Function checkWindowExists_ProcessId(ByVal ProcessId As Integer, ByVal Wait As Boolean) As Boolean
@@ -299,7 +299,7 @@ ErrorHandler:
     End Sub
     Public Sub SettingsChanges_hidden()
         Dim ResultForSQLTOACCESSConversion As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim cnTmp As ADODB.Connection
         Dim FSO As Scripting.FileSystemObject
         Dim ArrSettingsValueChanges(25) As String
@@ -376,7 +376,7 @@ ErrorHandler:
             Call DeleteFileNew(curdir1 & "\miscdb\TempDbConvert.txt", "SettingsChanges_hidden", "")
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         '    here i am not closing Db connection coz there is no need to close it right now, i have to close while closing application
         msglog(Err.Description & Space(10) & "SettingsChanges_hidden", False, True)
         ' Either connection may never have been assigned, depending on where the error occurred.

@@ -252,7 +252,7 @@ ErrHandler:
     ''' The count comes back as a string. A missing trailing backslash is added before the search.
     ''' </summary>
     Function Ret_File_Count(ByVal TempDP As String) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim filecnt As Integer
 
         TempDP = Trim(TempDP)
@@ -262,7 +262,7 @@ ErrHandler:
         Ret_File_Count = filecnt
 
         Exit Function
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "Ret_File_Count")
     End Function
     ''' <summary>
@@ -274,7 +274,7 @@ err_Renamed:
         Dim vFolderName
         Dim strTemp As String
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         strFolder = TrailingSlash(strFolder)
 
         ' Normal excludes hidden and system files from the count.
@@ -308,12 +308,12 @@ err_Renamed:
         End If
 
         Exit Function
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "RecursiveDir")
     End Function
 
     Public Function GivenIndexHeadexist(ByVal strIndex As String) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim fileno As Integer
 
         ' The number before the first dot picks the section, e.g. "3.01.05" gives 3. A string with
@@ -378,7 +378,7 @@ err_Renamed:
         End Select
 
         Exit Function
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "GivenIndexHeadexist")
     End Function
 
@@ -386,7 +386,7 @@ err_Renamed:
     ''' An error on any form skips the forms after it.
     ''' </summary>
     Public Sub Unload_Forms_forNewFile()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim frmname, frmcaption As String
 
         frmname = "frmforms"
@@ -446,7 +446,7 @@ err_Renamed:
 
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "Unload_Forms_forNewFile")
     End Sub
 

@@ -2,7 +2,7 @@ Partial Module modFunction4
     Public Sub E_RTN_Icon_Mnus(Optional ByRef chkiconvsbleonly As Boolean = False)
         ' On error the message is logged with this routine's name, and menu visibility may be left
         ' partly updated.
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim ctr As Integer
         Dim mymnu As Object
         Dim Gstrcount As String
@@ -127,7 +127,7 @@ Partial Module modFunction4
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "E_RTN_Icon_Mnus", False, True)
     End Sub
 

@@ -13,7 +13,7 @@ Imports ProgressBar
 Partial Module modFunction4
 
     Sub mnuereturnOffline_Click_Event(ByVal MenuTag As String, Optional ByVal ChildwindowIndexRow As Integer = -1)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Select Case UCase(Trim(MenuTag))
             Case "GSTR1", "GSTR2", "GSTR3", "GSTR4", "GSTR5", "GSTR6", "GSTR7", "GSTR8", "GSTR3B", "GSTR1A", "GSTR9", "GSTR9A", "GSTR9C", "GSTRCMP"
                 If checkForBlockMonthYearvalidity(UCase(Trim(MenuTag)), True, False) Then
@@ -37,11 +37,11 @@ Partial Module modFunction4
         End Select
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuereturnOffline_Click_Event", False, True)
     End Sub
     Sub mnuGSPereturn_Click_Event(ByVal MenuTag As String, Optional ByVal ChildwindowIndexRow As Integer = -1)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' First tries to move to FRMFBT, and stops if that did not happen.
         If CurActiveForm <> "FRMFBT" Then
             Call frmmain.picNext_Click(Nothing, New EventArgs)
@@ -69,11 +69,11 @@ Err_Renamed:
                 Call frmfbt.formGenCommon(1, "FORM" & UCase(Trim(MenuTag)), ChildwindowIndexRow, 0, True)
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuGSPereturn_Click_Event", False, True)
     End Sub
     Sub mnuPaperReturn_Click_Event(ByVal MenuTag As String, Optional ByVal FullPaprreturn As Boolean = True, Optional ByVal quarter_index As String = "")
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim OnlineReturnBlock As Boolean
         If CurActiveForm <> "FRMFBT" Then
             Call frmmain.picNext_Click(Nothing, New EventArgs)
@@ -105,7 +105,7 @@ Err_Renamed:
         End Select
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnuPaperReturn_Click_Event", False, True)
     End Sub
 
@@ -114,7 +114,7 @@ Err_Renamed:
     ''' the string is assembled.
     ''' </summary>
     Public Function GST_GetBasicDetailsForCmdLine(Optional ByRef AvoidMonthPeriod As Boolean = False, Optional ByRef avoid_finyear As Boolean = False) As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim AsseeGSTIN As String
         Dim GST_Username As String
         Dim GST_Password As String
@@ -157,12 +157,12 @@ Err_Renamed:
             GST_GetBasicDetailsForCmdLine = GST_GetBasicDetailsForCmdLine & "$COPY_PWTOSTATIC%YES$COPY_PWTOSTATIC%"
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GST_GetBasicDetailsForCmdLine", False, True)
     End Function
     Public Sub RemoveSpecialIO_FromValueCol(ByVal msfg_src As AxwingridCAERPV1.Axwingrid, ByVal iRow As Integer, ByVal iCol As Integer)
         'to remove special if any of the IO_FROM_EXPR_COL (iCol) value from value col
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim specialstring As String
         Dim specialdeleted_string As String
@@ -195,11 +195,11 @@ Err_Renamed:
 
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "RemoveSpecialIO_FromValueCol", False, True)
     End Sub
     Public Function CheckGST_EreturnStatus(ByVal frmname As String, ByVal EreturnStage As String, Optional ByVal fbtRowNo As Integer = -1) As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim EretBasicId_forStsCheck As Integer
         Dim EretStatusColStr, EreturnHistoryColstring, tempStatusstr As String
         '1. P - pending - It get set when user prepare file at app end
@@ -241,7 +241,7 @@ Err_Renamed:
             CheckGST_EreturnStatus = tempStatusstr
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "CheckGST_EreturnStatus", False, True)
     End Function
 End Module

@@ -23,7 +23,7 @@ Partial Module modFunction4
     Sub GST_E_retrnnPaprRetrnVisblty(Optional ByVal Fromfbt As Boolean = False, Optional ByVal frm As Object = Nothing)
         ' Any runtime error skips every later step. Items already changed keep their state, and
         ' the error is logged with this routine's name.
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim Applicableforms As String
         Dim s As Integer
         Dim monthpriority_renamed As Integer = -1
@@ -183,7 +183,7 @@ Partial Module modFunction4
             frmmain._mnusubGstForms_25.Text = "GST DRC-03"
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         Dim errstr As String
         Dim maillog As Boolean
         errstr = Err.Description & Space(10) & "GST_E_retrnnPaprRetrnVisblty"
@@ -196,7 +196,7 @@ err_Renamed:
     ''' comma-separated form codes.
     ''' </summary>
     Sub WEB_EreturnMenus(ByVal Applicableforms As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim s As Integer
         Dim sArray() As String
         Dim sArrTrailing As Integer
@@ -248,7 +248,7 @@ err_Renamed:
             frmmain.mnusubGstForms(menu_index(frmmain.mnusubGstForms, "GSTR2_ERET_WEB")).Visible = True
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         Dim errstr As String
         Dim maillog As Boolean
         errstr = Err.Description & Space(10) & "WEB_EreturnMenus"

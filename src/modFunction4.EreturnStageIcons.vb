@@ -8,7 +8,7 @@ Partial Module modFunction4
     ''' </summary>
     Public Sub show_ereturnupload_stage_icon()
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim ITR_Verif_pending_date As String
         Dim formid_LastGenerated As String
         Dim str_ITRFV_date As String
@@ -100,14 +100,14 @@ Partial Module modFunction4
 
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "show_ereturnupload_stage_icon", False, True)
     End Sub
     ''' <summary>
     ''' Hides and disables all three stage icons. Only ERETUPLOAD stays enabled.
     ''' </summary>
     Public Sub ereturnsatge_icons_hide()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ERETUPLOAD")).Visible = False
         frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "RETURNRECHECK")).Visible = False
@@ -116,7 +116,7 @@ Err_Renamed:
         frmmain.Toolbar(0).Items(ModFilter.toolbar_index(frmmain.Toolbar(0), "ITRVERFPEND")).Enabled = False
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "ereturnsatge_icons_hide", False, True)
     End Sub
     ''' <summary>
@@ -124,7 +124,7 @@ Err_Renamed:
     ''' or an error returns False.
     ''' </summary>
     Public Function is_same_taxfile(ByVal DDEstring As Object) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim pan_val_in_file, val_in_file As String
         ' For a deceased assessee the PAN comes from a formula instead of the name field.
         If Trim(UCase(ModProcessFormula.getArgColVal("DESCEASEDASSESSE", DDEstring))) = "YES" Then 'CAP:3667
@@ -143,7 +143,7 @@ Err_Renamed:
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "is_same_taxfile", False, True)
     End Function
     ''' <summary>
@@ -151,7 +151,7 @@ Err_Renamed:
     ''' current GST month and its year. Every other path shows a message and returns False.
     ''' </summary>
     Public Function isjson_validforbrowseimport(ByVal jsonfilepath As String, Optional ByVal gstr_tag As String = "") As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim leftstr As String
         Dim mon As String
         Dim jsondata As String
@@ -193,17 +193,17 @@ Err_Renamed:
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         ' Any failure while reading the file is reported to the user as message 2484.
         modTB.MsgWelrezo("2484", "", "", "")
         modFunction.msglog(Err.Description & Space(10) & "isjson_validforbrowseimport", False, True)
     End Function
     Public Function FormsToDispayinHomewindw() As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' If the formula fails, the function returns Nothing after logging.
         Return ModProcessFormula.get_result_from_formula(frmmain.msfg1, ModProcessFormula.GetGlobalConstantValue("FormBasedOnTaxPayer_ForDisplay", ""))
-Err_Renamed:
+ErrHandler:
         modFunction.msglog(Err.Description & Space(10) & "FormsToDispayinHomewindw", False, True)
     End Function
 

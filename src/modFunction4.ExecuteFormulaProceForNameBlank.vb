@@ -12,7 +12,7 @@ Partial Module modFunction4
                                   Optional ByRef ismass As Boolean = False, _
                                   Optional ByRef is_reupdate_case As Boolean = False)
         'This function will find out Tax payer details for Blank names
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim cr As String
         cr = ""
         Dim supplier_grid As Object
@@ -334,7 +334,7 @@ Partial Module modFunction4
         Call frmmain.MsfgInter.Unload(index1)
         synchgrid = Nothing
         Exit Sub
-err_Renamed:
+ErrHandler:
         ' Errors are logged with the routine name, and the sub then ends without showing a prompt.
         msglog(Err.Description + Space(10) + "ExecuteFormulaProceForNameBlank", False, True)
 

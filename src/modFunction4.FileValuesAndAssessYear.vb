@@ -15,7 +15,7 @@ Partial Module modFunction4
         'returns 0 if the file is for current year
         'returns 1 if the file is supposed to be converted with another tool to make eligible for current ay
         'returns 2 if the file is of any other ay
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim RecNo As Integer, k As String, I As Byte, sTomain As String
         Dim recClient As client_info
         sTomain = ""
@@ -127,7 +127,7 @@ Partial Module modFunction4
         caniE = iCEE
         Ret_FileValues = I
         Exit Function
-Err_Renamed:
+ErrHandler:
         caniE = iCEE
         msglog(Err.Description & Space(10) & "Ret_FileValues")
         If ei Then FileClose(ei)
@@ -144,7 +144,7 @@ Err_Renamed:
         'function cmddownload_click(), function check_ValidRoot_log(), function wingrid_change_key_value()
         'Error handling is at module level 1. So no error return status
         'n1 security, n2 for start
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         KeyCode = sTemp
         n1 = InStr(1, sTemp, "%S%ITR_TYPE%M%", CompareMethod.Text)
@@ -156,20 +156,20 @@ Err_Renamed:
             End If
         End If
         Return KeyCode
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "CalcSortID")
         Return KeyCode
 
 
     End Function
     Public Function IsConvertorImport() As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' Any other importall value falls through with the default False.
         If CBool(importall = 1 Or importall = 6 Or importall = 7 Or importall = 15) Then Return True
         Exit Function
 
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "IsConvertorImport")
 
     End Function
@@ -186,7 +186,7 @@ Err_Renamed:
         'from where this function is called check the Function Called By column to know whethe the function is called from same form or other form
 
         SET_Assesyear = ""
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim collurdet As Boolean
 
@@ -235,7 +235,7 @@ Err_Renamed:
 
         setflags_forfile_edit(True) 'resets saving flags
         Return CStr(True)
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "SET_Assesyear", False, True)
 
     End Function
@@ -252,7 +252,7 @@ Err_Renamed:
         Dim strRestTime As String, sMISUpdate As String
         Dim rsMisUpdateLog As New Recordset, mdbname As String
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         rsMisUpdateLog.CursorLocation = CursorLocationEnum.adUseClient
 
         If IsStatic = True Then
@@ -303,7 +303,7 @@ Err_Renamed:
         End If
         rsMisUpdateLog = Nothing
         Exit Function
-Err_Renamed:
+ErrHandler:
         CommonMIS_CanBe_Updated = 2
         msglog(Err.Description & ", IsStaticMIS:=" & IsStatic & Space(10) & "CommonMIS_CanBe_Updated")
         close_recordsetcommon(rsMisUpdateLog)
@@ -319,7 +319,7 @@ Err_Renamed:
         Dim itext As String, DL_text As String
 
         DefaultListCheck = ""
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         If Not ay_First_part < 2016 Then
             itext = msfg1.get_TextMatrix(trow, 20)
@@ -378,7 +378,7 @@ Err_Renamed:
         End If
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "DefaultListCheck")
 
     End Function
@@ -389,14 +389,14 @@ Err_Renamed:
     Public Function GetNetworkPath(ByVal path As String) As String
         Dim sFolderType As String
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         sFolderType = isNetworkfold(path)
         If sFolderType = "NETWORK" Then
             Return path
         End If
         Return CommonObj.GetGivenPathUNCname_InDll(path)
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GetNetworkPath")
 
     End Function

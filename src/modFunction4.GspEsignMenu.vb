@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic.Compatibility
 Partial Module modFunction4
 	
 	Public Sub mnuGSPEsign_Click_Event(ByVal GSTRtag As String, Optional ByVal menuType As String = "")
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		Dim errorMsg As String
         Dim GSThavexist As Object
 		Dim resulstr As String
@@ -70,7 +70,7 @@ Partial Module modFunction4
         End Select
 
 		Exit Sub
-ERR_Renamed: 
+ErrHandler: 
         ' Errors are only logged, and the caller is not told.
         Dim msgstr As String = Err.Description & Space(10) & "mnuGSPEsign_Click_Event"
         msglog(msgstr)

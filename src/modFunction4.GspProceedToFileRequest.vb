@@ -10,7 +10,7 @@ Imports System.ServiceModel
 
 Partial Module modFunction4
     Public Function GetResponseText(ByVal error_code As String, ByVal error_desc As String) As String
-        On Error GoTo ErrHandler_Renamed
+        On Error GoTo ErrHandler
         
         Dim i As Integer
         Dim MESID As String
@@ -60,14 +60,14 @@ Partial Module modFunction4
         End If
         
         Exit Function
-ErrHandler_Renamed: 
+ErrHandler: 
         ' On any error the trimmed description is returned, so callers still get a message to
         ' show.
         GetResponseText = Trim(error_desc)
         Call msglog(Err.Description & Space(10) & "GetResponseText")
     End Function
     Public Sub sharegivenpath(ByVal inputPath As String)
-        On Error GoTo errhandler_renamed
+        On Error GoTo ErrHandler
         Dim temp As String
         
         ' The argument is a list of "#KEY$value|" pairs read by the helper tool; the GST flag is
@@ -77,12 +77,12 @@ ErrHandler_Renamed:
         Call shellExecuteAndWait(frmMain, curdir1 + "\SupportPrg\ShareFolders\ShareFolders.exe", temp, 10000)
         
         Exit Sub
-errhandler_renamed: 
+ErrHandler: 
         Call msglog(Err.Description & Space(10) & "sharegivenpath")
     End Sub
     Public Function return_quatermonth(ByVal currentmonth As String) As String
         return_quatermonth = ""
-        On Error GoTo ErrHandler_Renamed
+        On Error GoTo ErrHandler
         
         ' Only two-digit, zero-padded months are recognised; "5", "13" or "" all return "".
         If currentmonth = "01" Or currentmonth = "02" Or currentmonth = "03" Then
@@ -99,7 +99,7 @@ errhandler_renamed:
         End If
         
         Exit Function
-ErrHandler_Renamed: 
+ErrHandler: 
         Call msglog(Err.Description & Space(10) & "return_quatermonth")
     End Function
     Private Sub find_intergrid_and_update_filing_status(ByRef index_str As String, ByVal upload_method As String, ByVal FormName As String)

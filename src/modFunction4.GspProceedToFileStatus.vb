@@ -7,7 +7,7 @@ Partial Module modFunction4
 
 
     Private Function gsp_proceedtofile_returnstaus_recived(ByVal FormName As String, ByVal ReqID As String, ByVal GSTIN As String, ByVal Json_Downloadfile As String, ByVal returnpart As Byte) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim Errmsg As String
         Dim ErrCode As String
         Dim StatusCd As String = ""
@@ -138,11 +138,11 @@ Partial Module modFunction4
         End If
         fs = Nothing
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "gsp_proceedtofile_returnstaus_recived")
     End Function
     Public Sub gstr3b_offset_process(methodtype As String, ByVal GSTRtag As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If methodtype = "WEB" Then
             ' WEB runs the online offset for the current month, with "_OFFSET" appended to the
             ' tag. Any other method builds FORMGSTR3B locally.
@@ -151,11 +151,11 @@ err_Renamed:
             frmfbt.formGenCommon(1, "FORMGSTR3B")
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "gstr3b_offset_process")
     End Sub
     Public Function CheckMethodtypefromweb(ByRef blockfeature As Boolean, ByVal MenuTag As String, ByVal GSTRtag As String, ByVal methodtype As String) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim taxdedplaces As String
         Dim strquaterlyforreturn As String
         ' The result is methodtype unchanged unless a matching row is found. blockfeature is only
@@ -258,13 +258,13 @@ err_Renamed:
             End If
         Next
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "CheckMethodtypefromweb")
         Exit Function
     End Function
 
     Public Sub check_and_Download_blockdetails_fromweb()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim res As Boolean
         Dim enc(25) As String
         Dim decry As Boolean
@@ -384,7 +384,7 @@ err_Renamed:
         ' this the cache file is not read again, and later refreshes only come from the download.
         MDIItax.msfgblockcheck.Tag = "LOADED"
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "check_and_Download_blockdetails_fromweb")
     End Sub
 End Module

@@ -3,7 +3,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Partial Module modFunction4
     Public Sub SetGSTTaskAndShow(ByVal task As String, ByVal AssesseName As String, ByVal AssesseGSTIN As String, ByVal loginRequired As Boolean)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim UserNamee As String = ""
         Dim password As String = ""
         Dim params As String = ""
@@ -48,7 +48,7 @@ Partial Module modFunction4
         LoginToIT_Chrom(task, params)
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ' Errors are only logged. The caller gets no failure signal and the browser is not opened.
         msglog(Err.Description & VB.Space(10) & "SetGSTTaskAndShow")
 
@@ -61,7 +61,7 @@ Err_Renamed:
                                       Optional ByVal is_einvoice_site As Boolean = False,
                                       Optional ByRef copyPWto_static_fromCommon As Boolean = False)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' This runs on every call, before the avoid_password_save check.
         delete_password_db()
@@ -171,7 +171,7 @@ Err_Renamed:
 
         rsgstp = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ' Errors are only logged. ByRef outputs keep whatever was assigned before the failure.
         msglog(Err.Description & VB.Space(10) & "GetGSTLogin_usernameAndPwd")
         close_recordsetcommon(rsgstp)

@@ -11,7 +11,7 @@ Partial Module modFunction4
     ''' other combination leaves it unchanged.
     ''' </summary>
     Public Sub subwindow_change_imported_char(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByVal new_stage_str As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim str1, new_str As String
         If ay_First_part >= 2020 Then
@@ -29,7 +29,7 @@ Partial Module modFunction4
 
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         new_str = Err.Description & Space(10) & "subwindow_change_imported_char"
         Call msglog(new_str, False, True)
     End Sub
@@ -39,7 +39,7 @@ err_Renamed:
     ''' is before 2020. The grid name is trimmed and the search name is not.
     ''' </summary>
     Public Sub update_imported_to_1strow_reqd(ByVal rw As Integer, ByVal subwindowname As String, ByVal msfgtemp As AxwingridCAERPV1.Axwingrid, ByRef existing_stage_str As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim new_str As String
 
@@ -53,7 +53,7 @@ err_Renamed:
         End If
         Exit Sub
 
-err_Renamed:
+ErrHandler:
         new_str = Err.Description & Space(10) & "update_imported_to_1strow_reqd"
         Call msglog(new_str, False, True)
     End Sub
@@ -376,7 +376,7 @@ errlbl:
     ''' </summary>
     Public Function is_file_exists_proc(ByVal filePath As String) As Boolean
         Dim objFSO As Scripting.FileSystemObject
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         objFSO = New Scripting.FileSystemObject
 
@@ -386,7 +386,7 @@ errlbl:
         objFSO = Nothing
 
         Exit Function
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "is_file_exists_proc", False, True)
     End Function
 
@@ -396,7 +396,7 @@ err_Renamed:
     ''' month does not match, neither visibility nor Settag is touched.
     ''' </summary>
     Public Sub setmnuvisibility_basedonYear(ByVal form_name As String, ByVal menulistrow_no As Integer, ByRef Settag As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim inst_mth, Financial_year, inst_yr As String
         Dim year_matching, month_matching As Boolean
@@ -449,7 +449,7 @@ err_Renamed:
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "setmnuvisibility_basedonYear", False, True)
 
     End Sub

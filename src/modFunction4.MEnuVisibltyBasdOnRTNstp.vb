@@ -15,7 +15,7 @@ Partial Module modFunction4
         Dim enbl As Boolean = Nothing
         ' On any error, the items hidden so far stay hidden, and the error is shown and logged
         ' under this method's name.
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim frm As String
         Dim frm_statementa As String = ""
         Dim frm1 As String = ""
@@ -274,7 +274,7 @@ Partial Module modFunction4
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         ' The error is both shown to the user and written to the log, each tagged with the method
         ' name.
         MsgBox(Err.Description & Space(10) & "MEnuVisibltyBasdOnRTNstp")

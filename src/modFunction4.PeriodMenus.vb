@@ -3,7 +3,7 @@ Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
 Partial Module modFunction4
     Public Sub ExcelSort(ByVal xlSH As Object, ByRef xlSortCols As String, ByVal SortRange As Object, Optional ByVal flgDesc As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim SortCols() As String
         Dim UbSortCols As Integer
@@ -38,7 +38,7 @@ Partial Module modFunction4
         End With
 
         Exit Sub
-err_Renamed:
+ErrHandler:
 
         msglog(Err.Description & Space(10) & "ExcelSort")
     End Sub
@@ -46,7 +46,7 @@ err_Renamed:
 
     Public Sub ShowMonthMenu_BasedonPeriod()
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         ' When CMP-08 is present, the month menu is hidden and the monthly and quarterly submenus
         ' are left as they are.
@@ -66,13 +66,13 @@ err_Renamed:
             CheckVisibility_QrtrlyMenus(True)
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
 
         msglog(Err.Description & Space(10) & "ShowMonthMenu_BasedonPeriod")
     End Sub
 
     Public Sub CheckVisibility_MonthlyMenus(ByVal Hide As Boolean)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         If Hide = True Then
             frmmain.mnuGSTmonth(menu_index(frmmain.mnuGSTmonth, "GST_APR")).Visible = False
@@ -109,7 +109,7 @@ err_Renamed:
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
 
         msglog(Err.Description & Space(10) & "CheckVisibility_MonthlyMenus")
 
@@ -117,7 +117,7 @@ err_Renamed:
 
     Public Sub CheckVisibility_QrtrlyMenus(ByVal Hide As Boolean)
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         If Hide = True Then
             frmmain.mnuQutrGSTmonth(menu_index(frmmain.mnuQutrGSTmonth, "QTR_JULSEP")).Visible = False
@@ -137,7 +137,7 @@ err_Renamed:
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
 
         msglog(Err.Description & Space(10) & "CheckVisibility_QrtrlyMenus")
     End Sub
@@ -145,7 +145,7 @@ err_Renamed:
     '''''''''''''''''''''''''''''''''''''''''GSTR-3B Quarterly account period Jan-Mar''''''''''''''''''''''''''''''''
     Public Function CaptionFor_Quartrperiod() As String
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim Period As String
         Dim Pos_email As String
         Dim str1 As String
@@ -177,7 +177,7 @@ err_Renamed:
         End If
 
         Exit Function
-err_Renamed:
+ErrHandler:
         CaptionFor_Quartrperiod = ""
         msglog(Err.Description & Space(10) & "CaptionFor_Quartrperiod")
         Exit Function
@@ -186,7 +186,7 @@ err_Renamed:
     '''''''''''''''''''''''''''''''''''''''''GST Quarterly/Monthly Filing Period month/Quartile name''''''''''''
     Public Function GST_CurRetFilingPeriod() As String
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         GST_CurRetFilingPeriod = ""
 
@@ -209,7 +209,7 @@ err_Renamed:
             GST_CurRetFilingPeriod = result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GetGSTCurMonth"))
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
 
         GST_CurRetFilingPeriod = ""
         msglog(Err.Description & Space(10) & "CaptionFor_Quartrperiod")
@@ -219,10 +219,10 @@ err_Renamed:
     Public Function Get_GSTIN_List() As String
         Dim rstR As ADODB.Recordset
         Get_GSTIN_List = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Exit Function
-err_Renamed:
+ErrHandler:
         Get_GSTIN_List = ""
         msglog(Err.Description & Space(10) & "Get_GSTIN_List")
         close_recordsetcommon(rstR)
@@ -231,7 +231,7 @@ err_Renamed:
     ''''''''''''Function to lock input columns at time of loading form''''''''
     Public Sub LockInputColumns(msfg As AxwingridCAERPV1.Axwingrid, LockColsStr As String, Rownum As Integer)
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim org_status As String = ""
 
@@ -277,7 +277,7 @@ err_Renamed:
         Next
         arrCols = Nothing
         Exit Sub
-err_Renamed:
+ErrHandler:
 
         msglog(Err.Description & Space(10) & "LockInputColumns")
 
@@ -286,7 +286,7 @@ err_Renamed:
     Public Function GetColName(ByVal msfg As AxwingridCAERPV1.Axwingrid, ByVal categorystr As String, ByVal colnum As Integer, Optional ByRef StartRow As Integer = -1) As String
         GetColName = ""
         Dim postionrow As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' A StartRow of -1 means the search starts from row 0. StartRow is passed ByRef but is not
         ' changed here.
         If StartRow <> -1 Then
@@ -298,7 +298,7 @@ err_Renamed:
         ' itself. Any error leaves the result empty.
         GetColName = msfg.get_TextMatrix(postionrow - 1, colnum)
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GetColName")
     End Function
 

@@ -2,7 +2,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Partial Module modFunction4
     Public Sub CheckSQLExtendedProperty(ByVal sqlcon As ADODB.Connection)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim sqlstr As String, rsview As ADODB.Recordset
         Dim dpIDENTTY As String, ExistingExndProp As String
         Dim LastAccessdate As String, KeyDatec As String
@@ -31,7 +31,7 @@ Partial Module modFunction4
         End If
         rsview.Close()
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "CheckSQLExtendedProperty")
         close_recordsetcommon(rsview)
     End Sub
@@ -130,7 +130,7 @@ Err_:
     Public Function IsCellLocked_ForSetFocus(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByRef RowNo As Integer, ByRef ClNo As Integer) As Boolean
         Dim lngtmp As String, locktmp As String
         Dim co_N As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         IsCellLocked_ForSetFocus = False
         ' A "W" result always locks the cell. An "L" result locks it unless column 10 lists a "P"
         ' control for this column.
@@ -152,12 +152,12 @@ Err_:
             End If
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "IsCellLocked_ForSetFocus")
     End Function
     Public Function SetFocusToFieldNameCell(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal rw As Integer, ByVal cl As Integer) As Boolean
         Dim lngtmp As String, ctmp As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         SetFocusToFieldNameCell = False
         ' Only column 1 is checked. Any other column always returns False.
         If cl = 1 Then
@@ -178,13 +178,13 @@ err_Renamed:
             End If
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " SetFocusToFieldNameCell ")
     End Function
 
     Public Sub AlignMiddleRight(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal rw As Integer, Optional ByVal RangeLastRow As Integer = -1, Optional ByVal SpacesColVal As String = "")
         Dim ctr1 As Integer, maxcol As Integer, frmindex As Byte, sqlstr As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Rows with "F" in column 19 use the second layout, which treats columns 1-3 differently.
         If InStr(1, msfg1.TextMatrix(rw, 19), "F") > 0 Then frmindex = 1
         maxcol = totalsubwindowcolumns
@@ -313,7 +313,7 @@ err_Renamed:
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "AlignMiddleRight" & Space(10))
     End Sub
     Public Sub RunMassPANValidator()

@@ -12,13 +12,13 @@ Imports System.Web
 Partial Module modFunction4
     Public Sub Recentmenuvisibility(ByVal Visible As Boolean)
         Dim iCtr, lastrow As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' Item 0 is never touched; only the entries after it are shown or hidden.
         For iCtr = 1 To frmmain.mnuRecentList.Count - 1
             frmmain.mnuRecentList.Item(iCtr).Visible = Visible
         Next
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Recentmenuvisibility", False, True)
     End Sub
     ''' <summary>
@@ -30,7 +30,7 @@ Err_Renamed:
         Dim strRet As String
         SendDetailsToWebService = ""
         Dim monthno As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If Trim(sFormname) = "" Then Exit Function
         If GST_Software = 1 Then
             strDetails = Trim(readwrite_GSTcomp("R", 2, 1, "", "", "", 0, Nothing, ""))
@@ -78,7 +78,7 @@ Err_Renamed:
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "FrmEret_SendDetailsToWebService", False, True)
     End Function
     Public Function UpdateInWebservice(ByVal sFormname As String, Optional ByVal from_txt As Boolean = False, _
@@ -151,7 +151,7 @@ Err_Renamed:
     ''' Other types are not checked.
     ''' </summary>
     Public Function GST_Date_DG_DH_Validation(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal dtype As String, ByVal strTxt As String) As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim bal As String
         Dim iRetval As Integer
         Dim arrlen As Integer
@@ -298,7 +298,7 @@ Err_Renamed:
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         ' An error reaching here leaves the result empty unless a message was already set, the
         ' same as a passing date.
         msglog(Err.Description & Space(10) & "GST_Date_DG_DH_Validation", False, True)

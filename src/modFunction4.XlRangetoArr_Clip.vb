@@ -9,7 +9,7 @@ Partial Module modFunction4
 	''' when the clipboard gave back text. Any error is logged and the function returns False.
 	''' </summary>
 	Public Function XlRangetoArr_Clip(ByRef xlSH As Object, ByRef arraydata(,) As Object, Optional ByRef StartRow As Integer = 1, Optional ByRef startCol As Integer = 1, Optional ByRef EndRow As Integer = -1, Optional ByRef EndCol As Integer = -1) As Boolean
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		Dim i As Object
 		Dim arrstr() As String
 		Dim slashcount As Integer
@@ -190,7 +190,7 @@ Partial Module modFunction4
 		If clipboardRng <> "" Then XlRangetoArr_Clip = True
 		
 		Exit Function
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "XlRangetoArr_Clip", False, True)
 	End Function
 End Module

@@ -8,7 +8,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 
 Partial Module modFunction4
     Sub importGSTRSubtable_FromJson(ByVal parentIndex As String, ByVal Issubtable_InsideImport As Boolean, ByVal gstrform As String, ByVal JsonData_file As String, Optional ByRef Errmsg As String = "", Optional ByRef msfg_importedswdetails As winhidegrid = Nothing, Optional ByRef PEimport As Boolean = False, Optional ByRef AvoidMsg As Boolean = False, Optional ByRef TempGrdGSTN As Object = Nothing, Optional ByRef grdstrval As String = "", Optional ByRef CalledFor As String = "", Optional ByRef ErrorInImport As Boolean = False, Optional ByRef deleted_subtable_list As String = "", Optional ByRef is_gstr2b_qtly_import As Boolean = False, Optional ByRef flagP As Boolean = False, Optional ByRef is_Req_typ_exist_in_json As Boolean = False)
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim S As String
         Dim filename1 As String
         Dim datfilename As String
@@ -527,7 +527,7 @@ Partial Module modFunction4
 
         Exit Sub
 ' Runtime errors are logged with the procedure name and set ErrorInImport.
-Error_Renamed:
+ErrHandler:
         useoRsGlob = 0
         If Issubtable_InsideImport Then
             importall = 0
