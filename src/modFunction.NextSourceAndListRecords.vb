@@ -4,25 +4,25 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 
 Partial Module modFunction
-    Function setdatafornextsource(ByVal str_Renamed As String, ByVal empchangepos As String, ByVal in_dex As String, Optional ByRef ErrWhileMinorVerConv As Byte = 0, Optional ByRef from_vc As Boolean = False) As String
+    Function setdatafornextsource(ByVal strFormula As String, ByVal empchangepos As String, ByVal in_dex As String, Optional ByRef ErrWhileMinorVerConv As Byte = 0, Optional ByRef from_vc As Boolean = False) As String
         On Error GoTo IsErr
         Dim frmstr As String
         Dim actualstr As String
         Dim i, fnd, fnd1, pos1, pos, strlen As Integer
         Dim substr As String
         Dim splstr As String
-        splstr = str_Renamed
+        splstr = strFormula
 
         pos = 1
-        strlen = Len(str_Renamed)
+        strlen = Len(strFormula)
         fnd = 1
         For i = pos To strlen
 
-            fnd = InStr(fnd, str_Renamed, "@")
+            fnd = InStr(fnd, strFormula, "@")
 
             If fnd = 0 Then Exit For
-            pos1 = InStr(fnd + 1, UCase(str_Renamed), "IN") 'finds next occurance of the "IN"
-            fnd1 = InStr(fnd + 1, UCase(str_Renamed), "UP") 'finds next occurance of the "up"
+            pos1 = InStr(fnd + 1, UCase(strFormula), "IN") 'finds next occurance of the "IN"
+            fnd1 = InStr(fnd + 1, UCase(strFormula), "UP") 'finds next occurance of the "up"
 
             If fnd1 > 0 Then
                 If pos1 = 0 Then
@@ -34,7 +34,7 @@ Partial Module modFunction
 
             If pos1 = 0 Then pos1 = fnd1
 
-            fnd1 = InStr(fnd + 1, UCase(str_Renamed), "DN") 'finds next occurance of the "dn"
+            fnd1 = InStr(fnd + 1, UCase(strFormula), "DN") 'finds next occurance of the "dn"
 
             If fnd1 > 0 Then
                 If fnd1 < pos1 Then pos1 = fnd1
@@ -44,12 +44,12 @@ Partial Module modFunction
 
             If pos1 = 0 Then pos1 = strlen + 1
 
-            substr = Trim(Mid(str_Renamed, fnd + 1, pos1 - (fnd + 1)))
+            substr = Trim(Mid(strFormula, fnd + 1, pos1 - (fnd + 1)))
             ' References holding an F, or whose "*" sits at empchangepos, keep their number.
             If (InStr(1, UCase(substr), "F") = 0) And (InStr(1, substr, "*") <> empchangepos) Then
                 'The recordnumber is adjusted to the number where the insertion have taken place'
-                frmstr = Trim(Mid(str_Renamed, 1, fnd))
-                actualstr = Trim(Mid(str_Renamed, pos1))
+                frmstr = Trim(Mid(strFormula, 1, fnd))
+                actualstr = Trim(Mid(strFormula, pos1))
                 ' Two characters at empchangepos are replaced by in_dex. When "~" or "L" appears,
                 ' the replaced pair starts one character later.
                 If InStr(1, UCase(substr), "~") > 0 Or InStr(1, UCase(substr), "L") > 0 Then
@@ -57,12 +57,12 @@ Partial Module modFunction
                 Else
                     substr = Mid(substr, 1, empchangepos - 1) & in_dex & Mid(substr, empchangepos + 2)
                 End If
-                str_Renamed = frmstr & substr & actualstr
+                strFormula = frmstr & substr & actualstr
             Else
-                frmstr = Trim(Mid(str_Renamed, 1, fnd))
-                actualstr = Trim(Mid(str_Renamed, pos1))
+                frmstr = Trim(Mid(strFormula, 1, fnd))
+                actualstr = Trim(Mid(strFormula, pos1))
                 ' Replace is case-sensitive, so only an uppercase F is removed.
-                str_Renamed = frmstr & Replace(substr, "F", "") & actualstr
+                strFormula = frmstr & Replace(substr, "F", "") & actualstr
             End If
             ' Setting i makes the For act as a while loop, resuming the "@" search at pos1. The
             ' loop also stops once i passes the starting length.
@@ -70,7 +70,7 @@ Partial Module modFunction
             i = pos
             fnd = i + 1
         Next
-        setdatafornextsource = str_Renamed
+        setdatafornextsource = strFormula
 
         Exit Function
 ' The result is never assigned on error, so Nothing is returned. The connection is reopened, and
@@ -80,14 +80,14 @@ IsErr:
         close_and_open_con_again(Err.Description, "setdatafornextsource", 0, 4, Nothing, False, False, True, "")
         If from_vc = True Then ErrWhileMinorVerConv = 1
     End Function
-    Function setdatafornextFlexRow(ByVal str_Renamed As String, ByVal empchangepos As String, ByVal in_dex As String, Optional ByRef ErrWhileMinorVerConv As Byte = 0, Optional ByRef from_vc As Boolean = False) As String
+    Function setdatafornextFlexRow(ByVal strFormula As String, ByVal empchangepos As String, ByVal in_dex As String, Optional ByRef ErrWhileMinorVerConv As Byte = 0, Optional ByRef from_vc As Boolean = False) As String
         On Error GoTo IsErr
         Dim frmstr As String
         Dim actualstr As String
         Dim i, fnd, fnd1, pos1, pos, strlen As Integer
         Dim substr As String
         Dim splstr As String
-        splstr = str_Renamed
+        splstr = strFormula
         ' Formulas starting with "%G%" are returned unchanged.
         If Mid(VB.Trim(splstr), 1, 3) = "%G%" Then
             setdatafornextFlexRow = splstr
@@ -95,15 +95,15 @@ IsErr:
         End If
 
         pos = 1
-        strlen = Len(str_Renamed)
+        strlen = Len(strFormula)
         fnd = 1
         For i = pos To strlen
 
-            fnd = InStr(fnd, str_Renamed, "@")
+            fnd = InStr(fnd, strFormula, "@")
 
             If fnd = 0 Then Exit For
-            pos1 = InStr(fnd + 1, UCase(str_Renamed), "IN") 'finds next occurance of the "IN"
-            fnd1 = InStr(fnd + 1, UCase(str_Renamed), "UP") 'finds next occurance of the "up"
+            pos1 = InStr(fnd + 1, UCase(strFormula), "IN") 'finds next occurance of the "IN"
+            fnd1 = InStr(fnd + 1, UCase(strFormula), "UP") 'finds next occurance of the "up"
 
             If fnd1 > 0 Then
                 If pos1 = 0 Then
@@ -115,7 +115,7 @@ IsErr:
 
             If pos1 = 0 Then pos1 = fnd1
 
-            fnd1 = InStr(fnd + 1, UCase(str_Renamed), "DN") 'finds next occurance of the "dn"
+            fnd1 = InStr(fnd + 1, UCase(strFormula), "DN") 'finds next occurance of the "dn"
 
             If fnd1 > 0 Then
                 If fnd1 < pos1 Then pos1 = fnd1
@@ -125,12 +125,12 @@ IsErr:
 
             If pos1 = 0 Then pos1 = strlen + 1
 
-            substr = Trim(Mid(str_Renamed, fnd + 1, pos1 - (fnd + 1)))
+            substr = Trim(Mid(strFormula, fnd + 1, pos1 - (fnd + 1)))
             ' Here L, not F, marks a reference to keep, and nothing is stripped from it.
             If (InStr(1, UCase(substr), "L") = 0) And (InStr(1, substr, "*") <> empchangepos) Then
                 'The recordnumber is adjusted to the number where the insertion have taken place'
-                frmstr = Trim(Mid(str_Renamed, 1, fnd))
-                actualstr = Trim(Mid(str_Renamed, pos1))
+                frmstr = Trim(Mid(strFormula, 1, fnd))
+                actualstr = Trim(Mid(strFormula, pos1))
                 If InStr(1, substr, "~") > 0 Then
                     ' The number is replaced up to the next "." rather than a fixed two
                     ' characters. If no "." follows, Mid gets start 0 and the handler runs.
@@ -139,13 +139,13 @@ IsErr:
                 Else
                     substr = Mid(substr, 1, empchangepos - 1) & in_dex & Mid(substr, empchangepos + InStr(CShort(empchangepos), substr, ".") - empchangepos)
                 End If
-                str_Renamed = frmstr & substr & actualstr
+                strFormula = frmstr & substr & actualstr
             End If
             pos = pos1 - 1
             i = pos
             fnd = i + 1
         Next
-        setdatafornextFlexRow = str_Renamed
+        setdatafornextFlexRow = strFormula
         Exit Function
 ' Unlike setdatafornextsource, the connection is not reopened here; Nothing is returned.
 IsErr:

@@ -13,7 +13,7 @@ Partial Module modFunction
     ''' </summary>
     Public Sub textbox_KeyPress_event(ByRef KeyAscii As Integer, ByRef frm As Object, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef txtinput As TextBox)
         On Error GoTo L15
-        Dim sLeft_Renamed As Byte
+        Dim SetlistInShowoutputProc As Byte
         Dim fllink As Boolean
         Dim chkdate1 As Boolean
         Dim chkmontoyear As Integer
@@ -37,7 +37,7 @@ Partial Module modFunction
         Dim Year As String
         Dim GSTcol As Integer
         Dim currow As Integer
-        Dim x_Renamed As String
+        Dim rowOptions As String
         Dim returncolumns, reftocol_sw As Integer
         Dim str3 As String
         Dim k As Boolean
@@ -499,14 +499,14 @@ L3:
                 txtinput.Text = Trim(frm.lstsalaryitems.Text)
                 placetxtflag = False
                 If Trim(txtinput.Text) <> "" And msfg1.CellPicture = "" Then
-                    sLeft_Renamed = 1
+                    SetlistInShowoutputProc = 1
                 End If
                 currow = rowsel
                 txtvisible = False
                 ' Visibility is captured before subformname, so the leave events run only if the
                 ' box was visible before that call.
                 txtvisible = txtinput.Visible
-                Call subformname(msfg1, rssalaryitems(7), Trim(txtinput.Text), txtinput, frm.lstsalaryitems, False, sLeft_Renamed, rssublist, False, Nothing, False, -1, k)
+                Call subformname(msfg1, rssalaryitems(7), Trim(txtinput.Text), txtinput, frm.lstsalaryitems, False, SetlistInShowoutputProc, rssublist, False, Nothing, False, -1, k)
                 Call Inpvaldn_basedonFormula(msfg1, currow, True, False, False, -1, "")
                 If Not inchildwindow Then
                     dataentered = True
@@ -663,8 +663,8 @@ L3:
         ' "USER" is removed first so its own R is not read as the marker. The single digit just
         ' before the first R names the column that must be filled before this one.
         If InStr(1, Replace(msfg1.TextMatrix(rowsel, 19), "USER", ""), "R") > 0 And fllink = False Then
-            x_Renamed = Replace(msfg1.TextMatrix(rowsel, 19), "USER", "")
-            If InStr(1, x_Renamed, "R") > 1 AndAlso Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1)) < colsel AndAlso Trim(msfg1.TextMatrix(rowsel, Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1)))) = "" Then
+            rowOptions = Replace(msfg1.TextMatrix(rowsel, 19), "USER", "")
+            If InStr(1, rowOptions, "R") > 1 AndAlso Val(Mid(rowOptions, InStr(1, rowOptions, "R") - 1, 1)) < colsel AndAlso Trim(msfg1.TextMatrix(rowsel, Val(Mid(rowOptions, InStr(1, rowOptions, "R") - 1, 1)))) = "" Then
                 If KeyAscii <> Keys.Back Then
                     KeyAscii = 0
                     Dim col As Integer
@@ -672,7 +672,7 @@ L3:
                     ' colsel is switched temporarily so checkfordatavalidity reports the type of
                     ' the prerequisite column. It must be restored before anything else reads
                     ' colsel.
-                    colsel = Val(Mid(x_Renamed, InStr(1, x_Renamed, "R") - 1, 1))
+                    colsel = Val(Mid(rowOptions, InStr(1, rowOptions, "R") - 1, 1))
                     frm.txtdummy.Text = checkfordatavalidity(Trim(msfg1.TextMatrix(rowsel, 11)), Trim(msfg1.TextMatrix(rowsel, 15)), -1)
                     'checking data for validity of each row w.r.t R1 option.
                     colsel = col
