@@ -12,7 +12,7 @@ Partial Module modFunction2
         On Error GoTo ErrHandler
         Dim xlsheets() As String
         Dim objxlApp As Object
-        Dim CurCol, CurRow, rowsel_Renamed, colsel_Renamed As Integer
+        Dim CurCol, CurRow, savedRowsel, savedColsel As Integer
         Dim validity, str As String
         Dim nsheets As Integer
         Dim fso As Scripting.FileSystemObject
@@ -48,8 +48,8 @@ Partial Module modFunction2
             'store the row  and col into temp var before it gets modified by checkfordatavalidity function
             CurRow = msfg1.Row
             CurCol = msfg1.Col
-            rowsel_Renamed = filemodule.rowsel
-            colsel_Renamed = filemodule.colsel
+            savedRowsel = filemodule.rowsel
+            savedColsel = filemodule.colsel
             ' The validity code for the selected row is read before the pending edit is committed,
             ' because committing it can move the grid selection.
             validity = modFunction.checkfordatavalidity(VB.Trim(msfg1.get_TextMatrix(filemodule.rowsel, 11)), VB.Trim(msfg1.get_TextMatrix(filemodule.rowsel, 15)), -1)
@@ -299,8 +299,8 @@ Partial Module modFunction2
                 ' a 12-character name is offered as its first 10. If the save is declined or
                 ' fails, selection and repaint are restored before exit.
                 If Save_Excel_File_As(CommonDialog1, Mid(wb.Name, 1, Len(wb.Name) - 2), objxlApp, wb, updatesheet, "xlsm", computername, 52, Form1) = False Then
-                    filemodule.rowsel = rowsel_Renamed
-                    filemodule.colsel = colsel_Renamed
+                    filemodule.rowsel = savedRowsel
+                    filemodule.colsel = savedColsel
                     msfg1.Col = CurCol
                     msfg1.Row = CurRow
                     objxlApp = Nothing
@@ -363,8 +363,8 @@ Partial Module modFunction2
         objxlApp = Nothing
         wb = Nothing
         updatesheet = Nothing
-        filemodule.rowsel = rowsel_Renamed
-        filemodule.colsel = colsel_Renamed
+        filemodule.rowsel = savedRowsel
+        filemodule.colsel = savedColsel
         msfg1.Col = CurCol
         msfg1.Row = CurRow
         fso = Nothing

@@ -180,7 +180,7 @@ ErrHandler:
     ''' Rewrites the index inside every "@" reference of a formula string for the next data source
     ''' and returns the new string.
     ''' </summary>
-    Public Function setdatafornextsource_form1(ByVal str_Renamed As String, ByVal empchangepos As String, ByVal in_dex As String) As String
+    Public Function setdatafornextsource_form1(ByVal strFormula As String, ByVal empchangepos As String, ByVal in_dex As String) As String
         On Error GoTo ErrHandler
         Dim frontstring As String
         Dim counter As Integer
@@ -189,15 +189,15 @@ ErrHandler:
         Dim er As Integer = 1
         Dim len_str As Integer
         Dim temp_t As String
-        len_str = Len(str_Renamed)
+        len_str = Len(strFormula)
         inpos = 1
         For counter = er To len_str
-            inpos = InStr(inpos, str_Renamed, "@")
+            inpos = InStr(inpos, strFormula, "@")
             If inpos = 0 Then Exit For
             ' A reference runs from "@" to the earliest following "IN", "UP" or "DN", matched
             ' case-insensitively, or to the end of the string when none follows.
-            wich_part = InStr(inpos + 1, UCase(str_Renamed), "IN", 0)
-            uppos = InStr(inpos + 1, UCase(str_Renamed), "UP", 0)
+            wich_part = InStr(inpos + 1, UCase(strFormula), "IN", 0)
+            uppos = InStr(inpos + 1, UCase(strFormula), "UP", 0)
 
             If uppos > 0 Then
                 If wich_part = 0 Then
@@ -207,18 +207,18 @@ ErrHandler:
                 End If
             End If
             If wich_part = 0 Then wich_part = uppos
-            dnpos = InStr(inpos + 1, UCase(str_Renamed), "DN", 0)
+            dnpos = InStr(inpos + 1, UCase(strFormula), "DN", 0)
             If dnpos > 0 Then
                 If dnpos < wich_part Then wich_part = dnpos
             End If
             If wich_part = 0 Then wich_part = dnpos
             If wich_part = 0 Then wich_part = len_str + 1
-            temp_t = Trim(Mid(str_Renamed, inpos + 1, wich_part - (inpos + 1)))
+            temp_t = Trim(Mid(strFormula, inpos + 1, wich_part - (inpos + 1)))
             ' Only references without "F" whose "*" position differs from empchangepos get the
             ' index rewritten. The others are kept with their "F" characters removed.
             If InStr(1, UCase(temp_t), "F") = 0 And InStr(1, temp_t, "*") <> empchangepos Then
-                frontstring = Trim(Mid(str_Renamed, 1, inpos))
-                endstring = Trim(Mid(str_Renamed, wich_part))
+                frontstring = Trim(Mid(strFormula, 1, inpos))
+                endstring = Trim(Mid(strFormula, wich_part))
                 ' Skipped when "!!" stands two characters before the "@", so such references keep
                 ' their index.
                 If Len(frontstring) < 4 OrElse (Mid(frontstring, Len(frontstring) - 3, 2) <> "!!") Then
@@ -234,11 +234,11 @@ ErrHandler:
                         temp_t = Mid(temp_t, 1, empchangepos - 1) & in_dex & Mid(temp_t, empchangepos + 2)
                     End If
                 End If
-                str_Renamed = frontstring & temp_t & endstring
+                strFormula = frontstring & temp_t & endstring
             Else
-                frontstring = Trim(Mid(str_Renamed, 1, inpos))
-                endstring = Trim(Mid(str_Renamed, wich_part))
-                str_Renamed = frontstring & Replace(temp_t, "F", "") & endstring
+                frontstring = Trim(Mid(strFormula, 1, inpos))
+                endstring = Trim(Mid(strFormula, wich_part))
+                strFormula = frontstring & Replace(temp_t, "F", "") & endstring
             End If
             ' The next "@" search starts at this reference's terminator. The For bound stays at
             ' the original length because counter is reassigned here.
@@ -246,7 +246,7 @@ ErrHandler:
             counter = er
             inpos = counter + 1
         Next counter
-        setdatafornextsource_form1 = str_Renamed
+        setdatafornextsource_form1 = strFormula
         Exit Function
 ErrHandler:
         msglog(Err.Description & " setdatafornextsource_form1 ", False, True)

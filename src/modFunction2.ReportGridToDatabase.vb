@@ -14,82 +14,82 @@ Partial Module modFunction2
 		' left empty and only reportmorecolumns is refilled.
 		conRpt.Execute("delete from report")
 		conRpt.Execute("delete from reportmorecolumns")
-		Dim rs_Renamed As New ADODB.Recordset
+		Dim rsReport As New ADODB.Recordset
 		Dim i As Integer
-		rs_Renamed.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+		rsReport.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 		If bForPrintMoreCol = 0 Then
-			rs_Renamed.Open("report", conRpt, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdTable)
+			rsReport.Open("report", conRpt, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdTable)
 			For i = 1 To MSFG_report.Rows - 1
-				rs_Renamed.AddNew()
-				rs_Renamed.Fields("RowNo").Value = MSFG_report.get_TextMatrix(i, 10)
-				rs_Renamed.Fields("fieldname").Value = MSFG_report.get_TextMatrix(i, 0)
-				rs_Renamed.Fields("col2").Value = MSFG_report.get_TextMatrix(i, 1)
-				rs_Renamed.Fields("col3").Value = MSFG_report.get_TextMatrix(i, 2)
-				rs_Renamed.Fields("col4").Value = MSFG_report.get_TextMatrix(i, 3)
-				rs_Renamed.Fields("col5").Value = MSFG_report.get_TextMatrix(i, 4)
-				rs_Renamed.Fields("underline").Value = MSFG_report.get_TextMatrix(i, 6)
-				rs_Renamed.Fields("condition").Value = MSFG_report.get_TextMatrix(i, 5)
-				rs_Renamed.Fields("Index").Value = MSFG_report.get_TextMatrix(i, 11)
-				rs_Renamed.Fields("Font").Value = MSFG_report.get_TextMatrix(i, 7)
-				rs_Renamed.Fields("fieldtype").Value = MSFG_report.get_TextMatrix(i, 9)
-				rs_Renamed.Fields("Space").Value = MSFG_report.get_TextMatrix(i, 8)
-                rs_Renamed.Fields("Schedule_No").Value = MSFG_report.get_TextMatrix(i, 12)
-				rs_Renamed.Update()
+				rsReport.AddNew()
+				rsReport.Fields("RowNo").Value = MSFG_report.get_TextMatrix(i, 10)
+				rsReport.Fields("fieldname").Value = MSFG_report.get_TextMatrix(i, 0)
+				rsReport.Fields("col2").Value = MSFG_report.get_TextMatrix(i, 1)
+				rsReport.Fields("col3").Value = MSFG_report.get_TextMatrix(i, 2)
+				rsReport.Fields("col4").Value = MSFG_report.get_TextMatrix(i, 3)
+				rsReport.Fields("col5").Value = MSFG_report.get_TextMatrix(i, 4)
+				rsReport.Fields("underline").Value = MSFG_report.get_TextMatrix(i, 6)
+				rsReport.Fields("condition").Value = MSFG_report.get_TextMatrix(i, 5)
+				rsReport.Fields("Index").Value = MSFG_report.get_TextMatrix(i, 11)
+				rsReport.Fields("Font").Value = MSFG_report.get_TextMatrix(i, 7)
+				rsReport.Fields("fieldtype").Value = MSFG_report.get_TextMatrix(i, 9)
+				rsReport.Fields("Space").Value = MSFG_report.get_TextMatrix(i, 8)
+                rsReport.Fields("Schedule_No").Value = MSFG_report.get_TextMatrix(i, 12)
+				rsReport.Update()
 			Next 
 		End If
 		' The same recordset is reopened on the second table, so it has to be closed first; 1 is
 		' the open state.
-		If rs_Renamed.State = 1 Then
-			rs_Renamed.Close()
+		If rsReport.State = 1 Then
+			rsReport.Close()
 		End If
-		rs_Renamed.Open("reportmorecolumns", conRpt, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdTable)
+		rsReport.Open("reportmorecolumns", conRpt, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdTable)
 		For i = 1 To Msfg_reportmorcols.Rows - 1
-			rs_Renamed.AddNew()
-			rs_Renamed.Fields("fieldname").Value = Msfg_reportmorcols.get_TextMatrix(i, 0)
-			rs_Renamed.Fields("col2").Value = Msfg_reportmorcols.get_TextMatrix(i, 1)
-			rs_Renamed.Fields("col3").Value = Msfg_reportmorcols.get_TextMatrix(i, 2)
-			rs_Renamed.Fields("col4").Value = Msfg_reportmorcols.get_TextMatrix(i, 3)
-			rs_Renamed.Fields("col5").Value = Msfg_reportmorcols.get_TextMatrix(i, 4)
-			rs_Renamed.Fields("col6").Value = Msfg_reportmorcols.get_TextMatrix(i, 5)
-			rs_Renamed.Fields("col7").Value = Msfg_reportmorcols.get_TextMatrix(i, 6)
-			rs_Renamed.Fields("col8").Value = Msfg_reportmorcols.get_TextMatrix(i, 7)
-			rs_Renamed.Fields("col9").Value = Msfg_reportmorcols.get_TextMatrix(i, 8)
-			rs_Renamed.Fields("col10").Value = Msfg_reportmorcols.get_TextMatrix(i, 9)
-			rs_Renamed.Fields("col11").Value = Msfg_reportmorcols.get_TextMatrix(i, 10)
-			rs_Renamed.Fields("underline").Value = Msfg_reportmorcols.get_TextMatrix(i, 11)
-			rs_Renamed.Fields("Font").Value = Msfg_reportmorcols.get_TextMatrix(i, 12)
-			rs_Renamed.Fields("Space").Value = Msfg_reportmorcols.get_TextMatrix(i, 13)
-			rs_Renamed.Fields("RowNo").Value = Msfg_reportmorcols.get_TextMatrix(i, 14)
-			rs_Renamed.Fields("totalcolumns").Value = Msfg_reportmorcols.get_TextMatrix(i, 15)
-			rs_Renamed.Fields("col12").Value = Msfg_reportmorcols.get_TextMatrix(i, 16)
-			rs_Renamed.Fields("col13").Value = Msfg_reportmorcols.get_TextMatrix(i, 17)
-			rs_Renamed.Fields("col14").Value = Msfg_reportmorcols.get_TextMatrix(i, 18)
-			rs_Renamed.Fields("col15").Value = Msfg_reportmorcols.get_TextMatrix(i, 19)
-			rs_Renamed.Fields("col16").Value = Msfg_reportmorcols.get_TextMatrix(i, 20)
-			rs_Renamed.Fields("col17").Value = Msfg_reportmorcols.get_TextMatrix(i, 21)
-			rs_Renamed.Fields("col18").Value = Msfg_reportmorcols.get_TextMatrix(i, 22)
-			rs_Renamed.Fields("col19").Value = Msfg_reportmorcols.get_TextMatrix(i, 23)
-			rs_Renamed.Fields("col20").Value = Msfg_reportmorcols.get_TextMatrix(i, 24)
-			rs_Renamed.Fields("col21").Value = Msfg_reportmorcols.get_TextMatrix(i, 25)
-			rs_Renamed.Fields("col22").Value = Msfg_reportmorcols.get_TextMatrix(i, 26)
-			rs_Renamed.Fields("col23").Value = Msfg_reportmorcols.get_TextMatrix(i, 27)
-			rs_Renamed.Fields("col24").Value = Msfg_reportmorcols.get_TextMatrix(i, 28)
-			rs_Renamed.Fields("col25").Value = Msfg_reportmorcols.get_TextMatrix(i, 29)
-			rs_Renamed.Fields("fieldtype").Value = Msfg_reportmorcols.get_TextMatrix(i, 31)
-			rs_Renamed.Fields("condition").Value = Msfg_reportmorcols.get_TextMatrix(i, 30)
-			rs_Renamed.Update()
+			rsReport.AddNew()
+			rsReport.Fields("fieldname").Value = Msfg_reportmorcols.get_TextMatrix(i, 0)
+			rsReport.Fields("col2").Value = Msfg_reportmorcols.get_TextMatrix(i, 1)
+			rsReport.Fields("col3").Value = Msfg_reportmorcols.get_TextMatrix(i, 2)
+			rsReport.Fields("col4").Value = Msfg_reportmorcols.get_TextMatrix(i, 3)
+			rsReport.Fields("col5").Value = Msfg_reportmorcols.get_TextMatrix(i, 4)
+			rsReport.Fields("col6").Value = Msfg_reportmorcols.get_TextMatrix(i, 5)
+			rsReport.Fields("col7").Value = Msfg_reportmorcols.get_TextMatrix(i, 6)
+			rsReport.Fields("col8").Value = Msfg_reportmorcols.get_TextMatrix(i, 7)
+			rsReport.Fields("col9").Value = Msfg_reportmorcols.get_TextMatrix(i, 8)
+			rsReport.Fields("col10").Value = Msfg_reportmorcols.get_TextMatrix(i, 9)
+			rsReport.Fields("col11").Value = Msfg_reportmorcols.get_TextMatrix(i, 10)
+			rsReport.Fields("underline").Value = Msfg_reportmorcols.get_TextMatrix(i, 11)
+			rsReport.Fields("Font").Value = Msfg_reportmorcols.get_TextMatrix(i, 12)
+			rsReport.Fields("Space").Value = Msfg_reportmorcols.get_TextMatrix(i, 13)
+			rsReport.Fields("RowNo").Value = Msfg_reportmorcols.get_TextMatrix(i, 14)
+			rsReport.Fields("totalcolumns").Value = Msfg_reportmorcols.get_TextMatrix(i, 15)
+			rsReport.Fields("col12").Value = Msfg_reportmorcols.get_TextMatrix(i, 16)
+			rsReport.Fields("col13").Value = Msfg_reportmorcols.get_TextMatrix(i, 17)
+			rsReport.Fields("col14").Value = Msfg_reportmorcols.get_TextMatrix(i, 18)
+			rsReport.Fields("col15").Value = Msfg_reportmorcols.get_TextMatrix(i, 19)
+			rsReport.Fields("col16").Value = Msfg_reportmorcols.get_TextMatrix(i, 20)
+			rsReport.Fields("col17").Value = Msfg_reportmorcols.get_TextMatrix(i, 21)
+			rsReport.Fields("col18").Value = Msfg_reportmorcols.get_TextMatrix(i, 22)
+			rsReport.Fields("col19").Value = Msfg_reportmorcols.get_TextMatrix(i, 23)
+			rsReport.Fields("col20").Value = Msfg_reportmorcols.get_TextMatrix(i, 24)
+			rsReport.Fields("col21").Value = Msfg_reportmorcols.get_TextMatrix(i, 25)
+			rsReport.Fields("col22").Value = Msfg_reportmorcols.get_TextMatrix(i, 26)
+			rsReport.Fields("col23").Value = Msfg_reportmorcols.get_TextMatrix(i, 27)
+			rsReport.Fields("col24").Value = Msfg_reportmorcols.get_TextMatrix(i, 28)
+			rsReport.Fields("col25").Value = Msfg_reportmorcols.get_TextMatrix(i, 29)
+			rsReport.Fields("fieldtype").Value = Msfg_reportmorcols.get_TextMatrix(i, 31)
+			rsReport.Fields("condition").Value = Msfg_reportmorcols.get_TextMatrix(i, 30)
+			rsReport.Update()
 		Next 
-		If rs_Renamed.State = 1 Then
-			rs_Renamed.Close()
+		If rsReport.State = 1 Then
+			rsReport.Close()
 		End If
-		rs_Renamed = Nothing
+		rsReport = Nothing
 		Exit Sub
 ErrHandler: 
         ' Each Update has already written its row, so rows saved before a failure stay in the
         ' tables.
         printflag = 3
         MsgLog(Err.Description & Space(10) & "report_grid_to_db", False, True)
-        close_recordsetcommon(rs_Renamed, 0, 0, True)
+        close_recordsetcommon(rsReport, 0, 0, True)
 
     End Sub
 

@@ -188,7 +188,7 @@ PROC_ERR:
     Private Declare Function PtrToStr Lib "kernel32" Alias "lstrcpyW" (ByRef RetVal As Byte, ByVal Ptr As Integer) As Integer
     Private Declare Function strlen Lib "kernel32" Alias "lstrlenW" (ByVal Ptr As Integer) As Integer
     Private Declare Function NetWkstaGetInfo Lib "netapi32" (ByRef strServer As Object, ByVal lLevel As Integer, ByRef pbBuffer As Object) As Integer
-    Private Declare Sub RtlMoveMemory Lib "kernel32" (ByRef dest As Object, ByRef src As Object, ByVal Size_Renamed As Integer)
+    Private Declare Sub RtlMoveMemory Lib "kernel32" (ByRef dest As Object, ByRef src As Object, ByVal Length As Integer)
     Private Declare Sub lstrcpyW Lib "kernel32" (ByRef dest As Object, ByVal src As Object)
     Private Declare Function GetProcAddress Lib "kernel32" (ByVal hModule As Integer, ByVal lpProcName As String) As Integer
     Private Declare Function GetModuleHandle Lib "kernel32" Alias "GetModuleHandleA" (ByVal lpModuleName As String) As Integer

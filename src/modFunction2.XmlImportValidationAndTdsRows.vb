@@ -8,7 +8,7 @@ Imports AxwingridCAERPV1
 
 Partial Module modFunction2
 
-    Function XMlImportValidation(ByRef str_Renamed As String, ByRef key As String, ByRef DOBstr As String, ByRef Statusstr As String) As Boolean
+    Function XMlImportValidation(ByRef strValue As String, ByRef key As String, ByRef DOBstr As String, ByRef Statusstr As String) As Boolean
         On Error GoTo Errhandler
 
 
@@ -25,7 +25,7 @@ Partial Module modFunction2
         ' lookup.
         If key = "SC" Then
             If Trim(DOBstr) <> "" Then
-                str_Renamed = ""
+                strValue = ""
                 validationRec.Close()
                 validationRec = Nothing
                 Return str_validation_result
@@ -33,14 +33,14 @@ Partial Module modFunction2
         End If
 
         ' The format checks below run only when the table has no rows for this key. Some failures
-        ' blank str_Renamed and others leave it as it was.
+        ' blank strValue and others leave it as it was.
         If Not (validationRec.EOF And validationRec.BOF) Then
             validationRec.MoveFirst()
             match = False
             While validationRec.EOF = False
                 For j = 1 To 7
                     If (IsDBNull(validationRec.Fields("alias" & j).Value) = True) Then Continue For
-                    If UCase(Trim(validationRec.Fields("alias" & j).Value)) = UCase(Trim(str_Renamed)) Then
+                    If UCase(Trim(validationRec.Fields("alias" & j).Value)) = UCase(Trim(strValue)) Then
 
                         'Add support of response status...
                         If UCase(Trim(key)) = "RS" Or UCase(Trim(key)) = "SC" Or UCase(Trim(key)) = "SX" Then
@@ -53,7 +53,7 @@ Partial Module modFunction2
                                 Exit For
                             End If
                         End If
-                        str_Renamed = validationRec.Fields("convertto").Value
+                        strValue = validationRec.Fields("convertto").Value
                         str_validation_result = True
                         match = True
                         If validationRec.State = 1 Then
@@ -80,7 +80,7 @@ Partial Module modFunction2
                                 If IsDBNull(validationRec.Fields("resapply").Value) = True OrElse InStr(1, UCase(Trim((validationRec.Fields("resapply").Value))), UCase(Trim(Statusstr)), CompareMethod.Binary) <= 0 Then
                                     Continue For
                                 End If
-                                str_Renamed = validationRec.Fields("convertto").Value
+                                strValue = validationRec.Fields("convertto").Value
                                 str_validation_result = True
                                 match = True
                                 If validationRec.State = 1 Then
@@ -98,7 +98,7 @@ Partial Module modFunction2
                     End If
                 End If
             Else
-                str_Renamed = ""
+                strValue = ""
                 If validationRec.State = 1 Then
                     validationRec.Close()
                 End If
@@ -107,40 +107,40 @@ Partial Module modFunction2
 
 
             If key = "PIN" Then
-                str_Renamed = Replace(str_Renamed, " ", "")
-                If Len(str_Renamed) < 6 Then
-                    str_Renamed = ""
+                strValue = Replace(strValue, " ", "")
+                If Len(strValue) < 6 Then
+                    strValue = ""
                     close_recordsetcommon(validationRec, 0, 0, True)
                     Return str_validation_result
 
                 End If
-                If Len(str_Renamed) > 6 Then
-                    str_Renamed = VB.Mid(str_Renamed, 1, 6)
+                If Len(strValue) > 6 Then
+                    strValue = VB.Mid(strValue, 1, 6)
                 End If
-                If IsNumeric(str_Renamed) Then
+                If IsNumeric(strValue) Then
                     ' For example, "560 0012" becomes "5600012", is cut to "560001" and is stored
                     ' as "560 001".
-                    str_Renamed = VB.Mid(str_Renamed, 1, 3) & " " & VB.Mid(str_Renamed, 4, 3)
+                    strValue = VB.Mid(strValue, 1, 3) & " " & VB.Mid(strValue, 4, 3)
                     str_validation_result = True
                 Else
-                    str_Renamed = ""
+                    strValue = ""
                 End If
 
             ElseIf (key = "N") Or (key = "B") Then
-                str_Renamed = Replace(str_Renamed, " ", "")
-                If IsNumeric(str_Renamed) = False Then
-                    str_Renamed = ""
+                strValue = Replace(strValue, " ", "")
+                If IsNumeric(strValue) = False Then
+                    strValue = ""
                 Else
                     str_validation_result = True
                 End If
             ElseIf key = "PH" Then
 
-                str_Renamed = Replace(str_Renamed, " ", "")
-                For j = 1 To Len(str_Renamed)
+                strValue = Replace(strValue, " ", "")
+                For j = 1 To Len(strValue)
                     ' Character codes 40, 41 and 45 are "(", ")" and "-". Any other non-digit
                     ' blanks the value.
-                    If ((AscW(Mid(str_Renamed, j, 1)) = 40) Or (AscW(Mid(str_Renamed, j, 1)) = 41) Or (AscW(Mid(str_Renamed, j, 1)) = 45) Or (IsNumeric(Mid(str_Renamed, j, 1)))) = False Then
-                        str_Renamed = ""
+                    If ((AscW(Mid(strValue, j, 1)) = 40) Or (AscW(Mid(strValue, j, 1)) = 41) Or (AscW(Mid(strValue, j, 1)) = 45) Or (IsNumeric(Mid(strValue, j, 1)))) = False Then
+                        strValue = ""
                         close_recordsetcommon(validationRec, 0, 0, True)
                         Return str_validation_result
                     End If
@@ -153,46 +153,46 @@ Partial Module modFunction2
                 close_recordsetcommon(validationRec, 0, 0, True)
                 Return str_validation_result
             ElseIf key = "AD" Then
-                str_Renamed = StrConv(str_Renamed, vbProperCase)
+                strValue = StrConv(strValue, vbProperCase)
                 str_validation_result = True
             ElseIf key = "PAN" Then
-                str_Renamed = Replace(str_Renamed, " ", "")
-                If Not Len(str_Renamed) = 10 Then
-                    str_Renamed = ""
+                strValue = Replace(strValue, " ", "")
+                If Not Len(strValue) = 10 Then
+                    strValue = ""
                     close_recordsetcommon(validationRec, 0, 0, True)
                     Return str_validation_result
                 End If
                 For j = 1 To 5
-                    If ((AscW(UCase(Mid(str_Renamed, j, 1))) >= 65) And (AscW(UCase(Mid(str_Renamed, j, 1))) <= 90)) = False Then
-                        str_Renamed = ""
+                    If ((AscW(UCase(Mid(strValue, j, 1))) >= 65) And (AscW(UCase(Mid(strValue, j, 1))) <= 90)) = False Then
+                        strValue = ""
                         close_recordsetcommon(validationRec, 0, 0, True)
                         Return str_validation_result
                     End If
                 Next
-                If Not IsNumeric(Mid(str_Renamed, 6, 4)) Or Not ((AscW(UCase(Mid(str_Renamed, 10, 1))) >= 65) And (AscW(UCase(Mid(str_Renamed, 10, 1))) <= 90)) Then
-                    str_Renamed = ""
+                If Not IsNumeric(Mid(strValue, 6, 4)) Or Not ((AscW(UCase(Mid(strValue, 10, 1))) >= 65) And (AscW(UCase(Mid(strValue, 10, 1))) <= 90)) Then
+                    strValue = ""
                     close_recordsetcommon(validationRec, 0, 0, True)
                     Return str_validation_result
                 End If
                 ' The result has the form "ABCDE 1234 F", in upper case.
-                str_Renamed = UCase(Mid(str_Renamed, 1, 5) + " " + Mid(str_Renamed, 6, 4) + " " + Mid(str_Renamed, 10, 1))
+                strValue = UCase(Mid(strValue, 1, 5) + " " + Mid(strValue, 6, 4) + " " + Mid(strValue, 10, 1))
                 str_validation_result = True
             ElseIf key = "A" Then
                 str_validation_result = True
             ElseIf key = "DB" Then
                 ' OtherCommmonValidation reports success with an empty string.
-                If OtherCommmonValidation("DB", str_Renamed) = "" Then
+                If OtherCommmonValidation("DB", strValue) = "" Then
                     str_validation_result = True
                 End If
             ElseIf key = "I" Then
 
-                If Not IsNumeric(str_Renamed) Then
+                If Not IsNumeric(strValue) Then
                     close_recordsetcommon(validationRec, 0, 0, True)
                     Return str_validation_result
                 End If
 
-                For j = 1 To Len(str_Renamed)
-                    key = Asc(Mid(str_Renamed, j, 1))
+                For j = 1 To Len(strValue)
+                    key = Asc(Mid(strValue, j, 1))
                     If (key >= 48) And (key <= 57) Then
 
                     Else
@@ -201,22 +201,22 @@ Partial Module modFunction2
                     End If
                 Next
                 ' A mobile number must have exactly 10 digits and must not start with "0".
-                If (Len(str_Renamed) > 0) And (Not Len(str_Renamed) = 10) Then
+                If (Len(strValue) > 0) And (Not Len(strValue) = 10) Then
                     close_recordsetcommon(validationRec, 0, 0, True)
                     Return str_validation_result
                 End If
-                If Mid(str_Renamed, 1, 1) = "0" Then
+                If Mid(strValue, 1, 1) = "0" Then
                     close_recordsetcommon(validationRec, 0, 0, True)
                     Return str_validation_result
                 End If
                 str_validation_result = True
 
             ElseIf (key = "DW") Or (key = "DE") Then
-                str_Renamed = datevalidity(Trim(str_Renamed), 0, 0)
-                If CommonObj.is_date_fromDLL(str_Renamed) = True Then
+                strValue = datevalidity(Trim(strValue), 0, 0)
+                If CommonObj.is_date_fromDLL(strValue) = True Then
                     'Here we are checking whether date is in previous FY..
                     newperiod = Val(Mid(frmmain.txtname(2).Text, 1, InStr(1, frmmain.txtname(2).Text, "-") - 1)) - 1
-                    If CDate(str_Renamed) >= CDate("1-Apr-" & newperiod) Then
+                    If CDate(strValue) >= CDate("1-Apr-" & newperiod) Then
                         str_validation_result = True
                     End If
 
