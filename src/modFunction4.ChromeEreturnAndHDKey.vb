@@ -211,7 +211,7 @@ ErrHandler:
 ErrHandler:
         Call msglog(Err.Description & Space(10) & "ChromeEreturnSubmit", False, True)
     End Function
-    Public Function GetXmlKeyVal(ByRef str_Renamed As String, ByRef keyval As String) As String
+    Public Function GetXmlKeyVal(ByRef strXml As String, ByRef keyval As String) As String
         On Error GoTo ErrHandler
         Dim first As Integer
         Dim last As Integer
@@ -219,13 +219,13 @@ ErrHandler:
         ' Example: for the text "<a>5</a>" and key "a", first is 1 + 3 = 4 and last is 5, so Mid
         ' returns the 1 character "5". The closing tag is searched for only after the opening tag,
         ' and only the first pair of tags is read.
-        first = InStr(str_Renamed, "<" & keyval & ">")
+        first = InStr(strXml, "<" & keyval & ">")
         If first > 0 Then
             first = first + Len("<" & keyval & ">")
-            last = InStr(first, str_Renamed, "</" & keyval & ">")
+            last = InStr(first, strXml, "</" & keyval & ">")
         End If
         If (first > 0) And (last > 0) Then
-            key_value = Mid(str_Renamed, first, last - first)
+            key_value = Mid(strXml, first, last - first)
         End If
         GetXmlKeyVal = key_value
         Exit Function

@@ -26,7 +26,7 @@ Partial Module modFunction4
         On Error GoTo ErrHandler
         Dim Applicableforms As String
         Dim s As Integer
-        Dim monthpriority_renamed As Integer = -1
+        Dim monthpriority As Integer = -1
 
         Applicableforms = GetAplcbleFormsList()
         ' An empty list of applicable forms hides all web return items and both return toolbar
@@ -50,13 +50,13 @@ Partial Module modFunction4
                             If UCase(Trim(mnth)) <> "SELECT MONTH" Then
 
 
-                                monthpriority_renamed = Gstgetmonthpriority(mnth)
+                                monthpriority = Gstgetmonthpriority(mnth)
 
 
                                 ' A priority of -1 means the month was not matched, so the item
                                 ' stays hidden.
-                                If Not Val(CStr(monthpriority_renamed)) = -1 Then
-                                    If Not monthpriority_renamed < 4 Then
+                                If Not Val(CStr(monthpriority)) = -1 Then
+                                    If Not monthpriority < 4 Then
                                         frmmain.mnusubGstForms(menu_index(frmmain.mnusubGstForms, "DOWNLOAD_GSTR2B_EXCEL")).Visible = True
                                     End If
                                 End If

@@ -11,7 +11,7 @@ Partial Module modFunction4
     ''' path can be followed by "|" and the file number. Without PanSearch, it returns the first
     ''' existing path. It returns "" when there is no match or the connection is closed.
     ''' </summary>
-    Public Function GetFirmFilePathFromMISGivenPAN(ByVal firmPAN As String, ByVal PanSearch As Boolean, Optional ByRef partial_Renamed As Boolean = False, Optional ByRef SelectedYear As String = "", Optional ByRef filenumsearch As Boolean = False) As String
+    Public Function GetFirmFilePathFromMISGivenPAN(ByVal firmPAN As String, ByVal PanSearch As Boolean, Optional ByRef partialMatch As Boolean = False, Optional ByRef SelectedYear As String = "", Optional ByRef filenumsearch As Boolean = False) As String
         Dim filepath, firmdetails As String
         Dim fs As New FileSystemObject
         Dim rs_mis As Recordset
@@ -45,7 +45,7 @@ Partial Module modFunction4
                 firmPAN = Trim(Replace(firmPAN, " ", ""))
             End If
 
-            If partial_Renamed Then
+            If partialMatch Then
                 check_pan = firmPAN
 
                 ' Puts a space at each letter/digit boundary so the pattern matches PANs stored in
@@ -254,7 +254,7 @@ err_handler:
     ''' Same search by GSTIN but without the file number. All existing paths are joined by "?", with
     ''' at most one per row.
     ''' </summary>
-    Public Function GetFilePathFromMISGivenTIN(ByVal firmTIN As String, Optional ByRef partial_Renamed As Boolean = False, Optional ByRef SelectedYear As String = "") As String
+    Public Function GetFilePathFromMISGivenTIN(ByVal firmTIN As String, Optional ByRef partialMatch As Boolean = False, Optional ByRef SelectedYear As String = "") As String
         Dim filepath As String
         Dim fs As New FileSystemObject
         Dim rs_mis As Recordset
@@ -282,7 +282,7 @@ err_handler:
         If conmis.State = 1 Then
 
             firmTIN = Trim(Replace(firmTIN, " ", ""))
-            If partial_Renamed Then
+            If partialMatch Then
                 firmTIN = Replace(firmTIN, "*", "%")
                 rs_mis.Open("select * from " & rs_misname & " where ucase(trim([GSTIN])) like '" & Replace(firmTIN, "'", "''") & "'", conmis, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
             Else

@@ -10,7 +10,7 @@ Partial Module modFunction4
     ''' Reads the portal response for the stored DSC request, shows the outcome, then clears the
     ''' keys and moves the file.
     ''' </summary>
-    Public Sub GSTregDSC(Optional ByRef try_Renamed As Byte = 0)
+    Public Sub GSTregDSC(Optional ByRef tryCount As Byte = 0)
 		On Error GoTo ferror
 				
         Dim FSO As Scripting.FileSystemObject
@@ -73,10 +73,10 @@ Partial Module modFunction4
             End If
         Else
             GSTEreturnLog("", ReqId, "ReqUnqkey is empty", "regDSC", "-")
-            If try_Renamed = 0 Then
-                ' try_Renamed goes from 0 to 1 on the rerun, so a missing key leads to at most one
+            If tryCount = 0 Then
+                ' tryCount goes from 0 to 1 on the rerun, so a missing key leads to at most one
                 ' new request and one repeat check.
-                If GST_Getrequest("", 0, 7, "", "", "", "", "", -1, "", 0, 0) Then GSTregDSC(CByte(try_Renamed + 1))
+                If GST_Getrequest("", 0, 7, "", "", "", "", "", -1, "", 0, 0) Then GSTregDSC(CByte(tryCount + 1))
             End If
 			
 		End If

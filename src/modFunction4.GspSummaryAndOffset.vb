@@ -249,7 +249,7 @@ err:    msglog(Err.Description & Space(10) & "Gsp_offset_req", False, True)
     ''' JSONREQ_ImportVAldtn.
     ''' </summary>
     Private Sub Gsp_subwindow_inside_json_download(row As Integer, GroupRow As Integer, returnpart As Byte, msg_asked As Boolean, ReqUnqkey As String,
-                        FormName As String, try_Renamed As Byte, jsonfilepath As String, isSaveType As Byte, Web_referenceid As String, web_status As String, Curtask As String,
+                        FormName As String, tryCount As Byte, jsonfilepath As String, isSaveType As Byte, Web_referenceid As String, web_status As String, Curtask As String,
                         GST_DatFile As String, FromChromeweb As Boolean, ackNo As String, ShowInPaperReturn As Boolean, Get2APR As Boolean, GSTIN As String, ReqID As String)
         On Error GoTo err
         Dim BkupOthergrid As Boolean
@@ -310,11 +310,11 @@ err:    msglog(Err.Description & Space(10) & "Gsp_offset_req", False, True)
             display_chrome_automation_frame(True, "")
             GSTEreturnLog(GSTIN, ReqID, "ReqUnqkey is empty", "Gsp_subwindow_inside_json_download", "-")
             If GST_Getrequest("", 1, 0, "", "", "", "", "", -1, "", 0, 0) Then
-                ' Re-entry happens only on the first try and passes try_Renamed + 1, so there is
+                ' Re-entry happens only on the first try and passes tryCount + 1, so there is
                 ' at most one retry.
-                If try_Renamed = 0 Then
+                If tryCount = 0 Then
                     frmfbt.fragetimport.Visible = False
-                    JSONREQ_ImportVAldtn(row, jsonfilepath, 1, isSaveType, FormName, Web_referenceid, web_status, Curtask, GST_DatFile, FromChromeweb, ackNo, try_Renamed + 1, ShowInPaperReturn, Get2APR, "", "", False, "", False, False, "")
+                    JSONREQ_ImportVAldtn(row, jsonfilepath, 1, isSaveType, FormName, Web_referenceid, web_status, Curtask, GST_DatFile, FromChromeweb, ackNo, tryCount + 1, ShowInPaperReturn, Get2APR, "", "", False, "", False, False, "")
                     Exit Sub
                 End If
             End If

@@ -14,7 +14,7 @@ Partial Module modFunction4
     ''' done, it imports merged data. Otherwise it first warns about entered data. Then it either
     ''' requests again through the service provider or downloads through the web flow.
     ''' </summary>
-    Private Sub Gsp_group_json_download(ByVal FormName As String, ByVal isSaveType As Byte, ByVal FromChromeweb As Boolean, ByVal ackNo As String, ByVal Web_referenceid As String, ByVal web_status As String, ByVal Curtask As String, ByVal GST_DatFile As String, ByVal ereturnsetting_method As String, ByVal jsonfilepath As String, ByVal row As Integer, ByVal GroupRow As Integer, ByVal returnpart As Byte, ByVal msg_asked As Boolean, ByVal ReqUnqkey As String, ByVal try_Renamed As Byte, ByVal ShowInPaperReturn As Boolean, ByVal Get2APR As Boolean, ByVal GSTIN As String, ByVal ReqID As String, ByVal downloadwithoutrequestcase As Boolean, Optional ByVal MenuTag As String = "", Optional ByVal Is_qrtr As Boolean = False)
+    Private Sub Gsp_group_json_download(ByVal FormName As String, ByVal isSaveType As Byte, ByVal FromChromeweb As Boolean, ByVal ackNo As String, ByVal Web_referenceid As String, ByVal web_status As String, ByVal Curtask As String, ByVal GST_DatFile As String, ByVal ereturnsetting_method As String, ByVal jsonfilepath As String, ByVal row As Integer, ByVal GroupRow As Integer, ByVal returnpart As Byte, ByVal msg_asked As Boolean, ByVal ReqUnqkey As String, ByVal tryCount As Byte, ByVal ShowInPaperReturn As Boolean, ByVal Get2APR As Boolean, ByVal GSTIN As String, ByVal ReqID As String, ByVal downloadwithoutrequestcase As Boolean, Optional ByVal MenuTag As String = "", Optional ByVal Is_qrtr As Boolean = False)
         On Error GoTo ErrHand
         Dim alt_msgname As String, filestring As String, Filenamewithoutext As String, jsonimpfilepath As String, nameid() As String, nameidindex As Integer, nametemp As Integer, ObjFSO As Scripting.FileSystemObject
         Dim rowsrch As Integer, file_download_grp_string_array As String, path As String = "", jsonfilenames As String = ""
@@ -158,7 +158,7 @@ Partial Module modFunction4
                 ' Only a successful request on try 0 goes straight on to JSONREQ_ImportVAldtn. Any
                 ' other outcome just hides the import frame.
                 If GST_Getrequest("", 0, 0, "", "", "", "", "", -1, "", returnpart, 0) = True Then
-                    If try_Renamed = 0 Then
+                    If tryCount = 0 Then
                         frmfbt.fragetimport.Visible = False
                         Call JSONREQ_ImportVAldtn(row, jsonfilepath, 0, isSaveType, FormName, Web_referenceid, web_status, Curtask, GST_DatFile, FromChromeweb, ackNo, 1, ShowInPaperReturn, Get2APR, , , , , msg_asked)
                         ObjFSO = Nothing

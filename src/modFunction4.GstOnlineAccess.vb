@@ -277,7 +277,7 @@ err_handler:
         msglog(ProcName, False, True)
     End Sub
 
-    Sub GSTR3B_online(Month_Renamed As String, GST3Btype As String)
+    Sub GSTR3B_online(GSTMonth As String, GST3Btype As String)
         On Error GoTo err_handler
 
         Dim msg As Boolean

@@ -1,6 +1,6 @@
 Partial Module modFunction4
 
-    Public Sub ImportGSTAllSubtable_fromJson(ByVal Parent_row As Integer, ByVal GrpID As String, ByVal ReqUnqkey As String, ByVal CalledFor As String, Optional ByRef JsonPath As String = "", Optional ByRef isDownladPending As Boolean = False, Optional ByRef try_Renamed As Byte = 0, Optional ByRef ShowInPaperReturn As Boolean = False, Optional ByRef Get2APR As Boolean = False, Optional ByRef Avoid_msg As Boolean = False, Optional ByRef gstr4a_annual_xl_report As Boolean = False, Optional ByVal nildatajson_periods As String = "", Optional ByRef isQRMP As Boolean = False, Optional ByVal is_gstr2b_qtly_import As Boolean = False, Optional ByVal montharr() As String = Nothing)
+    Public Sub ImportGSTAllSubtable_fromJson(ByVal Parent_row As Integer, ByVal GrpID As String, ByVal ReqUnqkey As String, ByVal CalledFor As String, Optional ByRef JsonPath As String = "", Optional ByRef isDownladPending As Boolean = False, Optional ByRef tryCount As Byte = 0, Optional ByRef ShowInPaperReturn As Boolean = False, Optional ByRef Get2APR As Boolean = False, Optional ByRef Avoid_msg As Boolean = False, Optional ByRef gstr4a_annual_xl_report As Boolean = False, Optional ByVal nildatajson_periods As String = "", Optional ByRef isQRMP As Boolean = False, Optional ByVal is_gstr2b_qtly_import As Boolean = False, Optional ByVal montharr() As String = Nothing)
         On Error GoTo ErrorHandler
 
         Dim str_subtable As String

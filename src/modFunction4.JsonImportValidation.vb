@@ -20,7 +20,7 @@ Partial Module modFunction4
                              Optional ByRef GST_DatFile As String = "", _
                              Optional ByRef FromChromeweb As Boolean = False, _
                              Optional ByVal ackNo As String = "", _
-                             Optional ByRef try_Renamed As Byte = 0, _
+                             Optional ByRef tryCount As Byte = 0, _
                              Optional ByVal ShowInPaperReturn As Boolean = False, _
                              Optional ByVal Get2APR As Boolean = False, _
                              Optional ByRef gst_show_msg As String = "", _
@@ -274,9 +274,9 @@ Partial Module modFunction4
         End If
 
         If SubwindowClk = 1 Then
-            Gsp_subwindow_inside_json_download(row, RowNum, part_val, msg_asked, status, FormName, try_Renamed, jsonfilepath, isSaveType, Web_referenceid, web_status, Curtask, GST_DatFile, FromChromeweb, ackNo, ShowInPaperReturn, Get2APR, ackno_gstr, reference_id)
+            Gsp_subwindow_inside_json_download(row, RowNum, part_val, msg_asked, status, FormName, tryCount, jsonfilepath, isSaveType, Web_referenceid, web_status, Curtask, GST_DatFile, FromChromeweb, ackNo, ShowInPaperReturn, Get2APR, ackno_gstr, reference_id)
         Else
-            Gsp_group_json_download(FormName, isSaveType, FromChromeweb, ackNo, Web_referenceid, web_status, Curtask, GST_DatFile, FromChrome, jsonfilepath, row, RowNum, part_val, msg_asked, status, try_Renamed, ShowInPaperReturn, Get2APR, ackno_gstr, reference_id, downloadwithoutrequestcase, MenuTag, Is_qrtr)
+            Gsp_group_json_download(FormName, isSaveType, FromChromeweb, ackNo, Web_referenceid, web_status, Curtask, GST_DatFile, FromChrome, jsonfilepath, row, RowNum, part_val, msg_asked, status, tryCount, ShowInPaperReturn, Get2APR, ackno_gstr, reference_id, downloadwithoutrequestcase, MenuTag, Is_qrtr)
         End If
 
         e_returnFolder = Nothing

@@ -61,14 +61,14 @@ eventErr:
     ''' Returns 0 for an empty month, an error or no match, and 1 otherwise. In 2020 both checks
     ''' below run.
     ''' </summary>
-    Function IsCurrentmonthquaterlyselected(MonthName_Renamed As String) As Byte
+    Function IsCurrentmonthquaterlyselected(strMonth As String) As Byte
         On Error GoTo ErrHandl
-        If MonthName_Renamed = "" Then Exit Function
+        If strMonth = "" Then Exit Function
 
         Dim last_month As String
         Dim tmpval As String
         If ay_First_part >= 2020 Then
-            If modTB.is_currmonth_selectd_forQRMP(MonthName_Renamed, True, False) = True Then
+            If modTB.is_currmonth_selectd_forQRMP(strMonth, True, False) = True Then
                 Return 1
             End If
         End If
@@ -81,7 +81,7 @@ eventErr:
                 last_month = month_in_word(tmpval, 1)
 
                 ' GOTO RETURN UPTO PREVIOUS QUATER PER SWITCH, IF CURR MONTH IE REPO MONTH IS AFTER LAST MONTH OF PREVIOUS QUATER
-                If Not (Gstgetmonthpriority(last_month) > Gstgetmonthpriority(MonthName_Renamed)) Then
+                If Not (Gstgetmonthpriority(last_month) > Gstgetmonthpriority(strMonth)) Then
                     Return 1
                 End If
             End If

@@ -257,7 +257,7 @@ ErrHandler:
         Dim LocalPath As String
         Dim userName As String
         Dim confirmVal As String
-        Dim line_Renamed(10) As String
+        Dim userRecord(10) As String
         Dim UNCnamePath As String = ""
         Dim closefileNumber As Integer
         Dim GetUNCname As String
@@ -330,8 +330,8 @@ ErrHandler:
                             Do Until EOF(FileNamber)
                                 ' Each record is read into the 11-element array; only its first
                                 ' entry, a machine name, is compared.
-                                FileGet(FileNamber, line_Renamed)
-                                If (UCase(Trim(line_Renamed(0))) <> UCase(Trim(userName))) And (Trim(line_Renamed(0)) <> "") Then
+                                FileGet(FileNamber, userRecord)
+                                If (UCase(Trim(userRecord(0))) <> UCase(Trim(userName))) And (Trim(userRecord(0)) <> "") Then
                                     ShowMsg = True
                                     Exit Do
                                 End If
