@@ -663,13 +663,13 @@ ErrPart:
     '                taxpayer files quarterly (QRMP). Unless QuarterEndToo, the quarter's last
     '                month, when the quarterly return is due, does not count.
     '------------------End------------------------------------
-    Public Function is_currmonth_selectd_forQRMP(Optional ByVal MonthName_Renamed As String = "", Optional ByVal QuarterEndToo As Boolean = False, Optional ByVal IgnoreOption As Boolean = False) As Boolean
+    Public Function is_currmonth_selectd_forQRMP(Optional ByVal strMonth As String = "", Optional ByVal QuarterEndToo As Boolean = False, Optional ByVal IgnoreOption As Boolean = False) As Boolean
         On Error GoTo ErrPart
         Dim m As Integer
         Dim quarter As Integer
         is_currmonth_selectd_forQRMP = False
-        If Trim(MonthName_Renamed) = "" Then MonthName_Renamed = get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GetGSTCurMonth", ""))
-        If IsNumeric(MonthName_Renamed) Then m = CInt(Val(MonthName_Renamed)) Else m = CInt(Val(RetrunMonthNumber(UCase(Trim(MonthName_Renamed)))))
+        If Trim(strMonth) = "" Then strMonth = get_result_from_formula(frmmain.msfg1, GetGlobalConstantValue("GetGSTCurMonth", ""))
+        If IsNumeric(strMonth) Then m = CInt(Val(strMonth)) Else m = CInt(Val(RetrunMonthNumber(UCase(Trim(strMonth)))))
         If m < 1 Or m > 12 Then Exit Function
         If Not IgnoreOption AndAlso frmmain.ChkArray(10).CheckState <> CheckState.Checked Then Exit Function
         ' List items 0 to 3 are the quarters Apr-Jun, Jul-Sep, Oct-Dec, Jan-Mar.
