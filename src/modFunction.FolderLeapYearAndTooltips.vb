@@ -34,7 +34,6 @@ Partial Module modFunction
 			End If
 		End If
 		
-		'UPGRADE_NOTE: Object fs may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
 		fs = Nothing
 		Exit Function
 check_folder_create_if_not_err: 
