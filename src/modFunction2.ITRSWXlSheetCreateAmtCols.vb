@@ -24,11 +24,8 @@ Partial Module modFunction2
 		Dim ii As Integer
 		Dim errEx As Exception
 		enableEvents = SwSheet.Application.EnableEvents
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Unprotect. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Unprotect(db_password)
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells.value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		i = Val(SwSheet.Cells(1, 3).value)
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells.value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		twolast = Val(SwSheet.Cells(1, 5).value)
 		' The row-1 header values are saved and cleared before the insert, then written back to
 		' their old addresses, so they do not move right with the new columns; i and twolast are
@@ -38,27 +35,20 @@ Partial Module modFunction2
 			rng_addr = .address
 			.ClearContents()
 		End With
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Range.Insert. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Range(SwSheet.columns(twolast + 1), SwSheet.columns(twolast + 10)).Insert(Shift:=-4161, copyorigin:=CByte(0))
 		'::==> Updating Total Amount
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Range.value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Range(rng_addr).value = VB6.CopyArray(rng_val)
 		'************************************************************************************
 		With SwSheet.Range(SwSheet.Cells(i - 2, twolast), SwSheet.Cells(i - 2, twolast + 10))
-			'UPGRADE_WARNING: Couldn't resolve default property of object .NumberFormat. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			.NumberFormat = "General"
 			' -4152 is right alignment for the heading row, from twolast to twolast + 10.
 			.HorizontalAlignment = -4152
-			'UPGRADE_WARNING: Couldn't resolve default property of object .columnwidth. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			.columnwidth = 12
-			'UPGRADE_WARNING: Couldn't resolve default property of object .Locked. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			.Locked = True
-			'UPGRADE_WARNING: Couldn't resolve default property of object .FormulaHidden. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			.FormulaHidden = True
 		End With
 		'****************************************************************************************
 		'::==> Updates total Amount
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells.value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Cells(i - 2, twolast).value = "Total Amount"
 		'::==> Updates Year
 		For x = 1 To 10
@@ -66,29 +56,22 @@ Partial Module modFunction2
 			' in that sheet's F1: it shows "Amount" when that cell is 1, otherwise "B/S 1" or "P&L
 			' 1".
 			If x = 1 Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells().formula. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				SwSheet.Cells(i - 2, twolast + x).formula = "=IF('" & MainSheet.Name & "'!" & MainSheet.Range("F1").value & "=1,""Amount"",""" & IIf(MainSheet.Index = 1, "B/S", "P&L") & " 1"")"
 			Else
-				'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells().value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				SwSheet.Cells(i - 2, twolast + x).value = IIf(MainSheet.Index = 1, "B/S ", "P&L ") & x
 			End If
 		Next x
 		'Printing Description in Cell
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Range.value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Range(SwSheet.Cells(i - 1, 1), SwSheet.Cells(i - 1, get_TextUsedRangeRowCol(SwSheet, False, False, False, True))).value = "-"
 		' Turns the row-1 cells of the total and new columns to vertical text.
 		SwSheet.Range(SwSheet.Cells(1, twolast), SwSheet.Cells(1, twolast + 10)).Orientation = 90
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells().value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Cells(1, 6).value = MainSheet.Cells(1, 1).value
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells().value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Cells(1, 7).value = MainSheetXlRow
 		If WithValues Then
 			' An empty MW_Amt leaves the particulars and amount at row i unwritten, but the total
 			' column is still copied.
 			If MW_Amt <> "" Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells().value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				SwSheet.Cells(i, 1).value = Trim(MainSheet.Cells(MainSheetXlRow, Particularscol).value)
-				'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells().value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				SwSheet.Cells(i, twolast).value = MW_Amt
 			End If
 			'****************************************************************************************************************
@@ -119,10 +102,8 @@ Partial Module modFunction2
 		'****************************************************************************************************
 		
 		SwSheet.Select()
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Cells(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Cells(i, 1).Select()
 		'::==> Protecting The Sheet
-		'UPGRADE_WARNING: Couldn't resolve default property of object SwSheet.Protect. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		SwSheet.Protect(db_password, DrawingObjects:=True, contents:=True, Scenarios:=True)
 		Exit Sub
 Err_Handler: 

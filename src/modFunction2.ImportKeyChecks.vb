@@ -30,13 +30,11 @@ Partial Module modFunction2
 		End If
 		For i_k = LBound(import_data, 1) To UBound(import_data, 1)
 			For i_arrpk = LBound(arr_pk) To i_pkcount
-				'UPGRADE_WARNING: Couldn't resolve default property of object import_data(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				If import_data(i_k, arr_pk(i_arrpk)) = "" Then
 					' A row whose cells are all blank is ignored, so trailing empty rows do not
 					' fail the check.
 					b_res = 0
 					For i_j = LBound(import_data, 2) To UBound(import_data, 2)
-						'UPGRADE_WARNING: Couldn't resolve default property of object import_data(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						If Trim(import_data(i_k, i_j)) <> "" Then
 							b_res = 1
 							Exit For
@@ -62,7 +60,6 @@ Partial Module modFunction2
 			For i_k = LBound(import_data, 1) To UBound(import_data, 1) - 1
 				For i_j = i_k + 1 To UBound(import_data, 1)
 					For i_arrpk = LBound(arr_pk) To i_pkcount
-						'UPGRADE_WARNING: Couldn't resolve default property of object import_data(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						If import_data(i_k, arr_pk(i_arrpk)) <> import_data(i_j, arr_pk(i_arrpk)) Then Exit For
 						' Reaching the last key column means all key columns matched, which is a
 						' duplicate.
@@ -178,7 +175,6 @@ ErrHandler:
 		' key.
 		For i_row = LBound(import_data, 1) + 1 To UBound(import_data, 1)
 			For i_arrkey = LBound(arr_grdkeyCol) To i_rowcount
-				'UPGRADE_WARNING: Couldn't resolve default property of object import_data(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				If import_data(i_row, arr_grdkeyCol(i_arrkey)) <> import_data(i_mainRow, arr_grdkeyCol(i_arrkey)) Then
 					' A changed key starts a new group, and that row keeps its own values.
 					i_mainRow = i_row
@@ -188,7 +184,6 @@ ErrHandler:
 				' row.
 				If i_arrkey = i_rowcount Then
 					For i_arrrepeat = LBound(arr_grdrepeatCol) To i_colcount
-						'UPGRADE_WARNING: Couldn't resolve default property of object import_data(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						import_data(i_row, arr_grdrepeatCol(i_arrrepeat)) = import_data(i_mainRow, arr_grdrepeatCol(i_arrrepeat))
 					Next 
 				End If

@@ -145,7 +145,6 @@ Partial Module modFunction2
                     ' comma. With "3,5,7,", print column 1 comes from column 3. Val reads only up
                     ' to the next comma.
                     If InStr(1, msfg1.TextMatrix(ic, 25), ",") > 0 Then
-                        'UPGRADE_WARNING: Couldn't resolve default property of object get_result_from_formula(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 
                         If ay_First_part >= 2023 Then
                             x = Trim(get_result_from_formula(msfg1, Replace(Trim(msfg1.TextMatrix(ic, 25)), "@L", "@", 1, -1, CompareMethod.Text)))
@@ -170,7 +169,6 @@ Partial Module modFunction2
                 str = Trim(msfg1.TextMatrix(ic, 26))
                 If (str <> "-") And (str <> "") Then
                     If InStr(1, Trim(msfg1.TextMatrix(ic, 9)), "*") = 0 Then
-                        'UPGRADE_WARNING: Couldn't resolve default property of object setunderline_for_report(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                         s_no = "0" & setunderline_for_report(msfg1, ic, "")
                     Else
                         If ay_First_part >= 2023 Then
@@ -210,7 +208,6 @@ Partial Module modFunction2
                 flag = InStr(str, "%%")
                 If flag > 0 Then str = Mid(str, 1, flag - 1)
                 If Not (str = "") And Not (str = "-") Then
-                    'UPGRADE_WARNING: Couldn't resolve default property of object get_result_from_formula(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                     x = Trim(get_result_from_formula(msfg1, (str)))
                     ' Titles are capped at 255 characters.
                     If Len(x) > 255 Then
