@@ -50,7 +50,7 @@ ErrHandler:
 	
 	
 	Private Sub cmdTooltip_Click()
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim Texttosearch As String
 		Dim formname As String
 		Dim headingpart As String
@@ -78,7 +78,7 @@ ErrHandler:
 		End If
 		
 		Exit Sub
-err_Renamed:
+ErrHandler:
 		msglog(Err.Description & Space(10) & "cmdTooltip_Click", False, True) ' ERROR MESSAGE
 	End Sub
 	
@@ -272,7 +272,7 @@ ErrHandler:
 	End Sub
 	
 	Public Sub mnuSection_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuSection.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim AssessmentSectionID As String
 		Dim ITActSection As String
 		' Row 0, column 27 of the grid holds the assessment section id.
@@ -285,7 +285,7 @@ ErrHandler:
 		LoginToIT_Chrom("SECTION_NUM_ACT", ChromeCmdlineformat(Trim(ITActSection), "SECTION_ID", ""), True, False, "", False, "", False)
 		
 		Exit Sub
-err_Renamed:
+ErrHandler:
 		msglog(Err.Description & Space(10) & "mnuSection_Click", False, True) ' ERROR MESSAGE
 	End Sub
 	
