@@ -28,17 +28,17 @@ Partial Friend Class frmAbout
 	
 	Private Sub Cmdok_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdok.Click
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If Not Me.IsHandleCreated Then Me.Select()
         Me.Close()
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmAbout_cmdOK_Click")
     End Sub
 	
 	Private Sub cmdRepToWeb_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdRepToWeb.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' Disabled while the report is built so a second click cannot start another one. It is
 		' re-enabled both on success and in the handler. MANUAL is sent as the request purpose.
 		cmdRepToWeb.enabled = False
@@ -47,7 +47,7 @@ Err_Renamed:
 		cmdRepToWeb.enabled = True
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		cmdRepToWeb.enabled = True
 		msglog(Err.Description & Space(10) & "cmdRepToWeb_Click")
 	End Sub
@@ -55,7 +55,7 @@ Err_Renamed:
 	Private Sub frmAbout_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 		Dim KeyCode As Integer = eventArgs.KeyCode
 		Dim Shift As Integer = eventArgs.KeyData \ &H10000
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		If KeyCode = System.Windows.Forms.Keys.F5 Then
 			' F5 opens the diagnostics panel with file counts, the same as double-clicking the
@@ -66,20 +66,20 @@ Err_Renamed:
 		If KeyCode = 0 Then eventArgs.Handled = True
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "frmAbout_KeyDown")
 	End Sub
 	
 	Public Sub frmAbout_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 
 
         form_load_manual()
 
 
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "frmAbout_Load")
 	End Sub
 	
@@ -89,7 +89,7 @@ Err_Renamed:
 	''' </summary>
 	Private Sub filecount(Optional ByRef MISCountOnly As Boolean = False)
 		Dim CurYrMISCount, CurYrFileCount, PrevYrFileCount, PrevYrMISCount As Integer
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim CurPath As String
 		
@@ -171,7 +171,7 @@ Err_Renamed:
 		fso = Nothing
 
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "filecount")
 		close_recordsetcommon(rsFilecacu, 0, 0, False)
 	End Sub
@@ -185,7 +185,7 @@ Err_Renamed:
 		Dim i As Integer
 		Dim fcount As Double
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		If filecount <= 40 Then
 			Select Case filecount
@@ -233,12 +233,12 @@ Err_Renamed:
 		End If
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "num_to_alpha")
 	End Sub
 	
 	Private Sub frmAbout_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		' Clearing the flag lets the next instance run form_load_manual again.
 		IsfrmAboutLoad = 0
@@ -246,25 +246,25 @@ Err_Renamed:
 		Unset_loadedformslist(Me.Name)
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "frmAbout_Unload")
 	End Sub
 	
 	Private Sub cmdCopy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCopy.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		cmdCopy.enabled = False
 		' Writes the same report file without the web query, and the helper is still launched.
 		PrepareUserReport((False))
 		cmdCopy.enabled = True
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		cmdCopy.enabled = True
 		msglog(Err.Description & Space(10) & "frmAbout_cmdCopy_Click")
 	End Sub
 	
 	Private Sub cmdUserclose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdUserclose.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		cmdok.enabled = True
 		' Restores the size and position saved when the panel opened. It also clears the count
 		' suffix so the next opening appends a fresh one.
@@ -275,19 +275,19 @@ Err_Renamed:
 		lblexeversion.Visible = True
 
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmdUserclose_Click")
 	End Sub
 	
 	Private Sub imgicon_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles imgicon.DoubleClick
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		imgicon_DblClick_Event((True))
 		
 		lblexeversion.Visible = False
 
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "imgicon_DblClick")
 	End Sub
 	
@@ -297,7 +297,7 @@ Err_Renamed:
 	''' </summary>
 	Public Sub imgicon_DblClick_Event(Optional ByRef FileCountinEXEVer As Boolean = False)
 		Dim RetParam2 As Integer
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Dim Str1Array() As String
 		Dim UBoundstr1Array, iFileNum As Integer
 		Dim tempstr As String
@@ -525,7 +525,7 @@ Err_Renamed:
 
         fso = Nothing
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
         ' caniE is restored only on this error path.
         caniE = bPrevCaniE
         msglog(Err.Description & Space(10) & "imgicon_DblClick_Event")
@@ -539,7 +539,7 @@ Err_Renamed:
 	''' </summary>
 	Public Sub PrepareUserReport(ByRef ToWeb As Boolean, Optional ByRef autoRequest As Boolean = False, Optional ByRef ReportImpErr As Boolean = False, Optional ByVal ReportPayRemCount As Boolean = False, Optional ByVal bForXMLErr As Byte = 0, Optional ByVal ForOtherInfoUPdate As Boolean = False, Optional ByVal calledfrom As String = "Registration", Optional ByVal UploadfileList As String = "", Optional ByVal immediate_response As Boolean = False, Optional ByVal no_error_case As Boolean = False, Optional ByVal reportweb_rqrdFor As String = "", Optional ByRef avoid_reporttocol As Boolean = False)
 		Dim bChrome As Boolean
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim Addl As String = ""
 		Dim ReportColFlag As String = ""
@@ -886,7 +886,7 @@ Err_Renamed:
 
         fso = Nothing
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "PrepareUserReport")
 
         If iOpenFileNo <> 0 Then FileClose(iOpenFileNo)
@@ -957,7 +957,7 @@ ercd:
     ''' and the part after as the renewal assessment year. An empty value gives an empty result.
     ''' </summary>
     Private Function GetPayRemDetails() As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim sPayRemCount As String = ""
         Dim sResult As String
         sResult = ""
@@ -967,13 +967,13 @@ ercd:
         Return sResult
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GetPayRemDetails")
     End Function
 
     Private Function DecideRegType(ByVal sReg As String, Optional ByVal isGST As Boolean = False) As String
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         DecideRegType = ""
         If UCase(Trim(sReg)) = "A" Then
             If Not isGST Then Return "  (Premium Edition)"
@@ -988,7 +988,7 @@ Err_Renamed:
         End If
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "DecideregType")
     End Function
 
@@ -996,7 +996,7 @@ Err_Renamed:
     ''' For example, a server licence with BigFirmType 2 gives Server - B2.
     ''' </summary>
     Private Function Getlictype() As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If IsServerLic = 0 Then
             If BigFirmType > 0 Then
                 Getlictype = "Desktop - B" & CStr(BigFirmType)
@@ -1012,7 +1012,7 @@ Err_Renamed:
         End If
         Exit Function
 
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Getlictype")
     End Function
     Public Function FormComponents() As System.ComponentModel.ComponentCollection
