@@ -24,7 +24,7 @@ Partial Friend Class frmmain
 	
 	Private Sub ChkArray_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ChkArray.CheckStateChanged
 		Dim Index As Integer = ChkArray.GetIndex(CType(eventSender, System.Windows.Forms.CheckBox))
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		If IsInitializing Then Exit Sub
 		Select Case Index
 			Case 0
@@ -51,14 +51,14 @@ Partial Friend Class frmmain
 				chkGSTQuarter_monthpayment_Click()
 		End Select
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "ChkArray_Click", False, True)
 	End Sub
 	
 	Private Sub ChkArray_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles ChkArray.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		Dim Index As Integer = ChkArray.GetIndex(CType(eventSender, System.Windows.Forms.CheckBox))
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' Indexes 9 and 10 have no case here, so their keys pass through unchanged.
 		Select Case Index
 			Case 0
@@ -83,7 +83,7 @@ Err_Renamed:
 		' The error path falls through into EventExitSub, so KeyAscii is written back even after a
 		' logged error. A value of 0 swallows the key.
 		GoTo EventExitSub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "ChkArray_KeyPress", False, True)
 EventExitSub: 
 		eventArgs.KeyChar = Chr(KeyAscii)
@@ -93,7 +93,7 @@ EventExitSub:
 	End Sub
 	
 	Private Sub chkState_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkState.CheckStateChanged
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		If IsInitializing Then Exit Sub
 		' This is a text comparison, so it orders values correctly only while both are four-digit
@@ -186,14 +186,14 @@ EventExitSub:
 			End If
 		End If
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Gridfocus = gridfocuskarvana
 		msglog(Err.Description & Space(10) & "chkState_Click", False, True)
 	End Sub
 	
 	Private Sub cmbArray_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbArray.Enter
 		Dim Index As Integer = cmbArray.GetIndex(CType(eventSender, System.Windows.Forms.ComboBox))
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' Index 6 is self-occupied and 1 to 5 follow after it. The same mapping is repeated in
 		' KeyPress and Leave, and all three must stay in step.
 		Select Case Index
@@ -213,14 +213,14 @@ Err_Renamed:
 				cmbShortterm_GotFocus()
 		End Select
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmbArray_GotFocus", False, True)
 	End Sub
 	
 	Private Sub cmbArray_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles cmbArray.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		Dim Index As Integer = cmbArray.GetIndex(CType(eventSender, System.Windows.Forms.ComboBox))
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Select Case Index
 			Case 0
 				cmbSalary_KeyPress(KeyAscii)
@@ -238,7 +238,7 @@ Err_Renamed:
 				cmbShortterm_KeyPress(KeyAscii)
 		End Select
 		GoTo EventExitSub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmbArray_KeyPress", False, True)
 EventExitSub: 
 		eventArgs.KeyChar = Chr(KeyAscii)
@@ -249,7 +249,7 @@ EventExitSub:
 	
 	Private Sub cmbArray_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbArray.Leave
 		Dim Index As Integer = cmbArray.GetIndex(CType(eventSender, System.Windows.Forms.ComboBox))
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Select Case Index
 			Case 0
 				cmbSalary_LostFocus()
@@ -267,33 +267,33 @@ EventExitSub:
 				cmbShortterm_LostFocus()
 		End Select
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmbArray_LostFocus", False, True)
 	End Sub
 	
 	Private Sub cmbResStatus_DropDown(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbResStatus.DropDown
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		If Not UnlockWithMsg(Me, 1, False, False) Then Exit Sub
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmbResStatus_DropDown", False, True)
 	End Sub
 	
 	Private Sub cmd_onlinefeaturecancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmd_onlinefeaturecancel.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' The panel is hidden only when the processes were reported killed. If not, it stays
 		' visible so cancel can be pressed again.
 		If KillChromeRelatedExes("GST_MASS_GET_IMPORT", False) Then
 			fraonlinefeature.Visible = False
 		End If
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmd_onlinefeaturecancel_Click", False, True)
 	End Sub
 	
 	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
 		Dim Index As Integer = Command1.GetIndex(CType(eventSender, System.Windows.Forms.Button))
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' Dispatch goes by the button's Tag, not its index, so reordering the array does not
 		' change the behaviour.
 		Select Case Command1(Index).Tag
@@ -317,12 +317,12 @@ Err_Renamed:
 				OpenGST_SubWindow("GST_SUPPLIERINFO", 0, False)
 		End Select
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "Command1_Click", False, True)
 	End Sub
 	
 	Private Sub frmmain_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		avoidappclosedflg = 0
 		' frmmainclosingstarted is 0 when idle, 1 while closing is in progress and 2 once closing
 		' has been accepted. Any nonzero value stops re-entry.
@@ -343,7 +343,7 @@ Err_Renamed:
 			frmmainclosingstarted = 2
 		End If
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "FrmMain_FormClosing_eh", False, True)
 	End Sub
 	
@@ -353,10 +353,10 @@ Err_Renamed:
 		' &H10000 gives Shift as 1, Control as 2 and Alt as 4, combined. For Ctrl+S, KeyData is
 		' &H20053 and Shift becomes 2.
 		Dim Shift As Integer = eventArgs.KeyData \ &H10000
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		FormKeyUpEvent(KeyCode, Shift)
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "Form_KeyUp", False, True)
 	End Sub
 	
