@@ -19,7 +19,7 @@ Partial Friend Class frmRestore
 	
 	Private Sub chkOtherData_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkOtherData.CheckStateChanged
 		'This Function will prepare grid for keeping Other files Information in it
-		On Error GoTo Error_Renamed
+		On Error GoTo ErrHandler
 		If IsInitializing Then Exit Sub
 		
 		If chkOtherData.CheckState = System.Windows.Forms.CheckState.Checked Then
@@ -28,7 +28,7 @@ Partial Friend Class frmRestore
 			MsfgOtherData.Visible = False
 		End If
 		Exit Sub
-Error_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "chkOtherData_Click", 0)
 	End Sub
 	
@@ -298,18 +298,18 @@ ErrTrap:
 	End Sub
 	
 	Public Sub frmRestore_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-		On Error GoTo Error_Renamed
+		On Error GoTo ErrHandler
 		
 		form_load_manual()
 		
 		Exit Sub
-Error_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "frmRestore_Form_Load", 0)
 	End Sub
 	
 	Private Sub MsfgOtherData_ClickEvent(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MsfgOtherData.ClickEvent
 		'This Function is for MsfgOtherData Click event
-		On Error GoTo Error_Renamed
+		On Error GoTo ErrHandler
 		Dim cellpic_no As Integer
 		
 		' Only column 0 below the header toggles. Column 1 keeps the 0/1 state and the icon
@@ -326,7 +326,7 @@ Error_Renamed:
 			MsfgOtherData.TextMatrix(MsfgOtherData.Row, 1) = cellpic_no
 		End If
 		Exit Sub
-Error_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MsfgOtherData_Click", 0)
 	End Sub
 	
@@ -337,7 +337,7 @@ Error_Renamed:
 
             Dim index As Integer = OptBucket.GetIndex(eventSender)
             'Purpose : This Function will store Selected path into Buck1,2,3,4
-            On Error GoTo Error_Renamed
+            On Error GoTo ErrHandler
 
             If IsInitializing Then Exit Sub
 
@@ -357,7 +357,7 @@ Error_Renamed:
 
             fso = Nothing
             Exit Sub
-Error_Renamed:
+ErrHandler:
             msglog(Err.Description & Space(10) & "OptBucket_Click", 0)
         End If
 	End Sub
@@ -502,7 +502,7 @@ ErrTrap:
         Dim str_btn_name As String
         Dim BuckNo As Short
 
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
 
         TPath = ""
 
@@ -542,7 +542,7 @@ ErrTrap:
         End If
         fso = Nothing
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "RestoreOtherData")
     End Function
 	
@@ -551,7 +551,7 @@ Error_Renamed:
         Dim dirpath As String
         Dim pathisOK As Boolean
 
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim fso As New Scripting.FileSystemObject
 
         Tax_BkupPath = ""
@@ -589,7 +589,7 @@ Error_Renamed:
         End If
         fso = Nothing
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Tax_BkupPath")
     End Function
 
@@ -603,7 +603,7 @@ Error_Renamed:
         Dim Old_Tax_DataDest_path As String
         Dim old_bkup_done, old_dest_bkup_done As Byte
 
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         '   Source path     BackUp_Path
         '   Destination path        Data_path
 
@@ -734,13 +734,13 @@ Error_Renamed:
         pb.Visible = False
         fso = Nothing
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "RestoreBkUp")
     End Function
 	
     Private Function Cur_Buck() As String
         '   Purpose : Its returns Current selected buckup No.
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Cur_Buck = ""
 
         If OptBucket.Item(1).Checked = True Then
@@ -754,7 +754,7 @@ Error_Renamed:
         End If
 
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Cur_Buck")
     End Function
 	
@@ -775,7 +775,7 @@ ErrHand:
         Dim org_pth As String
         Dim restpath As String
 
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim fso As New Scripting.FileSystemObject
 
         Dim pend_file As Boolean
@@ -874,7 +874,7 @@ ErrHand:
         ' failed to restore. On error it returns Nothing, which the caller's Boolean reads as False.
         If OtherRestoreFailed Then Return False
         Return True
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ChkForRestoring_OtherFile")
     End Function
 	
