@@ -675,7 +675,7 @@ err2:
         End If
     End Sub
     Private Sub frmSplash_Activated1()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If frmSplash_loadcompleted = 0 Then Exit Sub
         frmSplash_loadcompleted = 0
         ' foc keeps the main window setup to one run.
@@ -710,7 +710,7 @@ err2:
             foc = True
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         ' Error 339 and errors naming the grid OCX send the user to repair option 22. A "class not
         ' registered" error goes to option 70.
         If Err.Number = 339 Then
