@@ -57,7 +57,7 @@ Partial Friend Class frmmsg
     ''' instead of leaving it set for the next close.
     ''' </summary>
     Private Sub Cmdok_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdok.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim syncLockFlag As Boolean = False
         Cmd_Click_Event(1)
         syncLockFlag = True
@@ -70,7 +70,7 @@ Partial Friend Class frmmsg
         Me.Close()
         syncLockFlag = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_cmdOk_Click", False, True)
         If syncLockFlag = True Then form_closed_in_code = False
     End Sub
@@ -176,7 +176,7 @@ err_cmdOk:
 	
 	Private Sub frmmsg_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
         'UPGRADE_WARNING: Event frmmsg.Activate may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 		' The only effect is to clear frmmsg_loadcompleted on the first activation after Load.
 		If AvoidfrmActivated = 1 Then
 			Exit Sub
@@ -186,14 +186,14 @@ err_cmdOk:
 		End If
 		frmmsg_loadcompleted = 0
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "Form_Activate", False, True)
 	End Sub
 	
     Private Sub frmmsg_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim KeyCode As Integer = eventArgs.KeyCode
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' KeyPreview is on, so the form sees keys before the buttons do. While Yes and No are both
         ' shown, Y and N act as shortcuts, and every key, these included, is marked handled.
         If cmdYes.Visible And cmdNo.Visible Then
@@ -206,7 +206,7 @@ err_Renamed:
         End If
         If KeyCode = 0 Then eventArgs.Handled = True
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_Form_KeyDown", False, True)
     End Sub
 	
@@ -215,7 +215,7 @@ err_Renamed:
     ''' frmmsg_loadcompleted is set last.
     ''' </summary>
     Public Sub frmmsg_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         frm_load_manual()
         FrmMsg_Loaded = True
         frmmsg_Resize(eventSender, eventArgs)
@@ -225,7 +225,7 @@ err_Renamed:
         'this variable is used to avoid frmmsg activated event when a msg displayed from another msg form.
         frmmsg_loadcompleted = 1
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_Load", False, True)
     End Sub
 	
@@ -237,7 +237,7 @@ err_Renamed:
     Private Sub frmmsg_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim Cancel As Boolean = eventArgs.Cancel
         Dim UnloadMode As System.Windows.Forms.CloseReason = eventArgs.CloseReason
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim msgTag As String
         Dim tempform_closed_in_code As Boolean = False
         ' The flag is used up here, so it covers only this one close. A later user close is
@@ -257,7 +257,7 @@ err_Renamed:
         End If
         eventArgs.Cancel = Cancel
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_QueryUnload", False, True)
         'on error in QueryUnload can be passed as true so that the form can be closed without any problem.
         eventArgs.Cancel = Cancel
@@ -268,7 +268,7 @@ err_Renamed:
     ''' Static ResizingNow stops the nested call.
     ''' </summary>
     Private Sub frmmsg_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Resize
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If IsfrmmsgLoad = 0 Then Exit Sub
         If IsInitializing Then Exit Sub
         If FrmMsg_Loaded = False Then Exit Sub
@@ -374,7 +374,7 @@ err_Renamed:
         End If
         ResizingNow = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         ResizingNow = False
         msglog(Err.Description & Space(10) & "frmmsg_Resize", False, True)
     End Sub
@@ -384,12 +384,12 @@ err_Renamed:
     ''' and its Resize is not skipped.
     ''' </summary>
     Private Sub frmmsg_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         IsfrmmsgLoad = 0
         FrmMsg_Loaded = False
         Unset_loadedformslist(Me.Name)
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_Unload", False, True)
     End Sub
 	
@@ -397,7 +397,7 @@ err_Renamed:
     ''' Same order as the OK handler, with code 7.
     ''' </summary>
     Private Sub cmdNo_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNo.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim syncLockFlag As Boolean = False
         Cmd_Click_Event(7)
         syncLockFlag = True
@@ -409,7 +409,7 @@ err_Renamed:
         Me.Close()
         syncLockFlag = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_cmdNo_Click", False, True)
         If syncLockFlag = True Then form_closed_in_code = False
     End Sub
@@ -418,7 +418,7 @@ err_Renamed:
     ''' Same order as the OK handler, with code 6.
     ''' </summary>
     Private Sub cmdYes_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdYes.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim syncLockFlag As Boolean = False
         Cmd_Click_Event(6)
         syncLockFlag = True
@@ -430,7 +430,7 @@ err_Renamed:
         Me.Close()
         syncLockFlag = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_cmdYes_Click", False, True)
         If syncLockFlag = True Then form_closed_in_code = False
     End Sub
@@ -439,13 +439,13 @@ err_Renamed:
     ''' Shows the details and lays the form out again, so it grows to fit lblMore.
     ''' </summary>
     Private Sub lblMoreDet_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lblMoreDet.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         lblMore.Visible = True
         frmmsg_Resize(Me, New System.EventArgs())
         'UPGRADE_WARNING: Mouse property Screen.MousePointer has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_lblMoreDet_click", False, True)
     End Sub
 	
@@ -453,7 +453,7 @@ err_Renamed:
     ''' Same order as the OK handler, with code 2, the same code as Cancel.
     ''' </summary>
     Private Sub cmdcontinue_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdcontinue.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim syncLockFlag As Boolean = False
         Cmd_Click_Event(2)
         syncLockFlag = True
@@ -465,7 +465,7 @@ err_Renamed:
         Me.Close()
         syncLockFlag = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "CmdContinue_Click", False, True)
         If syncLockFlag = True Then form_closed_in_code = False
     End Sub
@@ -475,7 +475,7 @@ err_Renamed:
 	'*                                        form based on the definition in the form tag property
 	'*********************************************************************************
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim filenames() As String
         Dim tempHHwnd As System.IntPtr
         Dim splvalue As Integer
@@ -502,7 +502,7 @@ err_Renamed:
                 End If
         End Select
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "cmdHelp_Click", False, True)
     End Sub
 	
@@ -513,7 +513,7 @@ err_Renamed:
 	''' </summary>
 	Public Sub Set_FormWidth(ByRef msgType As Integer, Optional ByRef MsgPicture As Integer = 0)
 		Dim strmsgwidth As Integer
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim strmsg As String
 		Dim msgFormwidth As Integer
@@ -627,7 +627,7 @@ err_Renamed:
         End If
 		Exit Sub
 		
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "Set_FormWidth", False, True)
 	End Sub
 	
@@ -636,7 +636,7 @@ err_Renamed:
     ''' the same order as the OK handler, with code 2.
     ''' </summary>
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdcancel.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim syncLockFlag As Boolean = False
         cmdcancel.Enabled = False
         Cmd_Click_Event(2)
@@ -649,7 +649,7 @@ err_Renamed:
         Me.Close()
         syncLockFlag = False
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "cmdcancel_Click", False, True)
         If syncLockFlag = True Then form_closed_in_code = False
     End Sub
@@ -663,7 +663,7 @@ err_Renamed:
 	''' bold red.
 	''' </summary>
 	Public Sub FormatMsg(ByVal msgStr As String)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
         Dim g As System.Drawing.Graphics
         Dim picbitmap As System.Drawing.Bitmap
 		Dim LineNo As Integer
@@ -857,7 +857,7 @@ err_Renamed:
         Exit Sub
         
         
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "FormatMsg", False, True)
 	End Sub
 	
@@ -868,7 +868,7 @@ err_Renamed:
     ''' </summary>
     Private Sub set_x_y_positions(ByRef tempStr As String, ByRef curr_x As Integer, ByRef curr_y As Integer, ByRef msgtxtHeight As Integer, ByVal g As System.Drawing.Graphics)
         Dim vbnewlinesfound As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Leading newlines move down 16 px each and return to x = 0, but only after the first
         ' line. At the top, curr_y is 0 and the newlines stay in the text.
         If InStr(1, tempStr, vbNewLine) = 1 And curr_y > 0 Then
@@ -922,7 +922,7 @@ err_Renamed:
             curr_x = curr_x + (g.MeasureString(tempStrbk, picmsg.Font).Width) + VB6.TwipsToPixelsX(0)
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "set_x_y_positions", False, True)
     End Sub
 	
@@ -932,7 +932,7 @@ err_Renamed:
     ''' 150-twip margin, or starts a new line if not.
     ''' </summary>
     Private Sub printWordByWord(ByRef tempStr As String, ByRef curr_x As Integer, ByRef curr_y As Integer, ByRef msgtxtHeight As Integer, ByVal g As System.Drawing.Graphics)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 		Dim spaceFound As Integer
 		Dim FmtStr() As String
 		Dim actStr As String
@@ -985,7 +985,7 @@ err_Renamed:
         Exit Sub
 
 
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "printWordByWord", False, True)
     End Sub
 	
@@ -1035,7 +1035,7 @@ err_Renamed:
     ''' and Set_FormWidth turns it off again.
     ''' </summary>
     Public Sub frm_load_manual()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If GST_Software = 0 Then
             Me.Icon = New System.Drawing.Icon(curdir1 & "\Icons\Tax.ico")
         Else
@@ -1048,7 +1048,7 @@ err_Renamed:
         lblMoreDet.Cursor = New System.Windows.Forms.Cursor(curdir1 & "\Icons\link.ico")
         Me.CenterToScreen()
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmmsg_Load", False, True)
     End Sub
     ''' <summary>
