@@ -12,7 +12,7 @@ Partial Friend Class frmsaralnote
 	
 	Private Sub cmdattach_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdattach.Click
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' Tabs are stored as spaces, so a note read back never contains Chr(9).
 		frmmain.msfg1.set_TextMatrix(0, 31, Replace(txtnote.Text, Chr(9), " "))
 		frmmain.msfg1.set_TextMatrix(1, 9, Replace(TxtCurrentnote.Text, Chr(9), " "))
@@ -20,19 +20,19 @@ Partial Friend Class frmsaralnote
 		If Me.IsHandleCreated = False Then Me.Select()
 		Me.Close()
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "cmdattach_Click")
 	End Sub
 	
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdcancel.Click
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		If Me.IsHandleCreated = False Then Me.Select()
 		Me.Close()
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "cmdcancel_Click")
 	End Sub
@@ -44,7 +44,7 @@ Err_Renamed:
 		Dim Shift As Integer = eventArgs.KeyData \ &H10000
 		
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' KeyPreview is on, so F12 saves and closes even while a note box has focus.
 		If KeyCode = System.Windows.Forms.Keys.F12 Then
 			cmdattach_Click(cmdattach, New System.EventArgs())
@@ -52,7 +52,7 @@ Err_Renamed:
 			eventArgs.Handled = True
 		End If
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "frmsaralnote_KeyDown")
 	End Sub
@@ -60,7 +60,7 @@ Err_Renamed:
 	Private Sub frmsaralnote_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' Keys.Escape is 27, the same as the Esc character code. Closing here discards unsaved
 		' edits.
 		If KeyAscii = System.Windows.Forms.Keys.Escape Then
@@ -68,7 +68,7 @@ Err_Renamed:
 			Me.Close()
 		End If
 		GoTo EventExitSub
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "frmsaralnote_KeyPress")
 ' Both the normal and error paths reach this point. A zero KeyAscii suppresses the keystroke.
@@ -82,19 +82,19 @@ EventExitSub:
 	
 	Public Sub frmsaralnote_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		form_load_manual()
 		
 		frmsaralnote_Resize(eventSender, eventArgs) 'resize form according to the monitor
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "frmsaralnote_Load")
 	End Sub
 	
 	Private Sub frmsaralnote_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Resize
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		If IsInitializing Then
 			Exit Sub
 		End If
@@ -155,7 +155,7 @@ Err_Renamed:
 
 		inside_resize = False
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		inside_resize = False
 		
 		msglog(Err.Description & Space(10) & "frmsaralnote_Resize")
@@ -163,7 +163,7 @@ Err_Renamed:
 	
 	Private Sub txtnote_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtnote.TextChanged
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		If IsInitializing Then
 			Exit Sub
 		End If
@@ -171,7 +171,7 @@ Err_Renamed:
 		setflags_forfile_edit((False))
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "txtnote_Change")
 	End Sub
@@ -179,14 +179,14 @@ Err_Renamed:
 	
 	Private Sub frmsaralnote_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' Clearing the flag lets the next instance load again.
 		IsfrmsaralnoteLoad = 0
 		Unset_loadedformslist((Me.Name))
 		
 		'---Formunload -->please write only unloading staffs here
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "frmsaralnote_Unload")
 	End Sub
@@ -197,7 +197,7 @@ Err_Renamed:
 	
 	Public Sub form_load_manual()
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Set_loadedformslist((Me.Name))
 		' The constructor and Load may both call this. A repeat call only re-registers the form.
 		If IsfrmsaralnoteLoad = 1 Then
@@ -218,7 +218,7 @@ Err_Renamed:
 		TxtCurrentnote.SelectionStart = Len(TxtCurrentnote.Text)
 		Me.Icon = New System.Drawing.Icon(curdir1 & "\icons\saralnote.ico")
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "frmsaralnoteloaded_form_load_manual")
 	End Sub
