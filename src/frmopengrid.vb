@@ -43,7 +43,7 @@ Partial Friend Class frmopengrid
     ''' </summary>
     Dim isfilesformclosed_forcefully As Byte
     Private Sub cmdCancel_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' AvoidfrmActivated is held at 1 around Select, so the Activated handler does not run
         ' while the form is being closed.
         AvoidfrmActivated = 1
@@ -51,24 +51,24 @@ Partial Friend Class frmopengrid
         AvoidfrmActivated = 0
         Me.Close()
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "cmdcancel_Click", False, True)
     End Sub
 
     Private Sub cmdopen_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The Open button, the Enter key and a double click all go through one handler.
         MSFG1_DblClick(msfg1, New System.EventArgs())
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "cmdopen_Click", False, True)
     End Sub
 
     Private Sub cmdadvancesearch_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Call runfindfilesexe("", False, False)
         Exit Sub
-Err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "cmdadvancesearch_Click" & 7 + 1, False, True)
 	End Sub
 	
@@ -78,7 +78,7 @@ Err_Renamed:
 	''' </summary>
 	Private Sub PicUserBtns_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicUserbtns.Click
 		Dim Index As Integer = PicUserbtns.GetIndex(eventSender)
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		PicUserbtns(Index).Enabled = False
 		If Index = 0 Then
 			cmdopen_Click()
@@ -91,14 +91,14 @@ Err_Renamed:
         End If
         PicUserbtns(Index).Enabled = True
         Exit Sub
-Err_Renamed:
+ErrHandler:
         PicUserbtns(Index).Enabled = True
         Call msglog(Err.Description & Space(10) & "frmopengrid-PicUserBtns_Click_" & Index, False, True)
     End Sub
 
     Private Sub cmdup_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdup.Click
         Dim str As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim fs As New Scripting.FileSystemObject
         cmdup.Enabled = False
         ' With no search active, "up" goes to the parent folder. While search results are shown,
@@ -122,7 +122,7 @@ Err_Renamed:
         msfg1.Focus()
         cmdup.Enabled = True
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "cmdup_Click", False, True)
         cmdup.Enabled = True
     End Sub
@@ -130,10 +130,10 @@ Err_Renamed:
     Private Sub frmopengrid_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Call FormKeyPressEvent(KeyAscii)
         GoTo EventExitSub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "frmopengrid_KeyPress", False, True)
 EventExitSub:
         eventArgs.KeyChar = Chr(KeyAscii)
@@ -147,7 +147,7 @@ EventExitSub:
         '----------------------------------------------------------------------
         '--this procedure is occured when the form is loaded
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' form_load_manual also runs from the constructor. Its isfrmopengridLoad guard makes this
         ' second call return right after set_loadedformslist.
         Call form_load_manual()
@@ -156,7 +156,7 @@ EventExitSub:
         Call frmopengrid_Resize(eventSender, eventArgs)
         frmopengrid_loadcompleted = 1
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "frmopengrid_Load", False, True)
     End Sub
 
@@ -165,28 +165,28 @@ Err_Renamed:
     ''--list within the directory...
     '' This function is called in 'FrmOpenGrid_Load', 'cmdbrowse_Click' and 'CmbYear_Click'. If you modify code in this function, also check and modify other functions where this function is called
     ''--------------------------------------------------------------------------
-    Private Sub add_files_folders_to_list(ByRef str_Renamed As String)
+    Private Sub add_files_folders_to_list(ByRef FolderPath As String)
         Dim pathnam_year As Short
         Dim i As Integer
         Dim pathnam_year1 As String
         Dim string1, prev_fn As String
         Dim AvoidLoadkeepPath As Boolean
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim val_yr As String = ""
         Dim rdr_flag As Boolean = msfg1.Redraw
         ' Redraw is switched off while the grid fills. Both the normal exit and the error exit
         ' restore the earlier state.
         msfg1.Redraw = False
         ' Only paths inside the data folder set the year combo.
-        If InStr(1, str_Renamed, data_folder_path, CompareMethod.Text) > 0 Then
+        If InStr(1, FolderPath, data_folder_path, CompareMethod.Text) > 0 Then
             AvoidLoadkeepPath = True
         End If
-        Call subfolder_list(str_Renamed)
+        Call subfolder_list(FolderPath)
         '-to load the files with the matching extension in the file box
         File1.Pattern = "*." & File_Extnsn
         'to set the path of the file list box to the function parameter values
-        File1.Path = str_Renamed
+        File1.Path = FolderPath
         'for updating the list box in the form
         File1.Refresh()
         txtpath.Text = File1.Path
@@ -220,10 +220,10 @@ Err_Renamed:
                 msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\folder.ico", 0, 0, 0, 0)
                 ' The separator is added only when the path does not already end in "\", as a
                 ' drive root does.
-                If Mid(Trim(str_Renamed), Len(Trim(str_Renamed)), 1) <> "\" Then
-                    msfg1.set_TextMatrix(i, 1, str_Renamed & "\" & List1.Items(i))
+                If Mid(Trim(FolderPath), Len(Trim(FolderPath)), 1) <> "\" Then
+                    msfg1.set_TextMatrix(i, 1, FolderPath & "\" & List1.Items(i))
                 Else
-                    msfg1.set_TextMatrix(i, 1, str_Renamed & List1.Items(i))
+                    msfg1.set_TextMatrix(i, 1, FolderPath & List1.Items(i))
                 End If
                 msfg1.set_TextMatrix(i, 2, "")
             Next
@@ -242,10 +242,10 @@ Err_Renamed:
                     msfg1.set_TextMatrix(i + List1.Items.Count, 0, Replace(File1.Items(i), "." & File_Extnsn, ""))
                 End If
 
-                If Mid(Trim(str_Renamed), Len(Trim(str_Renamed)), 1) <> "\" Then
-                    msfg1.set_TextMatrix(i + List1.Items.Count, 1, str_Renamed & "\" & File1.Items(i))
+                If Mid(Trim(FolderPath), Len(Trim(FolderPath)), 1) <> "\" Then
+                    msfg1.set_TextMatrix(i + List1.Items.Count, 1, FolderPath & "\" & File1.Items(i))
                 Else
-                    msfg1.set_TextMatrix(i + List1.Items.Count, 1, str_Renamed & File1.Items(i))
+                    msfg1.set_TextMatrix(i + List1.Items.Count, 1, FolderPath & File1.Items(i))
                 End If
 
 
@@ -272,7 +272,7 @@ Err_Renamed:
 
         msfg1.Redraw = rdr_flag
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msfg1.Redraw = rdr_flag
         Call msglog(Err.Description & Space(10) & "add_files_folders_to_list", False, True)
     End Sub
@@ -286,7 +286,7 @@ Err_Renamed:
         Dim pathnam_year As Integer
         Dim AvoidLoadkeepPath As Boolean
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim fs As New Scripting.FileSystemObject
         Dim f, sf, GetFolder1
         AvoidLoadkeepPath = False
@@ -322,7 +322,7 @@ Err_Renamed:
 
         Next
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "subfolder_list", False, True)
     End Sub
 	
@@ -331,7 +331,7 @@ Err_Renamed:
         '----------------------------------------------------------------------
         '--this procedure is occured when the form is resized...
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If isfrmopengridLoad = 0 Then Exit Sub
         If Frmopengrid_Loaded = False Then Exit Sub
 		If IsInitializing Then Exit Sub
@@ -348,7 +348,7 @@ Err_Renamed:
         End If
 		inresoresizeform = False
 		Exit Sub
-Err_Renamed:
+ErrHandler:
         inresoresizeform = False
         Call msglog(Err.Description & Space(10) & "frmopengrid_Resize", False, True)
     End Sub
@@ -358,10 +358,10 @@ Err_Renamed:
 	''' </summary>
 	Sub MnuDeleteFile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuDeleteFile.Click
 		'Delete key should be presssed
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         deleteflag = 1
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MnuDeleteFile_Click", False, True)
     End Sub
 
@@ -370,7 +370,7 @@ Err_Renamed:
         '--it is caled when we double click the file path which we have
         '--selected.
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         TxtSearch.Text = DefaultPanSrchTxt
         PicHelp.Visible = True
@@ -413,7 +413,7 @@ Err_Renamed:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         Me.Cursor = System.Windows.Forms.Cursors.Default
         Call msglog(Err.Description & Space(10) & "msfg1_DblClick", False, True)
@@ -424,7 +424,7 @@ Err_Renamed:
         '--checks for the delete key and deletes the file if the file is not
         '--opened.
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim str1, str4 As String
         If eventArgs.keyCode = 46 Then
             ' Only file rows can be deleted. Folder rows carry the folder icon.
@@ -450,7 +450,7 @@ Err_Renamed:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         str4 = Err.Description & Space(10) & "msfg1_KeyDown"
         Call msglog(str4, False, True)
     End Sub
@@ -463,7 +463,7 @@ Err_Renamed:
         '----------------------------------------------------------------------
         '--checks the form when the key is pressed at the msfg1 event
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Call FormKeyPressEvent(eventArgs.keyAscii)
         ' Enter opens the selected row in the same way as a double click.
         If eventArgs.keyAscii = 13 Then
@@ -482,14 +482,14 @@ Err_Renamed:
             TxtFind.Text = TxtFind.Text & Chr(eventArgs.keyAscii)
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         Call msglog(Err.Description & Space(10) & "msfg1_KeyPress", False, True)
     End Sub
 	
 	Private Sub MSFg1_MouseDownEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseDownEvent) Handles msfg1.MouseDownEvent
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         If eventArgs.button = 2 Then
             If msfg1.Rows > 0 Then
@@ -509,13 +509,13 @@ Err_Renamed:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "msfg1_MouseDown", False, True)
     End Sub
 	
 	Private Sub frmopengrid_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' used for un setting the form load variable..
         If isfilesformclosed_forcefully = 1 Then Exit Sub
         isfilesformclosed_forcefully = 1
@@ -527,7 +527,7 @@ Err_Renamed:
         frmmain.txtname(2).Refresh()
         Frmopengrid_Loaded = False
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         Call msglog(Err.Description & Space(10) & "frmopengrid_Unload", False, True)
     End Sub
@@ -537,7 +537,7 @@ Err_Renamed:
         '----------------------------------------------------------------------
         '--calls when form frmopengrid is fully or partially exposed.
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim str_msg, file_det, impfiles_det, notimpfiles_det, rev_upd_files_det, str_act_rec_not_imp As String
         str_msg = ""
         ' AvoidfrmActivated is set by code that is closing the form, so no summary is shown then.
@@ -616,7 +616,7 @@ Err_Renamed:
         TxtSearch.Focus()
         TxtSearch.SelectionLength = 0
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         Call msglog(Err.Description & Space(10) & "Form_Activate", False, True)
     End Sub
@@ -629,7 +629,7 @@ Err_Renamed:
         '--it is occured when we select an assessment year in the combo ..
         '--lists the files and folders of the selected year.
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If AvoidCmbClick Then Exit Sub
         Dim fs As New Scripting.FileSystemObject
         TxtSearch.Text = DefaultPanSrchTxt
@@ -661,21 +661,21 @@ Err_Renamed:
         If msfg1.Visible Then msfg1.Focus()
         fs = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
 
         Call msglog(Err.Description & Space(10) & "CmbYear_Click", False, True)
     End Sub
 
     Private Sub CmbYear_DropDown(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmbYear.DropDown
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         TimerYearScroll.Enabled = True
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "CmbYear_DropDown", False, True)
     End Sub
 
     Private Sub cmdbrowse_Click()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim strtemppath As String
         strtemppath = txtpath.Text
         txtpath.Text = BrowseFolder(Me.fdbrowse, "Browse for data folder", "", "", 0)
@@ -686,11 +686,11 @@ Err_Renamed:
             txtpath.Text = strtemppath
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "cmdbrowse_Click", False, True)
 	End Sub
     Private Sub ImgSearch_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ImgSearch.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim hfile1, i As Integer
         Dim k() As String
         Dim tempstr, filenam, fun_path, key_searched, data_path, file_paths As String
@@ -954,7 +954,7 @@ Err_Renamed:
         PicUserbtns(1).Enabled = True
         ImgSearch.Enabled = True
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "ImgSearch_Click", False, True)
         PicUserbtns(0).Enabled = True
         PicUserbtns(1).Enabled = True
@@ -965,7 +965,7 @@ Err_Renamed:
         '----------------------------------------------------------------------
         '--this procedure is used to display option
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If msfg1.Rows = 0 Then lbltooltip.Visible = False : Exit Sub
         If Trim(msfg1.get_TextMatrix(msfg1.MouseRow, 1)) <> "" Then
             If CanshowTooltip(Val(eventSender.mouseposition.x), Val(eventSender.MousePosition.y), msfg1, Me) Then
@@ -977,21 +977,21 @@ Err_Renamed:
             lbltooltip.Visible = False
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "msfg1_MouseMove", False, True)
     End Sub
 
     Private Sub PicHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicHelp.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         CheckAndShell(curdir1 & "\ST Help\WinHelp.exe", GetGlobalConstantValue("Help_PANBasedFileSearch", ""), False, AppWinStyle.NormalFocus, -1, "")
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "TimerYearScroll_Timer", False, True)
     End Sub
 
     Private Sub TimerUserBtns_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles timeruserbtns.Tick
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         ' This timer fires once, 10 ms after it is enabled, and restyles the buttons after the
         ' form is shown.
@@ -1000,15 +1000,15 @@ Err_Renamed:
             Call PicBtnTransform(PicUserbtns.Item(i), 1)
         Next
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "frmopengrid-TimerUserbtns_Timer", False, True)
     End Sub
 
     Private Sub TimerYearScroll_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TimerYearScroll.Tick
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         TimerYearScroll.Enabled = False
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "TimerYearScroll_Timer", False, True)
     End Sub
 
@@ -1017,7 +1017,7 @@ Err_Renamed:
         Dim i, slen As Integer
 
         ' -- to clear the default text in the given text box on the mouse click event
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If InStr(1, TxtSearch.Text, DefaultSrchTxt, CompareMethod.Text) <> 0 Or InStr(1, TxtSearch.Text, DefaultPanSrchTxt, CompareMethod.Text) <> 0 Or InStr(1, TxtSearch.Text, DefaultGstsrchtxt, CompareMethod.Text) <> 0 Then
             TxtSearch.Text = "" 'clear the text in the searchbox on clicking
             TxtSearch.ForeColor = System.Drawing.Color.Black
@@ -1025,12 +1025,12 @@ Err_Renamed:
         ' -- to close the message label which appears on top of form
         lblmsg.Visible = False
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "TxtSearch_Click", False, True)
     End Sub
     Private Sub txtfind_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TxtFind.TextChanged
         Dim i, y As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         If IsInitializing Then Exit Sub
         '--to check for the text box to find the value in file list if it is empty..
@@ -1053,17 +1053,17 @@ Err_Renamed:
             End If
         Next
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "txtfind_Change", False, True)
     End Sub
 	
 	Private Sub TimerFind_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TimerFind.Tick
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' bTyping holds a Byte, and False compares equal to 0.
 		If (bTyping = False) Then TxtFind.Text = "": LblFind.Visible = False
 		bTyping = False
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "TimerFind_Timer", False, True)
 	End Sub
 
@@ -1071,7 +1071,7 @@ Err_Renamed:
         Dim KeyCode As Integer = eventArgs.KeyCode
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         If KeyCode = System.Windows.Forms.Keys.Enter Then
             ImgSearch_Click(ImgSearch, New System.EventArgs())
@@ -1097,12 +1097,12 @@ Err_Renamed:
         ' has been restored.
         If KeyCode = 0 Then eventArgs.SuppressKeyPress = True
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "TxtSearch_KeyDown", False, True)
     End Sub
 
     Private Sub TxtSearch_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TxtSearch.Leave
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If TxtSearch.Text = "" Then
             TxtSearch.Text = DefaultPanSrchTxt
             PicHelp.Visible = True
@@ -1111,7 +1111,7 @@ Err_Renamed:
             TxtSearch.SelectionStart = 0
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "TxtSearch_LostFocus", False, True)
     End Sub
 
@@ -1238,7 +1238,7 @@ err_handler:
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         '    ' to clear the default text in the given text box on the mouse down event
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If InStr(1, TxtSearch.Text, DefaultSrchTxt, CompareMethod.Text) <> 0 Or InStr(1, TxtSearch.Text, DefaultPanSrchTxt, CompareMethod.Text) <> 0 Or InStr(1, TxtSearch.Text, DefaultGstsrchtxt, CompareMethod.Text) <> 0 Then
             TxtSearch.Text = "" 'clear the text in the searchbox on clicking
             TxtSearch.ForeColor = System.Drawing.Color.Black
@@ -1246,7 +1246,7 @@ err_handler:
         '     ' to close the message label which appears on top of form
         lblmsg.Visible = False
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "TxtSearch_MouseDown", False, True)
     End Sub
 
@@ -1358,7 +1358,7 @@ errHandler:
         '----------------------------------------------------------------------
         Dim asstyr_str As String
         '----------------------------------------------------------------------
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Call set_loadedformslist(Me.Name)
         ' isfrmopengridLoad makes the rest of this method run once per open form.
         If isfrmopengridLoad = 1 Then Exit Sub
@@ -1459,7 +1459,7 @@ errHandler:
         Me.CenterToScreen()
         Frmopengrid_Loaded = True
         Exit Sub
-Err_Renamed:
+ErrHandler:
         no_rwcl_chg = 0
         Call msglog(Err.Description & Space(10) & "frmopengrid_form_load_manual", False, True)
     End Sub
