@@ -142,7 +142,7 @@ Partial Module ModFilter
     Private sb As New System.Text.StringBuilder()
 
 #Region "Collecting Conjunct, Column, Condition & Value in MSFGCondition from  MSFGFilter"
-    Public Sub GetCondition(ByRef msfgMain As AxwingridCAERPV1.Axwingrid, ByRef MSFGFilter As AxwingridCAERPV1.Axwingrid, ByRef MsfgLstCond As AxwingridCAERPV1.Axwingrid, ByRef MsfgCondition As AxwingridCAERPV1.Axwingrid, ByRef str_Renamed As String, ByRef form_name As String, ByRef ColnumSrchRow As Integer, ByRef Datatyperow As Integer, Optional ByVal MsfgLstMsg As AxwingridCAERPV1.Axwingrid = Nothing, Optional ByVal MsfgMsg As AxwingridCAERPV1.Axwingrid = Nothing)
+    Public Sub GetCondition(ByRef msfgMain As AxwingridCAERPV1.Axwingrid, ByRef MSFGFilter As AxwingridCAERPV1.Axwingrid, ByRef MsfgLstCond As AxwingridCAERPV1.Axwingrid, ByRef MsfgCondition As AxwingridCAERPV1.Axwingrid, ByRef IdentityText As String, ByRef form_name As String, ByRef ColnumSrchRow As Integer, ByRef Datatyperow As Integer, Optional ByVal MsfgLstMsg As AxwingridCAERPV1.Axwingrid = Nothing, Optional ByVal MsfgMsg As AxwingridCAERPV1.Axwingrid = Nothing)
         ' On any runtime error, the description and the procedure name are logged. Rows added
         ' before the error stay in the grids.
         On Error GoTo LABEL
@@ -185,7 +185,7 @@ Partial Module ModFilter
         With MSFGFilter
             ' The filter's Id is read from the "Identification" combo text of MSFGFilter. It keys
             ' both the condition lookup and the message lookup below.
-            strid = getGridVal(form_name, .Name, "", "Identification|comboText", str_Renamed, "Id", 0, False, -1, Nothing, -1)
+            strid = getGridVal(form_name, .Name, "", "Identification|comboText", IdentityText, "Id", 0, False, -1, Nothing, -1)
         End With
 
         lngRow = getrownum(strid, getcolnum("Id", MsfgLstCond, 0, "", False), MsfgLstCond, 1)
