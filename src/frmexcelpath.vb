@@ -16,7 +16,7 @@ errHandler:
         msglog(errstr, False, True)
     End Sub
 
-    Private Sub set_list(ByRef str_Renamed As String, Optional ByRef st As String = "")
+    Private Sub set_list(ByRef file_path As String, Optional ByRef st As String = "")
         On Error GoTo errHandler
         Dim i As Integer, rb As String
         Dim oExec As Object
@@ -27,7 +27,7 @@ errHandler:
         cmbsheetnu.ResetText()
 
 
-        If Trim(str_Renamed) = "" Then
+        If Trim(file_path) = "" Then
             Exit Sub
         End If
 
@@ -49,7 +49,7 @@ errHandler:
 
         ' GetObject with a file path binds to that workbook through Excel automation, and any
         ' failure jumps to the handler.
-        oExec = GetObject(Trim(str_Renamed))
+        oExec = GetObject(Trim(file_path))
 
         ' Excel sheets are numbered from 1 and combo items from 0, hence i - 1.
         For i = 1 To oExec.Sheets.count
@@ -133,9 +133,9 @@ errHandler:
         If InStr(1, txtpath.Text, "\") > 0 Then
             Dim rb As String = Mid(txtpath.Text, 1, InStrRev(txtpath.Text, "\") - 1)
             Dim file_exists As Boolean = False
-            Dim str_Renamed As String = Mid(txtpath.Text, InStrRev(txtpath.Text, "\") + 1)
+            Dim file_name As String = Mid(txtpath.Text, InStrRev(txtpath.Text, "\") + 1)
 
-            If Not check_folder_create_if_not(rb, file_exists, str_Renamed) Then
+            If Not check_folder_create_if_not(rb, file_exists, file_name) Then
                 MsgWelrezo("123", "", "", "")
 
                 txtpath.Focus()
