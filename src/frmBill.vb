@@ -595,10 +595,10 @@ LocalErr:
         ' This static flag blocks re-entry if resolutionsetings resizes the form and raises Resize
         ' again.
         resizing_form = True
-        Dim Screen_Renamed As System.Drawing.Rectangle
+        Dim ScreenBounds As System.Drawing.Rectangle
         Dim ScreenWidth As Integer
-        Screen_Renamed = System.Windows.Forms.Screen.PrimaryScreen.Bounds
-        ScreenWidth = VB6.PixelsToTwipsX(Screen_Renamed.Width) \ VB6.TwipsPerPixelX
+        ScreenBounds = System.Windows.Forms.Screen.PrimaryScreen.Bounds
+        ScreenWidth = VB6.PixelsToTwipsX(ScreenBounds.Width) \ VB6.TwipsPerPixelX
 
         Call resolutionsetings("frmBill", Me, False)
         resizing_form = False
