@@ -170,27 +170,27 @@ Public Class winhidegrid
         GetRowSeparator = vbCr
     End Function
     ''' <summary>
-    ''' Merges the sorted rows Left_Renamed..Middle with the sorted rows Middle + 1..Right_Renamed,
+    ''' Merges the sorted rows LeftRow..Middle with the sorted rows Middle + 1..RightRow,
     ''' comparing only column col. Only the left half is copied out. For example, Left 0, Middle 2,
     ''' Right 4 copies rows 0 to 2 into StoreArray and merges them with rows 3 and 4 in place.
     ''' </summary>
-    Private Sub InplaceMergeSort(ByVal Left_Renamed As Integer, ByVal Middle As Integer, ByVal Right_Renamed As Integer, ByVal col As Integer, ByRef Data() As TCOLS, ByVal Sort As wingridCAERPV1.FlexSortConstants)
+    Private Sub InplaceMergeSort(ByVal LeftRow As Integer, ByVal Middle As Integer, ByVal RightRow As Integer, ByVal col As Integer, ByRef Data() As TCOLS, ByVal Sort As wingridCAERPV1.FlexSortConstants)
         Dim k As Integer, cmp As Integer, j As Integer, l As Integer
         Dim p As Decimal, q As Decimal, r As Date
         Dim s As Date, t As Double, x As Double
         Dim StoreArray() As TCOLS
-        ReDim StoreArray(Middle - Left_Renamed)
+        ReDim StoreArray(Middle - LeftRow)
         l = 0
-        For j = Left_Renamed To Middle
+        For j = LeftRow To Middle
             lset(StoreArray(l), Data(j))
             l = l + 1 'increment position of our temp array
         Next j
         l = 0
-        k = Left_Renamed
+        k = LeftRow
         ' The copy loop above leaves j at Middle + 1, the first row of the right half, so the
         ' merge reads the right half straight from Data. The write position k is always behind j,
         ' so no unread right-half row is overwritten.
-        Do While j <= Right_Renamed And l <= UBound(StoreArray)
+        Do While j <= RightRow And l <= UBound(StoreArray)
             cmp = 0
             Select Case Sort
                 Case wingridCAERPV1.FlexSortConstants.flexSortGenericAscending, wingridCAERPV1.FlexSortConstants.flexSortGenericDescending
@@ -553,15 +553,15 @@ Public Class winhidegrid
     ''' Splits at the midpoint and merges the two sorted halves. For example, rows 0..4 split into
     ''' 0..2 and 3..4. A range of one row is already sorted.
     ''' </summary>
-    Private Sub MergeSortRec(ByVal Left_Renamed As Integer, ByVal Right_Renamed As Integer, ByVal col As Integer, ByRef Data() As TCOLS, ByVal Sort As wingridCAERPV1.FlexSortConstants)
+    Private Sub MergeSortRec(ByVal LeftRow As Integer, ByVal RightRow As Integer, ByVal col As Integer, ByRef Data() As TCOLS, ByVal Sort As wingridCAERPV1.FlexSortConstants)
         Dim midpoint As Integer
 
-        midpoint = (Left_Renamed + Right_Renamed) \ 2
+        midpoint = (LeftRow + RightRow) \ 2
 
-        If Left_Renamed < Right_Renamed Then
-            MergeSortRec(Left_Renamed, midpoint, col, Data, Sort)
-            MergeSortRec(midpoint + 1, Right_Renamed, col, Data, Sort)
-            InplaceMergeSort(Left_Renamed, midpoint, Right_Renamed, col, Data, Sort)
+        If LeftRow < RightRow Then
+            MergeSortRec(LeftRow, midpoint, col, Data, Sort)
+            MergeSortRec(midpoint + 1, RightRow, col, Data, Sort)
+            InplaceMergeSort(LeftRow, midpoint, RightRow, col, Data, Sort)
         End If
     End Sub
     Private Sub BubbleSortIter(ByVal First As Integer, ByVal last As Integer, ByVal col As Integer, ByRef Data() As TCOLS)
@@ -1100,7 +1100,7 @@ Public Class winhidegrid
 
     '---- class event procedures __________________________________________________
 
-    Private Sub Class_Initialize_Renamed()
+    Private Sub InitializeGrid()
         ' Initialize properties.
 
         PropRows = 2
@@ -1114,9 +1114,9 @@ Public Class winhidegrid
     Public Sub New()
         MyBase.New()
 
-        Class_Initialize_Renamed()
+        InitializeGrid()
     End Sub
-    Private Sub Class_Terminate_Renamed()
+    Private Sub TerminateGrid()
         ' Erase the control's data structures.
         EraseFlexGridCells()
     End Sub
@@ -1444,7 +1444,7 @@ Public Class winhidegrid
     End Sub
 
     Private Sub Class_Terminate()
-        Class_Terminate_Renamed()
+        TerminateGrid()
     End Sub
 
 
