@@ -194,15 +194,15 @@ Module filemodule
         Dim Element As String
         Dim Labels As String
         Dim Reference As String
-        Dim input_Renamed As String
+        Dim Input As String
         Dim Attributes As String
         Dim xmlfiledata As String
-        Dim Static_Renamed As String
+        Dim StaticValue As String
         Dim Description As String
         Dim xmlconvertionFormula As String
         Dim GroupName As String
         Dim DataType As String
-        Dim Default_Renamed As String
+        Dim DefaultValue As String
         Dim Enumeration As String
         Dim Fixed As String
         Dim Length As String
@@ -237,15 +237,15 @@ Module filemodule
         Dim Element As String
         Dim Labels As String
         Dim Reference As String
-        Dim input_Renamed As String
+        Dim Input As String
         Dim compulsory As String
         Dim xmlfiledata As String
-        Dim Static_Renamed As String
+        Dim StaticValue As String
         Dim Description As String
         Dim xmlconvertionFormula As String
         Dim GroupName As String
         Dim DataType As String
-        Dim Default_Renamed As String
+        Dim DefaultValue As String
         Dim Enumeration As String
         Dim Fixed As String
         Dim Length As String
@@ -274,15 +274,15 @@ Module filemodule
         Dim Element As String
         Dim Labels As String
         Dim Reference As String
-        Dim input_Renamed As String
+        Dim Input As String
         Dim Attributes As String
         Dim xmlfiledata As String
-        Dim Static_Renamed As String
+        Dim StaticValue As String
         Dim Description As String
         Dim xmlconvertionFormula As String
         Dim GroupName As String
         Dim DataType As String
-        Dim Default_Renamed As String
+        Dim DefaultValue As String
         Dim Enumeration As String
         Dim Fixed As String
         Dim Length As String
