@@ -549,7 +549,6 @@ ErrHandler:
 
         If frmopengrid_loadcompleted = 0 Then Exit Sub
         frmopengrid_loadcompleted = 0
-		Dim AYi_Renamed As String = AssYear
         If importall Then
             ' Codes 2, 3 and 4 report both imported and skipped files, and 4 adds the abort note.
             ' Any other non-zero code reports only imported_count.
