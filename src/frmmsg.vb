@@ -64,7 +64,6 @@ Partial Friend Class frmmsg
         form_closed_in_code = True
         ' Held at 1 while the form is selected, so the Activated handler returns at once.
         AvoidfrmActivated = 1
-        'UPGRADE_ISSUE: Form method frmmsg.SetFocus was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
         If Me.IsHandleCreated = False Then Me.Select()
         AvoidfrmActivated = 0
         Me.Close()
@@ -175,7 +174,6 @@ err_cmdOk:
     End Sub
 	
 	Private Sub frmmsg_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
-        'UPGRADE_WARNING: Event frmmsg.Activate may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
         On Error GoTo ErrHandler
 		' The only effect is to clear frmmsg_loadcompleted on the first activation after Load.
 		If AvoidfrmActivated = 1 Then
@@ -279,10 +277,8 @@ ErrHandler:
 		' With extra detail text the form is placed one sixth down the screen, and otherwise it is
 		' centred vertically. On a 1080 px screen the top is 180 px in the first case.
 		If lblMore.Text <> "" Then
-            'UPGRADE_ISSUE: Screen property Screen.Height was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="3EFF1DFD-0826-49B4-A7BF-DC62DCD631B1"'
             Me.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) / 6)
 		Else
-            'UPGRADE_ISSUE: Screen property Screen.Height was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="3EFF1DFD-0826-49B4-A7BF-DC62DCD631B1"'
             Me.Top = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) - VB6.PixelsToTwipsY(Me.Height)) / 2)
 		End If
         ' The button row sits 250 twips (about 17 px at 96 DPI) under lblmsg, and the checkbox
@@ -324,8 +320,6 @@ ErrHandler:
         'set all the command buttons to their appropriate position.
         If cmdHelp.Visible Then
             If cmdok.Visible Then
-                'UPGRADE_WARNING: Couldn't resolve default property of object cmdok.Left. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                'UPGRADE_WARNING: Couldn't resolve default property of object cmdok.Width. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 cmdok.Left = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(Me.Width) / 2) - (VB6.PixelsToTwipsX(cmdok.Width) + 250))
                 ' OK's right edge ends 250 twips left of the centre, and Help starts 500 twips
                 ' after it. The pair is centred when both are 65 px wide, as in the designer.
@@ -403,7 +397,6 @@ ErrHandler:
         syncLockFlag = True
         form_closed_in_code = True
         AvoidfrmActivated = 1
-        'UPGRADE_ISSUE: Form method frmmsg.SetFocus was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
         If Me.IsHandleCreated = False Then Me.Select()
         AvoidfrmActivated = 0
         Me.Close()
@@ -424,7 +417,6 @@ ErrHandler:
         syncLockFlag = True
         form_closed_in_code = True
         AvoidfrmActivated = 1
-        'UPGRADE_ISSUE: Form method frmmsg.SetFocus was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
         If Me.IsHandleCreated = False Then Me.Select()
         AvoidfrmActivated = 0
         Me.Close()
@@ -442,7 +434,6 @@ ErrHandler:
         On Error GoTo ErrHandler
         lblMore.Visible = True
         frmmsg_Resize(Me, New System.EventArgs())
-        'UPGRADE_WARNING: Mouse property Screen.MousePointer has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
         Exit Sub
 ErrHandler:
@@ -459,7 +450,6 @@ ErrHandler:
         syncLockFlag = True
         form_closed_in_code = True
         AvoidfrmActivated = 1
-        'UPGRADE_ISSUE: Form method frmmsg.SetFocus was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
         If Me.IsHandleCreated = False Then Me.Select()
         AvoidfrmActivated = 0
         Me.Close()
@@ -481,7 +471,6 @@ ErrHandler:
         Dim splvalue As Integer
 
         filenames = Split(cmdHelp.Tag, "|")
-        'UPGRADE_WARNING: Couldn't resolve default property of object cmdHelp.Tag. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         If cmdHelp.Tag = "" Then
             splvalue = -1
         Else
@@ -519,7 +508,6 @@ ErrHandler:
 		Dim msgFormwidth As Integer
 		
 		strmsg = lblmsg.Text
-		'UPGRADE_WARNING: Couldn't resolve default property of object lblMore.Text. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		If Trim(lblMore.Text) = "" Then
 			'gets the suitable width for the form depending upon the message text.
 			PicTextWidth.Font = VB6.FontChangeName(PicTextWidth.Font, lblmsg.Font.Name)
@@ -527,10 +515,8 @@ ErrHandler:
 			PicTextWidth.Font = VB6.FontChangeBold(PicTextWidth.Font, lblmsg.Font.Bold)
 			PicTextWidth.Font = VB6.FontChangeItalic(PicTextWidth.Font, lblmsg.Font.Italic)
 			If MsgPicture Then
-                'UPGRADE_WARNING: Couldn't resolve default property of object txtsettings(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 msgFormwidth = txtsettings(lblmsg.Text, PicTextWidth, False, True) + VB6.PixelsToTwipsX(ImgMsgPic.Width) + 900
 			Else
-                'UPGRADE_WARNING: Couldn't resolve default property of object txtsettings(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 msgFormwidth = txtsettings(lblmsg.Text, PicTextWidth, False, True) + 900
 			End If
 			If msgType = 0 Then
@@ -595,7 +581,6 @@ ErrHandler:
             If lblMore.Text <> "" Then
                 lblMore.AutoSize = False
                 lblMore.Width = lblmsg.Width
-                'UPGRADE_WARNING: Couldn't resolve default property of object txtsettings(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 SetLblProperties(lblMore, txtsettings(lblMore.Text, lblMore, False, True) + 150)
             End If
 			lblmsg.Height = lblmsg.Height + 4
@@ -605,16 +590,13 @@ ErrHandler:
 		Else
 			'if it is a normal msg without Chef form, then these methods are used.
 			lblmsg.Width = (lblmsg.Width \ 15) * 15
-			'UPGRADE_WARNING: Couldn't resolve default property of object lblmsg.Width. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			msgFormwidth = VB6.PixelsToTwipsX(lblmsg.Width)
-            'UPGRADE_WARNING: Couldn't resolve default property of object CommonObj.lbl_height_InDll. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             lblmsg.Height = VB6.TwipsToPixelsY(CommonObj.lbl_height_InDll(lblmsg, lblmsg.Text, msgFormwidth))
             lblmsg.Width = VB6.TwipsToPixelsX(msgFormwidth)
             If lblMore.Text <> "" Then
                 lblMore.AutoSize = False
                 lblMore.Width = lblmsg.Width
                 msgFormwidth = VB6.PixelsToTwipsX(lblMore.Width)
-                'UPGRADE_WARNING: Couldn't resolve default property of object CommonObj.lbl_height_InDll. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 lblMore.Height = VB6.TwipsToPixelsY(CommonObj.lbl_height_InDll(lblMore, lblMore.Text, msgFormwidth))
                 lblMore.Width = VB6.TwipsToPixelsX(msgFormwidth)
             End If
@@ -643,7 +625,6 @@ ErrHandler:
         syncLockFlag = True
         form_closed_in_code = True
         AvoidfrmActivated = 1
-        'UPGRADE_ISSUE: Form method frmmsg.SetFocus was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
         If Me.IsHandleCreated = False Then Me.Select()
         AvoidfrmActivated = 0
         Me.Close()
@@ -1084,8 +1065,6 @@ ErrHandler:
             'set all the command buttons to their appropriate position.
             If cmdHelp.Visible Then
                 If cmdok.Visible Then
-                    'UPGRADE_WARNING: Couldn't resolve default property of object cmdok.Left. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                    'UPGRADE_WARNING: Couldn't resolve default property of object cmdok.Width. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                     cmdok.Left = VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(Me.Width) / 2) - (VB6.PixelsToTwipsX(cmdok.Width) + 250))
                     cmdHelp.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(cmdok.Left) + VB6.PixelsToTwipsX(cmdok.Width) + 500)
                 ElseIf cmdYes.Visible Then
