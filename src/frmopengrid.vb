@@ -335,7 +335,6 @@ ErrHandler:
         If isfrmopengridLoad = 0 Then Exit Sub
         If Frmopengrid_Loaded = False Then Exit Sub
 		If IsInitializing Then Exit Sub
-		'UPGRADE_WARNING: Method resolutionsetings has new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
 		If inresoresizeform Then Exit Sub
 		inresoresizeform = True
 		Call resolutionsetings("frmopengrid", Me, False)
