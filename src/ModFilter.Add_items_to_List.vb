@@ -8,11 +8,11 @@ Partial Module ModFilter
 	
 	Public Function Add_items_to_List(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef rssalitems As ADODB.Recordset, ByRef row As Integer, ByRef col As Integer, Optional ByVal txtinput As System.Windows.Forms.TextBox = Nothing) As Boolean
 		'Declaration for Variables
-		On Error GoTo error_renamed
+		On Error GoTo ErrHandler
 		Dim wherestr As String
 		Dim Check As Boolean
 		Dim no As Boolean
-		Dim year_renamed As String
+		Dim strYear As String
 		Dim Condch As String
 		Dim wndow As String = ""
 		Dim groupvaluech As String = ""
@@ -373,7 +373,7 @@ label_exit1A:
 		
 		Exit Function
 		
-error_renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "Add_items_to_List", False, True)
 		Call close_recordsetcommon(Rs_user_list, 0, 0, True)
 		

@@ -12,7 +12,7 @@ Partial Module ModFilter
 	Public Function ChkCondition(ByRef MsfgSource As AxwingridCAERPV1.Axwingrid, ByRef msfgcondn As AxwingridCAERPV1.Axwingrid, ByRef SourceRow As Integer, Optional ByRef StartRow As Integer = 0, Optional ByRef EndRow As Integer = 0, Optional ByRef HideSrcRows As Byte = 0, Optional ByRef msfgtemp As AxwingridCAERPV1.Axwingrid = Nothing) As Byte
 		' Any runtime error is logged and the function returns 0, leaving the source row neither
 		' hidden nor moved.
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Dim chkequal As String
 		Dim findequal As String
 		Dim ocperator As String
@@ -258,7 +258,7 @@ Partial Module ModFilter
 				End If
 		End Select
 		Exit Function
-Err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "ChkCondition", False, True)
 	End Function
 

@@ -361,14 +361,14 @@ gotError:
 	''' Uppercases the first character of each piece ending in a space, or in a dot once no space
 	''' remains; other characters are unchanged. "a.b c" gives "A.b C", "x y.z" gives "X Y.Z".
 	''' </summary>
-	Public Function makestartupper(ByRef str_Renamed As String) As String
+	Public Function makestartupper(ByRef strText As String) As String
 		
 		On Error GoTo gotError
 		Dim lenstr As Integer
 		Dim spacptr, dotptr, i As Integer
 		Dim partstr As String
 		
-		lenstr = Len(str_Renamed)
+		lenstr = Len(strText)
 		
 		i = 1
 		makestartupper = ""
@@ -376,20 +376,20 @@ gotError:
 		i = 1
 		Do While Not (i > lenstr)
 			
-			spacptr = InStr(i, str_Renamed, " ")
-			dotptr = InStr(i, str_Renamed, ".")
+			spacptr = InStr(i, strText, " ")
+			dotptr = InStr(i, strText, ".")
 			If spacptr <> 0 Then
-				partstr = Mid(str_Renamed, i, spacptr - i + 1)
+				partstr = Mid(strText, i, spacptr - i + 1)
 				makestartupper = makestartupper & UCase(Mid(partstr, 1, 1)) & Mid(partstr, 2)
 				i = spacptr + 1
 			Else
 				If dotptr <> 0 Then
-					partstr = Mid(str_Renamed, i, dotptr - i + 1)
+					partstr = Mid(strText, i, dotptr - i + 1)
 					makestartupper = makestartupper & UCase(Mid(partstr, 1, 1)) & Mid(partstr, 2)
 					i = dotptr + 1
 				Else
 					If i <= lenstr Then
-						partstr = Mid(str_Renamed, i)
+						partstr = Mid(strText, i)
 						makestartupper = makestartupper & UCase(Mid(partstr, 1, 1)) & Mid(partstr, 2)
 					End If
 					Exit Do

@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Partial Module ModFilter
 
     Public Sub UpdateLatestDuedate(ByVal TempUserdata_Con As ADODB.Connection, ByVal ay As String, ByVal Curr_AY As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim display_status As String
         Dim Changedtext As String
@@ -103,14 +103,14 @@ Partial Module ModFilter
         rs2 = Nothing
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         sqlStr = Err.Description & Space(10) & "UpdateLatestDuedate"
         msglog(sqlStr, False, True)
         close_recordsetcommon(rs2, 0, 0, True)
         close_recordsetcommon(rs1, 0, 0, True)
     End Sub
     Public Function get_excel_version() As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim EXCEL_APP As Object
         Call CreateExcelappObject(EXCEL_APP)
 
@@ -125,12 +125,12 @@ err_Renamed:
         get_excel_version = EXCEL_version
 
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "get_excel_version", False, True)
         get_excel_version = EXCEL_version
     End Function
     Function Get_PC_UserName() As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim lReturn As Integer
         Dim sBuffer As New VB6.FixedLengthString(IDENTIFY_BUFFER_SIZE)
         ' One character of the buffer is held back. The name ends at the first null character, and
@@ -146,7 +146,7 @@ err_Renamed:
         Get_PC_UserName = ""
 
         Exit Function
-err_Renamed:
+ErrHandler:
         Get_PC_UserName = ""
     End Function
 
@@ -338,7 +338,7 @@ err:
         msglog(Err.Description & Space(10) & "GetShortPathName2", False, True)
     End Function
     Public Function GetSplArgVal(ByVal Mainstr As String, ByVal KeyIdentity As String, Optional ByRef schema_error As String = "") As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim spStr1 As String
 
@@ -353,7 +353,7 @@ err:
         End If
         Exit Function
 
-err_Renamed:
+ErrHandler:
 
         schema_error = schema_error & Space(10) & "$%$ Proc: GetSplArgVal   Error :" & Err.Description & " $%$"
         msglog(Err.Description & Space(10) & "GetSplArgVal" & Space(10), False, True)

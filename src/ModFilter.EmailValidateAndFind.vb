@@ -10,24 +10,24 @@ Imports System.Math
 Imports System.Security.Cryptography
 
 Partial Module ModFilter
-    Public Function email_validate(ByVal str_Renamed As String) As Boolean
+    Public Function email_validate(ByVal strEmail As String) As Boolean
         Dim i As Integer
         Dim charac As String
         Dim booCheck As Boolean
 
-        On Error GoTo err_Renamed
-        If InStr(1, str_Renamed, "@", CompareMethod.Binary) = 0 Or InStr(1, str_Renamed, ".", CompareMethod.Binary) = 0 Then
+        On Error GoTo ErrHandler
+        If InStr(1, strEmail, "@", CompareMethod.Binary) = 0 Or InStr(1, strEmail, ".", CompareMethod.Binary) = 0 Then
             email_validate = False
             Exit Function
         End If
         Dim first_part As String
         Dim second_part As String
         Dim third_part As String
-        first_part = VB.Left(str_Renamed, InStr(1, str_Renamed, "@", CompareMethod.Binary) - 1)
+        first_part = VB.Left(strEmail, InStr(1, strEmail, "@", CompareMethod.Binary) - 1)
 
         ' Only the first "@" splits the address. A second "@" stays in second_part and fails the
         ' character check below.
-        second_part = VB.Right(str_Renamed, Len(str_Renamed) - InStr(1, str_Renamed, "@", CompareMethod.Binary))
+        second_part = VB.Right(strEmail, Len(strEmail) - InStr(1, strEmail, "@", CompareMethod.Binary))
 
         If InStr(1, second_part, ".", CompareMethod.Binary) = 0 Then
             email_validate = False
@@ -97,9 +97,9 @@ Partial Module ModFilter
         If booCheck = True Then
             If GST_Software = False Then
                 If ay_First_part >= 2022 Then
-                    If Len(str_Renamed) <= 125 Then
+                    If Len(strEmail) <= 125 Then
                         Dim isemailuid As Boolean
-                        isemailuid = modTB.patternvalidation_regexismatch("^([a-zA-Z0-9]+)(?:[\._]*[a-zA-Z\-0-9]*)+([^<>!#$%\^&*_\-~`\/=+()\[\]\\.,;:\s@""'?{}|]+)@((\[[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}])|(([a-zA-Z\-0-9]+\.)+[a-zA-Z]{2,}))$", str_Renamed)
+                        isemailuid = modTB.patternvalidation_regexismatch("^([a-zA-Z0-9]+)(?:[\._]*[a-zA-Z\-0-9]*)+([^<>!#$%\^&*_\-~`\/=+()\[\]\\.,;:\s@""'?{}|]+)@((\[[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}])|(([a-zA-Z\-0-9]+\.)+[a-zA-Z]{2,}))$", strEmail)
                         If isemailuid = False Then
                             booCheck = False
                         End If
@@ -114,12 +114,12 @@ Partial Module ModFilter
         email_validate = booCheck
         Exit Function
 ' After logging, the function returns False, the Boolean default.
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "email_validate", False)
     End Function
 
     Public Function excelcol(ByRef c As Integer) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If c <= 26 Then
             excelcol = Chr(64 + c)
         Else
@@ -134,21 +134,21 @@ err_Renamed:
             End If
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "excelcol")
     End Function
     Public Function ExecuteQuery(ByRef Querstr As String, ByRef ConQuery As Connection) As Object
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ConQuery.Execute(Querstr)
         ExecuteQuery = True
         Exit Function
-err_Renamed:
+ErrHandler:
         ' Any failure is logged and reported as False rather than raised to the caller.
         ExecuteQuery = False
         msglog(Err.Description & Space(10) & "ExecuteQuery")
     End Function
     Public Sub ExecuteReadPdfExe(ByRef frm As Object, ByRef MenuTag As String, Optional ByRef PDFFolderPath As String = "", Optional ByRef AYyear As String = "", Optional ByVal cmdstr As String = "", Optional DontShowMsg As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim ExecutePath As String
         Dim strCmd As String
         Dim pArr(10) As String
@@ -233,13 +233,13 @@ err_Renamed:
             ShellExecute(frm.Handle.ToInt32, "open", ExecutePath, curdir1 & "\DownldMailCmdLn.txt", "", 1)
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ExecuteReadPdfExe", False, True)
     End Sub
 
 
     Public Sub exel_lnk_remov()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If Trim(next_add) <> "" Then
             ' Column 16 of the current row gets "-" only when column 9 of the next row is "0".
             ' next_add is cleared either way.
@@ -250,7 +250,7 @@ err_Renamed:
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "exel_lnk_remov")
     End Sub
 

@@ -168,7 +168,7 @@ ErrHand:
     End Sub
 
     Private Sub ApplyBorderColor(ByRef targetfile As String, ByRef tempfile As String, ByRef ColorStr As String, ByRef pBar As ProgressBar)
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim strdata, TempColorArr() As String, colors As String
         Dim arrRowRead As Integer, Arraylast As Integer
         Dim filenumtargetfile As Integer, filenumtempfile As Integer
@@ -239,7 +239,7 @@ ErrHand:
         End If
         fs = Nothing
         Exit Sub
-Error_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "ApplyBorderColor", False, True)
         If openTargetFile <> 0 Then
             FileClose(openTargetFile)

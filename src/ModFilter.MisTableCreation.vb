@@ -414,7 +414,7 @@ ERR1:
     End Sub
 
     Public Function CreateDBByCopyingTemplateDB(ByVal Dbpath As String, Optional ByVal TableStruct As String = "") As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim TemCon As ADODB.Connection
         Dim fObj As New Scripting.FileSystemObject
 
@@ -445,7 +445,7 @@ ERR1:
 
         Exit Function
 
-Err_Renamed:
+ErrHandler:
         CreateDBByCopyingTemplateDB = False
 
         Dim errdescrp As String

@@ -8,7 +8,7 @@ Partial Module ModFilter
     Public Sub AddToUndoGrid(ByRef frm As Object, ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef Rownum As Integer, ByRef colnum As Integer, ByRef Old_value As String, ByRef new_Value As String, ByRef strOperation As String, ByRef StrAllow_undo As Boolean)
         'if user is undoing or actually doing undo then donot add
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' Each of these flags skips recording and leaves the captured values untouched.
         If UndoEventInProgress = 1 Then
@@ -130,12 +130,12 @@ Partial Module ModFilter
             UndoEventFlag = 0
         End With
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "AddToUndoGrid", False, True)
     End Sub
 
     Public Sub aligning(msfg1 As AxwingridCAERPV1.Axwingrid, rw As Integer, ByRef ValueStr As String, Optional RangeLastRow As Integer = -1)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         'IF RANGE SELECTED THEN RangeLastRow WOULD BE OTHER THAN -1 AND THE ALIGNMENT GOES TO THE WHOLE RANGE
         Dim FilterType As String
         Dim rangestr As String
@@ -219,13 +219,13 @@ Err_Renamed:
 
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & " aligning ", False, True)
         Array.Clear(ArrayAlign, 0, ArrayAlign.Length)
 
     End Sub
     Public Sub ApplyBorderColorForFiles(ByRef ColorStr As String, ByRef pBar As ProgressBar)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim fso As New Scripting.FileSystemObject
         Dim mfile As Object
         Dim files As Object
@@ -258,7 +258,7 @@ Err_Renamed:
         mfile = Nothing
         fso = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ApplyBorderColorForFiles", False, True)
     End Sub
 End Module

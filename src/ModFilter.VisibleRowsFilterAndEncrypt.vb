@@ -18,7 +18,7 @@ Partial Module ModFilter
     ''' <param name="MsfgCondition">MsfgCondition</param>
     ''' <returns>Number of visible rows</returns>
     Public Function ApplyFilter_VisibleRws(ByVal EndRow As Integer, ByVal StartRow As Integer, ByVal HideSrcRw As Byte, ByVal msfgMain As AxwingridCAERPV1.Axwingrid, ByVal MsfgCondition As AxwingridCAERPV1.Axwingrid, Optional ByVal msfgtemp As AxwingridCAERPV1.Axwingrid = Nothing, Optional ByRef MsfgMsg As AxwingridCAERPV1.Axwingrid = Nothing, Optional ByRef show_msg As Boolean = False) As Integer
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Dim r As Integer
         Dim ShwMsg As Byte
         If StartRow = EndRow Then
@@ -67,7 +67,7 @@ Partial Module ModFilter
         msfgMain.Focus()
         r = msfgMain.CellTop
         Exit Function
-error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ApplyFilter_VisibleRws", False, True)
     End Function
 
@@ -114,7 +114,7 @@ error_Renamed:
     End Function
     Public Function achpres(ByRef sou As String, ByRef ach As String, Optional ByRef revstr As Byte = 0) As Integer
         Dim i As Integer
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         For i = 1 To Len(ach)
             If revstr = 0 Then
                 achpres = InStr(1, sou, Mid(ach, i, 1), CompareMethod.Binary)
@@ -126,7 +126,7 @@ error_Renamed:
             End If
         Next
         Exit Function
-error_Renamed:
+ErrHandler:
         msglog(Err.Description & " achpres ", False, True)
     End Function
 End Module
