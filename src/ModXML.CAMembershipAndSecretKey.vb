@@ -6,7 +6,7 @@ Partial Module ModXML
 
     Public Function get_CAmembershipNo(ByRef signatory As String) As String
         get_CAmembershipNo = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         ' Tags are matched case-insensitively. A tag other than these six returns "" and leaves
         ' signatory as the caller passed it.
@@ -38,7 +38,7 @@ Partial Module ModXML
             signatory = Trim(get_result_from_formula(frmmain.msfg1, "[IF([MID([GETVALF(@0.01.00.00.00.00IN3)],1,4)]>2016)?[IF([INSTR(1,[GETVALF(@8.09.10.00.00.00IN17)],+)]>0)?[MSGETVALF(AMT,@6.01.05.20.00.00IN3)]:[IF([3CDVAL(@4.01.05.20.00.00IN2)]=)?[IF([PINFOVAL(@1.01.02.00.00.00IN1)]=)?[PINFOVAL(@1.01.01.00.00.00IN1)]:]:[3CDVAL(@4.01.05.20.00.00IN2)]]]:[IF([3CDVAL(@4.01.05.20.00.00IN2)]=)?[IF([PINFOVAL(@1.01.02.00.00.00IN1)]=)?[PINFOVAL(@1.01.01.00.00.00IN1)]:]:[3CDVAL(@4.01.05.20.00.00IN2)]]]"))
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         ' Errors are logged, not raised. The caller gets whatever was assigned before the failure,
         ' so the number may be set while signatory is not.
         msglog(Err.Description & Space(10) & "get_CAmembershipNo", False, True)

@@ -358,7 +358,7 @@ errHandler:
     'Input Params    : Filename (String), FileType (String), Extn (String), defFile (String)
     'Output Params   : filePath (String)
     '----------------------------------------------------------------------------
-    Sub cDialogSave(ByVal Filter_Renamed As String, ByRef File_Path As String, ByVal Extn As String, ByRef DefFile As String)
+    Sub cDialogSave(ByVal strFilter As String, ByRef File_Path As String, ByVal Extn As String, ByRef DefFile As String)
         On Error GoTo Errorhandler
         Dim SingleFileName As String
         Dim i As Integer
@@ -374,7 +374,7 @@ errHandler:
         objfso = New Scripting.FileSystemObject
         NotDirty = False
         SingleFileName = ""
-        frmmain.CommonDialog1Save.Filter = Filter_Renamed
+        frmmain.CommonDialog1Save.Filter = strFilter
         frmmain.CommonDialog1Save.InitialDirectory = Replace(File_Path, DefFile, "")
         frmmain.CommonDialog1Save.FileName = objfso.GetFileName(DefFile)
         ' No overwrite prompt is shown, so an existing file of the same name is not asked about

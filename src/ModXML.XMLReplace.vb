@@ -10,7 +10,7 @@ Partial Module ModXML
 	''' </summary>
 	Public Sub XMLReplace(ByRef msfgxml As AxwingridCAERPV1.Axwingrid, ByRef value As String, ByRef row As Integer, Optional ByRef FormsRow As Integer = 0, Optional ByRef Specialxmlflag As Byte = 0, Optional ByRef SetNillable As Boolean = False, Optional ByVal json As Byte = 0, Optional ByRef error_desc As String = "", Optional ByVal conformla As String = "")
 		' Any runtime error jumps to the handler. Changes already made to value stay in place.
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
         ''***************************
         'Description:(1)Suppress non-essential tags(empty and repeatable)If Tag is rpeatable check only First Tag
@@ -328,7 +328,7 @@ Partial Module ModXML
 			End If 'PattenValidator & value
 		End If 'Pattern
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		' The error is not raised to the caller. Callers must check error_desc, which gets the
 		' description, ten spaces and the routine name.
 		error_desc = Err.Description & Space(10) & "xmlReplace"

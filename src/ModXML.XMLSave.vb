@@ -9,7 +9,7 @@ Partial Module ModXML
     ''' file to its final place and runs the signing, counting and upload steps. When msg is False
     ''' the file stays as temp1 and nothing after the write runs.
     ''' </summary>
-    Public Sub XMLSave(ByRef msfgxml As AxwingridCAERPV1.Axwingrid, ByRef Error_Renamed As Boolean, ByRef msg As Boolean, ByRef DelFile As Boolean, Optional ByRef NoData As Boolean = False, Optional ByRef ErrorFinal As Boolean = False, Optional ByRef Specialxmlflag As Byte = 0, Optional ByVal SeriousWarningExist As Boolean = False, Optional ByRef json As Byte = 0, Optional FromCmdProc As Boolean = False)
+    Public Sub XMLSave(ByRef msfgxml As AxwingridCAERPV1.Axwingrid, ByRef ValidationError As Boolean, ByRef msg As Boolean, ByRef DelFile As Boolean, Optional ByRef NoData As Boolean = False, Optional ByRef ErrorFinal As Boolean = False, Optional ByRef Specialxmlflag As Byte = 0, Optional ByVal SeriousWarningExist As Boolean = False, Optional ByRef json As Byte = 0, Optional FromCmdProc As Boolean = False)
         '1. msg - when msg is true, the saved file is offered for upload, otherwise it simply creates the xml.
         '2. DelFile - when DelFile is true, it deletes the existing temporary file and writes the xml header.
         '3. NoData - when it is true means no grid has data. therefore dont print any record in XML.
@@ -230,7 +230,7 @@ Partial Module ModXML
         ' "3CD_ABTraders_2324.xml".
         Msg1file = filetype & Msg1file
         fldpath = fldpath & "\" & Msg1file   'find out the file path & name
-        If Error_Renamed Then
+        If ValidationError Then
             msgstr = "e-Return validation failed !" & vbCr & "Either you have not entered compulsory values or entered invalid values. " & vbCr & "Still, do you want to generate e-Return ?"
 
             If msg = True Then
@@ -243,11 +243,11 @@ Partial Module ModXML
             response = MsgBoxResult.Yes
         End If
 
-        'For automatically reply YES to e-Return when error_renamed = False
+        'For automatically reply YES to e-Return when ValidationError = False
         If response = MsgBoxResult.Yes Then
             ' The computed path is kept only for a clean return that is offered for save. In every
             ' other case the path points at the temp file.
-            If Error_Renamed = False Then
+            If ValidationError = False Then
                 If msg = True Then
                     'If msg is true then do not replace filename
                 Else
@@ -258,7 +258,7 @@ Partial Module ModXML
             End If
         Else 'Press Button No
             If response = MsgBoxResult.No Then
-                If Error_Renamed = True Then
+                If ValidationError = True Then
                     ' Answering No to a failed validation stops before any file is written.
                     Exit Sub
                 Else

@@ -288,7 +288,7 @@ ErrHand:
     ''' the unevaluated input is returned.
     ''' </summary>
     Function ReplaceCategoryToIndex_RM(ByVal svalue As String, ByVal sCurIndex As String) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim sCurCategory As String
 
         ReplaceCategoryToIndex_RM = svalue
@@ -302,7 +302,7 @@ ErrHand:
         End If
         ReplaceCategoryToIndex_RM = get_result_from_formula(frmmain.msfg1, ReplaceCategoryToIndex_RM)
         Exit Function
-err_Renamed:
+ErrHandler:
         MsgLog(Err.Description & Space(10) & "ReplaceCategoryToIndex_RM", False, True)
 
     End Function
