@@ -1,7 +1,7 @@
 Partial Module modFunction3
 
     Public Sub udin_online_feature(task As String)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim cmdchrome_parameterstr As String = ""
         ' Each ChromeCmdlineformat call adds one named value. The whole string is passed to
         ' LoginToIT_Chrom in one call.
@@ -34,7 +34,7 @@ Partial Module modFunction3
 
         cmdchrome_parameterstr = ""
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ' Errors are only logged. The caller gets no result, and the browser login may not have
         ' been started.
         msglog(Err.Description & Space(TokenStatistics) & "udin_online_feature", False, True)
@@ -44,7 +44,7 @@ Err_Renamed:
     'function Checkwhthr_CopyDBmainToAppdata created on 20 Jan 2022 to
     'copy dbmain mdb files to local appdata folder
     Public Function Checkwhthr_CopyDBmainToAppdata(ByRef errstr As String) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Checkwhthr_CopyDBmainToAppdata = False
         Dim CurUserAPPpath1 As String
         Dim randomaccesstxtpath As String = ""
@@ -159,7 +159,7 @@ Err_Renamed:
         End If
         FsoObj1 = Nothing
         Exit Function
-Err_Renamed:
+ErrHandler:
         Checkwhthr_CopyDBmainToAppdata = False
         FsoObj1 = Nothing
         errstr = errstr & "|" & "Checkwhthr_CopyDBmainToAppdata:" & Err.Description
@@ -170,7 +170,7 @@ Err_Renamed:
 
 
     Public Function createfolderIn_appdata(ByRef errstr As String) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim appdata_path As String
         Dim result1 As Boolean
         Dim randomstr As String
@@ -228,7 +228,7 @@ Err_Renamed:
         End If
         FsoObj1 = Nothing
         Exit Function
-Err_Renamed:
+ErrHandler:
         createfolderIn_appdata = False
         FsoObj1 = Nothing
         errstr = errstr & "|" & "createfolderIn_appdata:" & Err.Description & ", appdata_path:" & appdata_path &
@@ -237,7 +237,7 @@ Err_Renamed:
     End Function
 
     Public Function CopyDbMainToLocalAppdata(Optional OverWrite As Boolean = False, Optional ByRef errstr As String = "") As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim ayvalstr As String
         Dim toayvalstr As String
         Dim curayvalstr As String
@@ -352,7 +352,7 @@ Err_Renamed:
         CopyDbMainToLocalAppdata = True
         fsoObj = Nothing
         Exit Function
-Err_Renamed:
+ErrHandler:
         CopyDbMainToLocalAppdata = False
         ' errstr collects entries separated by "|" and is passed ByRef through the callers, so it
         ' holds the whole chain of failures.
@@ -370,7 +370,7 @@ Err_Renamed:
 
     Public Function CopyMDBToLocalPath(AYstr As String, MainOrOthers As Byte, Optional ByRef errstr As String = "") As Boolean
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' Starts True and is cleared by any failed copy. A failed main copy does not stop the
         ' others copy, and both errors are appended.
@@ -395,7 +395,7 @@ Err_Renamed:
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         CopyMDBToLocalPath = False
         errstr = errstr & "|" & "CopyMDBToLocalPath:" & Err.Description
         msglog(Err.Description & Space(TokenStatistics) & "CopyMDBToLocalPath", False, True)

@@ -314,7 +314,7 @@ Public Processformula_calledproc As String
     ''' handler, which logs it and returns 255.
     ''' </summary>
     Public Function GetPKcountfromxmlxlsx(ByVal baseval As String, ByVal msfgxml As Object, ByVal pkcol As Integer, ByVal PathCol As Integer) As Byte
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim Ch1 As Integer
         Dim row As Integer
         Ch1 = 0
@@ -329,7 +329,7 @@ Public Processformula_calledproc As String
         Next
         Exit Function
         Dim URL As String
-Err_Renamed:
+ErrHandler:
         URL = Err.Description & Space(TokenStatistics) & "GetPKcountfromxmlxlsx"
         Call msglog(URL)
     End Function
@@ -394,7 +394,7 @@ Err_Renamed:
     ''' sets VersionCon_FileSave to 1 so the caller saves. It returns no value.
     ''' </summary>
     Public Function VC_Clear_panholdername_xx(Optional ByRef VersionCon_FileSave As Byte = 0)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim tempstr As String
         Dim getarcolval As String = "PANNAME"
         If InStr(1, Replace(ModProcessFormula.getArgColVal(getarcolval, frmmain.msfg1.get_TextMatrix(5, 4)), " ", ""), "xx", CompareMethod.Text) > 0 Then  'this form has no greater name.. so used 4..
@@ -421,7 +421,7 @@ Err_Renamed:
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         Dim URL As String
         URL = Err.Description & Space(TokenStatistics) & "VC_Clear_panholdername_xx"
         Call msglog(URL)

@@ -10,7 +10,7 @@ Partial Module modFunction3
 	
 	Sub delete_nonErrorRows(ByVal importRange As Object, Optional ByRef invalidDataRows As String = "")
         Dim rowsToDelete As Object = Nothing
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim ms As Object
         Dim xlWorksheet As Object, xlApplication As Object
         Dim myRange As Object, sRow As Integer
@@ -48,7 +48,7 @@ Partial Module modFunction3
 		' myRange1 is left as Nothing in that case.
 		On Error Resume Next
 		myRange1 = myRange.SpecialCells(CByte(12))
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		
 		If Not myRange1 Is Nothing Then
 			For	Each ms In myRange.SpecialCells(CByte(12)).rows
@@ -101,7 +101,7 @@ Partial Module modFunction3
 		Exit Sub
 ' The error path restores the saved Excel settings before logging, so a failure does not leave
 ' screen updating, events or alerts switched off.
-ERR_Renamed: 
+ErrHandler: 
 		ms = Nothing
 		xlApplication.ScreenUpdating = screen
 		xlApplication.EnableEvents = events

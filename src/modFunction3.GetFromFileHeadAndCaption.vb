@@ -7,7 +7,7 @@ Partial Module modFunction3
 
     Public Function getfromfile_windownameHead(ByRef chkval As Integer, ByRef chk As Integer, ByRef client1 As filemodule.client_info, ByRef start As Integer, ByRef Fileopened As Byte, ByRef filenum As Integer, ByVal filename As String, ByRef ErrorInPartOfProc_getfromfile As Byte, ByRef aychange As Boolean, ByRef getfromfile As Boolean, ByRef bAsseseeInfoFilled As Boolean, ByRef tflag As Boolean, ByRef MsgString As String) As Boolean
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         ' Stage marker passed to getfromfileErrhndlr: 30 means the failure came while restoring
         ' heads, and 35 means this step finished.
@@ -188,7 +188,7 @@ Partial Module modFunction3
         ErrorInPartOfProc_getfromfile = 35
         getfromfile_windownameHead = True
         Exit Function
-err_Renamed:
+ErrHandler:
 
 
         ' Resets the loading flags and the file version before reporting. The file is closed only
@@ -209,7 +209,7 @@ err_Renamed:
     End Function
     Public Function getfromfile_MDIItax_CaptionSet(ByRef Fileopened As Byte, ByRef filenum As Integer, ByVal filename As String, ByRef ErrorInPartOfProc_getfromfile As Byte, ByRef aychange As Boolean, ByRef getfromfile As Boolean, ByRef bAsseseeInfoFilled As Boolean, ByRef tflag As Boolean, ByRef MsgString As String) As Boolean
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         If fullmode Then
 
@@ -254,7 +254,7 @@ err_Renamed:
 
         getfromfile_MDIItax_CaptionSet = True
         Exit Function
-err_Renamed:
+ErrHandler:
 
 
         filemodule.VCChangePro = 0

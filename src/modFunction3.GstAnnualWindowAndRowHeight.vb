@@ -7,7 +7,7 @@ Imports System.IO
 Imports System.Data.SqlClient
 Partial Module modFunction3
 	Public Sub SetQuarterIndex_grid(ByVal quarter_index As String)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim c1 As String
 		Dim Name As String
 		Dim temp2 As String
@@ -29,12 +29,12 @@ Partial Module modFunction3
 		frmfbt.msfg1.set_TextMatrix(2, 57, Replace(GetGlobalConstantValue("GSTCMPQUARTERID", ""), "*", quarter_index))
 
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		temp2 = Err.Description & Space(TokenStatistics) & "SetQuarterIndex_grid"
 		msglog(temp2, False, True)
 	End Sub
 	Public Function FormIn_FormsTextbox(ByVal formtocheck As String, Optional ByVal getformlist As Boolean = False, Optional ByRef return_formslist As String = "") As Boolean
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		'return true in multipleFomsin
 		'   formtocheck is:form name or groupname with formname
@@ -89,7 +89,7 @@ err_Renamed:
 		End If
 		
 		Exit Function
-err_Renamed: 
+ErrHandler: 
 		Dim errs As String
 		errs = Err.Description & Space(TokenStatistics) & "FormIn_FormsTextbox"
 		msglog(errs, False, True)
@@ -97,7 +97,7 @@ err_Renamed:
 	End Function
 	Public Sub VC_GSTAnualWindow(ByRef VersionCon_FileSave As Byte)
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Dim frmInstr As String
 		Dim Sw1SubwinIdx As Short
 		Dim SwBtnMsfgName As AxwingridCAERPV1.Axwingrid
@@ -198,13 +198,13 @@ Lay1Loop1End:
 			End If
 		End With
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Dim errs As String
 		errs = Err.Description & Space(TokenStatistics) & "VC_GSTAnualWindow"
 		Call msglog(errs, False, True)
 	End Sub
 	Public Function VC_getFormnames(ByVal OldRwValstr As String) As String
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Dim FrmList As String
 		FrmList = ""
 		' "GSTR9|" does not match inside "GSTR9A|", because the bar must follow the 9 directly.
@@ -217,7 +217,7 @@ Err_Renamed:
 			VC_getFormnames = FrmList
 		End If
 		Exit Function
-Err_Renamed: 
+ErrHandler: 
 		VC_getFormnames = ""
 		Dim errs As String
 		errs = Err.Description & Space(TokenStatistics) & "VC_getFormnames"
@@ -227,7 +227,7 @@ Err_Renamed:
 		'When Report type changed, it wl update & will effect to all the model.
 		'E col be hided in  Customer File  in Global approach & customer level approach
 		'Even this grid size will enlarged when open grid again.
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Dim i As Integer
 		For i = 20 To frmMain.msfg1.Rows - 1
 			' Rows of height 0 are skipped so hidden rows stay hidden.
@@ -237,13 +237,13 @@ Err_Renamed:
 		Next 
 		showrowswhilefromulaprocess(frmMain.msfg1, 20, frmMain.msfg1.Rows - 1, False, False, False)
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Dim errs As String
 		errs = Err.Description & Space(TokenStatistics) & "grid_rowheight"
 		Call msglog(errs, False, True)
 	End Sub
 	Public Sub row_height_setting(ByVal set_row_height As Integer)
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		If set_row_height <> 0 Then
 			' Any nonzero value below 300, negatives included, is raised to 300, e.g. 250 gives
 			' 300. A value of 0 selects 340.
@@ -258,7 +258,7 @@ Err_Renamed:
 		End If
 		Call grid_rowheight()
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Dim errs As String
 		errs = Err.Description & Space(TokenStatistics) & "row_height_setting"
 		Call msglog(errs, False, True)

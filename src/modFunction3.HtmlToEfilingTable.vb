@@ -8,7 +8,7 @@ Imports System.Security.Cryptography
 Partial Module modFunction3
 
 	Public Sub readHTML(ByRef MsfgSource As AxwingridCAERPV1.Axwingrid, ByRef msfgDest As AxwingridCAERPV1.Axwingrid, ByVal strHTML As String, Optional ByRef replaceHTMLtags As Boolean = False, Optional ByRef readTH As Boolean = False, Optional ByRef Form26AS_Import_Click As Boolean = False)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim tblrow As Integer
         Dim TblColVal As String
         Dim tagindx As Integer
@@ -71,13 +71,13 @@ Partial Module modFunction3
             End If
         Next
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "FrmEret_readHTML", False, True)
     End Sub
 	
 	'Replace the remaining html tags if there are no more values
 	Public Function removeHTMLAttributes(ByRef HTMLstr As String, ByRef HTMLtag As String) As String
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		Dim indx As Integer
 		Dim Htmlstrval As String
 		Dim sindx As Integer
@@ -106,7 +106,7 @@ ERR_Renamed:
 		
 		removeHTMLAttributes = HTMLstr
 		Exit Function
-ERR_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(TokenStatistics) & "removeHTMLAttributes", False, True)
 	End Function
 	

@@ -5,7 +5,7 @@ Partial Module modFunction3
     ''' </summary>
     Public Sub Icon_Visible(ByVal frm)
         ' Any failure jumps to the log, so the icons not yet set keep their earlier state.
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         If GST_Software = 1 Then
             frm.Toolbar4.Visible = True
@@ -38,7 +38,7 @@ Partial Module modFunction3
 
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         ' The error text and the procedure name are separated by ten spaces.
         msglog(Err.Description & Space(TokenStatistics) & "Icon_Visible", False, True)
     End Sub

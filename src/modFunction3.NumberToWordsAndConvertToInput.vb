@@ -10,7 +10,7 @@ Partial Module modFunction3
     ''' then two Zero lines.
     ''' </summary>
     Public Function convert(ByVal num As Double) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim tens_name(19), strgroups() As String
 
         Dim no As Integer
@@ -66,7 +66,7 @@ Partial Module modFunction3
         Array.Clear(tens_name, 0, tens_name.Length)
         Array.Clear(strgroups, 0, strgroups.Length)
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "convert", False, True)
     End Function
     ''' <summary>
@@ -75,7 +75,7 @@ err_Renamed:
     ''' thousand and lakh, and the rest for crore.
     ''' </summary>
     Function NumToWord(ByVal num As Double) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim valueLen As Integer
         ' The digit count alone chooses the split. A result of ten or more characters matches no
         ' branch and returns an empty string.
@@ -112,7 +112,7 @@ err_Renamed:
             NumToWord = UCase(Mid(NumToWord, 1, 1)) & Mid(NumToWord, 2) & "only"
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "NumToWord", False, True)
     End Function
     ''' <summary>
@@ -124,7 +124,7 @@ err_Renamed:
         '*******************************************************
         '*   Function converts the value given into words      *
         '*******************************************************
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim t2_name(4), tens_name(19), strgroups(9) As String
         gettwo = ""
         t2_name(0) = "Crore" : t2_name(1) = "Lakh" : t2_name(2) = "Thousand" : t2_name(3) = "Hundred"
@@ -153,7 +153,7 @@ err_Renamed:
         Array.Clear(strgroups, 0, strgroups.Length)
         Array.Clear(t2_name, 0, t2_name.Length)
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "gettwo", False, True)
     End Function
     ''' <summary>

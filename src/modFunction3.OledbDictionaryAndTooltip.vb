@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Partial Module modFunction3
 	
 	Public Function CanshowTooltip(ByVal mouseposX As Integer, ByVal mouseposY As Integer, ByVal msfg As Object, ByVal ParentCntrl As Object) As Boolean
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim RcvPnb_Row, RcvPnb_Col As Integer
 		Dim PixelX, PixelY, PnbX, PnbY As Integer
 		PixelX = 0
@@ -35,13 +35,13 @@ Partial Module modFunction3
             Return True
         End If
 		Exit Function
-err_Renamed: 
+ErrHandler: 
 		CanshowTooltip = False
 		msglog(Err.Description & Space(TokenStatistics) & "CanshowTooltip", False, True)
 	End Function
 	
 	Public Function createfolderIn_appdataForSave() As String
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim tmppath As String
 		createfolderIn_appdataForSave = ""
 		Dim objfsoFolderBrowser As New Scripting.FileSystemObject
@@ -88,13 +88,13 @@ err_Renamed:
 		
 		objfsoFolderBrowser = Nothing
         Exit Function
-err_Renamed: 
+ErrHandler: 
         objfsoFolderBrowser = Nothing
         msglog(Err.Description & Space(TokenStatistics) & "createfolderIn_appdataForSave", False, True)
     End Function
 
     Public Sub txtinput_leaveEvents(ByVal frmname As String, ByVal txtinput As TextBox, Optional ByRef listitemshown As Boolean = False, Optional ByVal avoidlstkeyprs As Boolean = False)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         ' Form names must match in upper case, and any other name does nothing.
         If frmname = "FRMMAIN" Then
@@ -110,7 +110,7 @@ err_Renamed:
 
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "txtinput_leaveEvents", False, True)
 
 
@@ -118,7 +118,7 @@ err_Renamed:
 
 	Public Sub AddXMLConverterCodeToDictnryOledb(Optional ByVal ConOtherPath As String = "")
 		
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim res As Boolean
 		' For these years both dictionaries are left exactly as they were.
 		If (ay_First_part < 2023) And (GST_Software = 0) Then Exit Sub
@@ -147,14 +147,14 @@ err_Renamed:
             ConOtherAY2 = Nothing
             Exit Sub
         End If
-err_Renamed:
+ErrHandler:
         SpecialErrorMsgLog(Err.Description, "AddXMLConverterCodeToDictnry2", "Oledb", Nothing, True, False, False, False, -1)
         If ConOtherAY2 IsNot Nothing Then ConOtherAY2.Close()
         AddXMLConverterCodeToDictnry()
     End Sub
 
     Public Function Oledbtodictionaryloop(ByRef oRs As OleDb.OleDbDataReader, ByRef ConOtherAY2 As OleDb.OleDbConnection) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim loopcnt As Integer
         Dim toloop As Integer
         Dim arr() As String
@@ -216,7 +216,7 @@ err_Renamed:
 
         Return res
 
-err_Renamed:
+ErrHandler:
         res = False
 
         msglog(Err.Description & Space(TokenStatistics) & "Oledbtodictionaryloop", False, True)
@@ -225,7 +225,7 @@ err_Renamed:
         Return res
     End Function
     Public Sub child_grid_load_new(ByRef msfg As AxwingridCAERPV1.Axwingrid, Optional ByVal avoidformload As Boolean = False)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' For 2015 onward with 8 sub-window columns, Cols is 36 + 3 = 39, and the loop below
         ' widens columns 36 to 38.
         If ay_First_part >= 2015 Then
@@ -257,7 +257,7 @@ err_Renamed:
         End If
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "child_grid_load_new", False, True)
     End Sub
 

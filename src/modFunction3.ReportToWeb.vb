@@ -9,7 +9,7 @@ Partial Module modFunction3
 
     Public Function FilePathTaxErrorReporToweb(ByVal reqd_data_folder_path As String) As String
         ' Desc: when click view button in report to web form, its path of error report txt file
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim arrReqFiles As String
 
@@ -84,7 +84,7 @@ Partial Module modFunction3
         Call UnloadInterGrids(gridIndex)
         fs1 = Nothing
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "FilePathTaxErrorReporToweb", False, True)
         If gridIndex > 0 AndAlso frmmain.MsfgInter.UBound >= gridIndex Then Call UnloadInterGrids(gridIndex)
     End Function
@@ -98,7 +98,7 @@ Err_Renamed:
         Dim res As String
 
         BigFirm_ReportToWeb = ""
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
 
         Dim URL As String
@@ -214,7 +214,7 @@ Err_Renamed:
 
         fs1 = Nothing
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "BigFirm_ReportToWeb", False, True)
 
         If j Then FileClose(j)
@@ -223,7 +223,7 @@ Err_Renamed:
     Public Function return_part_value(ByVal Jsongrpval As String, ByVal FormName As String) As Byte
         'JSON is stored in database as right now Json in 1 function only has provision for 2 groups
         'function will return integer value acc to group
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The text is expected as "A/B". An empty value, a value with no "/" or an empty FormName
         ' returns 0.
         If (InStr(1, Jsongrpval, "/", CompareMethod.Text) = 0) Or (Jsongrpval = "") Or (FormName = "") Then
@@ -245,7 +245,7 @@ Err_Renamed:
         End If
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "return_part_value", False, True)
     End Function
 

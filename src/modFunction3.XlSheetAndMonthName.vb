@@ -14,7 +14,7 @@ Partial Module modFunction3
 
         'find sheet with name 'sheetname'
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
 
         ' With no caption given, the sheet is looked up by name only.
@@ -35,12 +35,12 @@ Partial Module modFunction3
         ' FindXLSheet is never assigned before this point, so this returns False.
         Return FindXLSheet
 
-err_Renamed:
+ErrHandler:
     End Function
 
     Function getmonthfromnumber(ByVal monthnumber As Integer, Optional ByVal fullname As Boolean = False) As String
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Month numbers outside 1 to 12 fall through and return this empty string.
         getmonthfromnumber = ""
 
@@ -86,13 +86,13 @@ err_Renamed:
 
         Exit Function
 
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "getmonthfromnumber", False, True)
 
     End Function
 
     Sub toolbarvisible()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         If GST_Software = 1 Then
             ' The button is hidden for CMP-08 filers past the configured GSTR-4 year, or for a tax
@@ -127,7 +127,7 @@ err_Renamed:
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(TokenStatistics) & "toolbarvisible", False, True)
     End Sub
 

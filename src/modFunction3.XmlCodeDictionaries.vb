@@ -13,7 +13,7 @@ Partial Module modFunction3
     ''' aligns only horizontally, e.g. TopRight and BottomRight both give Right.
     ''' </summary>
     Public Function label_to_textbox_alignment_convertion(ByVal lbl1 As Label) As HorizontalAlignment
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Select Case lbl1.TextAlign
 
@@ -30,7 +30,7 @@ Partial Module modFunction3
         End Select
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & space(TokenStatistics) & "label_to_textbox_alignment_convertion", False, True)
     End Function
     ''' <summary>
@@ -114,7 +114,7 @@ Err_Renamed:
     ''' </summary>
     Public Function isRowhasinput_readall(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef rw As Integer) As Boolean
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim rstr As String
         Dim colno As Integer
         rstr = Trim(msfg1.TextMatrix(rw, TokenRestrictedSids))
@@ -134,12 +134,12 @@ Err_Renamed:
         Loop
 
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & space(TokenStatistics) & "isRowhasinput_readall", False, True)
 
     End Function
     Public Sub AddXMLConverterCodeToDictnry()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim tmpstr As String
         Dim rs As New Recordset
@@ -207,7 +207,7 @@ Err_Renamed:
             tmp = Nothing
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & space(TokenStatistics) & "AddXMLConverterCodeToDictnry", False, True)
         Call close_recordsetcommon(rs, 0, 0, True)
     End Sub
@@ -219,7 +219,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub AddmsfgformsToDictnry(ByVal MSFGforms As AxwingridCAERPV1.Axwingrid, Optional ByVal lbl As String = "", Optional ByVal rw As Integer = -1)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         If ay_First_part >= 2023 Then
             If rw = -1 Then
@@ -242,13 +242,13 @@ Err_Renamed:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & space(TokenStatistics) & "AddmsfgformsToDictnry", False, True)
 
     End Sub
     Public Function readmsfgformsDictnry(ByVal Rlableval As String, ByRef Rownum As Integer, ByVal calledproc As String) As Boolean
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' Test the return value, not Rownum. A miss in TryGetValue writes back 0, so Rownum stays
         ' -1 only when the year check skips the lookup.
         Rownum = -1
@@ -260,17 +260,17 @@ Err_Renamed:
             End If
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & space(TokenStatistics) & "readmsfgformsDictnry", False, True)
     End Function
     Public Sub clearmsfgformsToDictnry()
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If msfgformsDictnry IsNot Nothing Then
             msfgformsDictnry.Clear()
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & space(TokenStatistics) & "clearmsfgformsToDictnry", False, True)
 
     End Sub
@@ -280,24 +280,24 @@ Err_Renamed:
     ''' logged and the result is False.
     ''' </summary>
     Public Function readXMLCodeDictnry(ByVal rvalue As String, ByRef code As String, ByVal calledproc As String, Optional ByRef skiplog As Boolean = False) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' On a miss, TryGetValue sets code to Nothing.
         If XMLCodeDictnry.TryGetValue(UCase(Trim(rvalue)), code) = True Then
             Return True
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & space(TokenStatistics) & "readXMLCodeDictnry", False, True)
     End Function
     Public Function readXMLListDictnry(ByVal rvalue As String, ByRef List_Items As String, ByVal calledproc As String) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         If XMLListDictnry.TryGetValue(UCase(Trim(rvalue)), List_Items) = True Then
             Return True
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & space(TokenStatistics) & "readXMLListDictnry", False, True)
     End Function
     ''' <summary>
@@ -305,7 +305,7 @@ Err_Renamed:
     ''' so such a batch is skipped.
     ''' </summary>
     Public Sub VC_DeleteNARowsFromMIS_1314(ByVal ibatch As String, ByVal MISPath As String, ByVal TempConMIS As ADODB.Connection)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Dim Rse1 As New ADODB.Recordset
         Dim TempFSO As New Scripting.FileSystemObject
@@ -362,7 +362,7 @@ Err_Renamed:
         TempFSO = Nothing
         Rse1 = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
         TempFSO = Nothing
         msglog(Err.Description & space(TokenStatistics) & "VC_DeleteNARowsFromMIS_1314", False, True)
         Call close_recordsetcommon(Rse1, 0, 0, True)

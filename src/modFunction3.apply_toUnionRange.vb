@@ -3,7 +3,7 @@ Imports ADODB
 
 Partial Module modFunction3
     Public Sub apply_toUnionRange(ByVal sheet As Object, ByVal unionCol As Integer, ByVal apply As String, Optional ByVal which_effect As Integer = -1)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim f As Object
         Dim isHidden As Boolean
         Dim mrange As Object
@@ -85,7 +85,7 @@ Partial Module modFunction3
                             If Not newRange1 Is Nothing Then rowh(2) = -1
                         End If
                 End Select
-                On Error GoTo err_Renamed
+                On Error GoTo ErrHandler
 
                 'restore columns that was visible
                 If sheet.columns(aa).Hidden <> isHidden Then sheet.columns(aa).Hidden = isHidden
@@ -129,7 +129,7 @@ Partial Module modFunction3
 
         Exit Sub
 
-err_Renamed:
+ErrHandler:
         msglog((Err.Description & Space$(10) & "apply_toUnionRange"), False, True)
     End Sub
 

@@ -3,7 +3,7 @@ Imports AxwingridCAERPV1
 
 Partial Module modFunction3
     Public Sub lockControls(ByRef mine As Object, ByRef lk As Boolean)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim x As Integer
         Dim ctl As Control
         For x = 0 To mine.Controls.Count - 1
@@ -51,7 +51,7 @@ Partial Module modFunction3
             End If
         Next
         Exit Sub
-err_Renamed:
+ErrHandler:
         ' Any error ends the walk; later controls keep their state.
         msglog(Err.Description & Space(TokenStatistics) & "lockControls", False, True)
     End Sub

@@ -13,7 +13,7 @@ Partial Module modFunction3
         Dim filcnt2_imp As Integer
         ' Any runtime error goes to the handler, which closes an open file and logs the error.
         ' Statuses already saved by GSTSave stay saved.
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim formfile_path As String
         Dim json_merge_full_file_path As String
         Dim actual_file_path As String
@@ -424,7 +424,7 @@ Partial Module modFunction3
             MsgWelrezo("3071", "form_name", UCase(Trim(form_name)), "")
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Fso = Nothing
         ' Only a file still open has a non-zero inum, because it is reset after each close.
         If inum <> 0 Then
