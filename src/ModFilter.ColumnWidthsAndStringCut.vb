@@ -10,15 +10,12 @@ Partial Module ModFilter
 
         On Error GoTo ErrHand
         Dim fso As New Scripting.FileSystemObject
-        'UPGRADE_WARNING: Add property Filter was upgraded to Filter and has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="93ED64B1-BD62-472A-A301-3A7A1903B4D1"'
         CommonDialog1.Filter = "*." & str_extension & "|*." & str_extension
         CommonDialog1.CheckPathExists = False
         CommonDialog1.OverwritePrompt = True
         CommonDialog1.RestoreDirectory = False
         CommonDialog1.InitialDirectory = init_dir
-        'UPGRADE_WARNING: Add property FileName was upgraded to FileName and has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="93ED64B1-BD62-472A-A301-3A7A1903B4D1"'
         CommonDialog1.filename = file_name
-        'UPGRADE_WARNING: Add property Action was upgraded to Action and has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="93ED64B1-BD62-472A-A301-3A7A1903B4D1"'
         Dim CommonDialogActionValue As System.Windows.Forms.DialogResult = CommonDialog1.ShowDialog(frm)
 
         ' Cancelling closes the workbook without saving, quits Excel, clears the caller's
@@ -35,23 +32,18 @@ Partial Module ModFilter
         End If
 
         On Error GoTo ErrHand
-        'UPGRADE_WARNING: Couldn't resolve default property of object CommonDialog1.FileName. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         If UCase(Right(Trim(CommonDialog1.filename), Len(str_extension) + 1)) <> "." & UCase(str_extension) Then
-            'UPGRADE_WARNING: Couldn't resolve default property of object CommonDialog1.FileName. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             CommonDialog1.filename = CommonDialog1.filename & "." & str_extension
         End If
-        'UPGRADE_WARNING: Couldn't resolve default property of object CommonDialog1.FileName. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         If fso.FileExists(CommonDialog1.filename) Then
             ' The dialog has already confirmed the overwrite through OverwritePrompt, so the old
             ' file is removed before SaveAs.
             On Error Resume Next
-            'UPGRADE_WARNING: Couldn't resolve default property of object CommonDialog1.FileName. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             fso.DeleteFile(CommonDialog1.filename, True)
             ' If the delete fails with error 5, 70 or 75, the message is shown with the bare file
             ' name, Excel is closed unsaved and False is returned.
             If Err.Number = 5 OrElse Err.Number = 70 OrElse Err.Number = 75 Then
                 On Error GoTo ErrHand
-                'UPGRADE_WARNING: Couldn't resolve default property of object CommonDialog1.FileName. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 MsgWelrezo("831", "Mid", Mid(CommonDialog1.filename, InStrRev(CommonDialog1.filename, "\") + 1), "")
                 ExcelWorkBookClose(xlWB, False)
                 xlapp.Quit()
@@ -64,7 +56,6 @@ Partial Module ModFilter
             On Error GoTo ErrHand
         End If
 
-        'UPGRADE_WARNING: Couldn't resolve default property of object CommonDialog1.FileName. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         xlWB.SaveAs(filename:=CommonDialog1.filename, FileFormat:=file_format, CreateBackup:=False)
         ' True is returned only after SaveAs completes; any error is logged and False is returned.
         Save_Excel_File_As = True
