@@ -6,7 +6,6 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 Imports ADODB
 Imports System.Data.OleDb
 Partial Module modFunction3
-	'UPGRADE_NOTE: DefLng A-Z statement was removed. Variables were explicitly declared as type Integer. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="92AFD44B-3DC7-47F0-A825-9122E742D722"'
 	
 	Sub delete_nonErrorRows(ByVal importRange As Object, Optional ByRef invalidDataRows As String = "")
         Dim rowsToDelete As Object = Nothing
@@ -39,7 +38,6 @@ Partial Module modFunction3
 			xlWorksheet.AutoFilterMode = False
 		End If
 		
-		'UPGRADE_WARNING: Couldn't resolve default property of object myRange. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		myRange = xlWorksheet.Range(xlWorksheet.Cells(sRow - 1, 1), xlWorksheet.Cells(importRange.row + importRange.rows.count - 1, 1))
 		
 		myRange.AutoFilter(Field:=1, Operator:=12)
@@ -58,19 +56,14 @@ Partial Module modFunction3
 				If InStr("|" & invalidDataRows & "|", "|" & ms.row & "|") = 0 Then
 					' Union needs an existing range, so the first row found seeds rowsToDelete.
 					If rowsToDelete Is Nothing Then
-						'UPGRADE_WARNING: Couldn't resolve default property of object rowsToDelete. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						rowsToDelete = ms
 					Else
-						'UPGRADE_WARNING: Couldn't resolve default property of object rowsToDelete. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						'UPGRADE_WARNING: Couldn't resolve default property of object ms. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						rowsToDelete = xlApplication.Union(rowsToDelete, ms)
 					End If
 				End If
 			Next ms
 			
-			'UPGRADE_WARNING: Couldn't resolve default property of object rowsToDelete. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			If Not rowsToDelete Is Nothing Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object rowsToDelete. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				rowsToDelete.delete()
 				rowsToDelete = Nothing
 			End If
