@@ -10,7 +10,7 @@ Partial Module ModProcessFormula
     ''' </summary>
     Private Function eval_ANDOR(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal code As String) As String
         eval_ANDOR = ""
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Dim val1 As Double = 0.0#
         Dim val2 As Double = 0.0#
         Dim val3, val4, code1, code2, ret_str As String
@@ -166,7 +166,7 @@ Partial Module ModProcessFormula
             Exit Function
         End If
         Exit Function
-error_Renamed:
+ErrHandler:
         Call SpecialErrorMsgLog(Err.Description, "eval_ANDOR", "Formula=" & code, msfg1, True, False, False, False, -1)
     End Function
 
@@ -178,7 +178,7 @@ error_Renamed:
         Dim flag_addition, fix_date As Boolean
         Dim count1 As Integer
         Dim days As Integer
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Dim advance_str As String = ""
         Dim col_start As Integer
         Dim season As Boolean
@@ -278,7 +278,7 @@ error_Renamed:
         advance_tax = CStr(adv_total)
         lclmsfg = Nothing
         Exit Function
-error_Renamed:
+ErrHandler:
         ' After logging, the function returns Nothing instead of a total.
         Call msglog(Err.Description & " advance_tax ", False, True)
 

@@ -11,7 +11,7 @@ Partial Module ModProcessFormula
 		Dim str1 As String
 		Dim tcol As Integer
 		str1 = ""
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' This drops the first 8 characters and the last one. For example, a 12-character code
 		' "12345678ABC)" gives "ABC".
 		col_str = UCase(Trim(Mid(code, 9, Len(code) - 9)))
@@ -24,7 +24,7 @@ Partial Module ModProcessFormula
 		Next tcol
 		get_bil_col = str1
 		Exit Function
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "get_bil_col", False, True)
 	End Function
 	
@@ -193,7 +193,7 @@ send_err:
 		Dim s As Short
 		Dim a1, a2, a3 As String
 		get_date_in_word = ""
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' This takes the text between the first "(" and the final character, so the code must end
 		' with the closing bracket. For example, "X(W12-03-2020)" gives "W12-03-2020".
 		tcode = Mid(code, InStr(1, code, "(") + 1, Len(code) - (1 + InStr(1, code, "(")))
@@ -253,7 +253,7 @@ send_err:
 		' Dashes become spaces in every result, including the plain DATE case.
 		get_date_in_word = Replace(get_date_in_word, "-", " ")
 		Exit Function
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "get_day_in_word", False, True)
 	End Function
 	

@@ -96,7 +96,7 @@ er_:
 	Private Function IsValueexist_in_col(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByRef categ As String) As String
         On Error GoTo er_
         Dim col_no As Integer
-        Dim direction As String, row_Renamed As Integer
+        Dim direction As String, rowNo As Integer
         Dim posIN, posUP, posDN As Integer
         IsValueexist_in_col = ""
         ' categ is ByRef, so the caller sees it without "@" and without the direction suffix.
@@ -122,29 +122,29 @@ er_:
             End If
         End If
         Dim selr As String
-        row_Renamed = frow
+        rowNo = frow
         selr = "1"
         ' With no IN/UP/DN marker, direction stays Nothing and neither loop condition holds, so
         ' the result is "1".
         If direction <> "IN" Then
             ' The scan starts at frow itself and runs to the grid edge. Rows of other categories
             ' are skipped, not treated as a stop.
-            While (row_Renamed < msfg1.Rows And direction = "DOWN") Or (row_Renamed >= 0 And direction = "UP")
-                If categ = Trim(msfg1.get_TextMatrix(row_Renamed, 14)) Then '14 is for category
-                    If Trim(msfg1.get_TextMatrix(row_Renamed, col_no)) <> "" Then
+            While (rowNo < msfg1.Rows And direction = "DOWN") Or (rowNo >= 0 And direction = "UP")
+                If categ = Trim(msfg1.get_TextMatrix(rowNo, 14)) Then '14 is for category
+                    If Trim(msfg1.get_TextMatrix(rowNo, col_no)) <> "" Then
                         Return "2"
                     End If
                 End If
                 If direction = "DOWN" Then
-                    row_Renamed = row_Renamed + 1
+                    rowNo = rowNo + 1
                 ElseIf direction = "UP" Then
-                    row_Renamed = row_Renamed - 1
+                    rowNo = rowNo - 1
                 End If
             End While
         Else
             ' IN checks only the single row that searchforindex finds for the category.
-            row_Renamed = searchforindex(msfg1, categ, 0, 0, False, 0, "")
-            If Trim(msfg1.get_TextMatrix(row_Renamed, col_no)) <> "" Then
+            rowNo = searchforindex(msfg1, categ, 0, 0, False, 0, "")
+            If Trim(msfg1.get_TextMatrix(rowNo, col_no)) <> "" Then
                 Return "2"
             End If
         End If
@@ -406,7 +406,7 @@ er_:
         Dim rtmsfg As AxwingridCAERPV1.Axwingrid
         Dim tempval As Object
         Dim tmp As String
-        Dim row_Renamed As Integer
+        Dim savedRow As Integer
         search_form1_And_Getval = Nothing
         If Form <> "PINFO" Then
             ' The entry-detail grid is read only when loaded_enterdet_grd is 11. For other
@@ -435,7 +435,7 @@ er_:
         Else
             rtmsfg = msfg1 : flg = True
         End If
-        row_Renamed = frow
+        savedRow = frow
         ' A leading "!!n," sets the row to n and is removed from the ByRef code. Without it, row 0
         ' is used.
         If InStr(1, code, "!!") > 0 Then
@@ -447,7 +447,7 @@ er_:
         End If
         If flg Then search_form1_And_Getval = get_value_at_index(rtmsfg, code, True, False, "")
         ' frow is global state for get_value_at_index, so the caller's row is put back.
-        frow = row_Renamed
+        frow = savedRow
         Exit Function
 er_:
         msglog(Err.Description & Space(10) & "search_form1_And_Getval", False, True)
@@ -460,11 +460,11 @@ er_:
 	''' </summary>
 	Private Function search_form1_And_Getval_mis(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef code As String, ByRef Form As String) As Object
         On Error GoTo er_
-        Dim row_Renamed As Integer
-        row_Renamed = frow
+        Dim savedRow As Integer
+        savedRow = frow
         frow = 0
         search_form1_And_Getval_mis = get_value_at_index(msfg1, code, True, False, "")
-        frow = row_Renamed
+        frow = savedRow
         Exit Function
 er_:
         msglog(Err.Description & Space(10) & "search_form1_And_Getval_mis", False, True)

@@ -214,7 +214,7 @@ err_Renamed:
     End Function
 
     Public Function GetFileOriginalPath(ByRef flName As String, Optional ByRef Recover As Boolean = False) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim fso As New FileSystemObject
         ' An empty Miscdb_Folder_Path falls back to CurUserAPPpath.
         If Miscdb_Folder_Path <> "" Then
@@ -234,7 +234,7 @@ err_Renamed:
             Exit Function
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GetFileOriginalPath", False, True)
     End Function
 
@@ -243,7 +243,7 @@ err_Renamed:
     ''' or 0 if every separator is inside one.
     ''' </summary>
     Public Function GetFirstSepPos(ByRef seperator As String, ByRef IgStrtVar As String, ByRef IgEndVar As String, ByVal InptStr As String) As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim dum As Integer
         Dim sepPos As Integer
         Dim StrtPos As Integer
@@ -266,14 +266,14 @@ err_Renamed:
             sepPos = InStr(StrtPos, InptStr, seperator)
         Loop
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GetFirstSepPos", False, True)
     End Function
     ''' <summary>
     ''' Returns Nothing when no form or grid is found, the column is -1, or no row matches.
     ''' </summary>
     Public Function getGridVal(ByRef form_name As String, ByRef MainGridname As String, ByRef SubGridname As String, ByRef MatchCol As String, ByRef MatchVal As String, ByRef retcol As String, ByRef currow As Integer, Optional ByRef ForFlexRows As Boolean = False, Optional ByRef Gridindex As Integer = -1, Optional ByRef msfg As AxwingridCAERPV1.Axwingrid = Nothing, Optional ByRef headrow As Integer = -1) As Object
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim r As Integer
         Dim pathstr As String
         Dim colnum As Integer
@@ -347,11 +347,11 @@ err_Renamed:
         End If
         grid = Nothing
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " getGridVal ", False, True)
     End Function
     Public Function GetLongPath(ByVal strShortPath As String, Optional ByVal FromFrmSplash As Boolean = False) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim buffer As String
         ' 260 is the Windows MAX_PATH length.
         buffer = New String(Chr(0), 260)
@@ -359,12 +359,12 @@ err_Renamed:
         ' Text is kept up to the first null, so a buffer left untouched gives "".
         GetLongPath = VB.Left(buffer, InStr(buffer, Chr(0)) - 1)
         Exit Function
-err_Renamed:
+ErrHandler:
         ' Errors are not logged when FromFrmSplash is set.
         If FromFrmSplash = False Then msglog(Err.Description & Space(10) & "GetLongPath", False, True)
     End Function
     Public Function GetMainKeyHandle(ByRef MainKeyName As String) As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' The match is exact and case-sensitive, and an unknown name returns 0.
         Select Case MainKeyName
             Case "HKEY_CLASSES_ROOT"
@@ -386,7 +386,7 @@ err_Renamed:
                 GetMainKeyHandle = -2147483642
         End Select
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GetMainKeyHandle", False, True)
     End Function
 End Module

@@ -258,30 +258,30 @@ errHand:
         msglog(Err.Description & Space(10) & "getRegisteredAstYr", False, True)
     End Function
 
-    Public Function GetGlobalConstantValue(ByVal str_Renamed As String, Optional ByRef schema_error As String = "") As String
+    Public Function GetGlobalConstantValue(ByVal constName As String, Optional ByRef schema_error As String = "") As String
         Dim i As Integer
         Dim retValue As String = ""
         GetGlobalConstantValue = ""
         On Error GoTo errHandler
-        If InStrRev(str_Renamed, ")") > 0 Then
+        If InStrRev(constName, ")") > 0 Then
             ' Everything from the last ")" onward is cut off, so "NAME)" is looked up as "NAME".
-            str_Renamed = Mid(str_Renamed, 1, InStrRev(str_Renamed, ")") - 1)
+            constName = Mid(constName, 1, InStrRev(constName, ")") - 1)
         End If
-        If Not Trim(str_Renamed) = "" Then
+        If Not Trim(constName) = "" Then
             ' The dictionary is tried first. The grid is searched only when the dictionary is
             ' unusable or has no match.
             If Dicnry_Err = 0 Then
-                If GetGlobConstantValue_frmDicnry(str_Renamed, retValue, schema_error) Then
+                If GetGlobConstantValue_frmDicnry(constName, retValue, schema_error) Then
                     Return retValue
                 End If
             End If
 
-            str_Renamed = UCase(Trim(str_Renamed))
+            constName = UCase(Trim(constName))
             With MDIItax.msfgGlobalConstants
                 ' Row 0 is skipped. Names are in column 0 and values in column 1, and the first
                 ' match wins, ignoring case. An unknown name returns "".
                 For i = 1 To .Rows - 1
-                    If UCase(Trim(.TextMatrix(i, 0))) = str_Renamed Then
+                    If UCase(Trim(.TextMatrix(i, 0))) = constName Then
                         GetGlobalConstantValue = .TextMatrix(i, 1)
                         Exit For
                     End If

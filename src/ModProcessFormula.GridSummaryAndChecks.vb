@@ -47,13 +47,13 @@ errhandler:
     ''' The key is trimmed and upper-cased before lookup. On a miss, ValueStr becomes Nothing,
     ''' Dicnry_Err is set to 1 and False is returned. Dicnry_Err is only set here, never cleared.
     ''' </summary>
-    Public Function GetGlobConstantValue_frmDicnry(ByVal str_Renamed As String, ByRef ValueStr As String, Optional ByRef schema_error As String = "") As Boolean
+    Public Function GetGlobConstantValue_frmDicnry(ByVal constName As String, ByRef ValueStr As String, Optional ByRef schema_error As String = "") As Boolean
         On Error GoTo errHand
         Dim Retval As Boolean = False
-        If globconst_Dicnry.TryGetValue(UCase(Trim(str_Renamed)), ValueStr) = False Then
+        If globconst_Dicnry.TryGetValue(UCase(Trim(constName)), ValueStr) = False Then
             Retval = False
             Dicnry_Err = 1
-            SpecialErrorMsgLog("GlobConst Dictionary Key Not Found.", "GetGlobConstantValue_frmDicnry2", "Key : " & str_Renamed, Nothing, True, True, False, False, -1)
+            SpecialErrorMsgLog("GlobConst Dictionary Key Not Found.", "GetGlobConstantValue_frmDicnry2", "Key : " & constName, Nothing, True, True, False, False, -1)
             Return Retval
         Else
             Return True

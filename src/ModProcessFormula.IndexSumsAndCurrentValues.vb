@@ -11,7 +11,7 @@ Partial Module ModProcessFormula
 		On Error GoTo errHandler
 
 
-		Dim operator_Renamed As String
+		Dim direction As String
 		Dim Code_internal As String
 		Dim clmNo As Integer
 		Dim frow As String = ""
@@ -19,15 +19,15 @@ Partial Module ModProcessFormula
 		Code_internal = ""
 		If InStr(1, UCase(code), "IN") > 0 Then
 			Code_internal = Trim(Mid(code, 2, InStr(1, UCase(code), "IN") - 2))
-			operator_Renamed = "IN"
+			direction = "IN"
 			clmNo = Val(Trim(Mid(code, InStr(1, UCase(code), "N") + 1)))
 		ElseIf InStr(1, UCase(code), "UP") > 0 Then 
 			Code_internal = Trim(Mid(code, 2, InStr(1, UCase(code), "UP") - 2))
-			operator_Renamed = "UP"
+			direction = "UP"
 			clmNo = Val(Trim(Mid(code, InStr(1, UCase(code), "P") + 1)))
 		ElseIf InStr(1, UCase(code), "DN") > 0 Then 
 			Code_internal = Trim(Mid(code, 2, InStr(1, UCase(code), "DN") - 2))
-			operator_Renamed = "DOWN"
+			direction = "DOWN"
 			clmNo = Val(Trim(Mid(code, InStr(1, UCase(code), "N") + 1)))
 		End If
 
@@ -159,7 +159,7 @@ errHandler:
 		On Error GoTo errHandler
 
 		Dim i As Integer
-		Dim operator_Renamed, Code_internal As String
+		Dim natureIndexCode, Code_internal As String
 		Dim clmNo As Integer
 		Dim refr_Part_lft_str, refr_Part_rht_str, src_str, str As String
 		Dim srcIndx, clmNo_side As Integer
@@ -190,7 +190,7 @@ errHandler:
 			Dim nature_srr As String
 			nature_srr = UCase(Trim(Mid(code, 1, InStr(1, code, ",") - 1)))
 			code = Mid(code, InStr(1, code, ",") + 1)
-			operator_Renamed = Trim(Mid(code, 2, InStr(1, code, "IN") - 2))
+			natureIndexCode = Trim(Mid(code, 2, InStr(1, code, "IN") - 2))
 			clmNo = Val(Trim(Mid(code, InStr(1, code, "N") + 1)))
 			c_flag = False
 			For i = 0 To frmmain.MSFGsw(srcIndx).Rows - 1
@@ -198,7 +198,7 @@ errHandler:
                     rePos_int = Val(VB.Mid(frmmain.MSFGsw(srcIndx).TextMatrix(i, 19), InStrRev(frmmain.MSFGsw(srcIndx).TextMatrix(i, 19), "\") + 1))
 					refr_Part_lft_str = VB.Mid(frmmain.MSFGsw(srcIndx).TextMatrix(i, 8), 1, rePos_int - 1)
 					refr_Part_rht_str = VB.Mid(frmmain.MSFGsw(srcIndx).TextMatrix(i, 8), rePos_int + 2)
-					If refr_Part_lft_str = VB.Mid(operator_Renamed, 1, rePos_int - 1) And refr_Part_rht_str = VB.Mid(operator_Renamed, rePos_int + 2) Then
+					If refr_Part_lft_str = VB.Mid(natureIndexCode, 1, rePos_int - 1) And refr_Part_rht_str = VB.Mid(natureIndexCode, rePos_int + 2) Then
                         ' c_flag is not reset per row. A nature match stays in force for the rows
                         ' that follow until another row matching natureCode clears it.
                         If UCase(Trim(frmmain.MSFGsw(srcIndx).TextMatrix(i, clmNo))) = nature_srr Then

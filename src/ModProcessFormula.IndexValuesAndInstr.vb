@@ -12,7 +12,7 @@ Partial Module ModProcessFormula
         Dim searchrow As Integer
         Dim Rtn_val As String
         get_value_at_index = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim GrdIndexValue As String = ""
         Dim col_side As String = ""
         Dim ind_row As Integer = 0
@@ -221,7 +221,7 @@ Partial Module ModProcessFormula
         Rtn_val = sum_all
         get_value_at_index = Rtn_val
         Exit Function
-err_Renamed:
+ErrHandler:
         SpecialErrorMsgLog(Err.Description, "get_value_at_index", "Formula=" & code & ",currow=" & ind_row & ",findex=" & findex & ",Direction=" & GrdIndexValue & ",target_col=" & target_col & ",Processformula_calledproc=" & Processformula_calledproc, msfg1, True, False, False, False, -1)
         If tmpflag = 1 Then
             tmpflag = 0
@@ -235,7 +235,7 @@ err_Renamed:
     ''' item 3 the column to read. An empty argStr has no item 1, so it errors and returns "".
     ''' </summary>
     Private Function GetFlexValues(ByRef argStr As String, Optional ByRef SepChar As String = "±s±", Optional ByRef CountOnly As Boolean = False) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim m As Integer
         Dim larys() As String
         Dim OnlyValues As String
@@ -307,7 +307,7 @@ err_Renamed:
         End If
         GetFlexValues = OnlyValues
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " GetFlexValues ", False, True)
         GetFlexValues = OnlyValues
     End Function
@@ -317,7 +317,7 @@ err_Renamed:
     ''' </summary>
     Private Function get_value_at_Previous_nb_index(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByRef categ As String) As String
         Dim Rtn_val As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         categ = Replace(categ, "@", "")
         If InStr(1, UCase(categ), "UP") > 0 Then
@@ -335,13 +335,13 @@ err_Renamed:
         get_value_at_Previous_nb_index = Rtn_val
 
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & " get_value_at_Previous_nb_index ", False, True)
 
     End Function
 
     Function GetfindColumn(ByVal MatchCols As String, ByVal gridmatchcol As String, ByVal col As Integer, ByRef msfgMain As Object) As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim colstr, Pname As String
         Dim MsfgGrid As AxwingridCAERPV1.Axwingrid
         Dim ProcedureName As String
@@ -358,14 +358,14 @@ err_Renamed:
         End If
         GetfindColumn = col
         Exit Function
-err_Renamed:
+ErrHandler:
         ProcedureName = Err.Description & Space(10) & "GetfindColumn"
         MsgVal = False
         msglog(ProcedureName, MsgVal, True)
     End Function
 
     Private Function getinstr(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef code As String) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim start_row As Integer
         Dim end_srcstr As String
@@ -391,13 +391,13 @@ err_Renamed:
         strPos = InStr(start_row, Trim(end_srcstr), Trim(srcstring), CompareMethod.Text)
         getinstr = strPos
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "getinstr", False, True)
         getinstr = Rtn_val
 
     End Function
     Function getinstrRev(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef code As String) As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim start_row As Integer
         Dim end_srcstr As String
         Dim srcstring As String
@@ -416,11 +416,11 @@ err_Renamed:
         strPos = InStrRev(Trim(end_srcstr), Trim(srcstring), start_row, CompareMethod.Text)
         getinstrRev = strPos
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "getinstrRev", False, True)
     End Function
     Function GetITRLinkedrow(ByRef MsfgITRGrid As AxwingridCAERPV1.Axwingrid, ByRef ITRIndex As String) As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim col, r As Integer
         Dim i As Integer
         i = -1
@@ -441,19 +441,19 @@ err_Renamed:
         ' -1 means no row matched or an error occurred.
         GetITRLinkedrow = i
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GetITRLinkedrow", False, True)
         GetITRLinkedrow = i
     End Function
     Public Function getLineCount(ByRef txtBox As System.Windows.Forms.TextBox) As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim hwnd As Integer
         hwnd = txtBox.Handle.ToInt32
         ' &HBA is EM_GETLINECOUNT, which counts wrapped lines too and returns 1 for an empty box.
         getLineCount = SendMessageAsLong(hwnd, &HBA, 0, 0)
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "getLineCount", False, True)
     End Function
 End Module

@@ -225,9 +225,9 @@ ErrHandler:
         Call msglog(time1, False, True)
     End Function
 
-    Private Function get_grammatical_word(ByRef str_Renamed As String) As String
+    Private Function get_grammatical_word(ByRef strWords As String) As String
         'FUNCTION   :   get_grammatical_word
-        'ARGUMENTS  :   str_Renamed           - String Containg the words
+        'ARGUMENTS  :   strWords           - String Containg the words
         'USAGE      :   Takes the value and processes the words formats into format one, two, three etc
         'RETURNS    :   Grammatical Word
         'DATE       :   20-nov-2001
@@ -238,14 +238,14 @@ ErrHandler:
         Dim tpstr As String
         Dim rest As String
         word = ""
-        tpstr = Trim(str_Renamed)
+        tpstr = Trim(strWords)
 
 
         ' Only the last word is made ordinal: "Twenty One" gives "Twenty First" and "Twelve" gives
         ' "Twelfth". The input must hold at least one character.
-        If InStr(1, str_Renamed, " ") > 0 Then
+        If InStr(1, strWords, " ") > 0 Then
             tpstr = Trim(Mid(tpstr, InStrRev(tpstr, " ") + 1))
-            rest = Mid(str_Renamed, 1, InStrRev(str_Renamed, " "))
+            rest = Mid(strWords, 1, InStrRev(strWords, " "))
         End If
 
         s = UCase(tpstr)
@@ -375,9 +375,9 @@ ErrHandler:
         Call msglog(obj, False, True)
     End Function
 
-    Public Function get_length_of_string(ByRef str_Renamed As String) As Single
+    Public Function get_length_of_string(ByRef strText As String) As Single
         'FUNCTION   :   get_length_of_string
-        'ARGUMENTS  :   str_Renamed    - String whose length is to be calculated
+        'ARGUMENTS  :   strText    - String whose length is to be calculated
         'USAGE      :   Takes a string and returns a interpretted length of the string having some formatting
         'RETURNS    :   Length of string after translating condensed and normal printing area
         'DATE       :   16-nov-2001
@@ -390,7 +390,7 @@ ErrHandler:
         Dim Tr_Length As Single
         Dim Condensedcount As Integer
 
-        s = str_Renamed
+        s = strText
 
         'For filtering of unwanted printer formatting codes.
 

@@ -202,11 +202,11 @@ errHandler:
     End Function
 
     ''' <summary>
-    ''' Row rw matches when its fieldcol cell matches str_Renamed and every extra pair in matchArr
+    ''' Row rw matches when its fieldcol cell matches matchText and every extra pair in matchArr
     ''' matches. Pairs start at index 1: matchArr(i) holds a column number and matchArr(i+1) the
     ''' expected text. With matchArr_Ubound 4, the pairs (1,2) and (3,4) are checked.
     ''' </summary>
-    Function ChkInstrMatched(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal bChkInstr1 As Boolean, ByVal fieldcol As Integer, ByVal str_Renamed As String, ByRef matchArr() As String, ByVal rw As Integer, ByVal IgnoreFirstCol As Boolean, ByVal FormulaCode As String, ByVal IsEqualMatch As Byte, ByVal OnlyOurList As Boolean, ByVal matchArr_Ubound As Integer) As Boolean
+    Function ChkInstrMatched(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal bChkInstr1 As Boolean, ByVal fieldcol As Integer, ByVal matchText As String, ByRef matchArr() As String, ByVal rw As Integer, ByVal IgnoreFirstCol As Boolean, ByVal FormulaCode As String, ByVal IsEqualMatch As Byte, ByVal OnlyOurList As Boolean, ByVal matchArr_Ubound As Integer) As Boolean
         Dim i As Integer
 
         ChkInstrMatched = False
@@ -228,7 +228,7 @@ errHandler:
                 ChkInstrMatched = True
             Else
                 'Trim() removes any extra data in MatchBlankText
-                If UCase(Trim(msfg1.get_TextMatrix(rw, fieldcol))) = UCase(Trim(str_Renamed)) Then
+                If UCase(Trim(msfg1.get_TextMatrix(rw, fieldcol))) = UCase(Trim(matchText)) Then
                     ChkInstrMatched = True
                 End If
             End If
@@ -246,15 +246,15 @@ errHandler:
 
 
         If Not bChkInstr1 Then
-            ' When ay_First_part is 2021 or more, a blank str_Renamed matches only a blank cell.
-            ' Otherwise InStr finds an empty search string at position 1, so a blank str_Renamed
+            ' When ay_First_part is 2021 or more, a blank matchText matches only a blank cell.
+            ' Otherwise InStr finds an empty search string at position 1, so a blank matchText
             ' matches every row.
             If ay_First_part >= 2021 Then
                 If IgnoreFirstCol Then
                     ChkInstrMatched = True
                 Else
-                    If Trim(str_Renamed) <> "" Then
-                        If InStr(1, UCase(msfg1.get_TextMatrix(rw, fieldcol)), UCase(str_Renamed)) > 0 Then
+                    If Trim(matchText) <> "" Then
+                        If InStr(1, UCase(msfg1.get_TextMatrix(rw, fieldcol)), UCase(matchText)) > 0 Then
                             ChkInstrMatched = True
                         Else
                             'no match
@@ -266,7 +266,7 @@ errHandler:
                     End If
                 End If
             Else
-                If InStr(1, UCase(msfg1.get_TextMatrix(rw, fieldcol)), UCase(str_Renamed)) > 0 Then
+                If InStr(1, UCase(msfg1.get_TextMatrix(rw, fieldcol)), UCase(matchText)) > 0 Then
                     ChkInstrMatched = True
                 Else
                     'no match
@@ -286,9 +286,9 @@ errHandler:
             End If
         Else
             ' bChkInstr1 selects prefix matching, where InStr must return 1. IgnoreFirstCol only
-            ' matters here when str_Renamed is empty.
-            If str_Renamed <> "" Then
-                If InStr(1, UCase(msfg1.get_TextMatrix(rw, fieldcol)), UCase(str_Renamed)) = 1 Then
+            ' matters here when matchText is empty.
+            If matchText <> "" Then
+                If InStr(1, UCase(msfg1.get_TextMatrix(rw, fieldcol)), UCase(matchText)) = 1 Then
                     ChkInstrMatched = True
                 Else
                     'no match

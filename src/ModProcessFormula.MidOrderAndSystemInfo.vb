@@ -15,7 +15,7 @@ Partial Module ModProcessFormula
         Dim tmpcode As String
         Dim colmn, pstng As String
         Getmid = ""
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         code = Mid(code, InStr(1, code, "(") + 1)
         code = Mid(code, 1, InStrRev(code, ")") - 1)
         colmn = Mid(code, InStrRev(code, ",") + 1)
@@ -44,7 +44,7 @@ Partial Module ModProcessFormula
             End If
         End If
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Getmid", False, True)
     End Function
 
@@ -53,7 +53,7 @@ Error_Renamed:
     ''' match both return 0.
     ''' </summary>
     Public Function GetOrderRow(ByRef mygrid As AxwingridCAERPV1.Axwingrid, ByRef OrderCol As Integer, ByRef Comapreno As String) As Integer
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim count As Integer
         GetOrderRow = 0
         For count = 0 To mygrid.Rows - 1
@@ -63,7 +63,7 @@ Error_Renamed:
             End If
         Next count
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "GetOrderRow", False, True)
     End Function
 
@@ -75,7 +75,7 @@ Error_Renamed:
     Private Function get_val_at_str(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal code As String) As String
 
         Dim listcheckflagon As Boolean
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim srow, i As Integer
         Dim Getmid, category As String
         Dim search_str As String
@@ -173,7 +173,7 @@ Error_Renamed:
             End If
         Next i
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & " get_val_at_str ", False, True)
         get_val_at_str = Getmid
     End Function
@@ -183,7 +183,7 @@ Error_Renamed:
     ''' plus column 8 of the last row where rowwithvalues holds, or "0" if there is none.
     ''' </summary>
     Public Function get_value_at_last_nb_index(ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal categ As String) As String
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         categ = Trim(Replace(categ, "@", ""))
         If InStr(1, UCase(categ), "UP") > 0 Then
             categ = Trim(Mid(categ, 1, InStrRev(UCase(categ), "UP") - 1))
@@ -205,7 +205,7 @@ Error_Renamed:
             End If
         Next srow
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & " get_value_at_last_nb_index ", False, True)
         get_value_at_last_nb_index = temp
     End Function
@@ -215,7 +215,7 @@ Error_Renamed:
     ''' trailing backslash, e.g. "E:\". If there is none, it returns str1's own drive.
     ''' </summary>
     Public Function get_available_drives(ByRef str1 As String) As String
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim temp, required_Drive As String
         Dim drive_Object As Scripting.Drive
         Dim drive As New Scripting.FileSystemObject
@@ -247,7 +247,7 @@ Error_Renamed:
         End If
         drive = Nothing
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Get_available_drives", False, True)
     End Function
 
@@ -314,7 +314,7 @@ Error_Renamed:
     Public Function get_maxlimit(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal validation_str As String) As String
         Dim count, temp As Integer
         get_maxlimit = ""
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         If InStr(validation_str, "[") > 0 Then
             temp = frow
             frow = rowsel
@@ -328,7 +328,7 @@ Error_Renamed:
             Next
         End If
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "get_maxlimit", False, True)
     End Function
 
@@ -339,7 +339,7 @@ Error_Renamed:
     Public Function get_OS_Version(Optional ByRef schema_error As String = "") As String
         Dim uOSPlat As OSVERSIONINFOEX
         get_OS_Version = ""
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim s As String
         Dim Success As Integer
         ' GetVersionEx reads dwOSVersionInfoSize to pick the structure layout; 156 is the size of
@@ -427,7 +427,7 @@ Error_Renamed:
         End Select
         OS_Version = get_OS_Version
         Exit Function
-Error_Renamed:
+ErrHandler:
         schema_error = schema_error & Space(10) & "$%$ Proc: get_OS_Version   Error :" & Err.Description & " $%$"
         msglog(Err.Description & Space(10) & "get_OS_Version", False, True)
     End Function
@@ -438,7 +438,7 @@ Error_Renamed:
     ''' </summary>
     Public Function get_ref_table_name(Optional ByRef sFormname As String = "") As String
         get_ref_table_name = ""
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrHandler
         Dim table_name As String
         If sFormname = "" Then
             sFormname = frmforms_form_name
@@ -448,7 +448,7 @@ Error_Renamed:
             Return table_name
         End If
         Exit Function
-Error_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "get_ref_table_name", False, True)
     End Function
 End Module

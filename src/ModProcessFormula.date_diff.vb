@@ -4,7 +4,7 @@ Partial Module ModProcessFormula
         Dim start_date As Date
         Dim last_date As Date
         Dim templast_date As Date
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim sw_useto As Boolean
         Dim stpay As String
         Dim endpay As String
@@ -80,7 +80,7 @@ Partial Module ModProcessFormula
             End If
         End If
         Dim lStrDatePart_mon As Integer
-        Dim lStrDatePart_YearPart_Renamed As Integer
+        Dim lStrDatePart_year As Integer
         If stpay <> "" And endpay <> "" Then
 
             lindex = CInt(DateDiff(DateInterval.Month, last_date, start_date))
@@ -89,10 +89,10 @@ Partial Module ModProcessFormula
 
             lStrDatePart_date = VB.Day(last_date)
             lStrDatePart_mon = Month(last_date)
-            lStrDatePart_YearPart_Renamed = Year(last_date)
+            lStrDatePart_year = Year(last_date)
 
             ' When last_date is the last day of its month, the partial month is not rounded up.
-            If lStrDatePart_date = totaldays(lStrDatePart_mon, lStrDatePart_YearPart_Renamed) Then
+            If lStrDatePart_date = totaldays(lStrDatePart_mon, lStrDatePart_year) Then
             Else
 
                 ' The "~" and "!" markers turn off the round-up for a later day of month.
@@ -120,7 +120,7 @@ Partial Module ModProcessFormula
         Return "0"
 
 ' Any parse error is logged and the function returns Nothing instead of "0".
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & " date_diff ", False, True)
         Exit Function
 

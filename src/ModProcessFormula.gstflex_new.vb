@@ -12,7 +12,7 @@ Partial Module ModProcessFormula
 		' Any runtime error, such as a non-numeric column number in a rule, jumps to the log
 		' call. The function then returns whatever was assigned so far, usually "", and leaves
 		' msfg1 and the column 35 keys partly updated.
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 
 		Dim val_matched As Boolean = False
 		Dim sum_vals_cnt As Integer = 0
@@ -832,7 +832,7 @@ Partial Module ModProcessFormula
 		io_in_cols_arr = Nothing
 		msfg2 = Nothing
 		Exit Function
-ERR_Renamed:
+ErrHandler:
 		msglog(Err.Description & Space(10) & "gstflex_new", False, True)
 	End Function
 End Module

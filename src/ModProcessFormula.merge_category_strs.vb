@@ -1,7 +1,7 @@
 Imports ADODB
 Partial Module ModProcessFormula
     Private Function merge_category_strs(ByRef code As String, ByRef msfgcur As AxwingridCAERPV1.Axwingrid)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim cp As String = ""
         Dim grid As AxwingridCAERPV1.Axwingrid
         Dim extra_txt_searched As String
@@ -366,7 +366,7 @@ Partial Module ModProcessFormula
         Exit Function
 ' The result is not set here, so the caller gets no value unless the MIS branch had already
 ' assigned it.
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "merge_category_strs", 0)
         close_recordsetcommon(rs, 0, 0)
     End Function
