@@ -15,11 +15,11 @@ Partial Module ModYrch
     Public Function close_and_open_con_again(ByVal Proc_name As String, ByVal ErrDesc As String, ByVal RSopen As Byte, Optional ByRef retrycnt As Byte = 0, Optional ByRef conTemp As ADODB.Connection = Nothing, Optional ByVal from_vc As Boolean = False, Optional ByRef AvoidPrgrm_End As Boolean = False, Optional ByRef Main_AYmdb As Boolean = True, Optional ByRef rssublist_reopenstring As String = "") As Boolean
         On Error GoTo ErrHandler
         Dim conn_str As String
-        Dim str_Renamed As String
+        Dim sublistSource As String
         Dim fs As New Scripting.FileSystemObject
         Dim ErrorPart, ErrorPart_with_err, sqlstr As String
         Dim chnge_yrs As Boolean
-        str_Renamed = ""
+        sublistSource = ""
         If retrycnt <= 2 Then
             retrycnt = retrycnt + 1
             close_and_open_con_again = True
@@ -40,7 +40,7 @@ Partial Module ModYrch
                     If oRsGlob.State = 1 Then oRsGlob.Close()
                     chnge_yrs = True
                     If rssublist.State = 1 Then
-                        str_Renamed = rssublist.Source
+                        sublistSource = rssublist.Source
                     End If
                 End If
 
@@ -64,10 +64,10 @@ Partial Module ModYrch
                             End If
                         Else
                             If chnge_yrs Then
-                                If Trim(str_Renamed) <> "" Then
-                                    If InStr(1, str_Renamed, "listitemsfrm", CompareMethod.Text) > 0 Then
+                                If Trim(sublistSource) <> "" Then
+                                    If InStr(1, sublistSource, "listitemsfrm", CompareMethod.Text) > 0 Then
                                         If rssublist.State = 1 Then rssublist.Close()
-                                        rssublist.Open(str_Renamed, conTemp, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+                                        rssublist.Open(sublistSource, conTemp, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
                                     End If
                                 End If
                             End If

@@ -7,7 +7,7 @@ Partial Module ModYrch
     Public Sub ForForm1And3CDYrCH(ByRef MsfgSource As AxwingridCAERPV1.Axwingrid,
    ByRef db_cols As Collection, ByRef iStartRow As Integer, ByRef iEndrow As Integer,
    ByRef openstr As String, ByRef querystr As String)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim MsfgArrSize As Integer
         Dim i As Integer
         Dim FormsAlreadyTakenCM As String
@@ -74,13 +74,13 @@ skipform:
         ' db_cols is passed ByRef, so the caller's collection is released here.
         db_cols = Nothing
         Exit Sub
-err_Renamed:
+ErrHandler:
         table_name = Err.Description & Space(10) & "ForForm1And3CDYrCH"
         NotUpdate_whennored = True
         Call msglog(table_name, False, NotUpdate_whennored)
     End Sub
     Public Sub ITRVERSIONConversionNewGrid(ByRef MsfgSource As AxwingridCAERPV1.Axwingrid, ByRef YRCH_Pending As Boolean)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer, j As Integer
         Dim StartRow As Integer, EndRow As Integer
         Dim v As Integer
@@ -141,7 +141,7 @@ err_Renamed:
             End If
         Next
         Exit Sub
-err_Renamed:
+ErrHandler:
         form_name = Err.Description & Space(10) & "ITRVERSIONConversionNewGrid"
         Call msglog(form_name, False, True)
     End Sub
@@ -149,7 +149,7 @@ err_Renamed:
     Private Function get_sumcs_yrch(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByVal formula As String, ByRef windowname As String) As String
         Dim field1 As String
         get_sumcs_yrch = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim pos1 As Integer, pos2 As Integer
         Dim field2 As String
         Dim field3 As Short
@@ -200,7 +200,7 @@ err_Renamed:
         End If
 Renamed:
         Exit Function
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "get_sumcs_yrch", False, True)
         Exit Function
     End Function
@@ -208,7 +208,7 @@ err_Renamed:
             ByVal formula As String, ByVal windowname As String, ByRef yrcharrindexposition() As Integer) As String
         Dim bOnlyValue As Boolean
         get_val_at_index_yrch = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' A "DT" anywhere in the formula asks for the raw cell text instead of a cleaned number.
         ' Every "DT" is removed before parsing.
         If InStr(1, formula, "DT") > 0 Then bOnlyValue = True : formula = Replace(formula, "DT", "")
@@ -248,7 +248,7 @@ err_Renamed:
         End If
 Renamed:
         Exit Function
-err_Renamed:
+ErrHandler:
         field1 = Err.Description & Space(10) & "get_val_at_index_yrch"
         Call msglog(field1, False, True)
         Exit Function
@@ -256,7 +256,7 @@ err_Renamed:
     Private Function DueDateYrch(ByRef yrcharrindexposition() As Integer) As Boolean
         Dim ind As Integer
         Dim str1 As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ind = searchforindex(frmMain.msfg1, "0.18.00.00.00.00", 0, 0, False, 0, "")
         ' This reads column 17 of the prior-year row "0.18.00.00.00.00" as raw text, because of
         ' the "DT" prefix.
@@ -289,13 +289,13 @@ err_Renamed:
         DueDateYrch = True
         Exit Function
 
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "DueDateYrch", False, True)
 
     End Function
     Public Sub ImportedCellMakeInputFinal(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal CurrCol As Integer,
             ByVal rw As Integer, Optional ByRef FromYrchDbGrd As Boolean = False, Optional ByRef IpIdentity As String = "")
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim IsIOAr As String
         IsIOAr = ""
         ' When called from the year-change grid, only rows identified as "I" are processed.
@@ -322,7 +322,7 @@ err_Renamed:
         Else : Call makeinputfinal(msfg, rw, CurrCol, "ImportedCellMakeInputFinal")
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         IsIOAr = Err.Description & Space(10) & "ImportedCellMakeInputFinal"
         Call msglog(IsIOAr, False, True)
     End Sub
@@ -330,7 +330,7 @@ err_Renamed:
 
     Public Function ChkPrevYearInput(ByRef MsfgPY As AxwingridCAERPV1.Axwingrid, ByVal ColPY As Integer, ByVal rwPY As Integer, ByVal WindowPy As String, ByVal IndexPy As String, ByVal WindowCY As String, ByVal IndexCY As Object, ByVal ColCy As Integer) As Boolean
         'should return true if you want to input is not done in pervious year(i.e. you want to automate the value of current year)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim IsIoAr As String
         ChkPrevYearInput = False
         IsIoAr = ""
@@ -358,7 +358,7 @@ err_Renamed:
             End If
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "ChkPrevYearInput", False, True)
     End Function
 

@@ -15,7 +15,7 @@ Partial Module ModYrch
 		Dim l As Integer
 		Dim aun, i As Integer
 		Dim temp_total_val As Double
-		On Error GoTo err_renamed
+		On Error GoTo ErrHandler
 
 		search_subwindow_And_GetSumval_yrch = ""
 
@@ -115,7 +115,7 @@ Partial Module ModYrch
             Return temp_total_val
         End If
         Exit Function
-err_renamed:
+ErrHandler:
         Dim errstr As String
         errstr = Err().Description & Space(10) & "search_subwindow_And_GetSumval_yrch"
         msglog(errstr, False, True)
@@ -129,7 +129,7 @@ err_renamed:
         Dim greaterval As Integer
         Dim valn As Byte
         Dim _zValret As Boolean
-        On Error GoTo err_renamed
+        On Error GoTo ErrHandler
         val2 = ""
         ' When no grid is passed the main year-change grid is read.
         If msfg_yrch Is Nothing Then
@@ -183,7 +183,7 @@ err_renamed:
             End If
         End If
         Return val2
-err_renamed:
+ErrHandler:
         Dim errstr As String
         errstr = Err().Description & Space(10) & "clintreturn"
         msglog(errstr, False, True)
@@ -191,7 +191,7 @@ err_renamed:
     End Function
 
     Private Function check_DB(ByVal strcheck As String, ByRef filgridrow As Integer, ByVal currcategory As String, ByVal windowname As String) As Boolean
-        On Error GoTo err_renamed
+        On Error GoTo ErrHandler
         Dim rsY As Recordset
         rsY = New Recordset
         Dim miscval As String
@@ -278,7 +278,7 @@ lab1:
             check_DB = True
         End If
         Exit Function
-err_renamed:
+ErrHandler:
         Dim errstr As String
         errstr = Err().Description & Space(10) & "check_DB"
         msglog(errstr, False, True)
@@ -287,7 +287,7 @@ err_renamed:
     End Function
 
     Private Function AvoidCategory(ByRef windowname As String, ByRef currcategory As String) As Boolean
-        On Error GoTo err_renamed
+        On Error GoTo ErrHandler
         Dim rsX2 As Recordset
         rsX2 = New Recordset
         ' change for new>1500
@@ -307,7 +307,7 @@ err_renamed:
         ' found
         rsX2.Close()
         Exit Function
-err_renamed:
+ErrHandler:
         Dim errstr As String
         errstr = Err().Description & Space(10) & "AvoidCategory"
         msglog(errstr, False, True)

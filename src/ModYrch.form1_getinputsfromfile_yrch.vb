@@ -9,10 +9,10 @@ Partial Module ModYrch
     ''' grown by the rows added.
     ''' </summary>
     Private Sub form1_getinputsfromfile_yrch(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef windowname As String, ByRef newStartrow As Integer, ByRef newEndrow As Integer, ByRef querystr As String, ByRef db_cols As Collection, ByRef MsfgSource As AxwingridCAERPV1.Axwingrid, ByRef FRM1GridIsArray As Boolean)
-        ' Any runtime failure, including CInt on bad filter text, goes to Err_Renamed, which
+        ' Any runtime failure, including CInt on bad filter text, goes to ErrHandler, which
         ' restores selection and inchildwindow but leaves the source rows in place along with
         ' whatever was already copied.
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim flexcol, flexrow As Integer
         Dim Source_column_pos, Exp_col_pos, Flex_col_pos, Iter_col_pos, Cond_col_pos, Cond_val_col_pos, Keycolumn_pos As String
         Dim srcrowstart, srcrowend As Integer
@@ -55,7 +55,7 @@ Partial Module ModYrch
 
 
         ' db_cols must hold at least seven entries, read in this fixed 1-based order; a shorter
-        ' collection raises an error handled by Err_Renamed.
+        ' collection raises an error handled by ErrHandler.
         Flex_col_pos = db_cols(1)
         Keycolumn_pos = db_cols(2)
         Source_column_pos = db_cols(3)
@@ -582,7 +582,7 @@ Partial Module ModYrch
         ' inchildwindow needs no restore here, since each change is undone right after its call.
         Call close_recordsetcommon(RS_FILEACCESS, 0, 0, True)
         Exit Sub
-Err_Renamed:
+ErrHandler:
         rowsel = Rowsel_Restore
         colsel = Colsel_Restore
         inchildwindow = SaveInchildwindow

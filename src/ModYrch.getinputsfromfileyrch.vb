@@ -4,7 +4,7 @@ Imports ADODB
 Partial Module ModYrch
 	
 	Private Sub getinputsfromfileyrch(ByRef ConnYrCh As Connection, ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByRef filename As String, ByVal StartRow As Integer, ByVal windowname As String, ByRef yrcharrindexposition() As Integer, Optional ByRef newarindex As String = "", Optional ByRef yrchfbt_child As Boolean = False)
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim arnotprint(40) As Integer
 		Dim vrcolumn, vrcolumnold, chkrowold, yycc, alias1 As Integer
@@ -430,7 +430,7 @@ Partial Module ModYrch
 
         Exit Sub
 ' Any error ends processing of the remaining rows. Records already passed to Update stay written.
-ERR_Renamed:
+ErrHandler:
 
         System.Array.Clear(arnotprint, 0, arnotprint.Length)
         Call msglog(Err.Description & Space(10) & "getinputsfromfileyrch")

@@ -16,7 +16,7 @@ Partial Module ModYrch
 		On Error GoTo labeldescription
 		Dim rowscount As Integer
 		
-		Dim formulaindex_Renamed, formulaindex_FilterCatefrom As Integer
+		Dim formulaindex_FilterCateto, formulaindex_FilterCatefrom As Integer
 		Dim flag, flag1, NOVALUE As Boolean
 		Dim checkforcriteria As String
 		Dim j_index As Integer
@@ -28,12 +28,12 @@ Partial Module ModYrch
 		Dim strnewform As Integer
 		Dim istrnewform, strnewform_Comp, strnewform_ColorFlag As Integer
 
-        Dim windowname_renamed As String
+        Dim fullWindowName As String
         Dim ist, i, PosPlus, RowPosPlus As Integer
-        windowname_renamed = windowname
+        fullWindowName = windowname
 
 		' A window name may carry a "+n" position suffix. For example, "FBT+2" gives windowname
-		' "FBT" and PosPlus 2. windowname_renamed keeps the full text for matching the master
+		' "FBT" and PosPlus 2. fullWindowName keeps the full text for matching the master
 		' grid's name column.
 		If InStr(1, windowname, "+") > 0 Then
 			PosPlus = Val(Trim(Mid(Trim(windowname), InStr(1, Trim(windowname), "+") + 1)))
@@ -93,34 +93,34 @@ Partial Module ModYrch
                     formulaindex_FilterCatefrom = yrcharrindexposition(Mid(Trim(msfg1.get_TextMatrix(x, 8)), 1, 1))
 
                     For j_index = Val(Mid(Trim(msfg1.get_TextMatrix(x, 8)), 1, 1) + 1) To UBound(yrcharrindexposition)
-                        formulaindex_Renamed = yrcharrindexposition(j_index)
-                        If Not formulaindex_Renamed = -1 Then
+                        formulaindex_FilterCateto = yrcharrindexposition(j_index)
+                        If Not formulaindex_FilterCateto = -1 Then
                             Exit For
                         End If
                     Next
-                    If formulaindex_Renamed = -1 Then
-                        formulaindex_Renamed = MDIItax.MSFGYRCH.Rows
+                    If formulaindex_FilterCateto = -1 Then
+                        formulaindex_FilterCateto = MDIItax.MSFGYRCH.Rows
                     End If
                 Else
                     ' If no row carries the window name, both bounds end at Rows and the inner
                     ' loop does not run.
                     For formulaindex_FilterCatefrom = yrcharrindexposition(10) To MDIItax.MSFGYRCH.Rows - 1
-                        If windowname_renamed = MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, strnewform_ColorFlag) Then
+                        If fullWindowName = MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCatefrom, strnewform_ColorFlag) Then
                             Exit For
                         End If
                     Next
                     If mainctrval = False Then
-                        For formulaindex_Renamed = formulaindex_FilterCatefrom + 1 To MDIItax.MSFGYRCH.Rows - 1
-                            If Not windowname_renamed = MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_Renamed, strnewform_ColorFlag) Then
+                        For formulaindex_FilterCateto = formulaindex_FilterCatefrom + 1 To MDIItax.MSFGYRCH.Rows - 1
+                            If Not fullWindowName = MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCateto, strnewform_ColorFlag) Then
                                 Exit For
                             End If
                         Next
                     Else
-                        For formulaindex_Renamed = formulaindex_FilterCatefrom + 1 To MDIItax.MSFGYRCH.Rows - 1
-                            If Not windowname_renamed = MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_Renamed, strnewform_ColorFlag) Then
+                        For formulaindex_FilterCateto = formulaindex_FilterCatefrom + 1 To MDIItax.MSFGYRCH.Rows - 1
+                            If Not fullWindowName = MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCateto, strnewform_ColorFlag) Then
                                 Exit For
                             End If
-                            If InStr(1, MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_Renamed, 32), "+") > 0 Then
+                            If InStr(1, MDIItax.MSFGYRCH.get_TextMatrix(formulaindex_FilterCateto, 32), "+") > 0 Then
                                 Exit For
                             End If
                         Next
@@ -129,8 +129,8 @@ Partial Module ModYrch
                     ' to find the next seq window's index position
                 End If
 
-                ' Scans the master block row by row. formulaindex_Renamed is the exclusive end.
-                Do Until formulaindex_FilterCatefrom >= formulaindex_Renamed
+                ' Scans the master block row by row. formulaindex_FilterCateto is the exclusive end.
+                Do Until formulaindex_FilterCatefrom >= formulaindex_FilterCateto
 					'added the next line to avoid error
 
 					If formulaindex_FilterCatefrom >= MDIItax.MSFGYRCH.Rows Then Exit Do

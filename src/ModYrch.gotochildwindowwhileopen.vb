@@ -5,7 +5,7 @@ Partial Module ModYrch
 	Public Sub gotochildwindowwhileopen(ByRef ConnYrCh As ADODB.Connection, ByVal msfg1 As AxwingridCAERPV1.Axwingrid, ByVal filename As String, ByVal strsubwindowname As String, ByRef yrcharrindexposition() As Integer, Optional ByRef aychange As Boolean = False, Optional ByRef SpeicalSWIndx As Integer = -1, Optional ByRef orgSubwindName As String = "", Optional ByRef errproc_exit As Boolean = False)
 		Dim cntrlcharforopencon As Byte
 		Dim cntrlcharforcloseconn As Byte
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim k As Integer
 		Dim errmsg As String
 		Dim temp As String
@@ -168,7 +168,7 @@ Partial Module ModYrch
 		' inchildwindow is restored to its value on entry on both the normal and the error exit.
 		inchildwindow = windowtw
 		Exit Sub
-err_Renamed:
+ErrHandler:
 		inchildwindow = windowtw
 		errmsg = Err.Description
 
