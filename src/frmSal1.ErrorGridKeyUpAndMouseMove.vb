@@ -7,13 +7,13 @@ Partial Friend Class frmSal1
 	''' </summary>
 	Private Sub msfgxmlerr_KeyUpEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyUpEvent) Handles msfgxmlerr.KeyUpEvent
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		FormKeyUpEvent(eventArgs.keyCode, eventArgs.shift)
 		If eventArgs.keyCode = 0 Then Exit Sub
 		
 		Exit Sub
 		
-Err_Renamed: 
+ErrHandler: 
 		
 		msglog(Err.Description & Space(10) & "msfgxmlerr_KeyUpEvent")
 	End Sub

@@ -5,26 +5,26 @@ Partial Friend Class frmSal1
 	Inherits System.Windows.Forms.Form
 
 	Public Sub cmdExit_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdExit.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		backtomainwindow(1)
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "cmdExit_Click", False, True)
 	End Sub
 	
 	Public Sub mnu_convert_input_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_convert_input.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		convert_IO_Click_event(msfg1, rowsel, colsel, "I", False, "")
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "mnu_convert_input_Click", False, True)
 	End Sub
 	
 	Public Sub mnu_convert_output_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_convert_output.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		convert_IO_Click_event(msfg1, rowsel, colsel, "O", False, "")
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "mnu_convert_output_Click", False, True)
 	End Sub
 	
@@ -34,7 +34,7 @@ Err_Renamed:
 		Dim hide_clrl As Boolean
 		Dim clrl As Boolean
 		Dim insmsg As String
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		insmsg = ""
 		dataentered = True
 		temp = msfg1.Row
@@ -170,13 +170,13 @@ Err_Renamed:
 			msfg1.Focus()
 		End If
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		msfg1.Visible = True
 		msglog(Err.Description & Space(10) & "Lstfbt_ItemCheck", False, True)
 	End Sub
     Private Sub Lstfbt_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Lstfbt.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         If KeyAscii = System.Windows.Forms.Keys.Escape Or KeyAscii = System.Windows.Forms.Keys.Return Then
             Lstfbt.Visible = False
@@ -185,7 +185,7 @@ Err_Renamed:
             msfg1.Focus()
         End If
         GoTo EventExitSub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Lstfbt_KeyPress", False, True)
 EventExitSub:
         eventArgs.KeyChar = Chr(KeyAscii)
@@ -196,7 +196,7 @@ EventExitSub:
 
     Private Sub Lstfbt_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Lstfbt.Leave
         Dim hide_clrl As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         makeinvisible()
         hide_clrl = msfg1.Redraw
         msfg1.Redraw = False
@@ -210,7 +210,7 @@ EventExitSub:
         ' Focus is moved only when the form is showing.
         If Me.Visible Then msfg1.Focus()
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Lstfbt_LostFocus", False, True)
     End Sub
     Private Sub cmdNew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNew.Click
@@ -218,7 +218,7 @@ Err_Renamed:
         Dim insmsg As String
         Dim rsh As Recordset
         Dim res, li As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If subtomainisok(msfg1, txtinput, Me, True) = False Then Exit Sub
         makeinvisible()
         removeblankrow(msfg1, False, False, 0, False)
@@ -270,7 +270,7 @@ Err_Renamed:
         no_rwcl_chg = 0
         rsh = Nothing
         Exit Sub
-Err_Renamed:
+ErrHandler:
         insmsg = Err.Description
         ' A failed open is retried up to three times, each after reconnecting. Resume re-runs the
         ' statement that failed.
@@ -290,7 +290,7 @@ Err_Renamed:
         Dim rhtemp As Recordset
         Dim temp, anslnm, ansrow As Integer
         Dim colMatched As Integer
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         rhtemp = New Recordset
         ' In import modes 1 to 3 the save button stays enabled, so the export can be run again.
         If IsTallyImport <> 1 And IsTallyImport <> 2 And IsTallyImport <> 3 Then
@@ -359,7 +359,7 @@ Err_Renamed:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "cmdSave_Click", False, True)
         close_recordsetcommon(rhtemp, 0, 0, True)
     End Sub

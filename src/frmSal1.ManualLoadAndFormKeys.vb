@@ -10,7 +10,7 @@ Partial Friend Class frmSal1
         FormComponents = components.Components
     End Function
     Public Sub form_load_manual()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Call set_loadedformslist(Me.Name)
         ' The guard makes setup run only once per load. The loaded-forms registration above it
         ' runs on every call. IsFrmSalLoad is set before any icon or grid work, so if a step below
@@ -126,7 +126,7 @@ Partial Friend Class frmSal1
         End If
         Frm3cdnavigation = 0
         Exit Sub
-Err_Renamed:
+ErrHandler:
         no_rwcl_chg = 0
         Call SpecialErrorMsgLog(Err.Description, "frmSal1_Load", "err_view:" & xml_err_view & " SW_Auto:" & SW_AutoCreate_Processing & " caption:" & Me.Text, Nothing, True, True, False, False, -1)
     End Sub
@@ -151,7 +151,7 @@ Err_Renamed:
 #Region "Public function of form"
 
     Public Sub loadpic_proc()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         msfg1.BackColorBkg = System.Drawing.ColorTranslator.FromOle(RGB(166, 166, 166))
         is_print_ok_back = False
 
@@ -187,7 +187,7 @@ Err_Renamed:
         picExcelImport.Image = ImageFromFile(curdir1 & "\Icons\Excel.ico")
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         MsgLog(Err.Description + Space(10) + "loadpic_proc", False, True)
     End Sub
 

@@ -4,7 +4,7 @@ Partial Friend Class frmSal1
 	Inherits System.Windows.Forms.Form
 
 	Public Sub mnurcinsert_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurcinsert.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		Call rightclick_insert_row(msfg1, "SUB", 0, 0, False, False)
 		' In billing mode, a row change makes saving available.
@@ -12,12 +12,12 @@ Partial Friend Class frmSal1
 			cmdsave.Enabled = True
 		End If
 		Exit Sub
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "mnurcinsert_Click", False, True)
 	End Sub
 
 	Public Sub mnurcpaste_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurcpaste.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		Call rightclick_paste_row(msfg1, "SUB", 0, False)
 		If IsBilling = 1 Then
@@ -25,12 +25,12 @@ err_Renamed:
 		End If
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "mnurcpaste_Click", False, True)
 	End Sub
 
 	Private Sub msfg1_Scroll(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.Scroll
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		txtinput.Visible = False
 		dontgolostfocus = False
 		lstsalaryitems.Visible = False
@@ -127,13 +127,13 @@ err_Renamed:
 		lfcoltoprow = msfg1.LeftCol & "!" & msfg1.TopRow & "^" & msfg1.Row & "~" & msfg1.Col
 		Call LockWindowUpdate(-1)
 		Exit Sub
-err_Renamed:
+ErrHandler:
 		PlacetxtcalRecursiveCount = 0
 		Call msglog(Err.Description & Space(10) & "MSFG1_Scroll", False, True)
 	End Sub
 
 	Private Sub msfg1_SelChange(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.SelChange
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		' When the grid lacks focus, the selection collapses to the current cell.
 		If Gridfocus = False Then
@@ -146,33 +146,33 @@ err_Renamed:
 		Call lstsalaryitems_position(0, lbltooltip)
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "MSFG1_SelChange", False, True)
 	End Sub
 
 	Private Sub Pic_QM_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Pic_QM.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		Call frmmain.mnuWelrezoService_clickEvent(True, "", "", True, Me, False, "", False, "")
 		Exit Sub
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "Pic_QM_Click", False, True)
 	End Sub
 
 	Private Sub picdelete_KeyPress(ByRef KeyAscii As Integer)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		If KeyAscii = 13 Then
 			Call picdelete_Click(picdelete, New System.EventArgs())
 		End If
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "picdelete_KeyPress", False, True)
 	End Sub
 
 	Private Sub picNext_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles picNext.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		' Disabled during navigation to block repeat clicks. It is re-enabled on both the normal
 		' and error paths.
@@ -182,13 +182,13 @@ err_Renamed:
 		picNext.Enabled = True
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		picNext.Enabled = True
 		Call msglog(Err.Description & Space(10) & "picNext_Click", False, True)
 	End Sub
 
 	Private Sub picPrev_KeyPress(ByRef KeyAscii As Integer)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 
 		If KeyAscii = 13 Then
@@ -197,12 +197,12 @@ err_Renamed:
 
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "picPrev_KeyPress", False, True)
 	End Sub
 
 	Private Sub picNext_KeyPress(ByRef KeyAscii As Integer)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		If KeyAscii = 13 Then
 			Call NavigateTo_Subtbl(frmmain.msfg1, True)
@@ -211,12 +211,12 @@ err_Renamed:
 
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "picNext_KeyPress", False, True)
 	End Sub
 
 	Private Sub picok_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles picok.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		Dim result As Boolean
 		' During import, export or multi-cell auto processing, clicks are ignored unless
@@ -276,24 +276,24 @@ err_Renamed:
 		End If
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "picok_Click", False, True)
 	End Sub
 
 	Private Sub picok_KeyPress(ByRef KeyAscii As Integer)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		If KeyAscii = 13 Then
 			Call picok_Click(picok, New System.EventArgs())
 		End If
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "picok_KeyPress", False, True)
 	End Sub
 
 	Private Sub picdelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles picdelete.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 
 		If islocked Then Exit Sub
 
@@ -352,18 +352,18 @@ err_Renamed:
 
 		Exit Sub
 
-err_Renamed:
+ErrHandler:
 		Call msglog(Err.Description & Space(10) & "picdelete_Click", False, True)
 	End Sub
 
 	Private Sub picPrev_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles picPrev.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		picPrev.Enabled = False
 
 		Call NavigateTo_Subtbl(frmmain.msfg1, False)
 		picPrev.Enabled = True
 		Exit Sub
-err_Renamed:
+ErrHandler:
 		picPrev.Enabled = True
 		Call msglog(Err.Description & Space(10) & "picPrev_Click", False, True)
 	End Sub

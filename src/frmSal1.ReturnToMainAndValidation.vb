@@ -13,10 +13,10 @@ Partial Friend Class frmSal1
         Dim button As Integer = eventArgs.Button \ &H100000
         ' Shift, Control and Alt are &H10000, &H20000 and &H40000, so this gives the VB6 shift
         ' mask 1, 2 or 4.
-        Dim shift_Renamed As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
+        Dim shiftMask As Integer = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim x As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' A selected row past the grid's row count exits before the tooltip is hidden.
         If rowsel > msfg1.Rows Then Exit Sub
         pictooltip.Visible = False
@@ -27,7 +27,7 @@ Partial Friend Class frmSal1
                 ShowPopUpMnu_TxtBoxRytClk(Me, msfg1, txtinput, rowsel, colsel)
         End Select
         Exit Sub
-err_Renamed: 
+ErrHandler: 
         ' Re-enables the input box in case the error left it disabled.
         txtinput.Enabled = True
         msglog(Err.Description & Space(10) & "txtinput_MouseDown")

@@ -13,7 +13,7 @@ Partial Friend Class frmSal1
 	''' entry in the passed grid has been cleared.
 	''' </summary>
 	Private Sub Cmdbck2XML_Click_event(ByRef msfgError_warning As Object)
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
         If frmmain.checkAllErrorsCleared(msfgError_warning) Then
             ' Mode 0 clears the XML error grid and regenerates the electronic return.
             If xml_err_view \ 15 = 0 Then
@@ -62,7 +62,7 @@ Partial Friend Class frmSal1
         End If
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "Cmdbck2XML_Click", False, True)
 		
 	End Sub
@@ -73,7 +73,7 @@ Err_Renamed:
 	''' </summary>
 	Private Sub frmSalUndoEvent()
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim XLApp As Object
 		Dim xlBook As Object
@@ -117,7 +117,7 @@ Err_Renamed:
 		End If
         UndoEventInProgress = 0
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		UndoEventInProgress = 0
 		Call msglog(Err.Description & Space(10) & "frmSalUndoEvent", False, True)
 	End Sub
@@ -128,7 +128,7 @@ Err_Renamed:
 	''' </summary>
 	Private Sub frmSalRedoEvent()
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim XLApp As Object
 		Dim xlBook As Object
@@ -164,79 +164,79 @@ Err_Renamed:
 		End If
 		UndoEventInProgress = 0
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		UndoEventInProgress = 0
 		Call msglog(Err.Description & Space(10) & "frmSalRedoEvent", False, True)
 	End Sub
 	
 	Private Sub CmdMinimizeButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdMinimizebutton.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		cmdminimize_Click(cmdminimize, New System.EventArgs())
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "cmdMinimizebutton_Click", False, True)
 	End Sub
 	
 	Private Sub msfgxmlerr_EnterCell(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfgxmlerr.EnterCell
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Call MSFGXMLerr_EnterCellevent(Me, msfgxmlerr)
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "MSFGXMLerr_EnterCell", False, True)
 	End Sub
 	
 	Private Sub ImgPrint_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ImgPrint.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Call picprint_Click(picprint, New System.EventArgs())
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "ImgPrint_Click", False, True)
 	End Sub
 	
 	Private Sub ImgRedo_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ImgRedo.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Call frmSalRedoEvent()
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "ImgRedo_Click", False, True)
 	End Sub
 	
 	Private Sub ImgUndo_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ImgUndo.Click
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Call frmSalUndoEvent()
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "ImgUndo_Click", False, True)
 	End Sub
 	Private Sub ImgHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ImgHelp.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Call cmdTooltip_Click()
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "ImgHelp_Click", False, True)
 	End Sub
 	
 	Private Sub PicClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicClose.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Call picok_Click(picok, New System.EventArgs())
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "PicClose_Click", False, True)
 	End Sub
 	
 	Private Sub PicMinimize_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PicMinimize.Click
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		Dim i As Integer
 		Dim osversion As String
 		Dim sMinimizeVariables As String
@@ -265,39 +265,39 @@ Err_Renamed:
             WindowState = FormWindowState.Minimized
         End If
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "PicMinimize_Click", False, True)
 	End Sub
 	
 	Private Sub msfg1_LeaveCell(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.LeaveCell
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
         FlexRowCurCellComboPicSet(msfg1, True)
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "msfg1_LeaveCell", False, True)
 	End Sub
 	Public Sub mnucpy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnucpy.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		' Copy and paste only record the chosen item's name in mnuOther.Tag.
 		mnuOther.Tag = mnucpy.Name
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "mnucpy_Click", False, True)
 	End Sub
 	Public Sub mnupst_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnupst.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		mnuOther.Tag = mnupst.Name
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "mnupst_Click", False, True)
 	End Sub
 	
 	Public Sub mnuexport_largedata_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuexport_largedata.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim msgtext As String
 		Dim msgTitle, msgIcon As String
@@ -316,12 +316,12 @@ Err_Renamed:
 		
         ExportExtraDetailsSubtableToExcel(Me, msfg1, txtinput, lstsalaryitems, CommonDialog1Open, PBExportDesign, GetCurrentSubwindowName(frmmain.msfg1, rowselmain))
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "mnuexport_largedata_click", False, True)
 	End Sub
 	
 	Public Sub mnuopensavedfile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuopensavedfile.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
         Dim FileName As String
         Dim fs As New Scripting.FileSystemObject
         Dim msgtext As String
@@ -355,12 +355,12 @@ Err_Renamed:
         End If
         fs = Nothing
         Exit Sub
-Err_Renamed: 
+ErrHandler: 
         Call msglog(Err.Description & Space(10) & "mnuopensavedfile_click", False, True)
     End Sub
 
     Public Sub mnuimportfile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuimportfile.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim copyfromfile As String
         Dim copyfolder As New Scripting.FileSystemObject
         Dim copytofile As String
@@ -456,13 +456,13 @@ Err_Renamed:
         My.Computer.Clipboard.Clear()
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call CloseExcel(winxlapplication, TelleviaXlBook, TelleviaXlSheet, isAddin)
         Call msglog(Err.Description & Space(10) & "mnuimportfile_click", False, True)
     End Sub
 
 	Public Sub mnulargedatahelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnulargedatahelp.Click
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		
 		Dim fs As New Scripting.FileSystemObject
 		Dim filename As String
@@ -475,7 +475,7 @@ Err_Renamed:
 		
 		
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		Call msglog(Err.Description & Space(10) & "mnulargedatahelp_click", False, True)
 	End Sub
 End Class

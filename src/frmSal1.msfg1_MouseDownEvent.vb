@@ -27,7 +27,7 @@ Partial Friend Class frmSal1
         Dim tempflInpValdnFromFrmla As Boolean
         Dim PttempVisible As Boolean
         Dim ErrorMssgent As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim curnt_firstcol As Integer
         focusgot = Gridfocus
         ' The right-click target is captured before any validation moves Row/Col. With shift = -1
@@ -446,7 +446,7 @@ Partial Friend Class frmSal1
         Exit Sub
 ' Restores Gridfocus from the start of the click and logs the error. The rest of the click is
 ' abandoned.
-Err_Renamed:
+ErrHandler:
         Gridfocus = focusgot
         Call msglog(Err.Description & Space(10) & "MSFg1_MouseDown", False, True)
     End Sub

@@ -17,7 +17,7 @@ Partial Friend Class frmSal1
         Dim colno As Integer
         Dim fmt As String, col As String
         Dim equalstring As String
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
 
         If UnlockWithMsg(Me, 0, True, False) = False Then KeyCode = 0 : eventArgs.SuppressKeyPress = True : Exit Sub
@@ -285,7 +285,7 @@ Partial Friend Class frmSal1
         ' this line.
         If KeyCode = 0 Then eventArgs.SuppressKeyPress = True
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & VB.Space(10) & "txtinput_KeyDown", False, True)
     End Sub
 
