@@ -15,7 +15,7 @@ Partial Friend Class frmblankforms
 	Public Sub ShowAdditionalDetailsList(ByVal Index As Integer, ByRef keyf4 As Boolean)
 		'keyf4 used when user mistakingly press F4 key from FILE NO.
 		'if he does and presses Enter, list should show all directories
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim folders As Object
 		Dim rs As ADODB.Recordset
 		Dim cmd As ADODB.Command
@@ -117,7 +117,7 @@ Partial Friend Class frmblankforms
 		End If
 		
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "ShowAdditionalDetailsList", False, True)
 		' A failure during the query still closes the recordset.
 		Call close_recordsetcommon(rs, 0, 0, False)
@@ -125,19 +125,19 @@ err_Renamed:
 	End Sub
 	
     Private Sub imgfiledet_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles imgfiledet.Click
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Call Show_help(Me, "", "", "", GetGlobalConstantValue("FileDetails_Help", ""))
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "imgfiledet_Click", False, True)
     End Sub
 
     Private Sub LstSearch_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles lstsearch.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         Dim textindex As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' The Tag is set by TextChanged or KeyDown before the list is shown, and it decides which
         ' box receives the pick.
         If lstsearch.Tag = "FILENUM" Then
@@ -167,7 +167,7 @@ err_Renamed:
             KeyAscii = 0
         End If
         GoTo EventExitSub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "LstSearch_KeyPress", False, True)
 EventExitSub:
         ' KeyAscii is written back, and 0 cancels the key.
@@ -178,12 +178,12 @@ EventExitSub:
     End Sub
 
     Private Sub LstSearch_Leave(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles lstsearch.Leave
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If lstsearch.Visible = True Then
             lstsearch.Visible = False
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "LstSearch_LostFocus", False, True)
     End Sub
 
@@ -193,7 +193,7 @@ err_Renamed:
         Dim x As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         Dim textindex As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If lstsearch.Tag = "FILENUM" Then
             textindex = 0
         ElseIf lstsearch.Tag = "GROUP" Then 
@@ -206,13 +206,13 @@ err_Renamed:
         txtfiledetails(textindex).Focus()
         txtfiledetails(textindex).SelectionStart = Len(txtfiledetails(textindex).Text)
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "LstSearch_MouseUp", False, True)
     End Sub
 
     Private Sub TxtFileDetails_TextChanged(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles txtfiledetails.TextChanged
         Dim Index As Integer = txtfiledetails.GetIndex(eventSender)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Text set while the form is being built does not trigger suggestions.
         If IsInitializing = True Then
             Exit Sub
@@ -239,7 +239,7 @@ err_Renamed:
             isNamedit = 0
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         ' The flag is reset here so that one error does not block suggestions for good.
         isNamedit = 0
         msglog(Err.Description & Space(10) & "TxtFileDetails_Change", False, True)
@@ -249,7 +249,7 @@ err_Renamed:
         Dim KeyCode As Integer = eventArgs.KeyCode
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
         Dim Index As Integer = txtfiledetails.GetIndex(eventSender)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' All key handling here runs only when impcon is 22; otherwise keys pass through
         ' unchanged.
         If impcon = 22 Then
@@ -286,7 +286,7 @@ err_Renamed:
             eventArgs.SuppressKeyPress = True
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "TxtFileDetails_KeyDown", False, True)
     End Sub
 
@@ -296,7 +296,7 @@ err_Renamed:
         Dim Index As Integer = txtfiledetails.GetIndex(eventSender)
         Dim char_not_permitted As String
         Dim message As String = ""
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         If impcon = 22 Then
             pictooltip.Visible = False
             lbltooltip.Visible = False
@@ -400,7 +400,7 @@ err_Renamed:
             End If
         End If
         GoTo EventExitSub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "TxtFileDetails_KeyPress", False, True)
 EventExitSub:
         eventArgs.KeyChar = Chr(KeyAscii)
@@ -412,7 +412,7 @@ EventExitSub:
     Private Sub TxtFileDetails_Leave(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles txtfiledetails.Leave
         Dim Index As Integer = txtfiledetails.GetIndex(eventSender)
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' The list stays visible only when both CheckISActiveControl calls return True; otherwise
         ' it is hidden.
         If CheckISActiveControl(Me, "ListBox", "", -1) AndAlso CheckISActiveControl(Me, "WinListBox", "", -1) Then
@@ -421,7 +421,7 @@ EventExitSub:
             lstsearch.Visible = False
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "TxtFileDetails_LostFocus", False, True)
     End Sub
 

@@ -27,7 +27,7 @@ EventExitSub:
 	
 	Public Sub frmblankforms_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		
 		form_load_manual()
 		' Resize runs after form_load_manual so the layout uses the loaded state.
@@ -35,12 +35,12 @@ EventExitSub:
         ' The flag is set only if load and the first resize succeed. On error it stays 0.
         frmblankforms_loadcompleted = 1
         Exit Sub
-ERR_Renamed: 
+ErrHandler: 
         msglog(Err.Description & Space(10) & "frmblankforms_Load")
 	End Sub
 	
 	Private Sub display_tip_of_the_day_setting()
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		Dim tip_shown_id As String
 		Dim thetipText, Query As String
 		Dim rs As ADODB.Recordset
@@ -195,16 +195,16 @@ ERR_Renamed:
         rs = Nothing
         
         Exit Sub
-ERR_Renamed: 
+ErrHandler: 
 		msglog((Err.Description & Space(10)) & "display_tip_of_the_day_setting")
 		close_recordsetcommon(rs)
 	End Sub
 	
 	Private Sub cmdnexttip_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdnexttip.Click
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		displaytips()
 		Exit Sub
-ERR_Renamed: 
+ErrHandler: 
 		msglog((Err.Description & Space(10)) & "cmdnexttip_Click")
 	End Sub
 	
@@ -215,7 +215,7 @@ ERR_Renamed:
 	''' nothing, so the fallback below shows tip 3.
 	''' </summary>
 	Private Sub displaytips()
-		On Error GoTo ERR_Renamed
+		On Error GoTo ErrHandler
 		'IN THIS FUNCTION I USE LISTBOX TAG AS A TEMP VARIABLES TO GET NEXT TIP
 		Dim li As Integer
 		lbltips.Text = "Blank"
@@ -243,13 +243,13 @@ ERR_Renamed:
 		End If
 		lbltips.BringToFront()
 		Exit Sub
-ERR_Renamed: 
+ErrHandler: 
 		msglog((Err.Description & Space(10)) & "displaytips")
 	End Sub
 	
 	Private Sub cmdtipclose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdtipclose.Click
         Dim Resume1 As Boolean
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
 
         Resume1 = True
         
@@ -263,7 +263,7 @@ ERR_Renamed:
         Resume1 = False
         Exit Sub
 
-ERR_Renamed:
+ErrHandler:
         msglog((Err.Description & Space(10)) & "cmdtipclose_Click")
         ' If Close fails, the flag is cleared again so the form is not treated as closed.
         If Resume1 = True Then form_closed_in_code = False
@@ -274,7 +274,7 @@ ERR_Renamed:
     ''' state.
     ''' </summary>
     Public Sub frmblankforms_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
 
         ' These run first so the form is marked unloaded even if a later branch fails.
         IsFrmBlankFormsLoad = 0
@@ -329,22 +329,22 @@ ERR_Renamed:
         End If
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "frmblankforms_Unload")
     End Sub
 	
 	Private Sub imghelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles imghelp.Click
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim helpfilename As String
         helpfilename = ""
         Show_help(Me, "", "", "", GetGlobalConstantValue("TallytoGST_Help", helpfilename))
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "imghelp_Click")
     End Sub
 
     Private Sub ImgClickhere_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ImgClickhere.Click
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
 
         Dim ZIPPATH, methodName As String
         Dim wwwlink, strTemp As String
@@ -393,14 +393,14 @@ ERR_Renamed:
 
         Exit Sub
 
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "ImgClickhere_Click")
     End Sub
     Private Sub LblUpgrdExl_msg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles LblUpgrdExl_msg.Click
         '* GET THE INDEX USING THE SENDER !
         Dim Index As Integer = LblUpgrdExl_msg.GetIndex(eventSender)
         
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         ' Only indexes 1 and 2 open a page. Other labels in the array do nothing.
         If (Index = 1) Then
             ShellExecute(Me.Handle.ToInt32, "open", "https://support.globalsign.com/code-signing/upcoming-changes-to-codesigning#:~:text=change%20or%20Impact", "", "", SW_SHOWNORMAL)
@@ -409,14 +409,14 @@ ERR_Renamed:
         End If
         Exit Sub
 
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "LblUpgrdExl_msg_Click")
     End Sub
 
     Private Sub optdiffAssessee_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optdiffAssessee.CheckedChanged
         ' This acts only when the option becomes checked, and does nothing during initialization.
         If eventSender.Checked Then
-            On Error GoTo ERR_Renamed
+            On Error GoTo ErrHandler
             If IsInitializing Then Exit Sub
             lblGSTAssesseeName.Text = "Legal Name"
             lblpannumber.Text = "GSTIN"
@@ -426,7 +426,7 @@ ERR_Renamed:
             txtPANnum.Visible = True
 
             Exit Sub
-ERR_Renamed:
+ErrHandler:
             msglog(Err.Description & Space(10) & "optdiffAssessee_Click")
         End If
     End Sub
