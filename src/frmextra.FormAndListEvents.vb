@@ -89,7 +89,7 @@ EventExitSub:
 ErrHand:
         msglog(Err.Description & Space(10) & "frmextra_Load", False, True)
     End Sub
-    Private Sub setgrid(ByRef str_Renamed As String)
+    Private Sub setgrid(ByRef selectedName As String)
         On Error GoTo ErrHand
         Dim i As Integer
         Dim tmpay As String
@@ -135,12 +135,12 @@ ErrHand:
             cmbnames.Sorted = False
             cmbnames.Items.Insert(0, "All")
             cmbnames.Text = "All"
-            str_Renamed = "All"
+            selectedName = "All"
         End If
 
         MSFGextra.Visible = True 'set hide in define grid
         rsmaster.MoveFirst()
-        If str_Renamed = "All" Then
+        If selectedName = "All" Then
             MSFGextra.Rows = RecordStartRow
             msfgtemp.Rows = 0
             While rsmaster.EOF <> True
@@ -156,7 +156,7 @@ ErrHand:
             ' Quotes are doubled so that names with apostrophes still match. When no row matches,
             ' Find leaves the cursor at EOF, so the loop adds nothing and only the header rows
             ' remain.
-            rsmaster.Find("Name='" & Replace(str_Renamed, "'", "''") & "'")
+            rsmaster.Find("Name='" & Replace(selectedName, "'", "''") & "'")
             MSFGextra.Rows = RecordStartRow
             msfgtemp.Rows = 0
             If ((rsmaster.EOF = True) And (rsmaster.BOF = True)) Then
@@ -168,7 +168,7 @@ ErrHand:
             ' Name are still added.
             While rsmaster.EOF = False
                 If (IsDBNull(rsmaster.Fields("Name").Value) = False) Then
-                    If UCase(rsmaster.Fields("Name").Value()) <> UCase(str_Renamed) Then
+                    If UCase(rsmaster.Fields("Name").Value()) <> UCase(selectedName) Then
                         Exit While
                     End If
                 End If
