@@ -134,7 +134,7 @@ L0:
 		msglog(Err.Description & Space(10) & "sinputvalidations")
 	End Function
 	Private Sub common_print_click(ByRef msfg As AxwingridCAERPV1.Axwingrid, Optional ByRef excel_or_dos As String = "")
-		Dim v60, Set_Renamed_Renamed As Boolean
+		Dim v60, canprint As Boolean
 		On Error GoTo L0
 		' Printing stops while the cell being edited holds an invalid value.
 		If sinputvalidations(msfg) = False Then Exit Sub
@@ -193,11 +193,11 @@ L0:
 			If UCase(Trim(msfg.TextMatrix(0, 27))) = "TRUE" Then v60 = True
 		End If
 		
-		backtomainwindow(Set_Renamed_Renamed)
+		backtomainwindow(canprint)
 		
 		' The flag is read after backtomainwindow. If it is still False, the window is closed
 		' without printing.
-		If Set_Renamed_Renamed = False Then
+		If canprint = False Then
 			AfterClosingProcess()
 			Exit Sub
 		End If

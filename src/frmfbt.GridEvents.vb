@@ -6,7 +6,7 @@ Partial Friend Class frmfbt
 
     Public Sub mnusave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnusave.Click
 
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call makeinvisible()
         Dim a4 As Boolean
         With msfg1
@@ -63,26 +63,26 @@ Partial Friend Class frmfbt
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         If msfg1.Redraw = False Then msfg1.Redraw = a4
         Call msglog(Err.Description & Space(10) & "mnusave_Click", False, True)
     End Sub
     Private Sub msfg_fbt_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg_fbt.DblClick
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call grid_DblClick_event(msfg_fbt)
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "msfg_fbt_DblClick", False, True)
     End Sub
     Private Sub msfg1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.DblClick
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call grid_DblClick_event(msfg1)
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MSFG1_DblClick_EH", False, True)
     End Sub
     Private Sub grid_DblClick_event(ByRef msfg As AxwingridCAERPV1.Axwingrid)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Column 10 holds the row's flags. A "C" in either case means the field-name edit path,
         ' followed by a recalculation of that row.
         If InStr(1, UCase(msfg.TextMatrix(msfg.Row, 10)), "C") > 0 Then
@@ -121,28 +121,28 @@ err_Renamed:
             End If
         End If
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "grid_DblClick_event", False, True)
     End Sub
     Private Sub msfg1_EnterCell(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.EnterCell
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call grid_entercell_event(msfg1)
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MSFG1_EnterCell", False, True)
     End Sub
     Private Sub msfg_fbt_EnterCell(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg_fbt.EnterCell
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call grid_entercell_event(msfg_fbt)
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "msfg_fbt_EnterCell", False, True)
     End Sub
 
     Public Sub msfg1_KeyDownEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyDownEvent) Handles msfg1.KeyDownEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' Keys are ignored while the form is hidden; msfg_fbt has no such check.
         If Me.Visible = False Then Exit Sub
 
@@ -156,12 +156,12 @@ err_Renamed:
         Call grid_keydown_event(eventArgs.keyCode, eventArgs.Shift, Me, msfg1, txtinput)
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MSFG1_KeyDown", False, True)
     End Sub
 
     Private Sub msfg_fbt_KeyDownEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyDownEvent) Handles msfg_fbt.KeyDownEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         If lblgtooltip.Visible = True Then
             lblgtooltip.Visible = False
@@ -171,37 +171,37 @@ err_Renamed:
         Call grid_keydown_event(eventArgs.keyCode, eventArgs.Shift, Me, msfg_fbt, txtinput)
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "msfg_fbt_KeyDown", False, True)
     End Sub
     Private Sub msfg1_MouseMoveEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseMoveEvent) Handles msfg1.MouseMoveEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' MousePosition is in screen coordinates, not the grid-relative x/y in eventArgs.
         Call grid_mousemove_event(Me, msfg1, lblgtooltip, eventArgs.button, eventArgs.Shift, Val(eventSender.MousePosition.X), Val(eventSender.MousePosition.y), True, True)
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MSFG1_MouseMove", False, True)
     End Sub
     Private Sub msfg1_MouseUpEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseUpEvent) Handles msfg1.MouseUpEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call grid_mouseup_event(msfg1, eventArgs.button, eventArgs.Shift, eventArgs.x, eventArgs.y, 4)
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MSFG1_MouseUp", False, True)
     End Sub
     Private Sub msfg_fbt_MouseUpEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_MouseUpEvent) Handles msfg_fbt.MouseUpEvent
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call grid_mouseup_event(msfg_fbt, eventArgs.button, eventArgs.Shift, eventArgs.x, eventArgs.y, 4)
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "msfg_fbt_MouseUp", False, True)
     End Sub
 
     Public Sub msfg_fbt_RowColChange(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg_fbt.RowColChange
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         ' This grid checks no_rwcl_chg before grid_rowcolchange_event; msfg1 runs that call first
         ' and checks afterwards.
         If no_rwcl_chg = 1 Then Exit Sub
@@ -209,21 +209,21 @@ err_Renamed:
         Call common_rwclchng_and_scroll(msfg_fbt)
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "msfg_fbt_RowColChange", False, True)
     End Sub
     Private Sub msfg1_RowColChange(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.RowColChange
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Call grid_rowcolchange_event(msfg1)
         If no_rwcl_chg = 1 Then Exit Sub
 
         Call common_rwclchng_and_scroll(msfg1)
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "MSFG1_RowColChange", False, True)
     End Sub
     Private Sub common_rwclchng_and_scroll(ByRef msfg As AxwingridCAERPV1.Axwingrid)
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim xht As Integer
         Dim i As Integer
         Dim byc As Integer
@@ -312,7 +312,7 @@ err_Renamed:
         ' 4 is stored as "1!2^7~4".
         lfcoltoprow = msfg.LeftCol & "!" & msfg.TopRow & "^" & msfg.Row & "~" & msfg.Col
         Exit Sub
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "common_rwclchng_and_scroll", False, True)
     End Sub
     ''' <summary>
@@ -320,7 +320,7 @@ err_Renamed:
     ''' in twips.
     ''' </summary>
     Private Function sumheight(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByVal uptorow As Integer, Optional ByRef colflag As Boolean = False) As Integer
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         If colflag = False Then
             For i = 0 To uptorow
@@ -335,7 +335,7 @@ err_Renamed:
         End If
 
         Exit Function
-err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "sumheight", False, True)
     End Function
 

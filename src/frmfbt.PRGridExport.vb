@@ -7,7 +7,7 @@ Partial Friend Class frmfbt
 	Inherits System.Windows.Forms.Form
 
     Private Function CreateAndExportPRGrid(ByVal msfg As AxwingridCAERPV1.Axwingrid, ByRef PRGridIndexes() As String, ByVal PRGridIndexes_Ubound As Integer) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim i, r As Integer
         Dim Mno As Integer
@@ -120,7 +120,7 @@ Partial Friend Class frmfbt
         excelapp = Nothing : xlsheets = Nothing : xlsheet = Nothing
 
         Exit Function
-err_Renamed:
+ErrHandler:
         Dim errDesc As String = Err.Description
         RestoreExcelAfterError(excelapp, NumberOfSheets)
         pb1.Visible = False
@@ -132,7 +132,7 @@ err_Renamed:
 
 
 	Public Sub ExportToExcelWithData(ByVal msfg As AxwingridCAERPV1.Axwingrid, Optional ByVal ExportPRComparison As Boolean = False, Optional ByVal subwindowlist As String = "", Optional ByVal catstr As String = "", Optional filePath As String = "") 'filePath is used to save the excel file at this file path
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
 
         Dim excelapp As Object, xlsheets As Object, xlsheet As Object
         Dim caption As String
@@ -219,7 +219,7 @@ err_Renamed:
         End If
 
         Exit Sub
-err_Renamed:
+ErrHandler:
         Dim errDesc As String = Err.Description
         RestoreExcelAfterError(excelapp, NumberOfSheets)
         If IsFormLoaded("frmReport") Then

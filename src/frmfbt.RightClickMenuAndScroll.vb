@@ -8,7 +8,7 @@ Partial Friend Class frmfbt
 	Inherits System.Windows.Forms.Form
 	
 	Public Sub mnurccopy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurccopy.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		' Edit commands act on msfg_fbt while it is shown, otherwise on msfg1.
 		If msfg_fbt.Visible = False Then
@@ -18,13 +18,13 @@ Partial Friend Class frmfbt
 		End If
 		Exit Sub
 		
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "mnurccopy_Click", False, True)
 	End Sub
 	
 	
 	Public Sub mnurccut_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurccut.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		If msfg_fbt.Visible = False Then
 			rightclick_cut_row(msfg1, "SUB")
@@ -34,13 +34,13 @@ err_Renamed:
 		
 		Exit Sub
 		
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "mnurccut_Click", False, True)
 	End Sub
 	
 	
 	Public Sub mnurcdelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurcdelete.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		If msfg_fbt.Visible = False Then
 			rightclick_delete_row(msfg1, "SUB")
@@ -49,12 +49,12 @@ err_Renamed:
 		End If
 		Exit Sub
 		
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "mnurcdelete_Click", False, True)
 	End Sub
 	
 	Public Sub mnurcinsert_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurcinsert.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		If msfg_fbt.Visible = False Then
 			rightclick_insert_row(msfg1, "SUB", 0, 0, False, False)
@@ -63,12 +63,12 @@ err_Renamed:
 		End If
 		Exit Sub
 		
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "mnurcinsert_Click", False, True)
 	End Sub
 	
 	Public Sub mnurcpaste_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnurcpaste.Click
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		
 		If msfg_fbt.Visible = False Then
 			rightclick_paste_row(msfg1, "SUB", 0, False)
@@ -77,29 +77,29 @@ err_Renamed:
 		End If
 		Exit Sub
 		
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "mnurcpaste_Click", False, True)
 	End Sub
 	
 	Private Sub msfg1_Scroll(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.Scroll
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		grid_Scroll_event(msfg1)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MSFG1_Scroll", False, True)
 	End Sub
 	
 	Private Sub msfg_fbt_Scroll(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg_fbt.Scroll
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		grid_Scroll_event(msfg_fbt)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MSFG1_Scroll", False, True)
 	End Sub
 	
 	Private Sub grid_Scroll_event(ByRef msfg As AxwingridCAERPV1.Axwingrid)
 		
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		' The edit box and lists are tied to a cell that has just moved. The edit box is placed
 		' again below when placetxtflag is set.
 		txtinput.Visible = False
@@ -295,27 +295,27 @@ err_Renamed:
 		lfcoltoprow = msfg.LeftCol & "!" & msfg.TopRow & "^" & msfg.Row & "~" & msfg.Col
 		LockWindowUpdate(-1)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		PlacetxtcalRecursiveCount = 0
 		msglog(Err.Description & Space(10) & "grid_Scroll_event", False, True)
 	End Sub
 	
 	Private Sub msfg1_SelChange(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.SelChange
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		grid_selchange_event(msfg1, Me)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MSFG1_SelChange", False, True)
 	End Sub
 	Private Sub msfg_fbt_SelChange(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg_fbt.SelChange
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		grid_selchange_event(msfg_fbt, Me)
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "MSFG1_SelChange", False, True)
 	End Sub
 	Private Sub common_mouse_scroll(ByVal msg As Integer, ByVal wp As Integer, ByVal lp As Integer, ByRef Result As Integer, ByRef msfg As AxwingridCAERPV1.Axwingrid)
-		On Error GoTo err_Renamed
+		On Error GoTo ErrHandler
 		Dim NewTopRow As Integer
 		Dim WheelScrollCount As Integer
 		Select Case msg
@@ -380,7 +380,7 @@ err_Renamed:
 				End If
 		End Select
 		Exit Sub
-err_Renamed: 
+ErrHandler: 
 		msglog(Err.Description & Space(10) & "common_mouse_scroll_EH", False, True)
 	End Sub
 	
@@ -390,14 +390,14 @@ err_Renamed:
 		' acts, and never during initialization or while disabled.
 		If eventSender.Checked Then
 			Dim Index As Short = optReconcile.GetIndex(eventSender)
-			On Error GoTo err_Renamed
+			On Error GoTo ErrHandler
 			If IsInitializing Then Exit Sub
 			If optReconcile(Index).Enabled = False Then
 				Exit Sub
 			End If
 			ReconcileOptionSelect(Index, True, htype, -1, -1, False, 0)
 			Exit Sub
-err_Renamed: 
+ErrHandler: 
 			msglog(Err.Description & Space(10) & "optReconcile_Click", False, True)
 		End If
 	End Sub

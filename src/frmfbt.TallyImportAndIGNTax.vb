@@ -8,7 +8,7 @@ Partial Friend Class frmfbt
     Inherits System.Windows.Forms.Form
 
     Public Sub setPosof_all_icons()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ImgUndo.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(lblchild.Top) + VB6.PixelsToTwipsY(lblchild.Height) + 100)
         ImgRedo.Top = ImgUndo.Top
@@ -54,11 +54,11 @@ Partial Friend Class frmfbt
         End If
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "setPosof_all_icons", False, True)
     End Sub
     Public Function blockTallyDataImport() As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim importperiod As String
         Dim ExistingState As String
         Dim ch As Short, r As Integer
@@ -125,20 +125,20 @@ Err_Renamed:
         End If
         Exit Function
 ' On error, the message is logged and the value assigned so far is returned.
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "blockTallyDataImport", False, True)
     End Function
     Public Sub mnutallyimpPurchases_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnutallyimpPurchases.Click
         Dim Index As Integer = mnutallyimpPurchases.GetIndex(eventSender)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         ' The tag is stored upper-cased and trimmed so later checks can compare it directly.
         mnutallyimpmain.Tag = UCase(Trim(mnutallyimpPurchases(Index).Tag))
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "mnutallyimpPurchases_Click", False, True)
     End Sub
     Public Sub close_tempErrorXL(ByVal xlWB As Object)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim xlApp As Object
         Dim CardCode As String
         ' The Application object and full path are taken before closing, because the workbook
@@ -156,11 +156,11 @@ Err_Renamed:
         DeleteFileNew(CardCode, "close_tempErrorXL", "")
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "close_tempErrorXL", False, True)
     End Sub
     Public Sub qrmp_allsubtable_delete()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim delete_all_subtable As String
         Dim gst_form As String
         If Trim(qrmp_del_allsubtable) = "" Then Exit Sub
@@ -180,14 +180,14 @@ Err_Renamed:
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ' Clearing the string on error makes the next call exit at the empty check instead of
         ' retrying.
         qrmp_del_allsubtable = ""
         msglog(Err.Description & Space(10) & "qrmp_allsubtable_delete", False, True)
     End Sub
     Public Sub set_IGNtaxDiffcontrols()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         'Hotfix
         If InStr(1, msfg_fbt.TextMatrix(0, 27), "IGNDIFF", CompareMethod.Text) > 0 Then
             ' The shift and the 680-twip shrink ("340" * 2) are relative to the grid's current Top
@@ -208,12 +208,12 @@ Err_Renamed:
             txtIgn.Visible = False
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "set_IGNtaxDiffcontrols", False, True)
     End Sub
     Public Sub validate_IGNTAXDiff()
         Dim RowNo As Integer, ColNo As Integer, ignValue As String, sms As String
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         sms = special_lostfocus_validations(msfg_fbt, txtIgn.Text, "N99", True, False, "", 0, False)
         ignValue = get_IgntaxDiff(msfg_fbt, RowNo, ColNo)
         If sms <> "" Then
@@ -224,11 +224,11 @@ Err_Renamed:
             setflags_forfile_edit(False)
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "validate_IGNTAXDiff", False, True)
     End Sub
     Public Function IsIFF_TallySalesExcelImport(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, Optional ByVal quarter As String = "", Optional ByVal cur_month As String = "") As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         'As per the GST circular to postpone the TALLY SALES EXCEL IMPORT to Next QUARTER
         'Do Not call this function ON VAN SALES or SEZ  RCM B2C clarification
         'Specify the months after which experiation is reached.
@@ -255,7 +255,7 @@ Err_Renamed:
 
         End If
         Exit Function
-Err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "IsIFF_TallySalesExcelImport", False, True)
     End Function
     Public Function FormComponents() As System.ComponentModel.ComponentCollection

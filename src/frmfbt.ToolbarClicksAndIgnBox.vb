@@ -6,7 +6,7 @@ Partial Friend Class frmfbt
     ''' </summary>
     Private Sub Toolbar1_ButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _Toolbar1_Button13.Click, _Toolbar1_Button11.Click, _Toolbar1_Button12.Click, _Toolbar1_Button10.Click, _Toolbar1_Button9.Click, _Toolbar1_Button8.Click, _Toolbar1_Button7.Click, _Toolbar1_Button6.Click, _Toolbar1_Button5.Click, _Toolbar1_Button4.Click, _Toolbar1_Button3.Click, _Toolbar1_Button2.Click, _Toolbar1_Button1.Click
         Dim tbbuttons As System.Windows.Forms.ToolStripItem = eventSender
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim msgstring As String
         ' Clicks are ignored while a child window is open.
         If inchildwindow = True Then Exit Sub
@@ -160,7 +160,7 @@ Partial Friend Class frmfbt
             End If
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         msgstring = Err.Description & Space(10) & "Toolbar1_ButtonClick"
         Call msglog(msgstring, False)
     End Sub
@@ -169,7 +169,7 @@ Err_Renamed:
     ''' purchase steps.
     ''' </summary>
     Private Sub mnutallyimpmain_Click_event(ByRef strtag As String, Optional ByVal FormName As String = "")
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Dim gstr1rate As Integer
         Select Case UCase(strtag)
             Case "EXTRACT_TALLY"
@@ -226,7 +226,7 @@ Err_Renamed:
                 End If
         End Select
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "mnutallyimpmain_Click_event", False)
     End Sub
     ''' <summary>
@@ -235,7 +235,7 @@ Err_Renamed:
     ''' </summary>
     Private Sub Toolbar2_ButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _Toolbar2_Button7.Click, _Toolbar2_Button6.Click, _Toolbar2_Button5.Click, _Toolbar2_Button4.Click, _Toolbar2_Button3.Click, _Toolbar2_Button2.Click, _Toolbar2_Button1.Click
         Dim tbbuttons As System.Windows.Forms.ToolStripItem = eventSender
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If inchildwindow = True Then Exit Sub
         If sinputvalidations(msfg1) = False Then Exit Sub
         Call makeinvisible()
@@ -293,7 +293,7 @@ Err_Renamed:
             If Toolbar2.IsDisposed = False Then CType(Toolbar2.Items(tbbuttons.Owner.Items.IndexOf(tbbuttons)), System.Windows.Forms.ToolStripButton).Checked = False
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "Toolbar2_ButtonClick", False)
     End Sub
     ''' <summary>
@@ -301,14 +301,14 @@ Err_Renamed:
     ''' </summary>
     Private Sub txtIgn_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtIgn.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         If KeyAscii = 13 Then
             msfg_fbt.Focus()
         Else
             Call special_keypress_validations(txtIgn, KeyAscii, "N99", msfg_fbt)
         End If
         GoTo EventExitSub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "txtIgn_KeyPress", False)
 EventExitSub:
         ' This runs after an error too, because the error handler falls through. A key code of 0
@@ -322,10 +322,10 @@ EventExitSub:
     ''' The IGN tax difference is checked whenever the box loses focus, not only after an edit.
     ''' </summary>
     Private Sub txtIgn_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtIgn.Leave
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
         Call validate_IGNTAXDiff()
         Exit Sub
-Err_Renamed:
+ErrHandler:
         Call msglog(Err.Description & Space(10) & "txtIgn_LostFocus", False)
     End Sub
 End Class

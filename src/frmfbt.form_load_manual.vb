@@ -7,7 +7,7 @@ Partial Class frmfbt
 	''' remaining steps, clears no_rwcl_chg and logs the message.
 	''' </summary>
 	Public Sub form_load_manual()
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		set_loadedformslist(Me.Name)
 		
 		If IsfrmfbtLoad = 1 Then Exit Sub
@@ -326,7 +326,7 @@ Partial Class frmfbt
 			
 		End If
 		Exit Sub
-Err_Renamed: 
+ErrHandler: 
 		no_rwcl_chg = 0
 		msglog(Err.Description & Space(10) & "frmfbt_form_load_manual", False, True)
 	End Sub

@@ -6,11 +6,11 @@ Partial Friend Class frmfbt
     ''' <summary>
     ''' Moves the pending "code,category" entries for the current software into a temporary
     ''' two-column grid, then opens and recalculates each matching schedule row, and saves if
-    ''' anything was processed. Any error jumps to error_Renamed, which restores Redraw and logs.
+    ''' anything was processed. Any error jumps to ErrHandler, which restores Redraw and logs.
     ''' </summary>
     Private Sub vc_pending_process()
         'Code Added oon 27 June 2016------------------------Start-----------------------------
-        On Error GoTo error_Renamed
+        On Error GoTo ErrHandler
         Dim cellarray() As String
         Dim numoframs As Integer
         Dim rowarray() As String
@@ -392,7 +392,7 @@ Partial Friend Class frmfbt
             frmmain.MsfgInter.Unload(numoftimes)
         End If
         Exit Sub
-error_Renamed:
+ErrHandler:
 
         ' Restores only under the same ay_First_part condition under which Redraw was turned off.
         If ay_First_part < 2022 Then
