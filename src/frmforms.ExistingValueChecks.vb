@@ -8,7 +8,7 @@ Partial Friend Class frmforms
     ''' already set.
     ''' </summary>
     Public Function anyValueExist(ByVal strID As String, Optional ByRef chk_spl_subwind As Boolean = False, Optional ByRef msgStr As String = "", Optional ByVal Check_NoTbImprtrow As Boolean = False, Optional ByVal XlFlexImport As Boolean = False, Optional ByRef fromTB As Boolean = False) As Boolean
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim frm_index As Integer, row_index As Integer, rows_limit As Integer
         Dim col_arr() As String, col_index As Integer, str_col As String, col_index2 As Integer
         Dim str_form As String, io_type As String = "", Exist_IOCellVal As Boolean, tmpStr As String
@@ -113,7 +113,7 @@ Partial Friend Class frmforms
             Next
         End If
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "anyvalueExist", False, True)
     End Function
     ''' <summary>
@@ -122,7 +122,7 @@ err_Renamed:
     ''' amount to SpecalIndexProcessing_TLY.
     ''' </summary>
     Private Function check_specialIndex_ValueExist_frmTB()
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim K As Integer, COAC_S As String = ""
         For K = 8 To frmTB.MSFgTrialBal.Rows - 1
             If UCase(Trim(frmTB.MSFgTrialBal.TextMatrix(K, 18))) <> "Y" Then 'parent row
@@ -169,7 +169,7 @@ err_Renamed:
             End If
         Next
         Exit Function
-err_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "check_specialIndex_ValueExist_frmTB", False, True)
     End Function
     ''' <summary>
@@ -178,7 +178,7 @@ err_Renamed:
     ''' </summary>
     Public Function deleteOldValues(ByRef strID As String, ByRef pb1 As System.Windows.Forms.ProgressBar, Optional ByRef comboOnly As Byte = 0, Optional ByRef AvoidDele_ItrNoTbImpID As Boolean = False, Optional ByRef XlFlexImport As Boolean = False) As Boolean
         'avoid this loop when you are converting tb ad may loose values for TB import rows which dele. for no tb import rows
-        On Error GoTo err_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer, loop_index As Integer, combos_list As String = "", next_col As Integer
         Dim frm_index As Integer, row_index As Integer
         Dim goto_nextCol As Boolean, foldername As String, colForFolder As Integer
@@ -339,7 +339,7 @@ err_Renamed:
         End If
         rowsel = pre_row_sel : colsel = pre_col_sel
         Exit Function
-err_Renamed:
+ErrHandler:
         rowsel = pre_row_sel : colsel = pre_col_sel
         msglog(Err.Description & Space(10) & "deleteOldValues", False, True)
     End Function

@@ -14,7 +14,7 @@ Partial Friend Class frmforms
 
     Private Sub frmforms_FormClosed(eventSender As Object, eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         'call this function only once
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         If isfprmsfrmclosed_forcefully = 1 Then Exit Sub
         isfprmsfrmclosed_forcefully = 1
         IsfrmformsLoad = 0
@@ -23,7 +23,7 @@ Partial Friend Class frmforms
         ' Appends a close entry with the status text and the time to the running log string.
         cmbResVal &= " frmforms_closed: " & frmmain.cmbResStatus.Text & "," & Format(Now, "dd-MMM-yyyy hh:mm:ss tt")
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "Form_Unload", False, True)
     End Sub
     Private Sub VScroll1_Scroll(eventSender As Object, eventArgs As System.Windows.Forms.ScrollEventArgs) Handles VScroll1.Scroll
@@ -41,7 +41,7 @@ ERR_Renamed:
 
     Public Sub NavigateTo_Subtbl(NextSubtbl As Boolean)
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim fromval As Integer
         Dim toval As Integer
@@ -90,12 +90,12 @@ ERR_Renamed:
             End If
         End If
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "NavigateTo_Subtbl", False, True)
     End Sub
 
     Public Sub setPosof_all_icons()
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         ImgRedo.Top = ImgUndo.Top
         picprint.Top = ImgUndo.Top
         picExcelImport.Top = ImgUndo.Top
@@ -136,12 +136,12 @@ ERR_Renamed:
             Pic_QM.Left = cmdTooltip.Left
         End If
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "setPosof_all_icons", False, True)
     End Sub
 
     Public Sub saveseparatefile(ByVal filetype As String)
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim c As String
         Dim tempfile As String
         Dim ChildufnEN As String
@@ -168,13 +168,13 @@ ERR_Renamed:
         setflags_forfile_edit(False)
         frmmain.saveselect(False, "", "", False)
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "saveseparatefile", False, True)
     End Sub
 
 #Region "  Combo ITR "
     Private Sub SelectupdatedReturnType()
-        On Error GoTo ERR_Renamed
+        On Error GoTo ErrHandler
         Dim index, j, setfocusrow, setfocuscol, setfocusgrid As Integer
         set_dof()
         Dim sResult As String = get_result_from_formula(frmmain.msfg1, "1.04.01.00.00.00,2,1")
@@ -209,7 +209,7 @@ ERR_Renamed:
         CType(MSFGform1(setfocusgrid), Control).Focus()
 
         Exit Sub
-ERR_Renamed:
+ErrHandler:
         msglog(Err.Description & Space(10) & "SelectupdatedReturnType", False, True)
     End Sub
 #End Region
