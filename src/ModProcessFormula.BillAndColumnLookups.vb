@@ -17,7 +17,6 @@ Partial Module ModProcessFormula
 		col_str = UCase(Trim(Mid(code, 9, Len(code) - 9)))
 		For tcol = 0 To frmBill.MSFGViewbill.Cols - 1
 			If UCase(Trim(frmBill.MSFGViewbill.TextMatrix(0, tcol))) = col_str Then
-				'UPGRADE_WARNING: Couldn't resolve default property of object val_clear_coma(frmBill.MSFGViewbill.TextMatrix(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
 				get_bil_col = val_clear_coma(frmBill.MSFGViewbill.TextMatrix(frmBill.oldrow, tcol))
 				Exit Function
 			End If
@@ -79,7 +78,6 @@ show_err:
 			get_BillNo = CStr(1)
 		End If
 		rs.Close()
-		'UPGRADE_NOTE: Object rs may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
 		rs = Nothing
 		Exit Function
 send_err: 
