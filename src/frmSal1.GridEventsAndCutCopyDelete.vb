@@ -234,7 +234,6 @@ sonu:
 
     End Sub
 
-    'UPGRADE_WARNING: Event msfg1.RowColChange may fire when form is initialized.
     Private Sub msfg1_RowColChange(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles msfg1.RowColChange
 
         Dim i As Integer

@@ -22,7 +22,6 @@ Partial Friend Class frmSal1
 		
 		Dim j As Integer
 		Dim k As Integer
-		'UPGRADE_WARNING: Dim has a new behavior.
 		Dim chrContent As String
 		Dim ind As Integer
 		
