@@ -25,7 +25,6 @@ Partial Friend Class frmblankforms
             pictooltip.Visible = False
             lbltooltip.Visible = False
             If Button = 2 Then
-                'UPGRADE_WARNING: Couldn't resolve default property of object txtfiledetails(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 Call ShowPopUpMnu_TxtBoxRytClk(Me, Nothing, txtfiledetails(Index), 0, 0, False, False, True)
             End If
         End If
@@ -165,9 +164,7 @@ FileDeatilBoxMouseDown_Error:
                         Check_MoveTaxFileOnGroupChange = False ' Do not continue further process and maintain field values as it is.
                     ElseIf res = MsgBoxResult.Cancel Then
                         'Reset the controls
-                        'UPGRADE_WARNING: Couldn't resolve default property of object txtfiledetails.Item(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                         txtfiledetails.Item(1).Text = frmmain.msfg1.get_TextMatrix(7, 6)
-                        'UPGRADE_WARNING: Couldn't resolve default property of object txtfiledetails.Item(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                         txtfiledetails.Item(2).Text = frmmain.msfg1.get_TextMatrix(7, 7)
                         Me.lstsearch.Visible = False
                         Check_MoveTaxFileOnGroupChange = False
