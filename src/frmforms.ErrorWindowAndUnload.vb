@@ -5,7 +5,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Partial Friend Class frmforms
 	Inherits System.Windows.Forms.Form
 
-    'UPGRADE_WARNING: Scope of variable isfprmsfrmclosed_forcefully was changed to Form level. Click for more: 'ms-help://MS.VSCC.v90/dfcdl/2291857821536939.htm'
     'variable is made global since unload event is called when close() is called on this object
 
 Private Sub form_queryunload_event(ByRef Cancel As Boolean, ByRef UnloadMode As Integer, Optional ByRef for_saving As Byte = 0)
