@@ -65,7 +65,7 @@ Partial Friend Class frmEreturnSubmit
                 msfgtemp.Col = sortcol
                 msfgtemp.Row = StartRow
                 msfgtemp.RowSel = EndRow
-                msfgtemp.Sort = 8 'sort the diff column by decreasing order to find the positive maximum, so we can adjust(increment/decrement the DR/CR column(or row/col) based upon the sign of the diff value, depends upon the INC or DEC parameter)
+                msfgtemp.Sort = wingridCAERPV1.FlexSortConstants.flexSortStringDescending 'sort the diff column by decreasing order to find the positive maximum, so we can adjust(increment/decrement the DR/CR column(or row/col) based upon the sign of the diff value, depends upon the INC or DEC parameter)
 
                 ' Rows with a blank diff are left out of the second sort, so the unit always goes
                 ' to a row that has a computed difference.
@@ -104,7 +104,7 @@ Partial Friend Class frmEreturnSubmit
                 msfgtemp.RowSel = EndRow
                 ' After this re-sort the rows are back in sequence-number order, so the block
                 ' search below works on row positions rather than on the diff order.
-                msfgtemp.Sort = 3 'decreasing order of sortnumber. Decreasing order is used as we can find the Two roundoff rows considered for adjusting diff(respectively -1 and +1 of the diff value are present at the top). In increasing order, this wont happpen
+                msfgtemp.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending 'decreasing order of sortnumber. Decreasing order is used as we can find the Two roundoff rows considered for adjusting diff(respectively -1 and +1 of the diff value are present at the top). In increasing order, this wont happpen
 
                 If sortcol <> 3 Then
                     'recalculate each row whether it is adjusted or not and its diff value is 0..if so skip the row, since it need not be adjusted...

@@ -195,7 +195,7 @@ Partial Friend Class frmEreturnSubmit
         End If
 
 307:    CObj(frmmain.Controls("rulesGrid")).col = 0
-308:    CObj(frmmain.Controls("rulesGrid")).Sort = 1
+308:    CObj(frmmain.Controls("rulesGrid")).Sort = wingridCAERPV1.FlexSortConstants.flexSortGenericAscending
 309:    For rowIdx = 0 To CObj(frmmain.Controls("rulesGrid")).rows - 1
             ' The rules are sorted on column 0 so rows for the same name sit together. The first
             ' rule flagged "#ForOnlyDateImport$YES|" is moved to the last row of its group, and
