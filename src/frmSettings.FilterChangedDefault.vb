@@ -184,7 +184,7 @@ Partial Friend Class frmSettings
         MsfgOptionsGrid.Row = 0
         MsfgOptionsGrid.RowSel = MsfgOptionsGrid.Rows - 1
         MsfgOptionsGrid.CellBackColor = ColorTranslator.FromOle(&H8000000F)
-        MsfgOptionsGrid.CellAlignment = 1
+        MsfgOptionsGrid.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
 
         PicUserBtns(1).Visible = False
         ' This centres the remaining button; with a 9000-twip form and a 1200-twip button, Left is

@@ -43,7 +43,7 @@ Partial Friend Class frmSettings
 
         ' Each block below sets Row/RowSel and Col/ColSel before a cell property, so the property
         ' covers exactly that range.
-        MsfgOptionsGrid.FillStyle = 1
+        MsfgOptionsGrid.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
 
         MsfgOptionsGrid.Row = iBlank_row
         MsfgOptionsGrid.RowSel = iBlank_row
@@ -133,7 +133,7 @@ Partial Friend Class frmSettings
         MsfgOptionsGrid.Row = 0
         MsfgOptionsGrid.ColSel = MsfgOptionsGrid.Cols - 1
         MsfgOptionsGrid.RowSel = MsfgOptionsGrid.Rows - 1
-        MsfgOptionsGrid.CellAlignment = 1
+        MsfgOptionsGrid.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
 
         Call HideOtherOptions()
 
@@ -175,32 +175,32 @@ ErrorHandler:
                 MsfgOptionsGrid.Row = iRow
                 If VB.UCase(VB.Trim(MsfgOptionsGrid.get_TextMatrix(iRow, module_level_col))) = "P" Then
                     MsfgOptionsGrid.Col = iinputtype_Col
-                    MsfgOptionsGrid.CellPictureAlignment = 7
+                    MsfgOptionsGrid.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     MsfgOptionsGrid.CellPicture = WingridCellPicture((curdir1 & "\Icons\cmb1.ico"))
 
 
                 ElseIf VB.UCase(VB.Trim(MsfgOptionsGrid.get_TextMatrix(iRow, module_level_col))) = opt_PrgAndUserLevel Then
                     MsfgOptionsGrid.Col = iinputtype_Col
-                    MsfgOptionsGrid.CellPictureAlignment = 7
+                    MsfgOptionsGrid.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     MsfgOptionsGrid.CellPicture = WingridCellPicture((curdir1 & "\Icons\cmb1.ico"))
                     MsfgOptionsGrid.Col = iSEl_Option_Col
-                    MsfgOptionsGrid.CellPictureAlignment = 7
+                    MsfgOptionsGrid.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     MsfgOptionsGrid.CellPicture = WingridCellPicture((curdir1 & "\Icons\cmb1.ico"))
                 ElseIf VB.UCase(VB.Trim(MsfgOptionsGrid.get_TextMatrix(iRow, module_level_col))) = "U" Then
                     MsfgOptionsGrid.Col = iSEl_Option_Col
-                    MsfgOptionsGrid.CellPictureAlignment = 7
+                    MsfgOptionsGrid.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     MsfgOptionsGrid.CellPicture = WingridCellPicture((curdir1 & "\Icons\cmb1.ico"))
                 ElseIf VB.UCase(VB.Trim(MsfgOptionsGrid.get_TextMatrix(iRow, module_level_col))) = "F" Then
                     MsfgOptionsGrid.Col = iinputtype_Col
-                    MsfgOptionsGrid.CellPictureAlignment = 7
+                    MsfgOptionsGrid.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     MsfgOptionsGrid.CellPicture = WingridCellPicture((curdir1 & "\Icons\cmb1.ico"))
 
                 Else
                     MsfgOptionsGrid.Col = iinputtype_Col
-                    MsfgOptionsGrid.CellPictureAlignment = 7
+                    MsfgOptionsGrid.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     MsfgOptionsGrid.CellPicture = WingridCellPicture((curdir1 & "\Icons\cmb1.ico"))
                     MsfgOptionsGrid.Col = iSEl_Option_Col
-                    MsfgOptionsGrid.CellPictureAlignment = 7
+                    MsfgOptionsGrid.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     MsfgOptionsGrid.CellPicture = WingridCellPicture((curdir1 & "\Icons\cmb1.ico"))
 
                 End If
@@ -212,7 +212,7 @@ ErrorHandler:
         If VB.UCase(VB.Trim(MsfgOptionsGrid.get_TextMatrix(iRow, levelMustbeP))) <> "" Then
             MsfgOptionsGrid.Row = iRow
             MsfgOptionsGrid.Col = iHelp
-            MsfgOptionsGrid.CellPictureAlignment = 7
+            MsfgOptionsGrid.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
             MsfgOptionsGrid.CellPicture = WingridCellPicture((curdir1 & "\Icons\THelp.bmp"))
         End If
 
