@@ -255,7 +255,7 @@ err_trap:
         redrawflg = MSFgTrialBal.Redraw
         MSFgTrialBal.Redraw = False
         For k = j To i
-            MSFgTrialBal.FillStyle = 1
+            MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
             MSFgTrialBal.Row = k
             MSFgTrialBal.RowSel = k
             MSFgTrialBal.Col = 0
@@ -263,7 +263,7 @@ err_trap:
             ' Each row is first reset to the system window colour so that styles left by an
             ' earlier pass do not remain.
             MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(&H80000005)
-            MSFgTrialBal.FillStyle = 0
+            MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
             ' A column 18 of "H" or a column 6 of "TOTAL" marks a heading or total row, which is
             ' shown bold on grey.
             If UCase(Trim(MSFgTrialBal.get_TextMatrix(k, 18))) = "H" Or UCase(Trim(MSFgTrialBal.get_TextMatrix(k, 6))) = "TOTAL" Then
@@ -271,7 +271,7 @@ err_trap:
                 MSFgTrialBal.Row = k
                 MSFgTrialBal.RowSel = k
                 MSFgTrialBal.ColSel = MSFgTrialBal.Cols - 1
-                MSFgTrialBal.FillStyle = 1
+                MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                 MSFgTrialBal.CellFontBold = True
                 MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(&HF0F0F0)
                 MSFgTrialBal.CellForeColor = ColorTranslator.FromOle(&H80000008)
@@ -284,7 +284,7 @@ err_trap:
                     MSFgTrialBal.Row = k
                     MSFgTrialBal.RowSel = k
                     MSFgTrialBal.ColSel = MSFgTrialBal.Cols - 1
-                    MSFgTrialBal.FillStyle = 1
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                     MSFgTrialBal.CellForeColor = ColorTranslator.FromOle(0)
                 End If
             ElseIf UCase(Trim(MSFgTrialBal.get_TextMatrix(k, 18))) = "Y" Then
@@ -296,16 +296,16 @@ err_trap:
                     MSFgTrialBal.Row = k
                     MSFgTrialBal.RowSel = k
                     MSFgTrialBal.ColSel = MSFgTrialBal.Cols - 1
-                    MSFgTrialBal.FillStyle = 1
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                     MSFgTrialBal.CellForeColor = ColorTranslator.FromOle(&H80000008)
-                    MSFgTrialBal.FillStyle = 0
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
                 End If
                 If TureColor = False And MSFgTrialBal.get_TextMatrix(k, 8) <> "" Then
                     MSFgTrialBal.Col = 8
                     MSFgTrialBal.Row = k
                     MSFgTrialBal.RowSel = k
                     MSFgTrialBal.ColSel = 8
-                    MSFgTrialBal.FillStyle = 1
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(&HF0F0F0)
                     ' Amount cells are bold only when the index in column 11 has at most one ".".
                     ' "3.2" is bold and "3.2.1" is not.
@@ -317,7 +317,7 @@ err_trap:
                     MSFgTrialBal.Row = k
                     MSFgTrialBal.RowSel = k
                     MSFgTrialBal.ColSel = 9
-                    MSFgTrialBal.FillStyle = 1
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(&HF0F0F0)
                     respos = InStr(1, MSFgTrialBal.get_TextMatrix(k, 11), ".")
                     If InStr(respos + 1, MSFgTrialBal.get_TextMatrix(k, 11), ".") = 0 Then MSFgTrialBal.CellFontBold = True
@@ -328,7 +328,7 @@ err_trap:
                     MSFgTrialBal.Row = k
                     MSFgTrialBal.RowSel = k
                     MSFgTrialBal.ColSel = 1
-                    MSFgTrialBal.FillStyle = 1
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(&HF0F0F0)
                     respos = InStr(1, MSFgTrialBal.get_TextMatrix(k, 11), ".")
                     If InStr(respos + 1, MSFgTrialBal.get_TextMatrix(k, 11), ".") = 0 Then MSFgTrialBal.CellFontBold = True
@@ -338,7 +338,7 @@ err_trap:
                     MSFgTrialBal.Row = k
                     MSFgTrialBal.RowSel = k
                     MSFgTrialBal.ColSel = 2
-                    MSFgTrialBal.FillStyle = 1
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(&HF0F0F0)
                     If InStr(respos + 1, MSFgTrialBal.get_TextMatrix(k, 11), ".") = 0 Then MSFgTrialBal.CellFontBold = True
                 End If
@@ -358,17 +358,17 @@ err_trap:
                 MSFgTrialBal.RowSel = k
                 MSFgTrialBal.Col = 0
                 MSFgTrialBal.ColSel = MSFgTrialBal.Cols - 1
-                MSFgTrialBal.FillStyle = 1
+                MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                 MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(&HF0F0F0)
                 If MSFgTrialBal.get_TextMatrix(k, 20) = "L" Then
                     MSFgTrialBal.Col = 9
-                    MSFgTrialBal.FillStyle = 0
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(0)
                     MSFgTrialBal.Col = 2
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(0)
                 ElseIf MSFgTrialBal.get_TextMatrix(k, 20) = "A" Then
                     MSFgTrialBal.Col = 8
-                    MSFgTrialBal.FillStyle = 0
+                    MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(0)
                     MSFgTrialBal.Col = 1
                     MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(0)
@@ -382,7 +382,7 @@ err_trap:
                         MSFgTrialBal.Row = k
                         MSFgTrialBal.Col = 0
                         MSFgTrialBal.ColSel = MSFgTrialBal.Cols - 1
-                        MSFgTrialBal.FillStyle = 1
+                        MSFgTrialBal.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                         MSFgTrialBal.CellForeColor = System.Drawing.Color.Red
                         MSFgTrialBal.CellBackColor = ColorTranslator.FromOle(&HF0F0F0)
                     End If

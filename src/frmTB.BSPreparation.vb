@@ -79,9 +79,9 @@ Partial Friend Class frmTB
             ' pointing to extra col for BS heading 
             MsfgBS.Row = headernum
             MsfgBS.Col = BSAmtCol1
-            MsfgBS.CellAlignment = 7
+            MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgBS.Col = BSMainamtCol1
-            MsfgBS.CellAlignment = 7
+            MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             set_col_width(MsfgBS, headernum, Colwid)
 
             rowDescNum = getrownum("rowDesc", 0, MsfgBS, 1)
@@ -188,13 +188,13 @@ Partial Friend Class frmTB
                         MsfgBS.Col = BSMainamtCol1
                         MsfgBS.Row = MsfgBS.Rows - 1
                         MsfgBS.CellFontBold = True
-                        MsfgBS.CellPictureAlignment = 2
+                        MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                         MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
                         ' The underline picture is drawn on the total cell and on the cell
                         ' directly above it.
                         MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
                         MsfgBS.Row = MsfgBS.Rows - 2
-                        MsfgBS.CellPictureAlignment = 2
+                        MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                         MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
                         ' Appends total tags to the argument cell. With BSMainamtCol1 = 5, this
@@ -209,11 +209,11 @@ Partial Friend Class frmTB
                             MsfgBS.Col = BSPrevAmtCol1
                             MsfgBS.Row = MsfgBS.Rows - 1
                             MsfgBS.CellFontBold = True
-                            MsfgBS.CellPictureAlignment = 2
+                            MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                             MsfgBS.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
                             MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
                             MsfgBS.Row = MsfgBS.Rows - 2
-                            MsfgBS.CellPictureAlignment = 2
+                            MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                             MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
                         End If
 
@@ -246,13 +246,13 @@ Partial Friend Class frmTB
             MsfgBS.Row = Headernum
             MsfgBS.Col = BSAmtCol1 'trial balance of curr yr=4
 
-            MsfgBS.CellAlignment = 7
+            MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgBS.Col = BSAmtCol2
-            MsfgBS.CellAlignment = 7
+            MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgBS.Col = BSMainamtCol1
-            MsfgBS.CellAlignment = 7
+            MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgBS.Col = BSMainamtCol2
-            MsfgBS.CellAlignment = 7
+            MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
 
             blankcolno = Headernum + 2
             set_col_width(MsfgBS, Headernum, Colwid)
@@ -328,23 +328,23 @@ Partial Friend Class frmTB
                 MsfgBS.CellFontBold = True
 
                 MsfgBS.Col = BSMainamtCol1
-                MsfgBS.CellPictureAlignment = 2
+                MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
 
                 MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
                 MsfgBS.Row = MsfgBS.Rows - 2
-                MsfgBS.CellPictureAlignment = 2
+                MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
 
                 MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
                 MsfgBS.Row = MsfgBS.Rows - 1
                 MsfgBS.Col = BSMainamtCol2
-                MsfgBS.CellPictureAlignment = 2
+                MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
 
                 MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
                 MsfgBS.Row = MsfgBS.Rows - 2
-                MsfgBS.CellPictureAlignment = 2
+                MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
 
                 MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
@@ -353,20 +353,20 @@ Partial Friend Class frmTB
                     'To see what is BS Amoount value of index is to be taken,check from code of TB function making total and accordingly print
                     'after PL total of the current year coloumn to get profit balance which is then added for the total of Both amount show TB total of both columns
                     MsfgBS.Col = BSPrevAmtCol1
-                    MsfgBS.CellPictureAlignment = 2
+                    MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                     MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
                     MsfgBS.Row = MsfgBS.Rows - 2
-                    MsfgBS.CellPictureAlignment = 2
+                    MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                     MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
                     MsfgBS.Row = MsfgBS.Rows - 1
                     MsfgBS.Col = BSPrevAmtCol2
-                    MsfgBS.CellPictureAlignment = 2
+                    MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                     MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
                     MsfgBS.Row = MsfgBS.Rows - 2
-                    MsfgBS.CellPictureAlignment = 2
+                    MsfgBS.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                     MsfgBS.CellPicture = WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
 
                     ' Both description columns are narrowed by 1.1 to make room for the
@@ -405,12 +405,12 @@ Partial Friend Class frmTB
 
             MsfgBS.Row = Headernum
             MsfgBS.Col = i
-            MsfgBS.CellAlignment = 4
+            MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
         Next
         MsfgBS.set_MergeRow(Headernum, True)
         MsfgBS.Row = Headernum
         MsfgBS.Col = 0
-        MsfgBS.CellAlignment = 4
+        MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
         MsfgBS.set_RowHeight(Headernum, 400)
 
         'row for balance sheet heading
@@ -420,12 +420,12 @@ Partial Friend Class frmTB
             MsfgBS.set_TextMatrix(Headernum, i, bs_heading)
             MsfgBS.Row = Headernum
             MsfgBS.Col = i
-            MsfgBS.CellAlignment = 4
+            MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
         Next
         MsfgBS.set_MergeRow(Headernum, True)
         MsfgBS.Row = Headernum
         MsfgBS.Col = 0
-        MsfgBS.CellAlignment = 4
+        MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
         MsfgBS.set_RowHeight(Headernum, 400)
 
         ' Headernum now points to the heading row, while blankcolno was computed from the header
@@ -445,12 +445,12 @@ Partial Friend Class frmTB
                     MsfgBS.Row = Headernum
                     MsfgBS.Col = i
                     MsfgBS.CellFontBold = True
-                    MsfgBS.CellAlignment = 7
+                    MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                 Next
                 MsfgBS.set_MergeRow(Headernum, True)
                 MsfgBS.Row = Headernum
                 MsfgBS.Col = 0
-                MsfgBS.CellAlignment = 7
+                MsfgBS.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                 MsfgBS.set_RowHeight(Headernum, 400)
 
             End If

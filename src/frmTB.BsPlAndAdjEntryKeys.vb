@@ -203,25 +203,25 @@ ErrHandler:
 			MsfgLedgers.set_TextMatrix(MsfgLedgers.Rows - 1, col, Trim(MSFgTrialBal.get_TextMatrix(MSFgTrialBal.Row, 10)))
 			MsfgLedgers.Row = 0
 			MsfgLedgers.Col = col
-			MsfgLedgers.CellAlignment = 4
+			MsfgLedgers.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
 		Next col
 		'merge the first row and display fit the text info
 		MsfgLedgers.set_MergeRow(0, True)
 		MsfgLedgers.Row = 0
 		MsfgLedgers.Col = 0
-		MsfgLedgers.CellAlignment = 4
+		MsfgLedgers.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
 		
 		' make the row highlited for group
 		MsfgLedgers.ColSel = MsfgLedgers.Cols - 1
 		' FillStyle 1 applies the cell formatting to the whole selected range, not just the
 		' current cell.
-		MsfgLedgers.FillStyle = 1 ' so that formating applies to the complete rows
+		MsfgLedgers.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat ' so that formating applies to the complete rows
 		MsfgLedgers.CellFontBold = True
 		MsfgLedgers.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
 		MsfgLedgers.set_MergeRow(MsfgLedgers.Rows - 1, True)
 		MsfgLedgers.Row = 0
 		MsfgLedgers.Col = 0
-		MsfgLedgers.CellAlignment = 4
+		MsfgLedgers.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
 		'Adding columns headings
 		MsfgLedgers.AddItem("")
 		MsfgLedgers.set_TextMatrix(MsfgLedgers.Rows - 1, 0, "Ledgers")
@@ -237,10 +237,10 @@ ErrHandler:
 		MsfgLedgers.CellBackColor = System.Drawing.ColorTranslator.FromOle(&HF0F0F0)
 		MsfgLedgers.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
 		' Reset to single-cell formatting so later cell settings do not spread across the row.
-		MsfgLedgers.FillStyle = 0
+		MsfgLedgers.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
 		'for adding ledgers
 		For curr_row = 8 To MSFgTrialBal.Rows - 1
-			MsfgLedgers.FillStyle = 0
+			MsfgLedgers.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillSingle
 			If IsNormalIndex(MSFgTrialBal.get_TextMatrix(curr_row, 11)) Then
 				If index_tree = Trim(MSFgTrialBal.get_TextMatrix(curr_row, 15)) And UCase(Trim(MSFgTrialBal.get_TextMatrix(curr_row, 18))) = "N" Then
 					MsfgLedgers.AddItem("")

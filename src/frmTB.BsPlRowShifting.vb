@@ -354,7 +354,7 @@ err1:
                                 End If
                             End If
 
-                            msfgDest.CellPictureAlignment = 2
+                            msfgDest.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                             msfgDest.CellPicture = modFunction.WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
                             msfgDest.Row = msfgDest.Row + 1
                             ' &H80000008 is the OLE system window text colour; it is set on the
@@ -384,7 +384,7 @@ err1:
                             Else
                                 msfgDest.Row = i - 1
                             End If
-                            msfgDest.CellPictureAlignment = 2
+                            msfgDest.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                             msfgDest.CellPicture = modFunction.WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
                             If (InStr(1, msfgDest.TextMatrix(msfgDest.Row, ArgCol), "#TOTAL$", CompareMethod.Text) = 0) Then
                                 msfgDest.TextMatrix(msfgDest.Row, ArgCol) = msfgDest.TextMatrix(msfgDest.Row, ArgCol) & "#TOTAL$GRP|#TOTALCOLUMN$" & amtCol & "|"
@@ -406,7 +406,7 @@ err1:
                                 draw_flg = False
                                 msfgDest.Col = amtCol
                                 msfgDest.Row = i
-                                msfgDest.CellPictureAlignment = 2
+                                msfgDest.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexPicAlignLeftBottom
                                 msfgDest.CellPicture = modFunction.WingridCellPicture(curdir1 & "\Icons\UndLine.BMP", 0, 0, 0, 0)
                                 If (InStr(1, msfgDest.TextMatrix(msfgDest.Row, ArgCol), "#TOTAL$", CompareMethod.Text) = 0) Then
                                     msfgDest.TextMatrix(msfgDest.Row, ArgCol) = msfgDest.TextMatrix(msfgDest.Row, ArgCol) & "#TOTAL$GRP|#TOTALCOLUMN$" & amtCol & "|"

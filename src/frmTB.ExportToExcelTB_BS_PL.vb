@@ -129,7 +129,7 @@ Partial Friend Class frmTB
                             If g1.CellFontBold Then xlSH.Cells(icnt + 1, j + 1).Font.Bold = True
 
 
-                            If g1.CellAlignment() = 4 Then
+                            If g1.CellAlignment() = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter Then
 
                                 xlSH.Cells(icnt + 1, j + 1).HorizontalAlignment = -4108
                             End If

@@ -21,7 +21,7 @@ Partial Friend Class frmTB
         msfgMyTemp.Row = 0
         ' Sorting on the name column puts equal names next to each other. The scan below only
         ' compares neighbours.
-        msfgMyTemp.Sort = 5
+        msfgMyTemp.Sort = wingridCAERPV1.FlexSortConstants.flexSortStringNoCaseAscending
         i = 0
         While (i <= msfgMyTemp.Rows - 2)
             If msfgMyTemp.get_TextMatrix(i, 0) <> "" Then
@@ -96,7 +96,7 @@ Partial Friend Class frmTB
         msfgMyTemp.Col = 4
         msfgMyTemp.Row = 0
         msfgMyTemp.RowSel = msfgMyTemp.Rows - 1
-        msfgMyTemp.Sort = 3
+        msfgMyTemp.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
 
         ' Must run before delTrialBal clears the grid, so that the failure branch has a previous
         ' balance to copy back.
@@ -269,14 +269,14 @@ nextRecord:
         Next
 
         msfgMyTemp.Col = 6
-        msfgMyTemp.Sort = 3
+        msfgMyTemp.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
         ' The result depends on row 0 alone after this sort on the status column. The sort must
         ' therefore bring any row left with a blank status to the top.
         If MSFGXlGrd.get_TextMatrix(0, 6) <> "1" Then
             CheckImprtRules = False
         End If
         msfgMyTemp.Col = 4
-        msfgMyTemp.Sort = 3
+        msfgMyTemp.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
 
         Exit Function
 Errhandler:

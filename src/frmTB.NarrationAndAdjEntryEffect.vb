@@ -46,9 +46,9 @@ Partial Friend Class frmTB
                     msfgDest.Row = curr_row
                     msfgDest.Col = dest_col
                     msfgDest.CellFontSize = 8
-                    msfgDest.CellAlignment = 1
+                    msfgDest.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                     msfgDest.ColSel = dest_col
-                    msfgDest.FillStyle = 1
+                    msfgDest.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                     If flag_Appr Or IsMainGrp = "Y" Then
                         msfgDest.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
                     End If
@@ -114,9 +114,9 @@ ErrHand:
                     If IsMainGrp = "Y" Then
                         msfgDest.Row = curr_row
                         msfgDest.Col = dest_col
-                        msfgDest.CellAlignment = 1
+                        msfgDest.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                         msfgDest.ColSel = dest_col
-                        msfgDest.FillStyle = 1
+                        msfgDest.FillStyle = wingridCAERPV1.FlexFillStyleConstants.flexFillRepeat
                         msfgDest.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
                     End If
                     ' For END, curr_row advances after the write, so the next piece lands below

@@ -59,9 +59,9 @@ Partial Friend Class frmTB
             ColWidth = getrownum("Colwidth", 0, MsfgPL, 1)
             MsfgPL.Row = row
             MsfgPL.Col = PLAmtCol1
-            MsfgPL.CellAlignment = 7
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgPL.Col = PLMainamtCol1
-            MsfgPL.CellAlignment = 7
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             ' Two scratch columns, m and sel, hold each total's computed current and previous
             ' amounts, so later VALOF() formulas can read them. They are removed again after
             ' the loop, but not if an error skips that step.
@@ -339,16 +339,16 @@ Partial Friend Class frmTB
             row = getrownum("header", 0, MsfgPL, 1)
             MsfgPL.Row = row
             MsfgPL.Col = PLAmtCol1
-            MsfgPL.CellAlignment = 7
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgPL.Col = PLAmtCol2
-            MsfgPL.CellAlignment = 7
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgPL.Col = PLMainamtCol1
-            MsfgPL.CellAlignment = 7
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgPL.Col = PLMainamtCol2
-            MsfgPL.CellAlignment = 7
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
 
-            MsfgPL.set_ColAlignment(PLDespCol1, 1)
-            MsfgPL.set_ColAlignment(PLDespCol2, 1)
+            MsfgPL.set_ColAlignment(PLDespCol1, wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter)
+            MsfgPL.set_ColAlignment(PLDespCol2, wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter)
 
             currow = getrownum("rowDesc", 0, MsfgPL, 1)
             ' A value other than "YES" or "NO" leaves ColWidth at 0.
@@ -641,14 +641,14 @@ Partial Friend Class frmTB
             MsfgPL.Row = row
             MsfgPL.Col = k
 
-            MsfgPL.CellAlignment = 4
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
         Next
 
         MsfgPL.set_MergeRow(row, True)
         MsfgPL.Row = row
         MsfgPL.Col = 0
 
-        MsfgPL.CellAlignment = 4
+        MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
         MsfgPL.set_RowHeight(row, 400)
         ' The period line goes directly below the heading.
         row = row + 1
@@ -658,13 +658,13 @@ Partial Friend Class frmTB
             MsfgPL.set_TextMatrix(row, k, X)
             MsfgPL.Row = row
             MsfgPL.Col = k
-            MsfgPL.CellAlignment = 4
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
         Next
 
         MsfgPL.set_MergeRow(row, True)
         MsfgPL.Row = row
         MsfgPL.Col = 0
-        MsfgPL.CellAlignment = 4
+        MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
         MsfgPL.set_RowHeight(row, 400)
         'PL header section end
 
@@ -683,13 +683,13 @@ Partial Friend Class frmTB
                 MsfgPL.Row = row
                 MsfgPL.Col = k
                 MsfgPL.CellFontBold = True
-                MsfgPL.CellAlignment = 7
+                MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             Next
 
             MsfgPL.set_MergeRow(row, True)
             MsfgPL.Row = row
             MsfgPL.Col = 0
-            MsfgPL.CellAlignment = 7
+            MsfgPL.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
             MsfgPL.set_RowHeight(row, 400)
         End If
 

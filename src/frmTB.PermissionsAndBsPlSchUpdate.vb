@@ -461,7 +461,7 @@ ErrHandler:
                     Exit For
                 End If
             Next TempCol
-            MsfgCurr.MergeCells = 2
+            MsfgCurr.MergeCells = wingridCAERPV1.FlexMergeCellsConstants.flexMergeRestrictRows
             ' The edited cell is written only after both loops, because they find the rest of the
             ' merged span by comparing each neighbour with this cell's old text. Writing it first
             ' would stop the spread at the first neighbour.

@@ -101,7 +101,7 @@ ErrLn:
         frmmain.MsfgInter(idxx).Col = 1
         frmmain.MsfgInter(idxx).RowSel = frmmain.MsfgInter(idxx).Rows - 1
         frmmain.MsfgInter(idxx).ColSel = frmmain.MsfgInter(idxx).Cols - 1
-        frmmain.MsfgInter(idxx).Sort = 3
+        frmmain.MsfgInter(idxx).Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
         For j = 0 To frmmain.MsfgInter(idxx).Rows - 1 ''Get the rowPosition
             For k = 8 To MSFgTrialBal.Rows - 1
                 If Trim(frmmain.MsfgInter(idxx).TextMatrix(j, 0)) = Trim(MSFgTrialBal.TextMatrix(k, MSFgTrialBal.Cols - 1)) Then
@@ -132,7 +132,7 @@ ErrLn:
         MSFgTrialBal.Col = 6
         MSFgTrialBal.RowSel = MSFgTrialBal.Rows - 1
         MSFgTrialBal.ColSel = 8
-        MSFgTrialBal.Sort = 1
+        MSFgTrialBal.Sort = wingridCAERPV1.FlexSortConstants.flexSortGenericAscending
         MSFgTrialBal.ColPosition(8) = MSFgTrialBal.Cols - 1
         MSFgTrialBal.ColPosition(7) = 18
 
@@ -206,7 +206,7 @@ ErrLn:
         MSFgTrialBal.ColSel = MSFgTrialBal.Cols - 1
         ' Sorting on the renumbered column returns all rows, headers included, to the order set
         ' before duplicate removal. The helper column is dropped afterwards.
-        MSFgTrialBal.Sort = 3
+        MSFgTrialBal.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
         MSFgTrialBal.Cols = MSFgTrialBal.Cols - 1
         trial_msfgroundoff(MSFgTrialBal, False, False)
         ' Groups "4", "5" and "6" are moved to rows 9, 10 and 11 when the row above already holds
@@ -258,7 +258,7 @@ ErrLn:
             msfgmainsdf.Col = 0
             msfgmainsdf.RowSel = msfgmainsdf.Rows - 1
             msfgmainsdf.ColSel = msfgmainsdf.Cols - 1
-            msfgmainsdf.Sort = 1
+            msfgmainsdf.Sort = wingridCAERPV1.FlexSortConstants.flexSortGenericAscending
             col_account = getcolnum("NAME=", msfgmainsdf, master_start - 1, "True", False)
             If IsTallyPrime Then
                 col_is_ledger = getcolnum("<ISSUBLEDGER", msfgmainsdf, master_start - 1, "True", False)
@@ -316,7 +316,7 @@ ErrLn:
             msfgmainsdf.Col = msfgmainsdf.Cols - 1
             msfgmainsdf.RowSel = msfgmainsdf.Rows - 1
             msfgmainsdf.ColSel = msfgmainsdf.Cols - 1
-            msfgmainsdf.Sort = 3
+            msfgmainsdf.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
         End If
         ' This runs even when there were too few rows to sort, so the helper column is always
         ' removed.
