@@ -133,7 +133,7 @@ Partial Friend Class frmblankforms
                     ' first. Col was fixed at 0 above, which puts the unticked box in column 0.
                     msfgDeletePassword.Row = msfgDeletePassword.Rows - 1
                     msfgDeletePassword.CellPicture = WingridCellPicture((curdir1 & "\Icons\check0.ico"), 0, 0, 0, 0)
-                    msfgDeletePassword.CellPictureAlignment = 4
+                    msfgDeletePassword.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignCenterCenter
 
                     rssearch1.MoveNext()
                 Loop
