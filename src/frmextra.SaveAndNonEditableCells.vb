@@ -286,7 +286,7 @@ e_handler:
         ' with an empty order are skipped.
         msfgMISDetail.Row = 1
         msfgMISDetail.RowSel = msfgMISDetail.Rows - 1
-        msfgMISDetail.Sort = 3
+        msfgMISDetail.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
 
         MSFGextra.Cols = 1
         MSFGextra.set_TextMatrix(0, 0, msfgMISDetail.get_TextMatrix(0, 0))
@@ -348,9 +348,9 @@ e_handler:
                     If UCase(Mid(Trim(msfgMISDetail.get_TextMatrix(TempRow, ValidationCol)), 1, 1)) = "N" Or UCase(Mid(Trim(msfgMISDetail.get_TextMatrix(TempRow, ValidationCol)), 1, 1)) = "B" Then
                         ' Columns whose validation begins with N or B are right-aligned; all
                         ' others are left-aligned.
-                        MSFGextra.set_ColAlignment(MSFGextra.Cols - 1, 7)
+                        MSFGextra.set_ColAlignment(MSFGextra.Cols - 1, wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter)
                     Else
-                        MSFGextra.set_ColAlignment(MSFGextra.Cols - 1, 1)
+                        MSFGextra.set_ColAlignment(MSFGextra.Cols - 1, wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter)
                     End If
                     MSFGextra.set_TextMatrix(4, MSFGextra.Cols - 1, UCase(Trim(msfgMISDetail.get_TextMatrix(TempRow, ValidationCol))))
                 End If
@@ -450,13 +450,13 @@ e_handler:
             MSFGextra.Row = RecordStartRow - 2
             MSFGextra.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H800000)
             MSFGextra.CellFontName = "Verdana"
-            MSFGextra.CellAlignment = 4
+            MSFGextra.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
             MSFGextra.CellFontSize = 10
 
             MSFGextra.Row = RecordStartRow - 1
             MSFGextra.CellForeColor = System.Drawing.ColorTranslator.FromOle(&H800000)
             MSFGextra.CellFontName = "Verdana"
-            MSFGextra.CellAlignment = 1
+            MSFGextra.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
             MSFGextra.CellFontSize = 10
         Next
         MSFGextra.WordWrap = True
