@@ -96,7 +96,7 @@ Partial Module modFunction
             msfg1.RowSel = RangeLastRow
         End If
 
-        msfg1.CellAlignment = 1
+        msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
         If Not RangeLastRow = -1 Then
             ' formatting background from 2 to 5
             msfg1.Col = 2
@@ -209,11 +209,11 @@ Partial Module modFunction
 
                 ' Blank or non-numeric text gets alignment 7. Numeric text gets 4.
                 If ll1 = "" Then
-                    msfg1.CellAlignment = 7
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                 ElseIf Not IsNumeric(ll1) Then
-                    msfg1.CellAlignment = 7
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                 Else
-                    msfg1.CellAlignment = 4
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                 End If
             Next
         End If
@@ -284,11 +284,11 @@ Partial Module modFunction
         ' A header row is one whose column 8 text, after its first character, is
         ' ".00.00.00.00.00".
         If Mid(Trim(msfg1.get_TextMatrix(rw, 8)), 2) = ".00.00.00.00.00" Then ' header
-            msfg1.CellAlignment = 4
-            msfg1.CellPictureAlignment = 4
+            msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
+            msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignCenterCenter
         Else
-            msfg1.CellAlignment = 7
-            msfg1.CellPictureAlignment = 7
+            msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
+            msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
         End If
 
         '07.10.17
@@ -459,7 +459,7 @@ Partial Module modFunction
         'meaning of indicating subwindow
         If brdrcolr <> "-" And brdrcolr <> "" Then
             msfg1.Col = 1
-            msfg1.CellPictureAlignment = 7
+            msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
             msfg1.CellPicture = WingridCellPicture(subwindowindicationpicture, 0, 0, 0, 0)
         Else
             If GST_Software = 1 Then
@@ -468,7 +468,7 @@ Partial Module modFunction
                     ' same column.
                     chkcol = msfg1.Col
                     msfg1.Col = 1
-                    msfg1.CellPictureAlignment = 7
+                    msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\Excel.ico", 0, 0, 0, 0)
                     msfg1.Col = chkcol
                 End If
@@ -481,7 +481,7 @@ Partial Module modFunction
                     ' The key's value names the icon column. A non-numeric value gives Val 0,
                     ' which is column 0.
                     msfg1.Col = Val(getSpaceColSpecialStringValues(jsoninfo, "XLSUM_ANUAL", 0))
-                    msfg1.CellPictureAlignment = 7
+                    msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\GST_SUM.ico", 0, 0, 0, 0)
                     msfg1.Col = chkcol
                 End If
@@ -489,7 +489,7 @@ Partial Module modFunction
                 If frm = "FRMFBT" And getSpaceColSpecialStringValues(jsoninfo, "CRE_LIA", 0) <> "" Then
                     chkcol = msfg1.Col
                     msfg1.Col = Val(getSpaceColSpecialStringValues(jsoninfo, "CRE_LIA", 0))
-                    msfg1.CellPictureAlignment = 7
+                    msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\json.bmp", 0, 0, 0, 0)
                     msfg1.Col = chkcol
                 End If
@@ -497,7 +497,7 @@ Partial Module modFunction
                 If frm = "FRMFBT" And getSpaceColSpecialStringValues(jsoninfo, "XLSUM3B_ANUAL", 0) <> "" Then
                     chkcol = msfg1.Col
                     msfg1.Col = Val(getSpaceColSpecialStringValues(jsoninfo, "XLSUM3B_ANUAL", 0))
-                    msfg1.CellPictureAlignment = 7
+                    msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\GST_SUM.ico", 0, 0, 0, 0)
                     msfg1.Col = chkcol
                 End If
@@ -506,7 +506,7 @@ Partial Module modFunction
                 If frm = "FRMFBT" And getSpaceColSpecialStringValues(jsoninfo, "JSONGRPID", 0) <> "" And UCase(getSpaceColSpecialStringValues(jsoninfo, "JSONICON", 0)) = "YES" Then
                     chkcol = msfg1.Col
                     msfg1.Col = 3
-                    msfg1.CellPictureAlignment = 7
+                    msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                     msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\json.bmp", 0, 0, 0, 0)
                     msfg1.Col = chkcol
                 End If
@@ -519,7 +519,7 @@ Partial Module modFunction
                     If UCase(Trim(Mid(tmplist, InStr(1, tmplist, "|") + 1))) = "ANNUAL" Then
                         chkcol = msfg1.Col
                         msfg1.Col = Val(Mid(tmplist, 1, InStr(1, tmplist, "|") - 1))
-                        msfg1.CellPictureAlignment = 7
+                        msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                         msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\json.bmp", 0, 0, 0, 0)
                         msfg1.Col = chkcol
                     End If
@@ -537,7 +537,7 @@ Partial Module modFunction
         ' CompareMethod.Text makes the marker match in any case.
         If InStr(1, jsoninfo, "$%LW$%", CompareMethod.Text) > 0 Then
             msfg1.Col = 1
-            msfg1.CellPictureAlignment = 7
+            msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
             msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\linkedsw.ico", 0, 0, 0, 0)
         End If
 
@@ -564,7 +564,7 @@ Partial Module modFunction
                         msfg1.Row = rw
                         msfg1.Col = 1
                         msfg1.CellPicture = WingridCellPicture(curdir1 & "\Icons\Excel.ico", 0, 0, 0, 0)
-                        msfg1.CellPictureAlignment = 1
+                        msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignLeftCenter
                     End If
                 End If
             End If

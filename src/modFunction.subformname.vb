@@ -171,7 +171,7 @@ Partial Module modFunction
 							tmprownum = filemodule.rowsel
 							msfg1.Row = filemodule.rowsel
 							msfg1.Col = 1
-							msfg1.CellPictureAlignment = 7
+							msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
 							msfg1.CellPicture = WingridCellPicture(filemodule.subwindowindicationpicture, 0, 0, 0, 0)
 							' The target column is the number after the last comma in column 11,
 							' so "3,5" gives column 5. With no comma, the whole text is used.
@@ -336,7 +336,7 @@ Partial Module modFunction
 							If Not (Trim(msfg1.get_TextMatrix(filemodule.rowsel, 17)) = "-") And Not (Trim(msfg1.get_TextMatrix(filemodule.rowsel, 17)) = "") Then
 								msfg1.Row = filemodule.rowsel
 								msfg1.Col = 1
-								msfg1.CellPictureAlignment = 7
+								msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
 								msfg1.CellPicture = WingridCellPicture(filemodule.subwindowindicationpicture, 0, 0, 0, 0)
 								msfg1.Col = Val(VB.Mid(Trim(msfg1.get_TextMatrix(filemodule.rowsel, 11)), InStrRev(Trim(msfg1.get_TextMatrix(filemodule.rowsel, 11)), ",") + 1))
 								currdescription = checkfordatavalidity(Trim(msfg1.get_TextMatrix(filemodule.rowsel, 11)), msfg1.get_TextMatrix(filemodule.rowsel, 15), msfg1.Col)
@@ -390,7 +390,7 @@ Partial Module modFunction
 									If Not (Trim(msfg1.get_TextMatrix(filemodule.rowsel, 17)) = "-") And Not (Trim(msfg1.get_TextMatrix(filemodule.rowsel, 17)) = "") Then
 										msfg1.Row = filemodule.rowsel
 										msfg1.Col = 1
-										msfg1.CellPictureAlignment = 7
+										msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
 										msfg1.CellPicture = WingridCellPicture(filemodule.subwindowindicationpicture, 0, 0, 0, 0)
 										msfg1.Col = Val(VB.Mid(Trim(msfg1.get_TextMatrix(filemodule.rowsel, 11)), InStrRev(Trim(msfg1.get_TextMatrix(filemodule.rowsel, 11)), ",") + 1))
 										currdescription = checkfordatavalidity(Trim(msfg1.get_TextMatrix(filemodule.rowsel, 11)), msfg1.get_TextMatrix(filemodule.rowsel, 15), msfg1.Col)
