@@ -92,7 +92,7 @@ Partial Module modFunction2
 
         col_begin = 0
         MSFGforms.Col = 5
-        MSFGforms.Sort = 3
+        MSFGforms.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
         ' Sorting on column 5 groups the rows flagged "1", and row is left on the first of them.
         ' With no flagged row the loop ends at Rows, which is past last_row once the blank row is
         ' added, so the template is copied without replacements.

@@ -409,7 +409,7 @@ Partial Module modFunction2
         ' After this sort, row 0 holding 0 is read as all files imported, and a non-zero last row
         ' triggers the report.
         frmmain.MsfgInter(grdXMLFileList).Col = 3       '-- sorting is done as to move the errored files at the bottom of the grid
-        frmmain.MsfgInter(grdXMLFileList).Sort = 3
+        frmmain.MsfgInter(grdXMLFileList).Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
         ' The For loop leaves fno equal to Rows only when every row was visited. A smaller fno
         ' means the cancel stopped the run early.
         If can_pro = True And fno < frmmain.MsfgInter(grdXMLFileList).Rows Then

@@ -160,7 +160,7 @@ Partial Module modFunction2
                         MDIItax.MSFGrecreateOthers.Col = 8 ' target column for sorting.
                         MDIItax.MSFGrecreateOthers.Row = ky
                         MDIItax.MSFGrecreateOthers.RowSel = RowLoopcnt
-                        MDIItax.MSFGrecreateOthers.Sort = 3
+                        MDIItax.MSFGrecreateOthers.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
                     End If
 
 
@@ -384,7 +384,7 @@ Partial Module modFunction2
         MDIItax.MSFGrecreateOthers.Col = 2 ' target column for sorting.
         MDIItax.MSFGrecreateOthers.Row = 0
         MDIItax.MSFGrecreateOthers.RowSel = MDIItax.MSFGrecreateOthers.Rows - 1
-        MDIItax.MSFGrecreateOthers.Sort = 3
+        MDIItax.MSFGrecreateOthers.Sort = wingridCAERPV1.FlexSortConstants.flexSortNumericAscending
 
         frmmain.Controls.Remove(frmmain.Controls.Item(filldtFrmName))
         AdoConn.Close()
