@@ -302,7 +302,7 @@ errorhandler:
                             frmmain.msfg1.Row = rw
                             frmmain.msfg1.Col = 1
                             If Not Trim(val1) = "-" And Not Trim(val1) = "" Then
-                                frmmain.msfg1.CellPictureAlignment = 7
+                                frmmain.msfg1.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignRightCenter
                                 frmmain.msfg1.CellPicture = WingridCellPicture(subwindowindicationpicture, 0, 0, 0, 0)
                             Else
                                 frmmain.msfg1.CellPicture = ""
