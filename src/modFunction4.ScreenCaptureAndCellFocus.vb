@@ -200,26 +200,26 @@ ErrHandler:
                 If RangeLastRow <> -1 Then
                     msfg1.Col = 1
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 1
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                     msfg1.Col = 2 : msfg1.ColSel = 5
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 7
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                     ' Columns from 36 up are touched only when the grid has them.
                     If msfg1.Cols > 35 Then
                         msfg1.Col = 36 : msfg1.ColSel = 36 + maxcol
                         msfg1.RowSel = RangeLastRow
-                        msfg1.CellAlignment = 7
+                        msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                     End If
                 Else
                     For ctr1 = 1 To maxcol
                         If ctr1 = 1 Then
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 1
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                         ElseIf ctr1 > 5 Then
                             ' Subwindow columns past the fifth map to grid column 30 plus the
                             ' counter, so counter 6 is column 36.
-                            msfg1.Col = 30 + ctr1 : msfg1.CellAlignment = 7
+                            msfg1.Col = 30 + ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                         Else
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 7
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                         End If
                     Next
 
@@ -228,31 +228,31 @@ ErrHandler:
                 If RangeLastRow <> -1 Then
                     msfg1.Col = 1
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 4
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                     msfg1.Col = 2
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 7
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                     msfg1.Col = 3
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 1
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                     msfg1.Col = 4 : msfg1.ColSel = 5
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 7
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                     If msfg1.Cols > 35 Then
                         msfg1.Col = 36 : msfg1.ColSel = 36 + maxcol
                         msfg1.RowSel = RangeLastRow
-                        msfg1.CellAlignment = 7
+                        msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                     End If
                 Else
                     For ctr1 = 1 To maxcol
                         If ctr1 = 1 Then
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 4
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                         ElseIf ctr1 = 3 Then
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 1
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                         ElseIf ctr1 > 5 Then
-                            msfg1.Col = 30 + ctr1 : msfg1.CellAlignment = 7
+                            msfg1.Col = 30 + ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                         Else
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 7
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignRightCenter
                         End If
                     Next
                 End If
@@ -262,24 +262,24 @@ ErrHandler:
                 If RangeLastRow <> -1 Then
                     msfg1.Col = 1
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 1
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                     msfg1.Col = 2 : msfg1.ColSel = 5
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 4
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                     If msfg1.Cols > 35 Then
                         msfg1.Col = 36 : msfg1.ColSel = 36 + maxcol
                         msfg1.RowSel = RangeLastRow
-                        msfg1.CellAlignment = 4
+                        msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                     End If
                 Else
 
                     For ctr1 = 1 To maxcol
                         If ctr1 = 1 Then
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 1
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                         ElseIf ctr1 > 5 Then
-                            msfg1.Col = 30 + ctr1 : msfg1.CellAlignment = 4
+                            msfg1.Col = 30 + ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                         Else
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 4
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                         End If
                     Next
                 End If
@@ -287,26 +287,26 @@ ErrHandler:
                 If RangeLastRow <> -1 Then
                     msfg1.Col = 3
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 1
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                     msfg1.Col = 1 : msfg1.ColSel = 2
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 4
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                     msfg1.Col = 4 : msfg1.ColSel = 5
                     msfg1.RowSel = RangeLastRow
-                    msfg1.CellAlignment = 4
+                    msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                     If msfg1.Cols > 35 Then
                         msfg1.Col = 36 : msfg1.ColSel = 36 + maxcol
                         msfg1.RowSel = RangeLastRow
-                        msfg1.CellAlignment = 4
+                        msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                     End If
                 Else
                     For ctr1 = 1 To maxcol
                         If ctr1 = 3 Then
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 1
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignLeftCenter
                         ElseIf ctr1 > 5 Then
-                            msfg1.Col = 30 + ctr1 : msfg1.CellAlignment = 4
+                            msfg1.Col = 30 + ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                         Else
-                            msfg1.Col = ctr1 : msfg1.CellAlignment = 4
+                            msfg1.Col = ctr1 : msfg1.CellAlignment = wingridCAERPV1.FlexAlignmentConstants.flexAlignCenterCenter
                         End If
                     Next
                 End If

@@ -21,7 +21,7 @@ Partial Module modFunction4
         msfgtemp.ColSel = 0
         ' Sorts column 0 so that equal numbers sit next to each other. The loop below only drops a
         ' value equal to the row just before it.
-        msfgtemp.Sort = 7
+        msfgtemp.Sort = wingridCAERPV1.FlexSortConstants.flexSortStringAscending
         folderstr = msfgtemp.TextMatrix(0, 0)
         For cnt = 1 To msfgtemp.Rows - 1
             Dim tempstr1, tempstr2 As String

@@ -120,7 +120,7 @@ err_:
                         ' A picture is loaded only into an empty cell, so repeated calls add
                         ' nothing.
                         If msfgWarning.CellPicture = "" Then
-                            msfgWarning.CellPictureAlignment = 4
+                            msfgWarning.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignCenterCenter
                             msfgWarning.CellPicture = WingridCellPicture(curdir1 & "\icons\cellHelpWarning.ico")
                         End If
                     End If
@@ -130,7 +130,7 @@ err_:
                         msfgWarning.col = msfgWarning.cols - 1
                         msfgWarning.row = i
                         If msfgWarning.CellPicture = "" Then
-                            msfgWarning.CellPictureAlignment = 4
+                            msfgWarning.CellPictureAlignment = wingridCAERPV1.FlexPictureAlignmentConstants.flexAlignCenterCenter
                             msfgWarning.CellPicture = WingridCellPicture(curdir1 & "\icons\delete2.ico")
                         End If
                     End If

@@ -283,7 +283,7 @@ Partial Module modFunction4
                 .col = 1
                 .row = 0
                 .rowsel = .rows - 1
-                .Sort = 8
+                .Sort = wingridCAERPV1.FlexSortConstants.flexSortStringDescending
             End With
 
             Dim imagecapture_file As String
