@@ -23,7 +23,7 @@ ErrorHandler:
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         On Error GoTo ErrorHandler
         ' 27 is the Escape key.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             If Not Me.IsHandleCreated Then Me.Select()
             Me.Close()
         End If
