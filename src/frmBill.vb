@@ -757,7 +757,7 @@ LocalErr:
     End Sub
     Private Sub grid_keypress_event(ByRef KeyAscii As Integer, ByRef txtinput As TextBox)
         On Error GoTo LocalErr
-        If KeyAscii <> 13 And KeyAscii <> 27 Then 'chr(13)=enter,chr(27)=escape
+        If KeyAscii <> Keys.Return And KeyAscii <> Keys.Escape Then 'chr(13)=enter,chr(27)=escape
             Call bill_place_textbox(txtinput)
             'after editing ,set text with new char
             If txtinput.Visible = True Then
@@ -774,7 +774,7 @@ LocalErr:
 
     Private Sub grid_keydown_event(ByRef KeyCode As Integer, ByRef Shift As Integer, ByRef txtinput As TextBox)
         On Error GoTo LocalErr
-        If KeyCode = 13 Then
+        If KeyCode = Keys.Enter Then
 
             'handle enter key to move to next cell
             If Shift = 0 Then
@@ -844,7 +844,7 @@ LocalErr:
     End Sub
     Private Sub bill_textbox_KeyDown_event(ByRef KeyCode As Integer, ByRef Shift As Integer, ByRef txtinput As TextBox)
         On Error GoTo LocalErr
-        If KeyCode = 13 Then
+        If KeyCode = Keys.Enter Then
 
             'handle enter key to move to next cell
             If Shift = 0 Then
@@ -856,7 +856,7 @@ LocalErr:
             ' oldcol.
             MSFGViewbill.Focus()
 
-        ElseIf KeyCode = 40 Then                          'down arrow
+        ElseIf KeyCode = Keys.Down Then                          'down arrow
 
             If oldrow < MSFGViewbill.Rows - 1 Then
                 MSFGViewbill.Row = oldrow + 1
@@ -864,7 +864,7 @@ LocalErr:
             'else do nothing
 
             MSFGViewbill.Focus()
-        ElseIf KeyCode = 38 Then                                'Up arrow
+        ElseIf KeyCode = Keys.Up Then                                'Up arrow
 
             If oldrow > MSFGViewbill.FixedRows Then
                 MSFGViewbill.Row = oldrow - 1
@@ -884,7 +884,7 @@ LocalErr:
         'validate if the key press is number
         'chr(13)=enter,chr(8)=backspace,chr(27)=escape
         Dim msg As String, Style As String, Title As String, Help As String
-        If KeyAscii <> 13 And KeyAscii <> 8 And KeyAscii <> 27 _
+        If KeyAscii <> Keys.Return And KeyAscii <> Keys.Back And KeyAscii <> Keys.Escape _
             Then
             Picbox.Font = VB6.FontChangeName(Picbox.Font, txtinput.Font.Name)
             Picbox.Font = VB6.FontChangeSize(Picbox.Font, txtinput.Font.SizeInPoints)
