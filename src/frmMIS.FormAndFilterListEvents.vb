@@ -49,7 +49,7 @@ ErrHandler:
         ' Esc undoes one layer per press. While the progress bar shows it only sets can_pro.
         ' Otherwise it hides the first open list, in the order assessment, company, status. The
         ' form closes only when no list is open.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             If ProgressBar1.Visible = True Then
                 can_pro = True
             Else
@@ -236,7 +236,7 @@ ErrHandler:
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHandler
         ' Both Enter and Esc close the list. Leave then updates the summary text.
-        If KeyAscii = 27 Or KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Or KeyAscii = System.Windows.Forms.Keys.Return Then
             If Lst_AssessDetail.Visible = True Then
                 Lst_AssessDetail.Visible = False
             End If
