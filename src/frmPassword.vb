@@ -16,7 +16,7 @@ Partial Friend Class frmPassword
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
 
         On Error GoTo ErrorHandler
-        If KeyCode = 112 And Shift = 0 Then
+        If KeyCode = System.Windows.Forms.Keys.F1 And Shift = 0 Then
             If InstalledSetupOption = 2 Then
                 If ChkFeatureAvailable(Me, "ST_HELP", True, False) = False Then Exit Sub
             End If
