@@ -15,7 +15,7 @@ Partial Class frmSettings
         ' Below the digit codes only minus, space and Escape go on. Enter and the other control
         ' keys stop here.
         If keyAscii < System.Windows.Forms.Keys.D0 Then
-            If keyAscii <> 45 And keyAscii <> 32 And keyAscii <> System.Windows.Forms.Keys.Escape Then Exit Sub
+            If keyAscii <> 45 And keyAscii <> System.Windows.Forms.Keys.Space And keyAscii <> System.Windows.Forms.Keys.Escape Then Exit Sub
         End If
         If keyAscii = System.Windows.Forms.Keys.Escape Then
             lstOpts.Visible = False
@@ -59,21 +59,21 @@ ErrorHandler:
         TempType = get_InputValidationdata(MsfgOptionsGrid.get_TextMatrix(MsfgOptionsGrid.Row, colOptInputValidD), False)
         ' 113, 115 and 46 are the F2, F4 and Delete key codes. F2 opens "A" types, and F4 opens
         ' "L" and "D" types.
-        If eventArgs.shift = 0 And eventArgs.keyCode = 113 Then
+        If eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.F2 Then
             If Mid(TempType, 1, 1) = "A" Then
                 If OptionCanBeChanged(MsfgOptionsGrid, MsfgOptionsGrid.Row, MsfgOptionsGrid.Col) = True Then
                     placeControlInOptGrid(MsfgOptionsGrid, MsfgOptionsGrid.get_TextMatrix(MsfgOptionsGrid.Row, colOptCaption))
                 End If
             End If
 
-        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = 115 Then
+        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.F4 Then
             If Mid(TempType, 1, 1) = "L" Or Mid(TempType, 1, 1) = "D" Then
                 If OptionCanBeChanged(MsfgOptionsGrid, MsfgOptionsGrid.Row, MsfgOptionsGrid.Col) = True Then
                     placeControlInOptGrid(MsfgOptionsGrid, MsfgOptionsGrid.get_TextMatrix(MsfgOptionsGrid.Row, colOptCaption))
                 End If
             End If
 
-        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = 46 Then
+        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.Delete Then
             If Mid(TempType, 1, 1) = "A" Then
                 If OptionCanBeChanged(MsfgOptionsGrid, MsfgOptionsGrid.Row, MsfgOptionsGrid.Col) = True Then
                     placeControlInOptGrid(MsfgOptionsGrid, MsfgOptionsGrid.get_TextMatrix(MsfgOptionsGrid.Row, colOptCaption))
