@@ -101,7 +101,7 @@ PROC_ERR:
         End If
 
 
-        If Not KeyAscii = 39 And Not KeyAscii = 37 And Not KeyAscii = 8 Then
+        If Not KeyAscii = 39 And Not KeyAscii = 37 And Not KeyAscii = System.Windows.Forms.Keys.Back Then
             ' Row 9 of each data row is "E" for an entry row and "N" for a narration row; row 4 of
             ' a column gives its type: N numeric, D date, A account.
             If MsfgAdjEntry.TextMatrix(oldrow, 9) = "E" Then

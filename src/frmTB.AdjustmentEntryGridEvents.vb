@@ -29,13 +29,13 @@ Err:
         ' A column can be edited only when header row 4 has text.
         If Trim(msfgMain.get_TextMatrix(4, msfgMain.Col)) <> "" Then
             ' F2 (113) and Delete (46) first need the screen unlocked.
-            If TempKeyCode = 113 Or TempKeyCode = 46 Then
+            If TempKeyCode = System.Windows.Forms.Keys.F2 Or TempKeyCode = System.Windows.Forms.Keys.Delete Then
                 If UnlockWithMsg(Me, 1, False, False) = False Then Exit Sub
             End If
             Select Case TempKeyCode
-                Case 113
+                Case System.Windows.Forms.Keys.F2
                     AdjustEntryGridInputEvent(msfgMain, txtAdjentry, False)
-                Case 46
+                Case System.Windows.Forms.Keys.Delete
                     ' On E rows, Delete in columns 4 and 6 is refused while the narration in the
                     ' next column is filled. On N rows it works only in columns 4 to 7, and other
                     ' row types ignore it.
@@ -55,7 +55,7 @@ Err:
                     ' The value is kept before the cell is cleared.
                     oldval = msfgMain.get_TextMatrix(msfgMain.Row, msfgMain.Col)
                     AdjustEntryGridInputEvent(msfgMain, txtAdjentry, True)
-                Case 13
+                Case System.Windows.Forms.Keys.Enter
                     AdjustEntryNextInputEvent(msfgMain, msfgMain.Row, msfgMain.Col, "")
             End Select
             AdjTotalLedger = True
@@ -70,7 +70,7 @@ Err:
         x_cord = -1
         Select Case TempKeyAscii
             ' Enter, Esc, Ctrl+C and Ctrl+V are not typed into the cell.
-            Case 13, 27, 3, 22
+            Case System.Windows.Forms.Keys.Return, System.Windows.Forms.Keys.Escape, 3, 22
             Case Else
                 If UnlockWithMsg(Me, 1, False, False) = False Then Exit Sub
                 AdjustEntryGridInputEvent(msfgMain, txtAdjentry, False)

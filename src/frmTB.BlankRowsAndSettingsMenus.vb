@@ -344,7 +344,7 @@ ErrHandler:
     Private Sub msfgCompany_KeyPressEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyPressEvent) Handles msfgCompany.KeyPressEvent
         On Error GoTo ErrHandler
         ' Enter (13) acts as a click on the first user button.
-        If eventArgs.keyAscii = 13 Then
+        If eventArgs.keyAscii = System.Windows.Forms.Keys.Return Then
             Call PicUserBtns_Click(PicUserBtns.Item(0), New System.EventArgs())
             If entry_REPEAT Then Exit Sub
         End If

@@ -24,7 +24,7 @@ Partial Friend Class frmTB
 		fraSch.Visible = False
 		' On a merged row only F2 (key code 113) is acted on, as a double-click.
 		If MsfgBS.get_MergeRow(MsfgBS.Row) = True Then
-			If eventArgs.keyCode = 113 Then
+			If eventArgs.keyCode = System.Windows.Forms.Keys.F2 Then
 				MsfgBS_DblClick(MsfgBS, New System.EventArgs())
 				Exit Sub
 			End If
@@ -89,7 +89,7 @@ ErrHandler:
 		fraSch.Visible = False
 		' On a merged row only F2 (key code 113) is acted on, as a double-click.
 		If MsfgPL.get_MergeRow(MsfgPL.Row) = True Then
-			If eventArgs.keyCode = 113 Then
+			If eventArgs.keyCode = System.Windows.Forms.Keys.F2 Then
 				MsfgPL_DblClick(MsfgPL, New System.EventArgs())
 				Exit Sub
 			End If
@@ -145,7 +145,7 @@ ErrHandler:
 		If eventArgs.keyCode = 0 Then Exit Sub
 		' Escape closes the schedule panel and returns focus to the P&L grid if shown, else to the
 		' B/S grid.
-		If eventArgs.keyCode = 27 Then
+		If eventArgs.keyCode = System.Windows.Forms.Keys.Escape Then
 			fraSch.Visible = False
 			If MsfgPL.Visible = True Then
 				MsfgPL.Focus()

@@ -200,7 +200,7 @@ errHandler:
         On Error GoTo errHandler
         If eventArgs.keyAscii = System.Windows.Forms.Keys.Escape Then
             msfgDefaultTbt.Visible = False
-        ElseIf eventArgs.keyAscii = 13 Then
+        ElseIf eventArgs.keyAscii = System.Windows.Forms.Keys.Return Then
             defaultAccountSelectEvent()
         End If
         Exit Sub

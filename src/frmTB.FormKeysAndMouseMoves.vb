@@ -26,17 +26,17 @@ Partial Friend Class frmTB
         If KeyCode = System.Windows.Forms.Keys.Tab And (Shift = 2 Or Shift = 3) Then
             KeyCode = 0
             Shift = 0
-        ElseIf Shift = 4 And (KeyCode = 68 Or KeyCode = 78 Or KeyCode = 73 Or KeyCode = 83) Then
+        ElseIf Shift = 4 And (KeyCode = System.Windows.Forms.Keys.D Or KeyCode = System.Windows.Forms.Keys.N Or KeyCode = System.Windows.Forms.Keys.I Or KeyCode = System.Windows.Forms.Keys.S) Then
             index = -1
             Select Case KeyCode
-                Case 68   'Delete
+                Case System.Windows.Forms.Keys.D   'Delete
                     ' Toolbar2 item 3 has no Alt shortcut, which is why Save maps to 4.
                     index = 0
-                Case 78   'New/ Insert
+                Case System.Windows.Forms.Keys.N   'New/ Insert
                     index = 1
-                Case 73   'Insert Remark
+                Case System.Windows.Forms.Keys.I   'Insert Remark
                     index = 2
-                Case 83   'Save
+                Case System.Windows.Forms.Keys.S   'Save
                     index = 4
             End Select
             If index <> -1 Then
@@ -62,21 +62,21 @@ Partial Friend Class frmTB
             index = -1
             curtoolbarCaption = ""
             Select Case KeyCode
-                Case 83   'Save
+                Case System.Windows.Forms.Keys.S   'Save
                     curtoolbarCaption = "SAVE"
-                Case 80   'print preview
+                Case System.Windows.Forms.Keys.P   'print preview
                     curtoolbarCaption = "PRINTPREV"
-                Case 69   'Export
+                Case System.Windows.Forms.Keys.E   'Export
                     curtoolbarCaption = "EXPORTEXCEL"
-                Case 84 'tally return
+                Case System.Windows.Forms.Keys.T 'tally return
                     If IdentifySheet = 0 Then curtoolbarCaption = "TALLYRE"
-                Case 75
+                Case System.Windows.Forms.Keys.K
                     curtoolbarCaption = "EXPORTITR"
-                Case 70
+                Case System.Windows.Forms.Keys.F
                     If IdentifySheet = 0 And fraAdjEntry.Visible = False Then mnufind_Click()
                     KeyCode = 0
                     Shift = 0
-                Case 65 'adj entry
+                Case System.Windows.Forms.Keys.A 'adj entry
                     KeyCode = 0
                     Shift = 0
                     If Not fraAdjEntry.Visible Then
@@ -87,7 +87,7 @@ Partial Friend Class frmTB
 
                         mnuAdjtEntry_Click()
                     End If
-                Case 50 'signing details
+                Case System.Windows.Forms.Keys.D2 'signing details
                     If Not frasch.Visible Then
                         mnuSignDet_Click_event()
                     End If
@@ -113,24 +113,24 @@ Partial Friend Class frmTB
             ' zeroed KeyCode above and so stop here, while Ctrl+2 leaves it set but has no case
             ' below.
             Select Case KeyCode
-                Case 66
+                Case System.Windows.Forms.Keys.B
                     ' Each sheet switch is skipped when IdentifySheet already holds the value
                     ' tested (0 for TB, 1 for PL, 2 for BS), unless fraAdjEntry is visible.
                     If IdentifySheet <> 0 Or fraAdjEntry.Visible = True Then curtoolbarCaption = "TB"
 
-                Case 76
+                Case System.Windows.Forms.Keys.L
                     If IdentifySheet <> 1 Or fraAdjEntry.Visible = True Then curtoolbarCaption = "PL"
-                Case Keys.W, 111
+                Case Keys.W, Keys.Divide
                     If IdentifySheet <> 2 Or fraAdjEntry.Visible = True Then
 
                         curtoolbarCaption = "BS"
                     End If
 
-                Case 73
+                Case System.Windows.Forms.Keys.I
                     curtoolbarCaption = "ITR"
-                Case 68
+                Case System.Windows.Forms.Keys.D
                     curtoolbarCaption = "3CD"
-                Case 84
+                Case System.Windows.Forms.Keys.T
                     curtoolbarCaption = "IT"
 
             End Select

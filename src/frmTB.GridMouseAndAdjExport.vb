@@ -195,12 +195,12 @@ ErrHandler:
         FormKeyDownEvent(eventArgs.keyCode, eventArgs.shift)
         ' A zero key code means FormKeyDownEvent already handled the key.
         If eventArgs.keyCode = 0 Then Exit Sub
-        If eventArgs.keyCode = 27 Then 'Escape pressed
+        If eventArgs.keyCode = System.Windows.Forms.Keys.Escape Then 'Escape pressed
             ' Clearing the key code stops the grid from handling Escape again.
             eventArgs.keyCode = 0
             MSFgTrialBal.Focus()
             MsfgLedgers.Visible = False
-        ElseIf eventArgs.shift = 2 And eventArgs.keyCode = 69 Then
+        ElseIf eventArgs.shift = 2 And eventArgs.keyCode = System.Windows.Forms.Keys.E Then
             'Ctrl+E
             eventArgs.keyCode = 0
             ExportLedgerLinkedToXl()

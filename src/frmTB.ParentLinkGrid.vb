@@ -248,10 +248,10 @@ err_:
         ' A key code left at 0 by FormKeyDownEvent ends handling here.
         If eventArgs.keyCode = 0 Then Exit Sub
 
-        If eventArgs.keyCode = 27 Then                       '-----27 is the key code of Escape key
+        If eventArgs.keyCode = System.Windows.Forms.Keys.Escape Then                       '-----27 is the key code of Escape key
             MSFgTrialBal.Focus()
             MsfgParentLink.Visible = False
-        ElseIf eventArgs.keyCode = 13 Then                  '----- 13 is the key code of Enter Key
+        ElseIf eventArgs.keyCode = System.Windows.Forms.Keys.Enter Then                  '----- 13 is the key code of Enter Key
             ' Enter performs the same move as a double-click.
             MsfgParentLink_DblClick(MsfgParentLink, New System.EventArgs())
         End If

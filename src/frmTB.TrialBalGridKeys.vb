@@ -36,13 +36,13 @@ Partial Friend Class frmTB
         If InStr(1, tmp_type, ".", CompareMethod.Binary) > 0 Then tmp_type = Mid(tmp_type, 1, InStr(1, tmp_type, ".", CompareMethod.Binary) - 1)
         ' Shift 2 is Ctrl and 67 is "C". Zeroing the key code stops any further handling of the
         ' key.
-        If eventArgs.shift = 2 And eventArgs.keyCode = 67 Then
+        If eventArgs.shift = 2 And eventArgs.keyCode = System.Windows.Forms.Keys.C Then
             'Ctrl + C
             mnuTbEditArray_Click_event("COPYITRLINK")
             eventArgs.keyCode = 0
             Return
         End If
-        If eventArgs.shift = 2 And eventArgs.keyCode = 86 Then
+        If eventArgs.shift = 2 And eventArgs.keyCode = System.Windows.Forms.Keys.V Then
             'Ctrl + V
             mnuTbEditArray_Click_event("PASTEITRLINK")
             eventArgs.keyCode = 0
@@ -94,7 +94,7 @@ Partial Friend Class frmTB
                         End If
                     End If
                 End If
-            ElseIf eventArgs.keyCode = 13 Then 'enter key
+            ElseIf eventArgs.keyCode = System.Windows.Forms.Keys.Enter Then 'enter key
                 ' Shift 1 is Shift. Enter with Ctrl or Alt held is ignored.
                 If eventArgs.shift = 1 Then
                     NextInputEvent(MSFgTrialBal, MSFgTrialBal.Row, MSFgTrialBal.Col, True, MSFgTrialBal.TextMatrix(MSFgTrialBal.Row, MSFgTrialBal.Col))
@@ -194,7 +194,7 @@ eventExceptionHandler:
                 Exit Sub
             End If
         End If
-        If Not eventArgs.keyAscii = 13 And Not eventArgs.keyAscii = 27 And Not eventArgs.keyAscii = 3 And Not eventArgs.keyAscii = 22 Then
+        If Not eventArgs.keyAscii = System.Windows.Forms.Keys.Return And Not eventArgs.keyAscii = System.Windows.Forms.Keys.Escape And Not eventArgs.keyAscii = 3 And Not eventArgs.keyAscii = 22 Then
             If MSFgTrialBal.TextMatrix(4, MSFgTrialBal.Col) = "N" Then
                 ' Columns marked "N" in row 4 accept only digits and ".". Setting the code to 0
                 ' discards the key.
@@ -383,7 +383,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         ' Esc is handled entirely by vbEsc_event.
         If vbEsc_event(MSFgTrialBal, txtinput, KeyAscii, 4, oldrow, oldcol) Then GoTo EventExitSub
-        If Not KeyAscii = 39 And Not KeyAscii = 37 And Not KeyAscii = 8 Then
+        If Not KeyAscii = 39 And Not KeyAscii = 37 And Not KeyAscii = System.Windows.Forms.Keys.Back Then
             'purpose to prevent more than the Max applicable Limit of allowable currency after the Decimal places to Facilitate proper Roundoff
 
             If MSFgTrialBal.TextMatrix(4, oldcol) = "N" Then
