@@ -1079,7 +1079,7 @@ ErrHand:
 	Public Sub FormKeyDownEvent(ByRef KeyCode As Integer, ByRef Shift As Integer)
 		On Error GoTo ErrHand
 		' Ctrl+Tab and Ctrl+Shift+Tab (key 9) are swallowed.
-		If KeyCode = 9 And (Shift = 2 Or Shift = 3) Then
+		If KeyCode = System.Windows.Forms.Keys.Tab And (Shift = 2 Or Shift = 3) Then
 			KeyCode = 0
 			Shift = 0
 		End If
