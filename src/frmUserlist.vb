@@ -652,7 +652,7 @@ Err_:
         On Error GoTo Err_
         Call FormKeyPressEvent(eventArgs.keyAscii)
 
-        If eventArgs.keyAscii = 13 Then
+        If eventArgs.keyAscii = System.Windows.Forms.Keys.Return Then
             Call cmdedit_Click(cmdedit, New System.EventArgs())
         End If
         Exit Sub
@@ -679,9 +679,9 @@ Err_:
         On Error GoTo Err_
         ' Esc cancels the edit and Enter saves it. Because of KeyPreview, the form's own KeyPress
         ' has already run FormKeyPressEvent.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             Call imgcancel_Click(imgcancel, New System.EventArgs())
-        ElseIf KeyAscii = 13 Then
+        ElseIf KeyAscii = System.Windows.Forms.Keys.Return Then
             Call imgsave_Click(imgsave, New System.EventArgs())
         End If
         GoTo Continue_sub
@@ -752,7 +752,7 @@ Err_:
     ''' </summary>
     Public Sub FormKeyPressEvent(ByRef KeyAscii As Integer)
         On Error GoTo Err_
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             If fraedit.Visible = True Then
                 Call imgcancel_Click(imgcancel, New System.EventArgs())
             Else
