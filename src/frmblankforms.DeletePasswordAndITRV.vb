@@ -251,7 +251,7 @@ UpperLevelErrorHandler:
         On Error GoTo UpperLevelErrorHandler
         FormKeyPressEvent(eventArgs.keyAscii)
         ' The space key (32) toggles the tick the same way a click does.
-        If eventArgs.keyAscii = 32 Then
+        If eventArgs.keyAscii = Keys.Space Then
             msfgDeletePassword_Click_event()
         End If
         Exit Sub

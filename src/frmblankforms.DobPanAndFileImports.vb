@@ -412,7 +412,7 @@ L0:
         Dim KeyAscii As Integer = VB.Asc(eventArgs.KeyChar)
         On Error GoTo L0
         ' Enter runs the import. KeyAscii is written back unchanged, so the key is not suppressed.
-        If (KeyAscii = 13) Then
+        If (KeyAscii = Keys.Return) Then
             CmdPdfImportAll_Click(CmdPdfImportAll, New System.EventArgs())
         End If
         GoTo EventExitSub

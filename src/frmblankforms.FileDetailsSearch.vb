@@ -147,11 +147,11 @@ ErrHandler:
         ElseIf lstsearch.Tag = "SUBGROUP" Then 
             textindex = 2
         End If
-        If KeyAscii = 27 Then
+        If KeyAscii = Keys.Escape Then
             lstsearch.Visible = False
             txtfiledetails(textindex).Focus()
             txtfiledetails(textindex).SelectionStart = Len(txtfiledetails(textindex).Text)
-        ElseIf KeyAscii = 13 Then 
+        ElseIf KeyAscii = Keys.Return Then 
             txtfiledetails(textindex).Text = lstsearch.Items.Item((lstsearch.SelectedIndex))
             txtfiledetails(textindex).Focus()
             txtfiledetails(textindex).SelectionStart = Len(txtfiledetails(textindex).Text)
@@ -159,7 +159,7 @@ ErrHandler:
         Else
             txtfiledetails(textindex).Focus()
             txtfiledetails(textindex).SelectionLength = 0
-            If KeyAscii <> 8 Then
+            If KeyAscii <> Keys.Back Then
                 SendKeysNew(Chr(KeyAscii), False) 'type into the textbox.
             Else
                 SendKeysNew("{BS}", False) 'this simulates the backspace if pressed
@@ -257,9 +257,9 @@ ErrHandler:
             lbltooltip.Visible = False
             ' 93 is the context-menu key; 115 is F4 and 40 is Down arrow, taken only with no
             ' modifier held.
-            If KeyCode = 93 Then
+            If KeyCode = Keys.Apps Then
                 ShowPopUpMnu_TxtBoxRytClk(Me, Nothing, txtfiledetails(Index), 0, 0, True, False, True)
-            ElseIf (KeyCode = 115 Or KeyCode = 40) And Shift = 0 Then 'f4
+            ElseIf (KeyCode = Keys.F4 Or KeyCode = Keys.Down) And Shift = 0 Then 'f4
                 If Index = 0 Then
                     lstsearch.Tag = "FILENUM"
                 ElseIf Index = 1 Then 
@@ -326,7 +326,7 @@ ErrHandler:
                     GoTo EventExitSub
                 End If
                 'If customer paste then keyascii = 0 is not taking care in this case
-                If KeyAscii <> 8 And KeyAscii <> 3 Then 'ctrl+c
+                If KeyAscii <> Keys.Back And KeyAscii <> 3 Then 'ctrl+c
                     ' The length is checked on the current text, before the new key is added, with
                     ' a limit of 25. Any message blocks the key. Backspace (8) and Ctrl+C (3) skip
                     ' this check.
@@ -372,7 +372,7 @@ ErrHandler:
                     GoTo EventExitSub
                 End If
                 'If customer paste then keyascii = 0 is not taking care in this case
-                If KeyAscii <> 8 And KeyAscii <> 3 Then 'ctrl+c
+                If KeyAscii <> Keys.Back And KeyAscii <> 3 Then 'ctrl+c
                     If Index = 1 Then
                         CheckLenAndRetMsg("", txtfiledetails(Index).Text, 25, message, 0, "Group", True)
                     Else

@@ -236,7 +236,7 @@ Errorhandler:
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		On Error GoTo Errorhandler
 		' Enter acts like a double-click on the current item.
-		If KeyAscii = 13 Then
+		If KeyAscii = Keys.Return Then
 			ShowDesktopBasedOnlstGridValue()
 		End If
 		GoTo EventExitSub

@@ -320,7 +320,7 @@ PROC_ERR:
             pictooltip.Visible = False
             lbltooltip.Visible = False
             ' 93 is the keyboard menu key, which opens the same menu as a right-click.
-            If KeyCode = 93 Then
+            If KeyCode = Keys.Apps Then
                 ShowPopUpMnu_TxtBoxRytClk(Me, Nothing, TxtMainName(Index), 0, 0, True, False, True)
             End If
         End If
@@ -534,7 +534,7 @@ PROC_ERR:
 
         On Error GoTo PROC_ERR
 
-        If KeyAscii = 13 Then
+        If KeyAscii = Keys.Return Then
             ' Enter in the path box runs the same import as button 0.
             Call CmdPYImportAll_Click(CmdPYImportAll.Item(0), New System.EventArgs())
         End If

@@ -7,7 +7,7 @@ Partial Friend Class frmblankforms
     Public Sub FormKeyPressEvent(ByRef KeyAscii As Integer)
         On Error GoTo ErrHandler
         Dim blnExit As Boolean
-        If KeyAscii = 27 Then
+        If KeyAscii = Keys.Escape Then
             ' Escape with the search list open only hides the list and leaves the form open, so a
             ' second Escape is needed to close the form.
             If lstsearch.Visible = True Then
@@ -26,7 +26,7 @@ Partial Friend Class frmblankforms
             Me.Close()
             blnExit = False
             Exit Sub
-        ElseIf KeyAscii = 13 Then
+        ElseIf KeyAscii = Keys.Return Then
             ' Enter does something only for impcon 34 and 37; for other values the key is ignored.
             If impcon = 34 Then
                 ' Runs the OK button's handler as if the button had been clicked.
