@@ -83,9 +83,9 @@ txtfee_Change_Err:
         On Error GoTo txtfee_KeyDown_Err
         ' 40 is Down and 38 is Up. Each becomes Tab or Shift+Tab, so the arrows walk the tab
         ' order.
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             SendKeysNew("{tab}")
-        ElseIf KeyCode = 38 Then 
+        ElseIf KeyCode = System.Windows.Forms.Keys.Up Then 
             SendKeysNew("+{tab}")
         End If
         If KeyCode = 0 Then
@@ -103,14 +103,14 @@ txtfee_KeyDown_Err:
 
         On Error GoTo txtfee_KeyPress_Err
         ' Enter moves to the next field as Tab does.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}")
         Else
             ' Only digits, Backspace and a single dot get through. Any other key becomes 0 and is
             ' discarded at the exit label.
-            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or (KeyAscii = 46 And InStr(txtfee.Text, ".") = 0)) Then KeyAscii = 0
+            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = System.Windows.Forms.Keys.Back Or (KeyAscii = 46 And InStr(txtfee.Text, ".") = 0)) Then KeyAscii = 0
         End If
-        If InStr(1, txtfee.Text, ".") > 0 And KeyAscii <> 8 Then
+        If InStr(1, txtfee.Text, ".") > 0 And KeyAscii <> System.Windows.Forms.Keys.Back Then
             ' SelectionStart is 0-based and InStr 1-based, so this holds once the caret is right
             ' after the dot or later. Digits before the dot stay free.
             If txtfee.SelectionStart >= InStr(1, txtfee.Text, ".") Then
@@ -172,9 +172,9 @@ txtinterest_Change_Err:
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
 
         On Error GoTo txtinterest_KeyDown_Err
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             SendKeysNew("{tab}")
-        ElseIf KeyCode = 38 Then 
+        ElseIf KeyCode = System.Windows.Forms.Keys.Up Then 
             SendKeysNew("+{tab}")
         End If
         If KeyCode = 0 Then
@@ -191,12 +191,12 @@ txtinterest_KeyDown_Err:
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 
         On Error GoTo txtinterest_KeyPress_Err
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}")
         Else
-            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or (KeyAscii = 46 And InStr(txtinterest.Text, ".") = 0)) Then KeyAscii = 0
+            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = System.Windows.Forms.Keys.Back Or (KeyAscii = 46 And InStr(txtinterest.Text, ".") = 0)) Then KeyAscii = 0
         End If
-        If InStr(1, txtinterest.Text, ".") > 0 And KeyAscii <> 8 Then
+        If InStr(1, txtinterest.Text, ".") > 0 And KeyAscii <> System.Windows.Forms.Keys.Back Then
             If txtinterest.SelectionStart >= InStr(1, txtinterest.Text, ".") Then
                 If Len(Mid(txtinterest.Text, InStr(1, txtinterest.Text, ".") + 1)) > 1 Then
                     KeyAscii = 0
@@ -223,13 +223,13 @@ DeAdCodeCln_txtinterest_KeyPress_Exit:
         ' Every box but index 1 moves on any Up or Down without a modifier.
         If Index <> 1 Then
             ' Shift = 0 means no modifier is held, so Shift+Up and Ctrl+Down stay inside the box.
-            If KeyCode = 38 And Shift = 0 Then
+            If KeyCode = System.Windows.Forms.Keys.Up And Shift = 0 Then
                 SendKeysNew("+{tab}")
-            ElseIf KeyCode = 40 And Shift = 0 Then 
+            ElseIf KeyCode = System.Windows.Forms.Keys.Down And Shift = 0 Then 
                 SendKeysNew("{tab}")
             End If
         Else
-            If KeyCode = 38 And Shift = 0 Then
+            If KeyCode = System.Windows.Forms.Keys.Up And Shift = 0 Then
                 ' For the multi-line box at index 1, Up leaves the field only from the first line.
                 ' InStr gives the 1-based position of the first line break, so in "ab" & vbNewLine
                 ' & "cd" the break is at 3 and a caret at 0 to 2 is still on line one. With no
@@ -237,7 +237,7 @@ DeAdCodeCln_txtinterest_KeyPress_Exit:
                 If InStr(1, txtname(Index).Text, vbNewLine) > txtname(Index).SelectionStart Or InStr(1, txtname(Index).Text, vbNewLine) = 0 Then
                     SendKeysNew("+{tab}")
                 End If
-            ElseIf KeyCode = 40 And Shift = 0 Then 
+            ElseIf KeyCode = System.Windows.Forms.Keys.Down And Shift = 0 Then 
                 ' Down leaves only from the last line. For "ab" & vbNewLine & "cd", InStrRev gives
                 ' 3 and a caret in "cd" sits at 4 or 5, so 3 < 4 tabs forward. Text ending in a
                 ' line break also lets Down leave.
@@ -291,9 +291,9 @@ txtsc_Change_Err:
 
         On Error GoTo txtsc_KeyDown_Err
 
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             SendKeysNew("{tab}")
-        ElseIf KeyCode = 38 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
             SendKeysNew("+{tab}")
         End If
 
@@ -312,13 +312,13 @@ txtsc_KeyDown_Err:
 
         On Error GoTo txtsc_KeyPress_Err
 
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}")
         Else
-            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or (KeyAscii = 46 And InStr(txtSc.Text, ".") = 0)) Then KeyAscii = 0
+            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = System.Windows.Forms.Keys.Back Or (KeyAscii = 46 And InStr(txtSc.Text, ".") = 0)) Then KeyAscii = 0
         End If
 
-        If InStr(1, txtSc.Text, ".") > 0 And KeyAscii <> 8 Then
+        If InStr(1, txtSc.Text, ".") > 0 And KeyAscii <> System.Windows.Forms.Keys.Back Then
             If txtSc.SelectionStart >= InStr(1, txtSc.Text, ".") Then
                 If Len(Mid(txtSc.Text, InStr(1, txtSc.Text, ".") + 1)) > 1 Then
                     KeyAscii = 0
@@ -371,9 +371,9 @@ txttax_Change_Err:
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
 
         On Error GoTo txttax_KeyDown_Err
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             SendKeysNew("{tab}")
-        ElseIf KeyCode = 38 Then 
+        ElseIf KeyCode = System.Windows.Forms.Keys.Up Then 
             SendKeysNew("+{tab}")
         End If
         If KeyCode = 0 Then
@@ -391,12 +391,12 @@ txttax_KeyDown_Err:
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 
         On Error GoTo txttax_KeyPress_Err
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}")
         Else
-            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or (KeyAscii = 46 And InStr(txttax.Text, ".") = 0)) Then KeyAscii = 0
+            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = System.Windows.Forms.Keys.Back Or (KeyAscii = 46 And InStr(txttax.Text, ".") = 0)) Then KeyAscii = 0
         End If
-        If InStr(1, txttax.Text, ".") > 0 And KeyAscii <> 8 Then
+        If InStr(1, txttax.Text, ".") > 0 And KeyAscii <> System.Windows.Forms.Keys.Back Then
             If txttax.SelectionStart >= InStr(1, txttax.Text, ".") Then
                 If Len(Mid(txttax.Text, InStr(1, txttax.Text, ".") + 1)) > 1 Then
                     KeyAscii = 0
@@ -444,9 +444,9 @@ txttotal_GotFocus_Err:
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
 
         On Error GoTo txttotal_KeyDown_Err
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             SendKeysNew("{tab}")
-        ElseIf KeyCode = 38 Then 
+        ElseIf KeyCode = System.Windows.Forms.Keys.Up Then 
             SendKeysNew("+{tab}")
         End If
         If KeyCode = 0 Then
@@ -464,11 +464,11 @@ txttotal_KeyDown_Err:
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 
         On Error GoTo txttotal_KeyPress_Err
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             SendKeysNew("{tab}")
         Else
             ' Only digits and Backspace. Unlike the amount fields, a dot is refused here.
-            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8) Then KeyAscii = 0
+            If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = System.Windows.Forms.Keys.Back) Then KeyAscii = 0
         End If
         GoTo DeAdCodeCln_txttotal_KeyPress_Exit
 

@@ -14,7 +14,7 @@ Partial Friend Class frmchallan0021
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHandler
         ' Enter moves focus to the next field as Tab would.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             Call SendKeysNew("{tab}", False)
         End If
         GoTo optErrHandler
@@ -30,7 +30,7 @@ optErrHandler:
     Private Sub cmbdrawnon_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles cmbdrawnon.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             Call SendKeysNew("{tab}", False)
         End If
         GoTo optErrHandler
@@ -88,7 +88,7 @@ ErrHandler:
     Private Sub cmbpaidin_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles cmbpaidin.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             Call SendKeysNew("{tab}", False)
         End If
         GoTo optErrHandler
@@ -294,7 +294,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         ' Esc during generation only sets canpr to request a cancel; the form closes only when no
         ' progress is shown.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             If fraprogress.Visible = True Then
                 canpr = True
             Else
@@ -446,7 +446,7 @@ ErrHandler:
     Private Sub txtdated_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtdated.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             Call SendKeysNew("{tab}", False)
         End If
         GoTo optErrHandler
