@@ -580,7 +580,7 @@ LABEL:
 	Private Sub lstoption_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles lstoption.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		On Error GoTo LABEL
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Return Then
 			lstoption.Visible = False
 			msfg1.Focus()
 		End If
@@ -652,7 +652,7 @@ LABEL:
 		If eventArgs.keyCode = 0 Then
 			Exit Sub
 		ElseIf eventArgs.shift = 1 Then
-			If eventArgs.keyCode = 13 Then
+			If eventArgs.keyCode = System.Windows.Forms.Keys.Enter Then
 				If msfg1.Col > 2 Then
 					msfg1.Col = 2
 					msfg1.Focus()
@@ -668,7 +668,7 @@ LABEL:
 				End If
 			End If
 		ElseIf eventArgs.shift = 0 Then 
-			If eventArgs.keyCode = 13 Then
+			If eventArgs.keyCode = System.Windows.Forms.Keys.Enter Then
 				If msfg1.Col = 0 Then
 					msfg1.Col = 1
 					msfg1.Focus()
@@ -705,7 +705,7 @@ LABEL:
 	Private Sub msfg1_KeyPressEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxwingridCAERPV1.__wingrid_KeyPressEvent) Handles msfg1.KeyPressEvent
 		On Error GoTo LABEL
 		If msfg1.Col = 2 And msfg1.Row > 0 Then
-			If eventArgs.keyAscii <> 13 And eventArgs.keyAscii <> 27 Then
+			If eventArgs.keyAscii <> System.Windows.Forms.Keys.Return And eventArgs.keyAscii <> System.Windows.Forms.Keys.Escape Then
 				' A value cannot be entered until at least one status is chosen in column 1.
 				If Trim(msfg1.get_TextMatrix(msfg1.Row, 1)) = "" Then
 					MsgWelrezo(137, "", "", "")
@@ -739,7 +739,7 @@ LABEL:
 		Dim shift As Integer = eventArgs.KeyData \ &H10000
 		On Error GoTo LABEL
 		If shift = 1 Then
-			If KeyCode = 13 Then
+			If KeyCode = System.Windows.Forms.Keys.Enter Then
 				If msfg1.Row > 1 Then
 					msfg1.Row = msfg1.Row - 1
 					msfg1.Col = 2
@@ -748,27 +748,27 @@ LABEL:
 				msfg1.Focus()
 			End If
 		ElseIf shift = 0 Then 
-			If KeyCode = 13 Then
+			If KeyCode = System.Windows.Forms.Keys.Enter Then
 				If msfg1.Col = 1 Then
 					msfg1.Col = 2
 				End If
 				txtinput.Visible = False
 				msfg1.Focus()
-			ElseIf KeyCode = 40 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Down Then 
 				If msfg1.Row < msfg1.Rows - 1 Then
 					msfg1.Row = msfg1.Row + 1
 					msfg1.Col = 1
 				End If
 				txtinput.Visible = False
 				msfg1.Focus()
-			ElseIf KeyCode = 38 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Up Then 
 				If msfg1.Row > 1 Then
 					msfg1.Row = msfg1.Row - 1
 					msfg1.Col = 1
 				End If
 				txtinput.Visible = False
 				msfg1.Focus()
-			ElseIf KeyCode = 27 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Escape Then 
 				txtinput.Visible = False
 				msfg1.Focus()
 			End If
@@ -785,7 +785,7 @@ LABEL:
 		' Without a status in column 1, every key is swallowed by setting KeyAscii to 0. Enter and
 		' Escape are swallowed without the message.
 		If Trim(msfg1.get_TextMatrix(crow, 1)) = "" Then
-			If KeyAscii <> 13 And KeyAscii <> 27 Then
+			If KeyAscii <> System.Windows.Forms.Keys.Return And KeyAscii <> System.Windows.Forms.Keys.Escape Then
 				MsgWelrezo(137, "", "", "")
 			End If
 			KeyAscii = 0
@@ -905,7 +905,7 @@ LABEL:
 	Private Sub lststatus_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles lststatus.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		On Error GoTo LABEL
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Return Then
 			lststatus.Visible = False
 			msfg1.Focus()
 		End If
