@@ -228,7 +228,7 @@ errHandler:
         On Error GoTo errHandler
 
         ' Esc only closes the form. Unlike Cancel, it never clears xlpath.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             If Not Me.IsHandleCreated Then Me.Select()
             Me.Close()
         End If
@@ -283,7 +283,7 @@ errHandler:
         On Error GoTo errHandler
 
         ' Enter in the path box acts as OK.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             Call Cmdok_Click(cmdok, New System.EventArgs())
         End If
 
