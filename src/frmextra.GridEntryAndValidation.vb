@@ -74,7 +74,7 @@ MSFGextra_KeyDown_Error:
 		Dim i As Integer
         FormKeyPressEvent(eventArgs.keyAscii)
 		
-		If eventArgs.keyAscii = 27 Then
+		If eventArgs.keyAscii = System.Windows.Forms.Keys.Escape Then
 			pictooltip.Visible = False
 			lbltooltip.Visible = False
 		End If
@@ -86,7 +86,7 @@ MSFGextra_KeyDown_Error:
 		
 		' Esc, Enter, space, backspace and Ctrl+C do not start an edit. Every other character
 		' does.
-		If eventArgs.keyAscii <> 27 And eventArgs.keyAscii <> 13 And eventArgs.keyAscii <> 32 And eventArgs.keyAscii <> 8 And eventArgs.keyAscii <> 3 Then
+		If eventArgs.keyAscii <> System.Windows.Forms.Keys.Escape And eventArgs.keyAscii <> System.Windows.Forms.Keys.Return And eventArgs.keyAscii <> System.Windows.Forms.Keys.Space And eventArgs.keyAscii <> System.Windows.Forms.Keys.Back And eventArgs.keyAscii <> 3 Then
 
 			If menuType = 1 Then
 				If checkCellEditable(MSFGextra.Row, MSFGextra.Col, CBool(True)) = 1 Then
@@ -106,7 +106,7 @@ MSFGextra_KeyDown_Error:
                 ' replaces the cell content and the first character is kept.
                 SendKeysNew(Chr(eventArgs.keyAscii), False)
 			End If
-		ElseIf eventArgs.keyAscii = 13 Then 
+		ElseIf eventArgs.keyAscii = System.Windows.Forms.Keys.Return Then 
 			If menuType = 2 Then
 				colno = 3
 			Else
@@ -275,7 +275,7 @@ txtextra_KeyDown_Error:
 			If precol < 2 Then
 				' In menu type 2, columns 0 and 1 accept only digits, backspace and the decimal
 				' point. Any other key becomes 0 and is dropped.
-				If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or KeyAscii = 46) Then
+				If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = System.Windows.Forms.Keys.Back Or KeyAscii = 46) Then
 					KeyAscii = 0
 				End If
 			End If

@@ -376,7 +376,7 @@ msglog:
 		On Error GoTo msglog
 		' Ctrl+F (KeyCode 70) opens Find, starting at the row above the records.
 		If Shift = 2 Then
-			If KeyCode = 70 Then
+			If KeyCode = System.Windows.Forms.Keys.F Then
                 Call FrmFind.fndshow(My.Forms.FrmFind, Me.MSFGextra, Me.RecordStartRow - 1, "")
                 KeyCode = 0
 				Shift = 0
@@ -385,10 +385,10 @@ msglog:
 			If menuType = 1 Then
 				If Shift = 4 Then
 					' Alt+E (KeyCode 69) exports to Excel.
-					If KeyCode = 69 Then
+					If KeyCode = System.Windows.Forms.Keys.E Then
                         PicAdvTaxPlanExport_Click(PicAdvTaxPlanExport, New System.EventArgs())
                     End If
-				ElseIf KeyCode = 112 And Shift = 0 Then
+				ElseIf KeyCode = System.Windows.Forms.Keys.F1 And Shift = 0 Then
                     PicAdvTaxHelp_Click(PicAdvTaxHelp, New System.EventArgs())
                 End If
 			End If
@@ -406,7 +406,7 @@ msglog:
 		On Error GoTo msglog
 		' Esc (27) with the edit box open writes the text back to the grid. Focus returns to the
 		' grid only if txt_to_grid succeeds.
-		If KeyAscii = 27 Then
+		If KeyAscii = System.Windows.Forms.Keys.Escape Then
 			If Me.txtextra.Visible = True Then
                 If txt_to_grid() = True Then
                     Me.MSFGextra.Focus()
