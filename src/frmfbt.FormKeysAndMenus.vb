@@ -31,7 +31,7 @@ Partial Friend Class frmfbt
 
         ' 27 is the Escape key. Any other key passes through to the final Exit Sub without any
         ' action.
-        If KeyAscii = 27 Then  'To Check for the Escape key was pressed
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then  'To Check for the Escape key was pressed
             'Checks if SavedValue has Changed ,If CText/lstsalary /txtinput are visible When ESC Key Pressed
             If txtinput.Visible = True Then
                 'CHECKS whether OrginalValue=SavedValue  from Calling the function   oldvalue_for_escapepress
@@ -113,7 +113,7 @@ label1:
         On Error GoTo label1
         Dim RetVal As Boolean
         ' Procedure will continue  if F12 key is pressed
-        If KeyCode = 123 And Shift = 0 Then
+        If KeyCode = System.Windows.Forms.Keys.F12 And Shift = 0 Then
             Dim conditionExcel As Boolean
             ' F12 does nothing while any of these three counters is above zero.
             conditionExcel = (importall > 0 OrElse ExportDataToTDS > 0)
@@ -129,24 +129,24 @@ label1:
 
             ' Updating SalarySheet on F5 Function key rather than ctrl+r
             ' ctrl+R has been made as the calculator's shortkey in NT2
-        ElseIf (KeyCode = 116) And Shift = 0 Then
+        ElseIf (KeyCode = System.Windows.Forms.Keys.F5) And Shift = 0 Then
             ' KeyCode is ByRef, so setting it to 0 tells the caller the key was consumed.
             KeyCode = 0
             If Me.msfg_fbt.Visible = False Then Toolbar3_ButtonClick(Me.Toolbar3.Items.Item(0), New System.EventArgs())
         ElseIf KeyCode = Keys.R And Shift = 2 Then
             frmmain.mnucalculator_Click()
-        ElseIf KeyCode = 90 And Shift = 2 Then  'if Ctrl+z is pressed
+        ElseIf KeyCode = System.Windows.Forms.Keys.Z And Shift = 2 Then  'if Ctrl+z is pressed
             KeyCode = 0
             FrmFbtUndoEvent(msfg)  'it will Undo the Current statement in the grid Here msfg=FBT/IT_PAYMENTS/IT_RECEIVED
-        ElseIf KeyCode = 89 And Shift = 2 Then  ' if ctrl+y 
+        ElseIf KeyCode = System.Windows.Forms.Keys.Y And Shift = 2 Then  ' if ctrl+y 
             KeyCode = 0
             FrmFbtRedoEvent(msfg) 'It will Redo the Current statement in the grid Here msfg=FBT/IT_PAYMENTS/IT_RECEIVED
 
-        ElseIf (KeyCode = 68 And (Shift And VB6.ShiftConstants.AltMask) > 0) Then
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D And (Shift And VB6.ShiftConstants.AltMask) > 0) Then
             If inchildwindow = True Then 'checks if grid is visible
                 picdelete_Click(picdelete, New System.EventArgs()) ' It will delete the currently selected row if alt+d is pressed
             End If
-        ElseIf (KeyCode = 80 And (Shift And VB6.ShiftConstants.AltMask) > 0) Then 'It will print the current statement if ALT+P is pressed
+        ElseIf (KeyCode = System.Windows.Forms.Keys.P And (Shift And VB6.ShiftConstants.AltMask) > 0) Then 'It will print the current statement if ALT+P is pressed
             If msfg_fbt.Visible And ImgPrint.Visible Then
                 ImgPrint_Click(ImgPrint, New System.EventArgs())
 
@@ -156,10 +156,10 @@ label1:
                 KeyCode = 0
             End If
 
-        ElseIf KeyCode = 120 And Shift = 0 Then 'if F9 pressed
+        ElseIf KeyCode = System.Windows.Forms.Keys.F9 And Shift = 0 Then 'if F9 pressed
             ' F9 returns with KeyCode unchanged, so the caller still treats it as unhandled.
             Exit Sub
-        ElseIf KeyCode = 112 And Shift = 0 Then  ' If F1 is pressed
+        ElseIf KeyCode = System.Windows.Forms.Keys.F1 And Shift = 0 Then  ' If F1 is pressed
             If cmdTooltip.Visible Then
                 cmdTooltip_Click(cmdTooltip, New System.EventArgs())
             Else
@@ -172,7 +172,7 @@ label1:
             End If
 
             ' Removing STAX data entry option from Fixed Assets screens (Ctrl+W)
-        ElseIf KeyCode = 87 And Shift = 2 Then 'if CTRL+W pressed
+        ElseIf KeyCode = System.Windows.Forms.Keys.W And Shift = 2 Then 'if CTRL+W pressed
             mnu_frmmain_exitclick()
             ' KeyCode is cleared only after the exit call returns.
             KeyCode = 0

@@ -33,7 +33,7 @@ Partial Friend Class frmfbt
         If filemodule.GST_Software = 1 And fragetimport.Visible Then Exit Sub
 		' Tab with Ctrl (2) or Ctrl+Shift (3) is swallowed, matching the Ctrl+Tab rule in
 		' ProcessCmdKey.
-		If KeyCode = 9 And (Shift = 2 Or Shift = 3) Then
+		If KeyCode = System.Windows.Forms.Keys.Tab And (Shift = 2 Or Shift = 3) Then
 			KeyCode = 0
 			Shift = 0
 		End If
@@ -201,7 +201,7 @@ ErrHandler:
         Else
             Code_Grid_KeyDown(KeyCode, Shift, msfg1, Me.Name)
         End If
-		If KeyCode = 9 And (Shift = 2 Or Shift = 3) Then
+		If KeyCode = System.Windows.Forms.Keys.Tab And (Shift = 2 Or Shift = 3) Then
 			KeyCode = 0
 			Shift = 0
         ElseIf KeyCode = System.Windows.Forms.Keys.O And (Shift And VB6.ShiftConstants.CtrlMask) > 0 Then

@@ -101,12 +101,12 @@ EventExitSub:
         Dim ms As String
         ' Esc is not 13, so it also reaches the Else branch below. If txtinput is visible, Chr(27)
         ' is sent on to it and the key is marked handled.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             lstsalaryitems.Visible = False
             txtinput.Focus()
             txtinput.SelectionLength = 0
         End If
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             checkformulastart = True
             setflags_forfile_edit(False)
             ms = listselect(lstsalaryitems)
@@ -252,7 +252,7 @@ EventExitSub:
             If txtinput.Visible = True Then
                 txtinput.Focus()
                 txtinput.SelectionLength = 0
-                If Not KeyAscii = 8 Then
+                If Not KeyAscii = System.Windows.Forms.Keys.Back Then
                     ' Character codes 40 and 41 are dropped here. lstsalaryitems_KeyDown sends
                     ' Chr(40) and Chr(41) itself when Shift is held.
                     If Not (KeyAscii = 40 Or KeyAscii = 41) Then

@@ -359,7 +359,7 @@ piccomnHelp_Reconcile_Click_Error:
         On Error GoTo picdelete_KeyPress_Error
 
         ' Enter, key code 13, acts as a click.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             picdelete_Click(picdelete, New System.EventArgs())
         End If
 
@@ -450,7 +450,7 @@ picNext_Click_Error:
         On Error GoTo picPrev_KeyPress_Error
 
         ' Enter moves to the previous sub-table. picNext passes True to move forward.
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             NavigateTo_Subtbl(False)
         End If
 
@@ -466,7 +466,7 @@ picPrev_KeyPress_Error:
 
         On Error GoTo picNext_KeyPress_Error
 
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
 
 
             NavigateTo_Subtbl(True)
@@ -514,7 +514,7 @@ picok_Click_Error:
 
         On Error GoTo picok_KeyPress_Error
 
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             picok_Click(picok, New System.EventArgs())
 
         End If

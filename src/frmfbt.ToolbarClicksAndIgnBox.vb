@@ -302,7 +302,7 @@ ErrHandler:
     Private Sub txtIgn_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtIgn.KeyPress
         Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         On Error GoTo ErrHandler
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             msfg_fbt.Focus()
         Else
             Call special_keypress_validations(txtIgn, KeyAscii, "N99", msfg_fbt)
