@@ -95,7 +95,7 @@ eHandler:
 
         If islocked = True Then Exit Sub
 
-        If eventArgs.keyCode = 113 Then
+        If eventArgs.keyCode = System.Windows.Forms.Keys.F2 Then
             placetxt((MSFGform16.Row), (MSFGform16.Col)) 'F2 key
         End If
 

@@ -11,7 +11,7 @@ Partial Class frmform16
         ' Enter commits the editor text. Only when txt_to_grid succeeds does the cursor advance:
         ' to the next column, or from the last column to column 1 of the next row. On the last
         ' cell of the last row it stays where it is.
-        If keyascii = 13 Then
+        If keyascii = System.Windows.Forms.Keys.Enter Then
             If txt_to_grid() Then
                 MSFGform16.Focus()
                 If MSFGform16.Col <> MSFGform16.Cols - 1 Then
@@ -28,12 +28,12 @@ Partial Class frmform16
             ' Column 1 (amount) takes only digits and Backspace. Columns 3 and 5 (BSR code,
             ' challan id) take letters, digits and Backspace. Other columns are not filtered.
             If (precol = 1) Then
-                If ((keyascii >= 48) And (keyascii <= 57)) Or (keyascii = 8) Then
+                If ((keyascii >= 48) And (keyascii <= 57)) Or (keyascii = System.Windows.Forms.Keys.Back) Then
                 Else
                     keyascii = 0
                 End If
             ElseIf (precol = 3) Or (precol = 5) Then
-                If IsNumeric(Chr(keyascii)) Or (((keyascii >= 65) And (keyascii <= 90)) Or ((keyascii >= 97) And (keyascii <= 122))) Or (keyascii = 8) Then
+                If IsNumeric(Chr(keyascii)) Or (((keyascii >= 65) And (keyascii <= 90)) Or ((keyascii >= 97) And (keyascii <= 122))) Or (keyascii = System.Windows.Forms.Keys.Back) Then
                 Else
                     keyascii = 0
                 End If
@@ -286,13 +286,13 @@ ERR1:
             Next t
             ' Once the text holds two inner breaks (three lines, e.g. "a", "b", "c"), Enter no
             ' longer adds a line. The key is swallowed and focus moves to the next field.
-            If num_rows >= 2 And keyascii = 13 Then
+            If num_rows >= 2 And keyascii = System.Windows.Forms.Keys.Enter Then
                 keyascii = 0
                 Call SendKeysNew("{tab}", False)
             End If
         Else
             ' Every other box treats Enter as Tab.
-            If keyascii = 13 Then
+            If keyascii = System.Windows.Forms.Keys.Enter Then
                 Call SendKeysNew("{tab}", False)
             End If
         End If
