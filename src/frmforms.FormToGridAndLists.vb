@@ -409,14 +409,14 @@ ErrHand:
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
 
         On Error GoTo ErrHand
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             lstsalaryitems.Visible = False
             If txtinput.Visible = True Then
                 txtinput.Focus()
             End If
             txtinput.SelectionLength() = 0
         End If
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             setflags_forfile_edit(False)
             ' Enter is handled as a synthetic left click at 10 twips, so it takes the same path as
             ' choosing an item with the mouse.
@@ -426,7 +426,7 @@ ErrHand:
             If txtinput.Visible Then
                 txtinput.Focus()
                 txtinput.SelectionLength() = 0
-                If KeyAscii <> 8 Then
+                If KeyAscii <> System.Windows.Forms.Keys.Back Then
                     ' 40 and 41 are not forwarded from here. The KeyDown handler sends them when
                     ' Shift is held.
                     If KeyAscii <> 40 And KeyAscii <> 41 Then
