@@ -425,7 +425,7 @@ ErrHandler:
         '----------------------------------------------------------------------
         On Error GoTo ErrHandler
         Dim str1, str4 As String
-        If eventArgs.keyCode = 46 Then
+        If eventArgs.keyCode = System.Windows.Forms.Keys.Delete Then
             ' Only file rows can be deleted. Folder rows carry the folder icon.
             If msfg1.CellPicture = "" Then
                 str1 = msfg1.get_TextMatrix(msfg1.Row, 1)
@@ -465,10 +465,10 @@ ErrHandler:
         On Error GoTo ErrHandler
         Call FormKeyPressEvent(eventArgs.keyAscii)
         ' Enter opens the selected row in the same way as a double click.
-        If eventArgs.keyAscii = 13 Then
+        If eventArgs.keyAscii = System.Windows.Forms.Keys.Return Then
             MSFG1_DblClick(msfg1, New System.EventArgs())
         End If
-        If eventArgs.keyAscii = 8 Then
+        If eventArgs.keyAscii = System.Windows.Forms.Keys.Back Then
             If TxtFind.Text <> "" Then
                 bTyping = 1
                 TxtFind.Text = Mid(TxtFind.Text, 1, Len(TxtFind.Text) - 1)
@@ -1469,7 +1469,7 @@ ErrHandler:
         Dim upper_key As String = VB.UCase(VB.Chr(KeyAscii)) ' toChange Case of a Char
         '--returns the value of that character entered in the above line and
         ' then it checks if the ASCII value is 27=ESCAPE key.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             ' Esc only requests a cancel, and only while the progress panel is visible.
             ' FilesToGrid checks can_pro.
             If FraSearch.Visible Then
