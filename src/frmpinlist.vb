@@ -148,7 +148,7 @@ hand:
 			MSFlexGrid1.Focus()
 		Else
 			' Key code 113 is F2, which opens the editor without changing the text.
-			If eventArgs.keyCode = 113 Then
+			If eventArgs.keyCode = Keys.F2 Then
 				Call placebox()
 			End If
 		End If
@@ -163,7 +163,7 @@ hand:
 		On Error GoTo hand
 		' Runs first so Esc closes the form when no edit box is open.
 		call FormKeyPressEvent(eventArgs.keyAscii)
-        If eventArgs.keyAscii = 13 Then
+        If eventArgs.keyAscii = Keys.Return Then
             If txtmove.Visible = True Then
                 txtmove.Visible = False
             End If
@@ -297,12 +297,12 @@ hand:
 	Private Sub txtmove_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtmove.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		On Error GoTo hand
-		If Trim(txtmove.Text) = "" And KeyAscii = 32 Then
+		If Trim(txtmove.Text) = "" And KeyAscii = Keys.Space Then
 			KeyAscii = 0
 		End If
 		' PIN limit is 7 characters: three digits, a space, three digits. Past three characters
 		' the space is appended as the fourth one is typed.
-		If lcol = 2 And KeyAscii <> 8 Then
+		If lcol = 2 And KeyAscii <> Keys.Back Then
 			If Len(txtmove.Text) = 3 Then
 				txtmove.Text = txtmove.Text & Space(1)
 				txtmove.SelectionStart = 4
@@ -314,7 +314,7 @@ hand:
 		
 		If lcol = 2 Then
 			' PIN column accepts only digits plus Enter, Backspace and Esc.
-			If KeyAscii <> 13 And KeyAscii <> 8 And KeyAscii <> 27 Then
+			If KeyAscii <> Keys.Return And KeyAscii <> Keys.Back And KeyAscii <> Keys.Escape Then
 				If KeyAscii < 48 Or KeyAscii > 57 Then
 					KeyAscii = 0
 				End If
@@ -330,7 +330,7 @@ hand:
 			End If
 		End If
 		' Esc hides the box without saving. change_enter keeps Leave from reformatting the text.
-		If KeyAscii = 27 Then
+		If KeyAscii = Keys.Escape Then
 			change_enter = True
 			MSFlexGrid1.set_TextMatrix(lrow, lcol, oldval)
 			ch = False
@@ -342,7 +342,7 @@ hand:
 		End If
 		
 		' Enter saves, then moves down one row if there is one.
-		If KeyAscii = 13 Then
+		If KeyAscii = Keys.Return Then
 			If lcol = 2 Then
 				If pinval() = False Then
                     Call MsgWelrezo("962", "", "", "")
@@ -929,7 +929,7 @@ hand:
 		On Error GoTo hand
 		' Esc closes the form only when no edit box is open. Otherwise Esc belongs to the box and
 		' cancels the edit.
-		If KeyAscii = 27 Then
+		If KeyAscii = Keys.Escape Then
 			If txtmove.Visible = False Then
 				If Not Me.IsHandleCreated() Then
 					Me.Select()
