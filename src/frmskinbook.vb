@@ -127,7 +127,7 @@ ERR1:
 
 
         ' KeyPreview is on, so Escape closes the dialog from any control.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             AvoidfrmActivated = 1
             If Me.IsHandleCreated = 0 Then
                 Me.Select()
