@@ -162,7 +162,7 @@ ErrHandler:
 	Private Sub picdelete_KeyPress(ByRef KeyAscii As Integer)
 		On Error GoTo ErrHandler
 
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Return Then
 			Call picdelete_Click(picdelete, New System.EventArgs())
 		End If
 		Exit Sub
@@ -191,7 +191,7 @@ ErrHandler:
 		On Error GoTo ErrHandler
 
 
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Return Then
 			Call NavigateTo_Subtbl(frmmain.msfg1, False)
 		End If
 
@@ -204,7 +204,7 @@ ErrHandler:
 	Private Sub picNext_KeyPress(ByRef KeyAscii As Integer)
 		On Error GoTo ErrHandler
 
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Return Then
 			Call NavigateTo_Subtbl(frmmain.msfg1, True)
 		End If
 
@@ -283,7 +283,7 @@ ErrHandler:
 	Private Sub picok_KeyPress(ByRef KeyAscii As Integer)
 		On Error GoTo ErrHandler
 
-		If KeyAscii = 13 Then
+		If KeyAscii = System.Windows.Forms.Keys.Return Then
 			Call picok_Click(picok, New System.EventArgs())
 		End If
 		Exit Sub

@@ -21,7 +21,7 @@ Partial Friend Class frmSal1
 
 
         If UnlockWithMsg(Me, 0, True, False) = False Then KeyCode = 0 : eventArgs.SuppressKeyPress = True : Exit Sub
-        If KeyCode = 13 And shift = 1 Then
+        If KeyCode = System.Windows.Forms.Keys.Enter And shift = 1 Then
             ' Only Shift+Enter sets movewhere; every other key clears it.
             movewhere = True
         Else

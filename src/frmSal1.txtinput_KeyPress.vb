@@ -50,7 +50,7 @@ Partial Friend Class frmSal1
         'IF uccase has come directly
         If KeyAscii = Asc("C") Or KeyAscii = Asc("T") Or KeyAscii = Asc("L") Or KeyAscii = Asc("c") _
                     Or KeyAscii = Asc("t") Or KeyAscii = Asc("l") Or (KeyAscii > 47 And KeyAscii < 58) _
-                Or KeyAscii = 8 Or KeyAscii = 46 Or KeyAscii = 45 Or (colsel = 1 And KeyAscii <> 13 And KeyAscii <> 27) Then
+                Or KeyAscii = System.Windows.Forms.Keys.Back Or KeyAscii = 46 Or KeyAscii = 45 Or (colsel = 1 And KeyAscii <> System.Windows.Forms.Keys.Return And KeyAscii <> System.Windows.Forms.Keys.Escape) Then
             ' These keys start an edit: C, T, L in either case, digits, backspace, dot, minus, and
             ' in column 1 anything but Enter and Escape. They are blocked unless UnlockWithMsg
             ' allows them.
@@ -205,7 +205,7 @@ Partial Friend Class frmSal1
                 End If
             End If
         End If
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             If lstsalaryitems.Visible = False And lbltooltip.Visible = False Then
                 txtinput.Visible = False
                 msfg1.Focus()
@@ -401,7 +401,7 @@ innererrorhandle:
         End If
 
         On Error GoTo processerror
-        If KeyAscii = 13 Then
+        If KeyAscii = System.Windows.Forms.Keys.Return Then
             pictooltip.Visible = False
             lbltooltip.Visible = False
             Call lstsalaryitems_position(0, lbltooltip)
@@ -481,7 +481,7 @@ innererrorhandle:
         Call txtbox_width_set(datafmt, KeyAscii)
 
         If ay_First_part >= 2018 Then
-            If KeyAscii <> 8 Then 'if previou s'key is not backspace, but current key is backspace, then column width will be reduced give erroneous results as the actual entry is not checked properly.
+            If KeyAscii <> System.Windows.Forms.Keys.Back Then 'if previou s'key is not backspace, but current key is backspace, then column width will be reduced give erroneous results as the actual entry is not checked properly.
                 If first_inputcol_blank(msfg1, rowsel, colsel, pictooltip, lbltooltip) Then
                     substrflag = True
                     KeyAscii = 0
@@ -500,7 +500,7 @@ innererrorhandle:
             If colsel <> intflg Then
                 If Trim(msfg1.TextMatrix(rowsel, intflg)) = "" Then
                     substrflag = True
-                    If KeyAscii <> 8 Then
+                    If KeyAscii <> System.Windows.Forms.Keys.Back Then
                         KeyAscii = 0
                         If intflg = 1 Then
                             Call showtooltip(msfg1, "Enter details in the first column of this row", pictooltip, lbltooltip)
@@ -519,7 +519,7 @@ innererrorhandle:
             ' the key is refused and the hint names the kind of data expected there.
             tempstring = Replace(msfg1.TextMatrix(rowsel, 19), "USER", "")
             If InStr(1, tempstring, "R") > 1 AndAlso Val(Mid(tempstring, InStr(1, tempstring, "R") - 1, 1)) < colsel AndAlso Trim(msfg1.TextMatrix(rowsel, Val(Mid(tempstring, InStr(1, tempstring, "R") - 1, 1)))) = "" Then
-                If KeyAscii <> 8 Then
+                If KeyAscii <> System.Windows.Forms.Keys.Back Then
                     KeyAscii = 0
                     colstring = colsel
                     ' colsel points at the source column only for the format lookup and is
@@ -563,7 +563,7 @@ innererrorhandle:
             ElseIf Mid(Trim(datafmt), 1, 1) = "B" And Len(Trim(txtinput.Text)) > 13 And txtinput.SelectionLength < 1 Then
                 KeyAscii = 0
             End If
-            If Not (KeyAscii = 8 Or (KeyAscii >= 48 And KeyAscii <= 57) Or (InStr(1, txtinput.Text, "-") <= 0 And KeyAscii = 45 And txtinput.SelectionStart = 0)) Then
+            If Not (KeyAscii = System.Windows.Forms.Keys.Back Or (KeyAscii >= 48 And KeyAscii <= 57) Or (InStr(1, txtinput.Text, "-") <= 0 And KeyAscii = 45 And txtinput.SelectionStart = 0)) Then
                 KeyAscii = Asc(UCase(Chr(KeyAscii)))
                 If Not (KeyAscii = 84 Or KeyAscii = 76 Or KeyAscii = 67) Then
                     If KeyAscii = 46 Then
@@ -618,7 +618,7 @@ innererrorhandle:
 
 
         ' J takes up to 13 characters, digits only; a dot is refused with a message.
-        If Mid(Trim(datafmt), 1, 1) = "J" And KeyAscii <> 8 Then
+        If Mid(Trim(datafmt), 1, 1) = "J" And KeyAscii <> System.Windows.Forms.Keys.Back Then
             If Len(Trim(txtinput.Text)) > 12 And txtinput.SelectionLength < 1 Then
                 KeyAscii = 0
             End If
@@ -626,7 +626,7 @@ innererrorhandle:
                 KeyAscii = 0
             End If
 
-            If KeyAscii <> 8 And (KeyAscii < 48 Or KeyAscii > 57) And (InStr(1, txtinput.Text, "-") > 0 Or KeyAscii <> 45 Or Not (txtinput.SelectionStart = 0)) And KeyAscii <> 46 Then
+            If KeyAscii <> System.Windows.Forms.Keys.Back And (KeyAscii < 48 Or KeyAscii > 57) And (InStr(1, txtinput.Text, "-") > 0 Or KeyAscii <> 45 Or Not (txtinput.SelectionStart = 0)) And KeyAscii <> 46 Then
                 KeyAscii = 0
             End If
 
@@ -638,7 +638,7 @@ innererrorhandle:
                 GoTo exithere
             End If
 
-        ElseIf Mid(Trim(datafmt), 1, 1) = "M" And KeyAscii <> 8 Then
+        ElseIf Mid(Trim(datafmt), 1, 1) = "M" And KeyAscii <> System.Windows.Forms.Keys.Back Then
             ' M allows a minus only as the first character, or in place of a selection starting at
             ' 0 when one is already there. Up to 13 characters, 14 with a minus.
             If KeyAscii = 45 Then
@@ -668,7 +668,7 @@ innererrorhandle:
                 GoTo exithere
             End If
 
-        ElseIf Mid(Trim(datafmt), 1, 1) = "K" And KeyAscii <> 8 Then
+        ElseIf Mid(Trim(datafmt), 1, 1) = "K" And KeyAscii <> System.Windows.Forms.Keys.Back Then
             If Mid(Trim(datafmt), 1, 2) = "KS" Or Mid(Trim(datafmt), 1, 2) = "KC" Or Mid(Trim(datafmt), 1, 2) = "KA" Then
                 If txtinput.SelectionLength > 0 Then
                     dr2 = Mid(txtinput.Text, 1, txtinput.SelectionStart) & Mid(txtinput.Text, txtinput.SelectionStart + txtinput.SelectionLength + 1)
@@ -738,7 +738,7 @@ innererrorhandle:
                         End If
                     End If
                 End If
-                If KeyAscii <> 8 And (KeyAscii < 48 Or KeyAscii > 57) And (InStr(1, txtinput.Text, "-") > 0 Or KeyAscii <> 45 Or Not (txtinput.SelectionStart = 0)) And KeyAscii <> 46 Then
+                If KeyAscii <> System.Windows.Forms.Keys.Back And (KeyAscii < 48 Or KeyAscii > 57) And (InStr(1, txtinput.Text, "-") > 0 Or KeyAscii <> 45 Or Not (txtinput.SelectionStart = 0)) And KeyAscii <> 46 Then
                     KeyAscii = 0
                 End If
             ElseIf Not Mid(Trim(datafmt), 1, 2) = "KT" Then
@@ -750,7 +750,7 @@ innererrorhandle:
                     KeyAscii = 0
                 End If
 
-                If KeyAscii <> 8 And (KeyAscii < 48 Or KeyAscii > 57) And (InStr(1, txtinput.Text, "-") > 0 Or KeyAscii <> 45 Or Not (txtinput.SelectionStart = 0)) And KeyAscii <> 46 Then
+                If KeyAscii <> System.Windows.Forms.Keys.Back And (KeyAscii < 48 Or KeyAscii > 57) And (InStr(1, txtinput.Text, "-") > 0 Or KeyAscii <> 45 Or Not (txtinput.SelectionStart = 0)) And KeyAscii <> 46 Then
                     KeyAscii = 0
                 End If
             Else
@@ -786,7 +786,7 @@ innererrorhandle:
             ' LockedListKeyPress allows; otherwise the key is dropped and a hint shown.
             If ThisColHasControl(msfg1.TextMatrix(rowsel, 10), "P", colsel) = True Then
                 tempstring = Pre_Text_Change_Event(txtinput, KeyAscii)
-                If KeyAscii = 27 Then
+                If KeyAscii = System.Windows.Forms.Keys.Escape Then
                     If LockedListLostfocus(msfg1, rowsel, colsel, rssublist, txtinput, lstsalaryitems) = True Then
                         lstsalaryitems_KeyPress(lstsalaryitems, New System.Windows.Forms.KeyPressEventArgs(ChrW(Keys.Return)), False) 'use this call only....dnt earse.
                     Else
@@ -825,10 +825,10 @@ innererrorhandle:
             ' Pre_Text_Change_Event, or on Escape. With a "TDS:" caption F4 is passed to
             ' txtinput_KeyDown, and Escape also hides the list and the editor. The key is dropped
             ' either way.
-            If tempstring = "" And KeyAscii = 0 Or KeyAscii = 27 Then
+            If tempstring = "" And KeyAscii = 0 Or KeyAscii = System.Windows.Forms.Keys.Escape Then
                 If UCase(Mid(Trim(lbltooltip2.Text), 1, 4)) = "TDS:" Then
                     txtinput_KeyDown(txtinput, New KeyEventArgs(Keys.F4))
-                    If KeyAscii = 27 Then
+                    If KeyAscii = System.Windows.Forms.Keys.Escape Then
                         If lstsalaryitems.Visible = True Then
                             lstsalaryitems.Visible = False
                         End If
