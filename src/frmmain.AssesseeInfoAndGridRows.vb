@@ -22,7 +22,7 @@ ERR1:
         Dim KeyCode As Integer = eventArgs.KeyCode
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
         On Error GoTo ERR1
-        If KeyCode = 46 Then
+        If KeyCode = System.Windows.Forms.Keys.Delete Then
             KeyCode = 0
             eventArgs.Handled = True
         End If

@@ -9,14 +9,14 @@ Partial Friend Class frmmain
         On Error GoTo msgerr
         ' F2 (key code 113) acts only on the last column and below the header row. The editor
         ' opens only while xml_err_view \ 15 is 0, which means view values 0 to 14.
-        If KeyCode = 113 And msfgError_warning.col = msfgError_warning.cols - 1 And msfgError_warning.row > 0 Then  'F2 key pressed display datails.
+        If KeyCode = System.Windows.Forms.Keys.F2 And msfgError_warning.col = msfgError_warning.cols - 1 And msfgError_warning.row > 0 Then  'F2 key pressed display datails.
             If (xml_err_view \ 15) = 0 Then
                 Call PlaceXMLTxtInput()
             End If
             Exit Sub
         End If
 
-        If KeyCode = 13 And Shift = 0 Then
+        If KeyCode = System.Windows.Forms.Keys.Enter And Shift = 0 Then
             If msfgError_warning.row < (msfgError_warning.rows - 1) Then
                 Dim tempRowValue As Integer
                 tempRowValue = msfgError_warning.row
@@ -38,13 +38,13 @@ Partial Friend Class frmmain
                 Loop
                 msfgError_warning.Focus()
             End If
-        ElseIf KeyCode = 13 And Shift = 1 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Enter And Shift = 1 Then
             ' Row 0 is the header, so Shift+Enter stops at row 1.
             If msfgError_warning.row > 1 Then
                 msfgError_warning.row = msfgError_warning.row - 1
                 msfgError_warning.Focus()
             End If
-        ElseIf KeyCode = 46 And msfgError_warning.col = msfgError_warning.cols - 1 And msfgError_warning.row > 0 Then  'del key
+        ElseIf KeyCode = System.Windows.Forms.Keys.Delete And msfgError_warning.col = msfgError_warning.cols - 1 And msfgError_warning.row > 0 Then  'del key
             msfgError_warning.set_TextMatrix(msfgError_warning.row, msfgError_warning.col, "")
             If (xml_err_view \ 15) = 0 Then
                 Call PlaceXMLTxtInput()

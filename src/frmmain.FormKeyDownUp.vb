@@ -26,20 +26,20 @@ Partial Friend Class frmmain
         If Shift = 4 Then
             elect_cal_val = -1
             Select Case KeyCode
-                Case 69 'Alt+E
+                Case System.Windows.Forms.Keys.E 'Alt+E
                     elect_cal_val = 0
-                Case 81 'Alt+Q
+                Case System.Windows.Forms.Keys.Q 'Alt+Q
                     If GST_Software = 1 Then Exit Sub
                     elect_cal_val = 1
-                Case 80 'Alt+P
+                Case System.Windows.Forms.Keys.P 'Alt+P
                     elect_cal_val = 2
-                Case 77 'Alt+M 
+                Case System.Windows.Forms.Keys.M 'Alt+M 
                     elect_cal_val = 3
-                Case 73 'Alt+I
+                Case System.Windows.Forms.Keys.I 'Alt+I
                     elect_cal_val = 4
-                Case 48 'Alt+0
+                Case System.Windows.Forms.Keys.D0 'Alt+0
                     elect_cal_val = 5
-                Case 83 'Alt+S
+                Case System.Windows.Forms.Keys.S 'Alt+S
                     If GST_Software = 1 Then elect_cal_val = 6
                 Case Else
                     elect_cal_val = -1
@@ -72,14 +72,14 @@ Partial Friend Class frmmain
                 End If
             End If
         End If
-        If KeyCode = 116 And Shift = 0 Then  'F5
+        If KeyCode = System.Windows.Forms.Keys.F5 And Shift = 0 Then  'F5
             KeyCode = 0
             If GST_Software = 1 Then
                 GSTNext_Window()
             Else
                 changemode()
             End If
-        ElseIf KeyCode = 120 And Shift = 0 Then 'F9
+        ElseIf KeyCode = System.Windows.Forms.Keys.F9 And Shift = 0 Then 'F9
             If GST_Software = 1 Then Exit Sub
             ' The button is found by key and pressed only when enabled, so F9 does nothing in
             ' states where the button is greyed out.
@@ -87,34 +87,34 @@ Partial Friend Class frmmain
                 Toolbar1_ButtonClick(Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "ERETURN")))
             End If
 
-        ElseIf KeyCode = 77 And Shift = 4 Then 'Minisize All Forms
+        ElseIf KeyCode = System.Windows.Forms.Keys.M And Shift = 4 Then 'Minisize All Forms
             KeyCode = 0
             minimizeselect()
-        ElseIf KeyCode = 78 And Shift = 2 Then 'Ctrl + N
+        ElseIf KeyCode = System.Windows.Forms.Keys.N And Shift = 2 Then 'Ctrl + N
             KeyCode = 0
             mnunew_Click(mnunew, New System.EventArgs())
-        ElseIf KeyCode = 90 And Shift = 2 Then 'Ctrl + Z
+        ElseIf KeyCode = System.Windows.Forms.Keys.Z And Shift = 2 Then 'Ctrl + Z
             If fullmode = True Then
                 KeyCode = 0
                 FrmMainUndoEvent(0)
             End If
-        ElseIf KeyCode = 89 And Shift = 2 Then 'Ctrl + Y
+        ElseIf KeyCode = System.Windows.Forms.Keys.Y And Shift = 2 Then 'Ctrl + Y
             If fullmode = True Then
                 KeyCode = 0
                 FrmMainRedoEvent(0)
             End If
-        ElseIf KeyCode = 79 And Shift = 2 Then 'Ctrl + O
+        ElseIf KeyCode = System.Windows.Forms.Keys.O And Shift = 2 Then 'Ctrl + O
             KeyCode = 0
             proc_stack = proc_stack & ">aq"
             openselect(False, False, "", 0, "", 0)
-        ElseIf KeyCode = 118 And Shift = 0 Then  'F7
+        ElseIf KeyCode = System.Windows.Forms.Keys.F7 And Shift = 0 Then  'F7
             If valid_formula_proces() = 0 Then Exit Sub
             KeyCode = 0
             mnusubtools_Click_event("OPTIONS")
-        ElseIf KeyCode = 83 And Shift = 2 Then 'Ctrl + S
+        ElseIf KeyCode = System.Windows.Forms.Keys.S And Shift = 2 Then 'Ctrl + S
             KeyCode = 0
             saveselect(False, "", "", False)
-        ElseIf KeyCode = 70 And Shift = 2 Then 'Ctrl + F
+        ElseIf KeyCode = System.Windows.Forms.Keys.F And Shift = 2 Then 'Ctrl + F
             If msfgxml.Visible = False Then
                 KeyCode = 0
                 proc_stack = proc_stack & ">ar"
@@ -130,30 +130,30 @@ Partial Friend Class frmmain
                     FrmFind.fndshow(FrmFind, msfgWarning, 1)
                 End If
             End If
-        ElseIf KeyCode = 80 And Shift = 2 Then 'Ctrl + P
+        ElseIf KeyCode = System.Windows.Forms.Keys.P And Shift = 2 Then 'Ctrl + P
             KeyCode = 0
             If GST_Software = 1 Then Exit Sub
             printselect() 'Ctrl + P
-        ElseIf KeyCode = &H70 And Shift = 1 Then 'Shift + F1
+        ElseIf KeyCode = System.Windows.Forms.Keys.F1 And Shift = 1 Then 'Shift + F1
             saveas_process()
             KeyCode = 0
-        ElseIf KeyCode = 87 And Shift = 2 Then  'Ctrl + W
+        ElseIf KeyCode = System.Windows.Forms.Keys.W And Shift = 2 Then  'Ctrl + W
             mnuexit_Click(mnuexit, New System.EventArgs())
             KeyCode = 0
-        ElseIf KeyCode = 119 And Shift = 0 Then 'F8
+        ElseIf KeyCode = System.Windows.Forms.Keys.F8 And Shift = 0 Then 'F8
             If GST_Software = 1 Then Exit Sub
             If Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "PAPERRETURN")).Enabled = True Then
                 Toolbar1_ButtonClick(Toolbar(1).Items.Item(toolbar_index(Toolbar(1), "PAPERRETURN")))
             End If
-        ElseIf KeyCode = 117 And Shift = 0 Then 'F6
+        ElseIf KeyCode = System.Windows.Forms.Keys.F6 And Shift = 0 Then 'F6
             ' The current screen is closed before the status screen opens.
             cmdclose_Click_Event(False)
             mnusubtools_Click_event("STATUS_ASSTYEAR")
-        ElseIf KeyCode = 82 And Shift = 2 Then 'Ctrl + R
+        ElseIf KeyCode = System.Windows.Forms.Keys.R And Shift = 2 Then 'Ctrl + R
             mnucalculator_Click()
-        ElseIf KeyCode = 112 And Shift = 0 Then 'F1
+        ElseIf KeyCode = System.Windows.Forms.Keys.F1 And Shift = 0 Then 'F1
             Show_Assessee_IT_Help()
-        ElseIf KeyCode = 73 And Shift = 2 Then 'Ctrl + I ITR
+        ElseIf KeyCode = System.Windows.Forms.Keys.I And Shift = 2 Then 'Ctrl + I ITR
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             SetFocusBeforePopup()
@@ -164,24 +164,24 @@ Partial Friend Class frmmain
             End If
             ' Unlike the Alt shortcuts, the selection is cleared here even in full mode.
             txtname(0).SelectionLength = 0
-        ElseIf KeyCode = 66 And Shift = 2 Then 'Ctrl + B Balance sheet
+        ElseIf KeyCode = System.Windows.Forms.Keys.B And Shift = 2 Then 'Ctrl + B Balance sheet
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             SetFocusBeforePopup()
             Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "TB")))
-        ElseIf KeyCode = 68 And Shift = 2 Then 'Ctrl + D Form 3CD
+        ElseIf KeyCode = System.Windows.Forms.Keys.D And Shift = 2 Then 'Ctrl + D Form 3CD
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "3CD")))
-        ElseIf KeyCode = 84 And Shift = 2 Then 'Ctrl + T
+        ElseIf KeyCode = System.Windows.Forms.Keys.T And Shift = 2 Then 'Ctrl + T
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "IT")))
-        ElseIf KeyCode = 76 And Shift = 2 Then 'Ctrl + L
+        ElseIf KeyCode = System.Windows.Forms.Keys.L And Shift = 2 Then 'Ctrl + L
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "PL")))
-        ElseIf KeyCode = 71 And Shift = 2 And GST_Software = 0 Then 'Ctrl + G
+        ElseIf KeyCode = System.Windows.Forms.Keys.G And Shift = 2 And GST_Software = 0 Then 'Ctrl + G
             KeyCode = 0
             Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "GST")))
         ElseIf KeyCode = 77 And Shift = 2 Then 'Ctrl + M
@@ -194,43 +194,43 @@ Partial Friend Class frmmain
             proc_stack = proc_stack & ">as"
             Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "MISC")))
             focus_flag = False
-        ElseIf KeyCode = 191 And Shift = 2 Or KeyCode = 111 And Shift = 2 Then 'Ctrl + /
+        ElseIf KeyCode = System.Windows.Forms.Keys.OemQuestion And Shift = 2 Or KeyCode = System.Windows.Forms.Keys.Divide And Shift = 2 Then 'Ctrl + /
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "BS")))
-        ElseIf (KeyCode = 49 Or KeyCode = 97) And Shift = 2 And InStr(1, "," & str_forms, ",1,") > 0 Then        'Ctrl + 1
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D1 Or KeyCode = System.Windows.Forms.Keys.NumPad1) And Shift = 2 And InStr(1, "," & str_forms, ",1,") > 0 Then        'Ctrl + 1
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             ITR_shorts = ItrShortcuts(1)
-        ElseIf (KeyCode = 50 Or KeyCode = 98) And Shift = 2 And InStr(1, "," & str_forms, ",2,") > 0 Then  'Ctrl + 2
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D2 Or KeyCode = System.Windows.Forms.Keys.NumPad2) And Shift = 2 And InStr(1, "," & str_forms, ",2,") > 0 Then  'Ctrl + 2
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             ITR_shorts = ItrShortcuts(2)
-        ElseIf (KeyCode = 51 Or KeyCode = 99) And Shift = 2 And InStr(1, "," & str_forms, ",3,") > 0 Then 'Ctrl + 3
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D3 Or KeyCode = System.Windows.Forms.Keys.NumPad3) And Shift = 2 And InStr(1, "," & str_forms, ",3,") > 0 Then 'Ctrl + 3
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             ITR_shorts = ItrShortcuts(3)
-        ElseIf (KeyCode = 52 Or KeyCode = 100) And Shift = 2 And InStr(1, "," & str_forms, ",4,") > 0 Then 'Ctrl + 4
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D4 Or KeyCode = System.Windows.Forms.Keys.NumPad4) And Shift = 2 And InStr(1, "," & str_forms, ",4,") > 0 Then 'Ctrl + 4
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             ITR_shorts = ItrShortcuts(4)
-        ElseIf (KeyCode = 53 Or KeyCode = 101) And Shift = 2 And InStr(1, "," & str_forms, ",5,") > 0 Then 'Ctrl + 5
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D5 Or KeyCode = System.Windows.Forms.Keys.NumPad5) And Shift = 2 And InStr(1, "," & str_forms, ",5,") > 0 Then 'Ctrl + 5
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             ITR_shorts = ItrShortcuts(5)
-        ElseIf (KeyCode = 54 Or KeyCode = 102) And Shift = 2 And InStr(1, "," & str_forms, ",6,") > 0 Then 'Ctrl + 6
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D6 Or KeyCode = System.Windows.Forms.Keys.NumPad6) And Shift = 2 And InStr(1, "," & str_forms, ",6,") > 0 Then 'Ctrl + 6
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             ITR_shorts = ItrShortcuts(6)
-        ElseIf (KeyCode = 55 Or KeyCode = 103) And Shift = 2 And InStr(1, "," & str_forms, ",7,") > 0 Then 'Ctrl + 7
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D7 Or KeyCode = System.Windows.Forms.Keys.NumPad7) And Shift = 2 And InStr(1, "," & str_forms, ",7,") > 0 Then 'Ctrl + 7
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             ITR_shorts = ItrShortcuts(7)
-        ElseIf (KeyCode = 56 Or KeyCode = 104) And Shift = 2 And InStr(1, "," & str_forms, ",8,") > 0 Then 'Ctrl + 8
+        ElseIf (KeyCode = System.Windows.Forms.Keys.D8 Or KeyCode = System.Windows.Forms.Keys.NumPad8) And Shift = 2 And InStr(1, "," & str_forms, ",8,") > 0 Then 'Ctrl + 8
             If GST_Software = 1 Then Exit Sub
             KeyCode = 0
             ITR_shorts = ItrShortcuts(8)
-        ElseIf KeyCode = 121 Then 'F10
+        ElseIf KeyCode = System.Windows.Forms.Keys.F10 Then 'F10
             KeyCode = 0
             impcon = 37
             frmblankforms.ShowDialog()
@@ -238,13 +238,13 @@ Partial Friend Class frmmain
                 Disposeforms(frmblankforms)
             End If
             impcon = 0
-        ElseIf KeyCode = 57 And Shift = 4 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.D9 And Shift = 4 Then
             If GST_Software = 1 Then
                 If FormIn_FormsTextbox("CMP-08", False, "") = False Then
                     Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "ANNUALRETURN")))
                 End If
             End If
-        ElseIf KeyCode = 52 And Shift = 4 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.D4 And Shift = 4 Then
             If GST_Software = 1 Then
                 If FormIn_FormsTextbox("CMP-08", False, "") = True Then
                     Toolbar4_ButtonClick(Toolbar(4).Items(toolbar_index(Toolbar(4), "ANNUALRETURN")))
@@ -262,15 +262,15 @@ Partial Friend Class frmmain
             If fullmode Then
                 If Shift = 4 Then
                     Select Case KeyCode
-                        Case 83 'Alt + S 
+                        Case System.Windows.Forms.Keys.S 'Alt + S 
                             searchhead(msfg1, CShort(salaryhead.Value))
-                        Case 72 'Alt + H
+                        Case System.Windows.Forms.Keys.H 'Alt + H
                             searchhead(msfg1, CShort(househead.Value))
-                        Case 66 'Alt + B
+                        Case System.Windows.Forms.Keys.B 'Alt + B
                             searchhead(msfg1, CShort(businesshead.Value))
-                        Case 67 'Alt + C
+                        Case System.Windows.Forms.Keys.C 'Alt + C
                             searchhead(msfg1, CShort(capitalgainhead.Value))
-                        Case 79 'Alt + O
+                        Case System.Windows.Forms.Keys.O 'Alt + O
                             searchhead(msfg1, CShort(othersourceshead.Value))
                     End Select
                 End If

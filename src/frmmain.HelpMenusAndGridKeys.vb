@@ -124,14 +124,14 @@ err_:
         crrowno = msfg1.Row
         crcolno = msfg1.Col
 
-        If eventArgs.shift = 1 And eventArgs.keyCode = 13 Then
+        If eventArgs.shift = 1 And eventArgs.keyCode = System.Windows.Forms.Keys.Enter Then
             previousinputbox(msfg1, txtinput, crrowno, crcolno)
 
 
-        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = 13 Then
+        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.Enter Then
             nextinputbox(msfg1, txtinput, crrowno, crcolno, False, False, False)
 
-        ElseIf eventArgs.keyCode = 114 And eventArgs.shift = 0 Then 'F3
+        ElseIf eventArgs.keyCode = System.Windows.Forms.Keys.F3 And eventArgs.shift = 0 Then 'F3
             Dim errresnum As String
 
             errresnum = checkfordatavalidity(Trim(msfg1.get_TextMatrix(msfg1.Row, 11)), Trim(msfg1.get_TextMatrix(msfg1.Row, 15)), msfg1.Col)
@@ -141,7 +141,7 @@ err_:
 
                 Add_items_to_List(msfg1, rssalaryitems(CInt(Val(Mid(msfg1.get_TextMatrix(rowsel, 8), 1, 1)))), (msfg1.Row), (msfg1.Col), Nothing)
             End If
-        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = 113 Then
+        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.F2 Then
             ' Column 11 holds the row's input column numbers as text, and the current column must
             ' appear in it.
             If InStr(1, Trim(msfg1.get_TextMatrix(crrowno, 11)), CStr(crcolno)) > 0 Then
@@ -153,7 +153,7 @@ err_:
                     txtinput_KeyDown(txtinput, New System.Windows.Forms.KeyEventArgs(Keys.F4))
                 End If
             End If
-        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = 115 Then
+        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.F4 Then
             If InStr(1, Trim(msfg1.get_TextMatrix(crrowno, 11)), CStr(crcolno)) > 0 Then
                 inputcolno = checkwhetherinputexists(msfg1, crrowno, crcolno)
 
@@ -162,7 +162,7 @@ err_:
                     txtinput_KeyDown(txtinput, New System.Windows.Forms.KeyEventArgs(CType(eventArgs.keyCode Or 0, Keys)))
                 End If
             End If
-        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = 122 Then 'f11
+        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.F11 Then 'f11
 
             inputcolno = checkwhetherinputexists(msfg1, crrowno, crcolno)
 
@@ -183,7 +183,7 @@ err_:
                 msfg1.set_TextMatrix(msfg1.Row, 16, UCase(Mid(Trim(msfg1.get_TextMatrix(msfg1.Row, 16)), 1, 2)) & " " & userxlpath)
 
             End If
-        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = 46 Then 'delete
+        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.Delete Then 'delete
             If InStr(1, Trim(msfg1.get_TextMatrix(crrowno, 11)), CStr(crcolno)) > 0 Then
 
                 inputcolno = checkwhetherinputexists(msfg1, crrowno, crcolno)
@@ -217,12 +217,12 @@ err_:
                     msfg1.set_TextMatrix(msfg1.Row, 16, UCase(Mid(Trim(msfg1.get_TextMatrix(msfg1.Row, 16)), 1, 2)))
                 End If
             End If
-        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = 93 Then
+        ElseIf eventArgs.shift = 0 And eventArgs.keyCode = System.Windows.Forms.Keys.Apps Then
             proc_stack = proc_stack & ">k3"
             ' The Apps key acts as a right click (button 2) 10 units inside the cell's top-left
             ' corner.
             MSFg1_MouseDownEvent_proc(msfg1, New AxwingridCAERPV1.__wingrid_MouseDownEvent(2, -1, (msfg1.CellLeft + 10), (msfg1.CellTop + 10)))
-        ElseIf eventArgs.shift = 2 And eventArgs.keyCode = 67 Then 'ctrl c for copy
+        ElseIf eventArgs.shift = 2 And eventArgs.keyCode = System.Windows.Forms.Keys.C Then 'ctrl c for copy
             If msfg1.Col = 0 Then
                 If msfg1.get_TextMatrix(msfg1.Row, 9) = "0" Then
                     ' Copy needs column 0 and column 9 equal to "0". The next row must either
@@ -232,7 +232,7 @@ err_:
                     End If
                 End If
             End If
-        ElseIf eventArgs.shift = 2 And eventArgs.keyCode = 86 Then 'ctrl v for paste
+        ElseIf eventArgs.shift = 2 And eventArgs.keyCode = System.Windows.Forms.Keys.V Then 'ctrl v for paste
             If msfg1.Col = 0 Then
                 If msfg1.get_TextMatrix(msfg1.Row, 9) = "0" Then
                     ' Paste runs only into the same column 14 group the copy came from, and only
@@ -242,7 +242,7 @@ err_:
                     End If
                 End If
             End If
-        ElseIf eventArgs.shift = 2 And eventArgs.keyCode = 88 Then 'ctrl x for cut
+        ElseIf eventArgs.shift = 2 And eventArgs.keyCode = System.Windows.Forms.Keys.X Then 'ctrl x for cut
             If msfg1.Col = 0 Then
                 If msfg1.get_TextMatrix(msfg1.Row, 9) = "0" Then
                     ' Cut needs both conditions: the next row shares column 14 and has "0" in
@@ -253,7 +253,7 @@ err_:
                     End If
                 End If
             End If
-        ElseIf eventArgs.keyCode = 75 And eventArgs.shift = 2 Then 'ctrl k
+        ElseIf eventArgs.keyCode = System.Windows.Forms.Keys.K And eventArgs.shift = 2 Then 'ctrl k
             OpenLinkOrPath(msfg1, 0, Me)
         End If
         Exit Sub

@@ -282,7 +282,7 @@ L0:
 			
 			' 114 is F3, which adds the text to the list table in tbl. Fields 19, 21 and 22 set no
 			' table and are excluded.
-			If KeyCode = 114 And (Shift = 0 And Trim(txtname(index).Text) <> "" And index <> 14 And index <> 19 And index <> 21 And index <> 22) Then
+			If KeyCode = System.Windows.Forms.Keys.F3 And (Shift = 0 And Trim(txtname(index).Text) <> "" And index <> 14 And index <> 19 And index <> 21 And index <> 22) Then
 				
 				
 				rst = New ADODB.Recordset

@@ -393,7 +393,7 @@ ErrHandler:
             Case 11
                 msg = special_keypress_validations(txtname(11), KeyAscii, "TZ", Nothing, True)
             Case 8
-                If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or KeyAscii = 32) Then KeyAscii = 0
+                If Not ((KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = System.Windows.Forms.Keys.Back Or KeyAscii = System.Windows.Forms.Keys.Space) Then KeyAscii = 0
         End Select
         If msg <> "" Then showXmltooltip(msg, pictooltip, lbltooltip, txtname(Index), Nothing, Nothing, Nothing, 0, 0)
         GoTo EventExitSub

@@ -157,12 +157,12 @@ Partial Friend Class frmmain
         Else
             Select Case KeyAscii
                 'when key is escape
-                Case 27
+                Case System.Windows.Forms.Keys.Escape
                     lstsalaryitems.Visible = False
                     txtname(curlst).Focus()
                     txtname(curlst).SelectionStart = Len(txtname(curlst).Text)
                     'when key is entry
-                Case 13
+                Case System.Windows.Forms.Keys.Return
                     setflags_forfile_edit(False)
                     ' curtxt is a String compared with numbers, so it is converted. Only boxes 5,
                     ' 7, 8 and 19 take the pick, and any other value just hides the list.
@@ -379,7 +379,7 @@ checkboxselect:
         End If
         ' Space never reaches the edit path. It toggles a check box only when the grid is unlocked
         ' and column 10 marks this column as a "C" control.
-        If eventArgs.keyAscii = 32 Then
+        If eventArgs.keyAscii = System.Windows.Forms.Keys.Space Then
             If Not islocked Then
                 If Not ThisColHasControl(msfg1.TextMatrix(presentrow, 10), "C", presentcol, "", False) Then
                     Exit Sub

@@ -408,9 +408,9 @@ ErrHandler:
 
         ' Key codes 40 and 38 are Keys.Down and Keys.Up; they move focus the way Tab and Shift+Tab
         ' do.
-        If KeyCode = 40 Then 'DOWN ARROW
+        If KeyCode = System.Windows.Forms.Keys.Down Then 'DOWN ARROW
             Call SendKeysNew("{tab}", False)
-        ElseIf KeyCode = 38 Then 'UP ARROW
+        ElseIf KeyCode = System.Windows.Forms.Keys.Up Then 'UP ARROW
             Call SendKeysNew("+{tab}", False)
         End If
         If KeyCode = 0 Then eventArgs.SuppressKeyPress = True

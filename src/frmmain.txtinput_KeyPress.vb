@@ -21,7 +21,7 @@ Partial Friend Class frmmain
 		If KeyPress_Copypaste(keyascii, Me, msfg1, txtinput, True, -1, -1) Then GoTo keypressdone
 		
 		' numbers dot -
-		If keyascii < 32 And keyascii <> 8 And keyascii <> 13 And keyascii <> 27 Then
+		If keyascii < 32 And keyascii <> System.Windows.Forms.Keys.Back And keyascii <> System.Windows.Forms.Keys.Return And keyascii <> System.Windows.Forms.Keys.Escape Then
 			keyascii = 0
 			GoTo keypressdone
 		End If
@@ -38,7 +38,7 @@ Partial Friend Class frmmain
 		If IsCellFormula(keyascii, txtinput, type, msfg1, Me) Then GoTo keypressdone
 		' And binds tighter than Or. Column 1 lets through any key but Enter and Escape. Other
 		' columns let through only digits, backspace, dot, minus and C, T, L in either case.
-		If keyascii = 67 Or keyascii = 84 Or keyascii = 76 Or keyascii = 99 Or keyascii = 116 Or keyascii = 108 Or keyascii > 47 And keyascii < 58 Or keyascii = 8 Or keyascii = 46 Or keyascii = 45 Or colsel = 1 And keyascii <> 13 And keyascii <> 27 Then
+		If keyascii = 67 Or keyascii = 84 Or keyascii = 76 Or keyascii = 99 Or keyascii = 116 Or keyascii = 108 Or keyascii > 47 And keyascii < 58 Or keyascii = System.Windows.Forms.Keys.Back Or keyascii = 46 Or keyascii = 45 Or colsel = 1 And keyascii <> System.Windows.Forms.Keys.Return And keyascii <> System.Windows.Forms.Keys.Escape Then
 			
 			If islocked Then
 				keyascii = 0
@@ -114,7 +114,7 @@ Partial Friend Class frmmain
 			keyascii = 0
 		End If
 		
-		If keyascii = 27 Then
+		If keyascii = System.Windows.Forms.Keys.Escape Then
 			If Mid(Trim(type), 1, 1) = "L" Then
 				If ThisColHasControl(msfg1.get_TextMatrix(rowsel, 10), "P", colsel, "", False) Then
 					If Trim(msfg1.get_TextMatrix(rowsel, colsel)) <> "" Then
@@ -287,7 +287,7 @@ deladdEIT:
 			End If
 		End If
 		
-		If keyascii = 13 Then
+		If keyascii = System.Windows.Forms.Keys.Return Then
 			If lstsalaryitems.Visible = True And lstsalaryitems.SelectedIndex = 0 Then
 				placetxtflag = True
 				txtinput.Text = Trim(lstsalaryitems.Text) & "  " 
@@ -349,7 +349,7 @@ deladdEIT:
 			If txtsettings(LTrim(txtinput.Text), pictooltip, False, True) > VB6.PixelsToTwipsX(txtinput.Width) - 200 And txtinput.SelectionLength = 0 Then
 				If (Trim(msfg1.get_TextMatrix(rowsel, 17)) = "" Or Trim(msfg1.get_TextMatrix(rowsel, 17)) = "-") And Not (Mid(Trim(type), 1, 1) = "D") Then
 
-					If keyascii = 8 Then
+					If keyascii = System.Windows.Forms.Keys.Back Then
 						If txtsettings(LTrim(txtinput.Text), pictooltip, False, True) > msfg1.CellWidth Then
 							txtinput.Width = VB6.TwipsToPixelsX(txtsettings(LTrim(txtinput.Text), pictooltip, False, True))
 						End If
@@ -361,7 +361,7 @@ deladdEIT:
 				Else
 					' When column 17 holds a value or the type is a date, the editor does not
 					' grow, and once full only backspace is accepted.
-					If Not (keyascii = 8) Then
+					If Not (keyascii = System.Windows.Forms.Keys.Back) Then
 						keyascii = 0
 					End If
 				End If
@@ -372,7 +372,7 @@ deladdEIT:
 			If colsel = 1 Then '2020 code
 			Else
 				If ay_First_part >= 2018 Then '2020 code
-					If keyascii <> 8 Then
+					If keyascii <> System.Windows.Forms.Keys.Back Then
 						If first_inputcol_blank(msfg1, rowsel, colsel, pictooltip, lbltooltip, True, "") Then
 							' temporary keeps the required-cell check below from refusing and
 							' messaging a second time.
@@ -382,7 +382,7 @@ deladdEIT:
 					End If
 				Else
 					If Trim(msfg1.get_TextMatrix(rowsel, 1)) = "" Then
-						If keyascii <> 8 Then
+						If keyascii <> System.Windows.Forms.Keys.Back Then
 							temporary = True
 							keyascii = 0
 							showtooltip(msfg1, "Enter details in the particulars column on this row", pictooltip, lbltooltip, False)
@@ -397,7 +397,7 @@ deladdEIT:
 				' Column 19 without "USER" can name a required column as the single digit before
 				' its first R, so "3R" means column 3. While that cell is empty, keys elsewhere on
 				' the row are refused, except backspace.
-				If InStr(1, str1, "R", CompareMethod.Binary) > 1 AndAlso Not (Val(Mid(str1, InStr(1, str1, "R", CompareMethod.Binary) - 1, 1)) = colsel) AndAlso Trim(msfg1.get_TextMatrix(rowsel, Val(Mid(str1, InStr(1, str1, "R", CompareMethod.Binary) - 1, 1)))) = "" And Not (keyascii = 8) Then
+				If InStr(1, str1, "R", CompareMethod.Binary) > 1 AndAlso Not (Val(Mid(str1, InStr(1, str1, "R", CompareMethod.Binary) - 1, 1)) = colsel) AndAlso Trim(msfg1.get_TextMatrix(rowsel, Val(Mid(str1, InStr(1, str1, "R", CompareMethod.Binary) - 1, 1)))) = "" And Not (keyascii = System.Windows.Forms.Keys.Back) Then
 					keyascii = 0
 					' colsel is switched only so checkfordatavalidity reads the required column's
 					' type. tempyear holds the real column and must restore it before colsel is
@@ -430,7 +430,7 @@ deladdEIT:
 			End If
 			
 15: 
-			If (Mid(Trim(type), 1, 1) = "N" Or Mid(Trim(type), 1, 1) = "B") And keyascii <> 8 Then
+			If (Mid(Trim(type), 1, 1) = "N" Or Mid(Trim(type), 1, 1) = "B") And keyascii <> System.Windows.Forms.Keys.Back Then
 				
 				' With nothing selected the key adds a character, so N stops at 13 trimmed
 				' characters and B at 14.
@@ -443,7 +443,7 @@ deladdEIT:
 				' Any non-digit other than a leading minus must be T, L or C, and a dot is refused
 				' with a message. After a T no further letter is taken, after an L only T, and C
 				' only once.
-				If keyascii <> 8 And Not (keyascii >= 48 And keyascii <= 57) And Not (InStr(1, txtinput.Text, "-", CompareMethod.Binary) = 0 And keyascii = 45 And txtinput.SelectionStart = 0) Then
+				If keyascii <> System.Windows.Forms.Keys.Back And Not (keyascii >= 48 And keyascii <= 57) And Not (InStr(1, txtinput.Text, "-", CompareMethod.Binary) = 0 And keyascii = 45 And txtinput.SelectionStart = 0) Then
 					keyascii = Asc(UCase(Chr(keyascii)))
 					If keyascii <> 84 And keyascii <> 76 And keyascii <> 67 Then
 						If keyascii = 46 Then MsgBoxvb6(nogood, vbInformation, ProductTitle)
@@ -492,7 +492,7 @@ deladdEIT:
 					End If
 				End If
 				
-			ElseIf Mid(Trim(type), 1, 1) = "M" And keyascii <> 8 Then 
+			ElseIf Mid(Trim(type), 1, 1) = "M" And keyascii <> System.Windows.Forms.Keys.Back Then 
 				If keyascii = 45 Then
 					If InStr(1, txtinput.Text, "-", CompareMethod.Binary) > 0 Then
 						' M takes one minus, only first. A second is allowed only over a selection
@@ -523,7 +523,7 @@ deladdEIT:
 					keyascii = 0
 					GoTo keypressdone
 				End If
-			ElseIf Mid(Trim(type), 1, 1) = "K" And keyascii <> 8 Then 
+			ElseIf Mid(Trim(type), 1, 1) = "K" And keyascii <> System.Windows.Forms.Keys.Back Then 
 				If Mid(Trim(type), 1, 2) = "KS" Or Mid(Trim(type), 1, 2) = "KA" Then
 					Dim length As Integer
 					Dim tempstr As String
@@ -571,7 +571,7 @@ deladdEIT:
 							End If
 						End If
 					End If
-					If Not (keyascii = 8 Or keyascii >= 48 And keyascii <= 57 Or (InStr(1, txtinput.Text, "-", CompareMethod.Binary) = 0 And keyascii = 45 And txtinput.SelectionStart = 0) Or keyascii = 46) Then
+					If Not (keyascii = System.Windows.Forms.Keys.Back Or keyascii >= 48 And keyascii <= 57 Or (InStr(1, txtinput.Text, "-", CompareMethod.Binary) = 0 And keyascii = 45 And txtinput.SelectionStart = 0) Or keyascii = 46) Then
 						keyascii = 0
 					End If
 				ElseIf Mid(Trim(type), 1, 2) = "KT" Then 
@@ -612,7 +612,7 @@ deladdEIT:
 					End If
 					
 					'number
-					If Not (keyascii = 8 Or keyascii >= 48 And keyascii <= 57 Or (InStr(1, txtinput.Text, "-", CompareMethod.Binary) = 0 And keyascii = 45 And txtinput.SelectionStart = 0) Or keyascii = 46) Then
+					If Not (keyascii = System.Windows.Forms.Keys.Back Or keyascii >= 48 And keyascii <= 57 Or (InStr(1, txtinput.Text, "-", CompareMethod.Binary) = 0 And keyascii = 45 And txtinput.SelectionStart = 0) Or keyascii = 46) Then
 						keyascii = 0
 					End If
 				End If
