@@ -64,7 +64,7 @@ Public Class DataTests
     End Sub
 
     ' A new empty database of that name in a folder of its own, connected.
-    Private Shared Function NewDatabase(ByVal name As String) As ADODB.Connection
+    Friend Shared Function NewDatabase(ByVal name As String) As ADODB.Connection
         Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), name)
         File.WriteAllBytes(db, New Byte() {})
         Dim con As New ADODB.Connection

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Xunit
 
 ''' <summary>The Forms window's load of a form's fields from the year's database.</summary>
@@ -7,10 +6,7 @@ Public Class FormsWindowTests
     ' The year's database the window reads (ConOtherAY), connected: the row of form FORM10E
     ' names its data table, which lists no field for it.
     Private Shared Function FormsDatabase() As ADODB.Connection
-        Dim db As String = Path.Combine(InstallFolder.NewFolder("db"), "Others.mdb")
-        File.WriteAllBytes(db, New Byte() {})
-        Dim con As New ADODB.Connection
-        Assert.True(TelvaNix.ModFilter.OpenMdbConnection(con, db))
+        Dim con As ADODB.Connection = DataTests.NewDatabase("Others.mdb")
         con.Execute("create table frmforms (form_name text, DATA text)")
         con.Execute("insert into frmforms values ('FORM10E', 'Form10E_Data')")
         con.Execute("create table Form10E_Data (fieldname text, [index] integer)")
