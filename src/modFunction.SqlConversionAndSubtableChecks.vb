@@ -203,7 +203,7 @@ localerr:
                 ' SVRNAME is read as machine\instance. The text before the backslash (or the whole
                 ' name when there is none) decides whether this PC is the server and can create
                 ' the folders through the file system.
-                If UCase(pcname()) = UCase(Mid(registrypath, 1, IIf(InStr(1, registrypath, "\") > 0, InStr(1, registrypath, "\") - 1, Len(registrypath)))) Then
+                If UCase(pcname()) = UCase(Split(registrypath, "\")(0)) Then
                     If fo.FolderExists(destpath) = False Then
                         If CreateFolderRecursive(destpath) = False Then
                             DettachandAttachDB = False
