@@ -211,7 +211,7 @@ ErrFunc:
         SetDefaultmdfPath = False
         ' Keeps the machine part of "machine\instance", e.g. "PC1\SQLEXPRESS" gives "PC1"; a name
         ' with no backslash is kept whole.
-        tmpsrv = Mid(Servernamestr, 1, IIf(InStr(1, Servernamestr, "\") > 0, InStr(1, Servernamestr, "\") - 1, Len(Servernamestr)))
+        tmpsrv = Split(Servernamestr, "\")(0)
         ' For a network data folder the local path is used; if none is found the function returns
         ' False and leaves both paths unchanged.
         If isNetworkfold(data_folder_path) <> "" Then
