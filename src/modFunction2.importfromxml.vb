@@ -368,11 +368,7 @@ Partial Module modFunction2
                                 datapathsetting(data_folder_path, AssYear, True)
                             End If
                             If deductorname <> "" Then ' a new folder is created to save the files in,
-                                Dim safename As String = deductorname
-                                For Each badch As Char In "\/:*?""<>|" & New String(System.IO.Path.GetInvalidFileNameChars())
-                                    safename = safename.Replace(badch, "_"c)
-                                Next
-                                ffname = ffname & "\" & safename & "_" & Format(Now, "dd-MMM-yy HH.mm.ss")
+                                ffname = ffname & "\" & findall_and_replace(deductorname, "\/:*?""<>|" & New String(System.IO.Path.GetInvalidFileNameChars()), "_") & "_" & Format(Now, "dd-MMM-yy HH.mm.ss")
                             Else
                                 ffname = ffname & "\TDSImport_" & Format(Now, "dd-MMM-yy HH.mm.ss")   '<-folder's name
                             End If
