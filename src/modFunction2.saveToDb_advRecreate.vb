@@ -391,7 +391,6 @@ Partial Module modFunction2
         AdoConn = Nothing
         ' This must follow the last use of columns 9 and 10.
         MDIItax.MSFGrecreateOthers.Cols = MDIItax.MSFGrecreateOthers.Cols - 2
-        scratchCols = False
 
         Exit Sub
 L0:
