@@ -21,7 +21,6 @@ Partial Module modFunction2
         Dim sz As Integer
         Dim lastUrlVisited As String
         Dim lasttime As String = ""
-        Dim gridLoaded As Boolean = False
         Dim allLines() As String = Nothing
         Dim filePath As String = ""
         filePath = CurUserAPPpath & "\WebPageErrors.txt"
@@ -72,7 +71,6 @@ Partial Module modFunction2
         ' after the search.
         sz = frmmain.MsfgInter.UBound + 1
         frmmain.MsfgInter.Load(sz)
-        gridLoaded = True
 
         frmmain.MsfgInter(sz).Name = getArrayGridname(frmmain.MsfgInter(sz).Name, sz)
 
@@ -105,12 +103,11 @@ Partial Module modFunction2
             Next
         End If
         frmmain.MsfgInter.Unload(sz)
-        gridLoaded = False
         fs = Nothing
         Exit Function
 ErrHandler:
         msglog(Err.Description & Space(10) & "URLchangeCheck", False, True)
-        If gridLoaded Then frmmain.MsfgInter.Unload(sz)
+        If sz > 0 AndAlso sz <= frmmain.MsfgInter.UBound Then frmmain.MsfgInter.Unload(sz)
     End Function
 
     Public Function shellExecuteAndWait(ByRef frm As Object, strFilePath As String, strCmdLineVal As String, Optional ByRef waitetimeinMilisec As Integer = 0) As Boolean
