@@ -326,7 +326,7 @@ ErrHandler:
         MsfgCrDr.Focus()
         ' If the pop-up would come within three cell heights of the form's bottom, it moves above
         ' the cell with a 25 twip gap.
-        If VB6.PixelsToTwipsY(MsfgCrDr.Parent.PointToScreen(New System.Drawing.Point(0, MsfgCrDr.Top)).Y) + VB6.PixelsToTwipsY(MsfgCrDr.Height) > VB6.PixelsToTwipsY(If(Me.Parent Is Nothing, 0, Me.Parent.PointToScreen(New System.Drawing.Point(0, 0)).Y) + Me.Top) + VB6.PixelsToTwipsY(Me.Height) - 3 * MSFgTrialBal.CellHeight Then
+        If VB6.PixelsToTwipsY(ScreenTopOf(MsfgCrDr)) + VB6.PixelsToTwipsY(MsfgCrDr.Height) > VB6.PixelsToTwipsY(ScreenTopOf(Me)) + VB6.PixelsToTwipsY(Me.Height) - 3 * MSFgTrialBal.CellHeight Then
             MsfgCrDr.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(MSFgTrialBal.Top) + MSFgTrialBal.CellTop - VB6.PixelsToTwipsY(MsfgCrDr.Height) - 25)
             MsfgCrDr.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(MSFgTrialBal.Left) + MSFgTrialBal.CellLeft)
         End If

@@ -97,7 +97,7 @@ ErrHand:
 
         ' If the list would end within three cell heights of the form's bottom, it opens above the
         ' cell instead, with a 25 twip gap.
-        If VB6.PixelsToTwipsY(msfgReqrdList.Parent.PointToScreen(New System.Drawing.Point(0, msfgReqrdList.Top)).Y) + VB6.PixelsToTwipsY(msfgReqrdList.Height) > (VB6.PixelsToTwipsY(If(Me.Parent Is Nothing, 0, Me.Parent.PointToScreen(New System.Drawing.Point(0, 0)).Y) + Me.Top) + VB6.PixelsToTwipsY(Me.Height)) - (3 * msfgMain.CellHeight) Then
+        If VB6.PixelsToTwipsY(ScreenTopOf(msfgReqrdList)) + VB6.PixelsToTwipsY(msfgReqrdList.Height) > (VB6.PixelsToTwipsY(ScreenTopOf(Me)) + VB6.PixelsToTwipsY(Me.Height)) - (3 * msfgMain.CellHeight) Then
             msfgReqrdList.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(msfgMain.Top) + msfgMain.CellTop - VB6.PixelsToTwipsY(msfgReqrdList.Height) - 25)
             msfgReqrdList.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(msfgMain.Left) + msfgMain.CellLeft)
         End If

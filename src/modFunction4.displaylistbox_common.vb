@@ -48,7 +48,7 @@ Partial Module modFunction4
         If (UCase(msfg.FindForm.Name) = UCase("FRMFORMS")) = True Then
             ' On FRMFORMS the test uses the form's bottom less 250 twips instead of the grid's
             ' bottom, and the list flips above the cell without shrinking.
-            If PixelsToTwipsY(lst.Parent.PointToScreen(New System.Drawing.Point(0, lst.Top)).Y) + PixelsToTwipsY(lst.Height) + tops > PixelsToTwipsY(If(msfg.FindForm.Parent Is Nothing, 0, msfg.FindForm.Parent.PointToScreen(New System.Drawing.Point(0, 0)).Y) + msfg.FindForm.Top + msfg.FindForm.Height) - 250 Then
+            If PixelsToTwipsY(ScreenTopOf(lst)) + PixelsToTwipsY(lst.Height) + tops > PixelsToTwipsY(ScreenTopOf(msfg.FindForm) + msfg.FindForm.Height) - 250 Then
                 lsttop = True
                 ' Leaves a 25-twip gap plus the frame height above the cell.
                 lst.Top = TwipsToPixelsY(PixelsToTwipsY(msfg.Top) + msfg.CellTop - PixelsToTwipsY(lst.Height) - tops - 25)
@@ -176,4 +176,12 @@ LocalErr:
         ' shown.
         msglog(Err.Description & Space(10) & "displaylistbox_common", False, True)
     End Sub
+    ''' <summary>
+    ''' The screen Y of a control's top edge, in pixels. A form with no parent is already placed
+    ''' on the screen; an MDI child or a control is placed within its parent.
+    ''' </summary>
+    Public Function ScreenTopOf(ByVal ctl As System.Windows.Forms.Control) As Integer
+        If ctl.Parent Is Nothing Then Return ctl.Top
+        Return ctl.Parent.PointToScreen(New System.Drawing.Point(0, ctl.Top)).Y
+    End Function
 End Module
