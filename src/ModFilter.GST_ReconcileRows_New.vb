@@ -987,7 +987,7 @@ Partial Module ModFilter
                         ' Adjacent rows with the same key, a different Invoice No. and different
                         ' origins get "4", and their Invoice No. cell is coloured like the rate
                         ' pair above.
-                        If Not (RCNoMatchColStr = "" OrElse rowIndex = matchlastrowIndex OrElse msfg1.get_TextMatrix(rowIndex, NumofColsSort) <> msfg1.get_TextMatrix(rowIndex + 1, NumofColsSort) OrElse UCase(Trim(msfg1.get_TextMatrix(rowIndex, InvNumColnum))) = UCase(Trim(msfg1.get_TextMatrix(rowIndex + 1, InvNumColnum))) OrElse UCase(Trim(msfg1.get_TextMatrix(rowIndex, GSTcolnum))) = UCase(Trim(msfg1.get_TextMatrix(rowIndex + 1, GSTcolnum)))) Then
+                        If Not (RCNoMatchColStr = "" OrElse rowIndex = matchlastrowIndex - TempLastrowno OrElse msfg1.get_TextMatrix(rowIndex, NumofColsSort) <> msfg1.get_TextMatrix(rowIndex + 1, NumofColsSort) OrElse UCase(Trim(msfg1.get_TextMatrix(rowIndex, InvNumColnum))) = UCase(Trim(msfg1.get_TextMatrix(rowIndex + 1, InvNumColnum))) OrElse UCase(Trim(msfg1.get_TextMatrix(rowIndex, GSTcolnum))) = UCase(Trim(msfg1.get_TextMatrix(rowIndex + 1, GSTcolnum)))) Then
                             msfg1.set_TextMatrix(rowIndex, 6, "4")
                             msfg1.set_TextMatrix(rowIndex + 1, 6, "4")
                             If SWClosing = False Then
@@ -1029,10 +1029,12 @@ Partial Module ModFilter
                                     End If
                                 Else
                                     ' With DefaultView, an unpaired marked origin row is given
-                                    ' height 0. The loop bound then shrinks by one per such row,
-                                    ' counted in TempLastrowno.
+                                    ' height 0 and moved to the end of the block, so the next row
+                                    ' comes up to rowIndex. The loop bound then shrinks by one per
+                                    ' such row, counted in TempLastrowno.
                                     If DefaultView Then
                                         msfg1.set_RowHeight(rowIndex, 0)
+                                        msfg1.set_RowPosition(rowIndex, lastrowIndex - 1)
                                         TempLastrowno = TempLastrowno + 1
                                         If ShowProgressbar = True AndAlso rowIndex Mod 1000 = 0 Then
                                             pb1.Value = pb1.Value + 1
@@ -1061,7 +1063,7 @@ Partial Module ModFilter
 
 
             ' The final sort uses column 6 followed by TABLESORTCOLS. Its range is shortened by
-            ' TempLastrowno rows.
+            ' TempLastrowno rows, the hidden rows moved to the end of the block.
             GST_Reconcile_SortRows(msfg1, Cnt0, lastrowIndex - TempLastrowno - 1, 6 & "," & TabSortColsStr, NumofColsSort, invnumdatecol, InvoiceNumcolstr, False, False, 0, False, pb1, 0, Nothing, "", False)
             If ShowProgressbar = True Then
                 pb1.Value = pb1.Value + 1
