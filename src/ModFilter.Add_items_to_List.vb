@@ -137,7 +137,7 @@ Partial Module ModFilter
 					' text before it ("2.") must match the start of the header's column 8, and
 					' ".01" must match column 8 from its first "." at or after icol: "2.5.01"
 					' matches.
-					icol = Val(InStr(1, Trim(CStr(rssalitems.Fields("Index").Value)), "*"))
+					icol = Val(InStr(1, Trim(rssalitems.Fields("Index").Value.ToString), "*"))
 					If (InStr(1, Trim(msfg1.get_TextMatrix(row, 9)), "*") > 0 And (IsDBNull(rssalitems.Fields("category").Value) = False AndAlso Trim(rssalitems.Fields("category").Value) = Trim(msfg1.get_TextMatrix(row, 8)))) Or ((IsDBNull(rssalitems.Fields("Index").Value) = False AndAlso (Mid(Trim(rssalitems.Fields("Index").Value), 1, icol - 1) = Mid(ucase_msfg1row_col8, 1, icol - 1) And Mid(Trim(rssalitems.Fields("Index").Value), icol + 1) = Trim(Mid(ucase_msfg1row_col8, InStr(icol, ucase_msfg1row_col8, "."))))) And (IsDBNull(rssalitems.Fields("category").Value) = False AndAlso Trim(msfg1.get_TextMatrix(row, 14)) = Trim(rssalitems.Fields("category").Value))) Then
 						' Input is a comma-separated list of columns. Wrapping both sides in
 						' commas keeps col 1 from matching "11": ",1,12," holds ",1," but not
@@ -199,7 +199,7 @@ Partial Module ModFilter
 									End If
 								End If
 								Condch = rssalitems.Fields("condition").Value
-								groupvaluech = rssalitems.Fields("Index").Value
+								groupvaluech = rssalitems.Fields("Index").Value.ToString
 								wndow = rssalitems.Fields("Input").Value
 								usercategory = rssalitems.Fields("category").Value
 								shorttext = "-"
