@@ -136,9 +136,9 @@ Partial Module ModFilter
 					' icol is the position of "*" in Index. Index "2.*.01" gives icol 3, so the
 					' text before it ("2.") must match the start of the header's column 8, and
 					' ".01" must match column 8 from its first "." at or after icol: "2.5.01"
-					' matches.
+					' matches. An Index with no "*" never matches this way.
 					icol = Val(InStr(1, Trim(rssalitems.Fields("Index").Value.ToString), "*"))
-					If (InStr(1, Trim(msfg1.get_TextMatrix(row, 9)), "*") > 0 And (IsDBNull(rssalitems.Fields("category").Value) = False AndAlso Trim(rssalitems.Fields("category").Value) = Trim(msfg1.get_TextMatrix(row, 8)))) Or ((IsDBNull(rssalitems.Fields("Index").Value) = False AndAlso (Mid(Trim(rssalitems.Fields("Index").Value), 1, icol - 1) = Mid(ucase_msfg1row_col8, 1, icol - 1) And Mid(Trim(rssalitems.Fields("Index").Value), icol + 1) = Trim(Mid(ucase_msfg1row_col8, InStr(icol, ucase_msfg1row_col8, "."))))) And (IsDBNull(rssalitems.Fields("category").Value) = False AndAlso Trim(msfg1.get_TextMatrix(row, 14)) = Trim(rssalitems.Fields("category").Value))) Then
+					If (InStr(1, Trim(msfg1.get_TextMatrix(row, 9)), "*") > 0 And (IsDBNull(rssalitems.Fields("category").Value) = False AndAlso Trim(rssalitems.Fields("category").Value) = Trim(msfg1.get_TextMatrix(row, 8)))) Or ((IsDBNull(rssalitems.Fields("Index").Value) = False AndAlso icol > 0 AndAlso (Mid(Trim(rssalitems.Fields("Index").Value), 1, icol - 1) = Mid(ucase_msfg1row_col8, 1, icol - 1) And Mid(Trim(rssalitems.Fields("Index").Value), icol + 1) = Trim(Mid(ucase_msfg1row_col8, InStr(icol, ucase_msfg1row_col8, "."))))) And (IsDBNull(rssalitems.Fields("category").Value) = False AndAlso Trim(msfg1.get_TextMatrix(row, 14)) = Trim(rssalitems.Fields("category").Value))) Then
 						' Input is a comma-separated list of columns. Wrapping both sides in
 						' commas keeps col 1 from matching "11": ",1,12," holds ",1," but not
 						' ",2,".
