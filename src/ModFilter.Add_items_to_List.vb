@@ -308,7 +308,7 @@ label_exit1A:
 					' The insert has no column list, so these values must stay in the table's
 					' column order. The "USER " prefix on the condition marks the row as
 					' user-added.
-					Act_user_list = "'" & mywindowname & "','" & groupvaluech & "','" & Replace(mystr, "'", "''") & "','" & wndow & "','" & usercategory & "','" & shorttext & "','-','" & "USER " & Condch & "','" & "-" & "','" & Status & "','" & forms & "','" & Year2 & "','" & Year3 & "','" & Data_version & "','" & filemodule.batchno & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "')"
+					Act_user_list = "'" & mywindowname & "','" & groupvaluech & "','" & Replace(mystr, "'", "''") & "','" & wndow & "','" & usercategory & "','" & shorttext & "','-','" & "USER " & Condch & "','" & "-" & "','" & Status & "','" & forms & "','" & Year2 & "','" & Year3 & "','" & Data_version & "','" & filemodule.batchno & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "'"
 					
 					' The shared UserList.mdb is written first. There is no transaction, so if the
 					' local insert fails the shared row stays and the error is only logged.
@@ -330,7 +330,7 @@ label_exit1A:
 					If Trim(msfg1.get_TextMatrix(0, 0)) = "MAIN" Then
 						wherestr = "select * from LstItemVC" & " where ucase(trim(UserdataTableName))='ULISTITEM'" & " and trim(Category)='" & Trim(usercategory) & "'" & " and (ucase(trim(windowname))='MAIN'" & " or isnull(windowname)=true" & " or trim(windowname)='')" & " and trim(index)='" & Trim(groupvaluech) & "'" & " and trim(col)='" & Trim(wndow) & "'" & " and (ucase(trim(action)) <> 'DELETE' or isnull(action)=true)"
 						Call VersionconversionForF3item(wherestr, Year2, Year3, Data_version)
-						Act_user_list = "'" & groupvaluech & "','" & Replace(mystr, "'", "''") & "','" & wndow & "','" & usercategory & "','" & shorttext & "','-','" & "USER " & Condch & "','" & "-" & "','" & "-" & "','" & "-" & "','" & "-" & "','" & "-" & "','" & "-" & "','" & Text_name & "','" & Year2 & "','" & Year3 & "','" & Data_version & "','" & filemodule.batchno & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "')"
+						Act_user_list = "'" & groupvaluech & "','" & Replace(mystr, "'", "''") & "','" & wndow & "','" & usercategory & "','" & shorttext & "','-','" & "USER " & Condch & "','" & "-" & "','" & "-" & "','" & "-" & "','" & "-" & "','" & "-" & "','" & "-" & "','" & Text_name & "','" & Year2 & "','" & Year3 & "','" & Data_version & "','" & filemodule.batchno & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "'"
 						
 						wherestr = "insert into [" & filemodule.Miscdb_Folder_Path & "\UserList.mdb" & ";PWD=" & filemodule.db_password & "].ulistitem" & " values(" & Act_user_list & ")"
 						
@@ -344,7 +344,7 @@ label_exit1A:
 					Else
 						wherestr = "select * from LstItemVC" & " where ucase(trim(UserdataTableName))='ULISTITEMSUB'" & " and trim(Category)='" & usercategory & "'" & " and ucase(trim(windowname))='" & UCase(Trim(mywindowname)) & "'" & " and trim(index)='" & Trim(groupvaluech) & "'" & " and trim(col)='" & Trim(wndow) & "'" & " and (ucase(trim(action)) <> 'DELETE' or isnull(action)=true)"
 						Call VersionconversionForF3item(wherestr, Year2, Year3, Data_version)
-						Act_user_list = "'" & mywindowname & "','" & groupvaluech & "','" & Replace(mystr, "'", "''") & "','" & wndow & "','" & usercategory & "','" & shorttext & "','-','" & "USER " & Condch & "','" & "-" & "','" & "-" & "','" & Text_name & "','" & "-" & "','" & "-" & "','" & "-" & "','" & "-" & "','" & Year2 & "','" & Year3 & "','" & Data_version & "','" & filemodule.batchno & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "')"
+						Act_user_list = "'" & mywindowname & "','" & groupvaluech & "','" & Replace(mystr, "'", "''") & "','" & wndow & "','" & usercategory & "','" & shorttext & "','-','" & "USER " & Condch & "','" & "-" & "','" & "-" & "','" & Text_name & "','" & "-" & "','" & "-" & "','" & "-" & "','" & "-" & "','" & Year2 & "','" & Year3 & "','" & Data_version & "','" & filemodule.batchno & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "'"
 						
 						wherestr = "insert into [" & filemodule.Miscdb_Folder_Path & "\UserList.mdb" & ";PWD=" & filemodule.db_password & "].ulistitemsub" & " values(" & Act_user_list & ")"
 						
