@@ -4,9 +4,9 @@ Imports Xunit
 
 ''' <summary>
 ''' The jobs reach the tables of the install folder's databases through the program's own code:
-''' the user list and the due dates in UserList.mdb (made by the start's one-time step), Form 16
-''' part B's layout in others.mdb, and the assessee's row that printing the computation writes
-''' to RptTemplate.mdb.
+''' the user list (as Add to List writes it) and the due dates in UserList.mdb (made by the
+''' start's one-time step), Form 16 part B's layout in others.mdb, and the assessee's row that
+''' printing the computation writes to RptTemplate.mdb.
 ''' </summary>
 Public Class ShippedTablesTests
 
@@ -69,6 +69,55 @@ Public Class ShippedTablesTests
         ' index, category and table.
         Assert.Equal({"Acme Traders|12|EMPLOYER|M", "|||", "Flat rent|30|HP|S", "|||", "Own item|1|1|E"}, rows.ToArray())
         Assert.Equal(0, hiddenWidth)
+    End Sub
+
+    <Fact>
+    Public Sub AddToList_WritesTheTypedItemToTheUserListPastAnOldItemWhoseIndexHasNoStar()
+        Dim folder As String = UserFolder("addtolist")
+        ' The user's own item of an earlier version, its index without a star, and the program's
+        ' list row that the employer's name cell takes its items from (F3, Add to List, on the main
+        ' grid hands the add the group's list that selectlistrecords made).
+        Execute(TelvaNix.filemodule.condue, "insert into ulistitem ([index], fieldname, input, category) values (?, ?, ?, ?)", "12", "Acme Traders", "2", "EMPLOYER")
+        Dim savedCon As ADODB.Connection = TelvaNix.filemodule.con, savedData As String = TelvaNix.filemodule.data_folder_path
+        Dim main As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
+        Try
+            File.Copy(Path.Combine(InstallFolder.Prepare(), "dbmain", "main2425.mdb"), Path.Combine(folder, "main2425.mdb"))
+            TelvaNix.filemodule.con = New ADODB.Connection
+            Assert.True(TelvaNix.ModFilter.OpenMdbConnection(TelvaNix.filemodule.con, Path.Combine(folder, "main2425.mdb")))
+            Execute(TelvaNix.filemodule.con, "insert into listitems ([index], fieldname, input, category, condition) values (?, ?, ?, ?, ?)", "1.*.01.00.00.00", "Government", "2", "EMPLOYER", "-")
+            ' The data path's own copy of the user list, which the add writes as well.
+            TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("addtolist-data")
+            Directory.CreateDirectory(Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData"))
+            File.Copy(Path.Combine(folder, "UserList.mdb"), Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData", "UserList.mdb"))
+            TelvaNix.modFunction.selectlistrecords()
+
+            ' The open file's main grid: the employer's head row, then the row whose name cell
+            ' (column 2) the user filled and pressed F3 on.
+            main.Rows = 0
+            main.Rows = 4
+            main.Cols = 30
+            main.set_TextMatrix(0, 0, "MAIN")
+            main.set_TextMatrix(1, 8, "1.5.01.00.00.00")
+            main.set_TextMatrix(1, 9, "*")
+            main.set_TextMatrix(2, 2, "Sharma Exports")
+            main.set_TextMatrix(2, 9, "0")
+            main.set_TextMatrix(2, 14, "EMPLOYER")
+            TelvaNix.filemodule.rowsel = 2
+            main.Row = 2
+            main.Col = 2
+            TelvaNix.ModFilter.Add_items_to_List(main, TelvaNix.filemodule.rssalaryitems(1), 2, 2, Nothing)
+
+            Dim rs As New ADODB.Recordset
+            rs.Open("select [index], category, condition from ulistitem where fieldname='Sharma Exports'", TelvaNix.filemodule.condue, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+            Assert.False(rs.EOF)
+            Assert.Equal("1.*.01.00.00.00|EMPLOYER|USER -", rs.Fields("index").Value & "|" & rs.Fields("category").Value & "|" & rs.Fields("condition").Value)
+            rs.Close()
+        Finally
+            TelvaNix.filemodule.con.Close()
+            TelvaNix.filemodule.con = savedCon
+            TelvaNix.filemodule.data_folder_path = savedData
+            TelvaNix.filemodule.condue.Close()
+        End Try
     End Sub
 
     <Fact>
