@@ -486,6 +486,8 @@ placeHelpPic_InGridListCol_Error:
 				entry_validity = True
 				Exit Function
 			End If
+		Else
+			entry_validity = True
 		End If
 		Exit Function
 is_entry_valid_error: 
