@@ -116,9 +116,8 @@ ErrHandler:
         End If
         For i = hstart To hend
             If InStr(1, UCase(msfg1.get_TextMatrix(i, 22)), "HIDE") = 0 Then
-                ' A "+" in column 0 of the next row marks the next section, so the reveal stops
-                ' before that row.
-                If InStr(1, msfg1.get_TextMatrix(i + 1, 0), "+") > 0 Then Exit Sub
+                ' A "+" in column 0 marks the next section, so the reveal stops at that row.
+                If InStr(1, msfg1.get_TextMatrix(i, 0), "+") > 0 Then Exit Sub
                 msfg1.set_RowHeight(i, rowheight)
                 setPics(i, msfg1)
             End If
