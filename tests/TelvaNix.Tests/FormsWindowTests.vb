@@ -63,4 +63,36 @@ Public Class FormsWindowTests
             con.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ShowUndiddenRows_UnfoldingAGrid_ShowsTheLastRowBeforeTheNextSection()
+        InstallFolder.Prepare()
+        Dim con As ADODB.Connection = FormsDatabase()
+        Dim saved As Object() = {TelvaNix.filemodule.ConOtherAY, TelvaNix.filemodule.frmforms_form_name, TelvaNix.filemodule.ay_First_part, TelvaNix.filemodule.rowheight}
+        TelvaNix.filemodule.ConOtherAY = con
+        TelvaNix.filemodule.frmforms_form_name = "FORM10E"
+        TelvaNix.filemodule.ay_First_part = 2023
+        TelvaNix.filemodule.rowheight = 300
+        Dim forms As New TelvaNix.frmforms
+        Try
+            Dim g = forms.MSFGform1(0)
+            g.Rows = 6 : g.Cols = 31
+            ' Rows 1 to 3 are the folded section; row 4 starts the next one with "+" in column 0.
+            For r As Integer = 1 To 4
+                g.set_RowHeight(r, 0)
+            Next
+            g.set_TextMatrix(4, 0, "A+1")
+            ' As UnFoldGrid calls it: every row but row 0 and the last.
+            GetType(TelvaNix.frmforms).GetMethod("ShowUndiddenRows", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(forms, New Object() {g, 1, g.Rows - 2})
+            Assert.Equal(300, CInt(g.get_RowHeight(3)))
+            Assert.Equal(0, CInt(g.get_RowHeight(4)))
+        Finally
+            InstallFolder.Unload(forms)
+            TelvaNix.filemodule.ConOtherAY = CType(saved(0), ADODB.Connection)
+            TelvaNix.filemodule.frmforms_form_name = CStr(saved(1))
+            TelvaNix.filemodule.ay_First_part = CInt(saved(2))
+            TelvaNix.filemodule.rowheight = CInt(saved(3))
+            con.Close()
+        End Try
+    End Sub
 End Class
