@@ -116,11 +116,12 @@ Partial Friend Class frmmain
                         lstr = Mid(lsptext, i + 1, ltexthgt - i - 1)
                         lgcell = Len(lstr) + 1
                         ' Shrinks the prefix one character at a time until it fits between the
-                        ' cell's left edge and the grid's right edge. Fitting pieces are appended
-                        ' with a trailing space, so an over-long word is split across lines.
+                        ' cell's left edge and the grid's right edge, or is one character where
+                        ' not even that fits. Fitting pieces are appended with a trailing space,
+                        ' so an over-long word is split across lines.
                         While True
                             lgcell = lgcell - 1
-                            If ((txtsettings(Mid(lstr, 1, lgcell), pictooltip, False, True)) < (VB6.PixelsToTwipsX(msfgError_warning.Width) - (VB6.PixelsToTwipsX(msfgError_warning.Left) + msfgError_warning.CellLeft))) Then
+                            If lgcell <= 1 OrElse ((txtsettings(Mid(lstr, 1, lgcell), pictooltip, False, True)) < (VB6.PixelsToTwipsX(msfgError_warning.Width) - (VB6.PixelsToTwipsX(msfgError_warning.Left) + msfgError_warning.CellLeft))) Then
                                 letxtdata = letxtdata & Mid(lstr, 1, lgcell) & Space(1)
                                 lstr = Mid(lstr, lgcell + 1)
                                 If Len(lstr) = 0 Then
