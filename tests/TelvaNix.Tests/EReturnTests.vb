@@ -151,4 +151,46 @@ Public Class EReturnTests
         Assert.Equal("0", rules.get_TextMatrix(1, 5))
         Assert.Equal("1", rules.get_TextMatrix(1, 6))
     End Sub
+
+    <Fact>
+    Public Sub WarningTooltip_ANarrowColumnAtTheGridsRightEdgeStillShowsItsMessage()
+        ' The warning grid as the main form lays it out, its second column 4 pixels wide and
+        ' ending at the grid's right edge, so less than one letter fits right of its left edge.
+        ' The user moves to that cell. A move still going after 20 seconds fails the test, and
+        ' the grid is then widened so that the move can end rather than stop the run.
+        InstallFolder.Prepare()
+        Dim fm As TelvaNix.frmmain = TelvaNix.My.MyProject.Forms.frmmain
+        Dim g As AxwingridCAERPV1.Axwingrid = fm.msfgWarning
+        Dim bounds As Drawing.Rectangle = g.Bounds
+        Dim moved As New Threading.ManualResetEvent(False)
+        Dim timedOut As Boolean = False
+        Dim watch As New Threading.Thread(
+            Sub()
+                If Not moved.WaitOne(20000) Then
+                    timedOut = True
+                    g.Width = 100000
+                End If
+            End Sub)
+        watch.IsBackground = True
+        Try
+            g.SetBounds(8, 32, 781, 448)
+            g.Rows = 2
+            g.Cols = 6
+            g.FixedCols = 0
+            g.set_ColWidth(0, (g.ClientSize.Width - 4) * 15)
+            g.set_ColWidth(1, 60)
+            g.set_TextMatrix(1, 1, "WW")
+            TelvaNix.filemodule.no_rwcl_chg = 0
+            g.Row = 1
+            g.Col = 0
+            watch.Start()
+            g.Col = 1
+            moved.Set()
+            watch.Join()
+            Assert.False(timedOut)
+            Assert.Equal("WW", Replace(fm.TxtTooltip.Text, " ", ""))
+        Finally
+            g.Bounds = bounds
+        End Try
+    End Sub
 End Class
