@@ -121,7 +121,7 @@ Partial Friend Class frmmain
                         ' so an over-long word is split across lines.
                         While True
                             lgcell = lgcell - 1
-                            If lgcell <= 1 OrElse ((txtsettings(Mid(lstr, 1, lgcell), pictooltip, False, True)) < (VB6.PixelsToTwipsX(msfgError_warning.Width) - (VB6.PixelsToTwipsX(msfgError_warning.Left) + msfgError_warning.CellLeft))) Then
+                            If lgcell <= 1 OrElse ((txtsettings(Mid(lstr, 1, lgcell), pictooltip, False, True)) < (VB6.PixelsToTwipsX(msfgError_warning.Width) - msfgError_warning.CellLeft)) Then
                                 letxtdata = letxtdata & Mid(lstr, 1, lgcell) & Space(1)
                                 lstr = Mid(lstr, lgcell + 1)
                                 If Len(lstr) = 0 Then
