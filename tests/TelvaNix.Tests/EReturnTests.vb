@@ -153,6 +153,36 @@ Public Class EReturnTests
     End Sub
 
     <Fact>
+    Public Sub WarningTooltip_ALongWordBesideTheCellOfAGridSetInFromTheLeftIsNotBrokenUp()
+        ' The warning grid of the main form set 500 pixels in from the left of its panel; the
+        ' cell's message is one word, too long for its narrow column but short enough for the
+        ' room from the cell's left edge to the grid's right edge.
+        InstallFolder.Prepare()
+        Dim fm As TelvaNix.frmmain = TelvaNix.My.MyProject.Forms.frmmain
+        Dim g As AxwingridCAERPV1.Axwingrid = fm.msfgWarning
+        Dim bounds As Drawing.Rectangle = g.Bounds
+        Try
+            g.SetBounds(500, 32, 781, 448)
+            g.Rows = 2
+            g.Cols = 6
+            g.FixedCols = 0
+            g.set_ColWidth(0, 300)
+            g.set_ColWidth(1, 1500)
+            Dim word As String = "ASSESSEEREFERENCENUMBERMISSINGFORTHEBANK"
+            g.set_TextMatrix(1, 1, word)
+            TelvaNix.filemodule.no_rwcl_chg = 0
+            ' The user moves from the row's first cell to the message: the grid's EnterCell shows
+            ' it in a box.
+            g.Row = 1
+            g.Col = 0
+            g.Col = 1
+            Assert.Equal(word, fm.TxtTooltip.Text.Trim())
+        Finally
+            g.Bounds = bounds
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WarningTooltip_ANarrowColumnAtTheGridsRightEdgeStillShowsItsMessage()
         ' The warning grid as the main form lays it out, its second column 4 pixels wide and
         ' ending at the grid's right edge, so less than one letter fits right of its left edge.
