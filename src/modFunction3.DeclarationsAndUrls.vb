@@ -271,9 +271,9 @@ Public Processformula_calledproc As String
             Else
                 client = New ReturnUploadCountSoapClient()
             End If
-            ' TimeSpan(0, 0, timeout) reads timeout as seconds, e.g. 30 gives a 30-second call
-            ' limit.
-            client.InnerChannel.OperationTimeout = New System.TimeSpan(0, 0, timeout)
+            ' TimeSpan(0, 0, 0, 0, timeout) reads timeout as milliseconds, as the check above
+            ' does, e.g. 10000 gives a 10-second call limit.
+            client.InnerChannel.OperationTimeout = New System.TimeSpan(0, 0, 0, 0, timeout)
             Dim soapResult As ReqResult = client.ReturnUrl
             ' The address the service returns wins. The secondary constant is used only when the
             ' service answers with an empty string.
