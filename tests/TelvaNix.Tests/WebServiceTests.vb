@@ -53,6 +53,50 @@ Public Class WebServiceTests
     End Sub
 
     <Fact>
+    Public Sub GetURL_AServiceThatNeverAnswersFallsBackToThePrimaryAddressAfterTheMillisecondsGiven()
+        InstallFolder.Prepare()
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        ' The service takes the request and never answers it.
+        Dim listener As New HttpListener
+        listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        listener.Start()
+        Dim asked As New Threading.ManualResetEventSlim(False)
+        Threading.Tasks.Task.Run(
+            Sub()
+                listener.GetContext()
+                asked.Set()
+            End Sub)
+        Dim installed As TelvaNix.winhidegrid = TelvaNix.My.MyProject.Forms.MDIItax.msfgGlobalConstants
+        Try
+            Dim constants As New TelvaNix.winhidegrid
+            constants.Rows = 3
+            constants.Cols = 2
+            constants.set_TextMatrix(1, 0, "Price_Secondary_Webname")
+            constants.set_TextMatrix(1, 1, "http://127.0.0.1:" & port)
+            constants.set_TextMatrix(2, 0, "Price_Primary_Webname")
+            constants.set_TextMatrix(2, 1, "https://primary.example")
+            TelvaNix.My.MyProject.Forms.MDIItax.msfgGlobalConstants = constants
+
+            ' The GST save asks with 5000, the milliseconds its availability check is given too.
+            ' Were the service's wait not kept to them, the service ends the call after 40 seconds.
+            Dim failed As Boolean = False
+            Dim clock = Diagnostics.Stopwatch.StartNew()
+            Using giveUp As New Threading.Timer(Sub(state) listener.Close(), Nothing, 40000, Threading.Timeout.Infinite)
+                Assert.Equal("https://primary.example", TelvaNix.modFunction3.getURL(False, failed, False, 5000, ""))
+            End Using
+            Assert.InRange(clock.ElapsedMilliseconds, 5000, 30000)
+            Assert.True(asked.IsSet)
+            Assert.True(failed)
+        Finally
+            listener.Close()
+            TelvaNix.My.MyProject.Forms.MDIItax.msfgGlobalConstants = installed
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GetXmlKeyVal_ReadsTheTaggedValue_NothingWithoutItsOpeningTag()
         Assert.Equal("OK", TelvaNix.modFunction4.GetXmlKeyVal("<a>1</a><RETURNVAL>OK</RETURNVAL>", "RETURNVAL"))
         Assert.Equal("", TelvaNix.modFunction4.GetXmlKeyVal("<a>1</a><RETURNVAL xmlns=""x"">OK</RETURNVAL>", "RETURNVAL"))
