@@ -313,12 +313,20 @@ ErrHandler:
                                         'adding empty value due to new column added at k th position
                                         AddeEmptyVal_ToImportString(CStr(j), newRowArr)
                                     End If
+                                    ' A listed label that this entry skipped before the new one gets an
+                                    ' empty value.
+                                    If targfoundflag = False And j > UBound(Split(PrevVrname, "^")) Then
+                                        PrevVrname = PrevVrname & "^" & targetCol(j)
+                                        newRowArr(UBound(newRowArr)) = newRowArr(UBound(newRowArr)) & vbTab
+                                    End If
 
                                     If Not targetColstr = "" Then
                                         targetColstr = targetColstr & "^"
                                     End If
                                     targetColstr = targetColstr & targetCol(j) 'newly added col loop
                                 Next
+                                ' A label that sorts after every listed one goes at the end.
+                                If targfoundflag = False Then targetColstr = targetColstr & "^" & msfgDet.TextMatrix(i, 10)
                             End If
                             ''9 and 8th col is merged to one
                             PrevVrname = PrevVrname & "^" & msfgDet.TextMatrix(i, 10)
