@@ -223,4 +223,28 @@ Public Class EReturnTests
             g.Bounds = bounds
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ImportListWithColumns_ALabelNewToTheListThatSortsAfterEveryOtherGetsTheLastColumn()
+        ' The import's detail rows of one list: column 9 the entry, 10 its column label, 14 the
+        ' value. The second entry skips B and brings C, new to the list and sorting after A and B.
+        InstallFolder.Prepare()
+        Dim rows() As String = {"v1|A|1", "v1|B|2", "v2|A|3", "v2|C|4", "v3|A|5", "v3|C|6"}
+        Dim details As New AxwingridCAERPV1.Axwingrid
+        details.Rows = rows.Length
+        details.Cols = 15
+        For r As Integer = 0 To rows.Length - 1
+            details.set_TextMatrix(r, 6, "SW")
+            details.set_TextMatrix(r, 7, "LIST")
+            details.set_TextMatrix(r, 8, "BASE")
+            details.set_TextMatrix(r, 9, Split(rows(r), "|")(0))
+            details.set_TextMatrix(r, 10, Split(rows(r), "|")(1))
+            details.set_TextMatrix(r, 14, Split(rows(r), "|")(2))
+        Next
+        Dim args As Object() = {0, details, "LIST", "SW", False, "", ""}
+        GetType(TelvaNix.modFunction2).GetMethod("import_listWithcols", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, args)
+        ' C is the last target column; the entries without B hold an empty value under it.
+        Assert.Equal("BASE^A^B^C", args(6))
+        Assert.Equal("v1" & vbTab & "1" & vbTab & "2" & vbCrLf & "v2" & vbTab & "3" & vbTab & vbTab & "4" & vbCrLf & "v3" & vbTab & "5" & vbTab & vbTab & "6", args(5))
+    End Sub
 End Class
