@@ -369,9 +369,9 @@ ErrHandler:
                 row_UB = UBound(row_spr)
             End If
             ' Prefixing the field at Position with a tab makes Join insert one empty field before
-            ' it, e.g. "v\ta\tb" with Position 1 becomes "v\t\ta\tb". A Position past the row's
-            ' last field raises, and ErrHandler leaves that row and the rows after it unchanged.
-            row_spr(CInt(Position)) = vbTab & row_spr(CInt(Position))
+            ' it, e.g. "v\ta\tb" with Position 1 becomes "v\t\ta\tb". A row that ends before
+            ' Position has no value there to move and is kept as it is.
+            If CInt(Position) <= row_UB Then row_spr(CInt(Position)) = vbTab & row_spr(CInt(Position))
             valueArray(i) = Join(row_spr, vbTab)
         Next
         Exit Sub
