@@ -247,4 +247,27 @@ Public Class EReturnTests
         Assert.Equal("BASE^A^B^C", args(6))
         Assert.Equal("v1" & vbTab & "1" & vbTab & "2" & vbCrLf & "v2" & vbTab & "3" & vbTab & vbTab & "4" & vbCrLf & "v3" & vbTab & "5" & vbTab & vbTab & "6", args(5))
     End Sub
+
+    <Fact>
+    Public Sub ImportListWithColumns_ANewLabelInTheMiddleMovesTheLaterValuesOfEveryEntryAfterAShortOne()
+        ' The first entry has C only; the second brings D and F; the third E, which goes between
+        ' D and F, so the second entry's F value moves one column on, past the first's end.
+        InstallFolder.Prepare()
+        Dim rows() As String = {"v1|C|1", "v2|C|2", "v2|D|3", "v2|F|4", "v3|C|5", "v3|D|6", "v3|E|7"}
+        Dim details As New AxwingridCAERPV1.Axwingrid
+        details.Rows = rows.Length
+        details.Cols = 15
+        For r As Integer = 0 To rows.Length - 1
+            details.set_TextMatrix(r, 6, "SW")
+            details.set_TextMatrix(r, 7, "LIST")
+            details.set_TextMatrix(r, 8, "BASE")
+            details.set_TextMatrix(r, 9, Split(rows(r), "|")(0))
+            details.set_TextMatrix(r, 10, Split(rows(r), "|")(1))
+            details.set_TextMatrix(r, 14, Split(rows(r), "|")(2))
+        Next
+        Dim args As Object() = {0, details, "LIST", "SW", False, "", ""}
+        GetType(TelvaNix.modFunction2).GetMethod("import_listWithcols", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, args)
+        Assert.Equal("BASE^C^D^E^F", args(6))
+        Assert.Equal("v1" & vbTab & "1" & vbCrLf & "v2" & vbTab & "2" & vbTab & "3" & vbTab & vbTab & "4" & vbCrLf & "v3" & vbTab & "5" & vbTab & "6" & vbTab & "7", args(5))
+    End Sub
 End Class
