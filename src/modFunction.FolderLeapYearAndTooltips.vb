@@ -119,7 +119,7 @@ tooltiphelpselect_Error:
 			End If
 			If lbltooltip.Left < 0 Then lbltooltip.Left = 0
 			lbltooltip.BringToFront()
-			lbltooltip.Visible = True
+			If Not fAvoidTooltip Then lbltooltip.Visible = True
 			' The picture box is sized to the label as its backing.
 			pictooltip.SetBounds(lbltooltip.Left, lbltooltip.Top, lbltooltip.Width, lbltooltip.Height)
 			Call lstsalaryitems_position(1, lbltooltip)
