@@ -172,4 +172,27 @@ Public Class CommonHelperTests
         grid.Sort = wingridCAERPV1.FlexSortConstants.flexSortStringDescending
         Assert.Equal("Ravi", grid.TextMatrix(0, 0))
     End Sub
+
+    <Fact>
+    Public Sub showtooltip_AskedToKeepItHidden_SizesAndPlacesTheLabelButLeavesItHidden()
+        ' As the main form's warning grid asks it, to lay out the text it then shows in a box of
+        ' its own.
+        InstallFolder.Prepare()
+        Dim frm As New Windows.Forms.Form With {.Width = 800, .Height = 600}
+        Dim grid As New AxwingridCAERPV1.Axwingrid With {.Left = 10, .Top = 10, .Width = 500, .Height = 300}
+        Dim lbltooltip As New Windows.Forms.Label With {.Visible = False}
+        Dim pictooltip As New Windows.Forms.PictureBox With {.Visible = False}
+        frm.Controls.AddRange({grid, lbltooltip, pictooltip})
+        Try
+            frm.Show()
+            grid.Rows = 3 : grid.Cols = 3
+            grid.Row = 1 : grid.Col = 1
+            TelvaNix.modFunction.showtooltip(grid, "Enter the date of the challan", pictooltip, lbltooltip, True)
+            Assert.False(lbltooltip.Visible)
+            Assert.Equal("  Enter the date of the challan", lbltooltip.Text)
+            Assert.Equal(lbltooltip.Bounds, pictooltip.Bounds)
+        Finally
+            frm.Close()
+        End Try
+    End Sub
 End Class
