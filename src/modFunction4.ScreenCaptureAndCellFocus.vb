@@ -326,7 +326,7 @@ ErrHandler:
             MsgWelrezo("1380")
             ' The arguments are pipe-separated: the assessment-year text, the data folder and the
             ' PANvalidStr constant.
-            CheckAndShell(curdir1 & "\SupportPrg\MassPANValidator\PANValidation.exe", "2024-2025|" & data_folder_path & "|" & GetGlobalConstantValue("PANvalidStr"), False, AppWinStyle.NormalFocus, -1, "")
+            CheckAndShell(curdir1 & "\SupportPrg\MassPANValidator\PANValidation.exe", AssYear & "|" & data_folder_path & "|" & GetGlobalConstantValue("PANvalidStr"), False, AppWinStyle.NormalFocus, -1, "")
         Else
             MsgWelrezo("585", "FromYear | Mid", "2015|2016")
         End If
