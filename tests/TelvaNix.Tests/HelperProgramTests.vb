@@ -29,7 +29,7 @@ Public Class HelperProgramTests
     End Function
 
     <Fact>
-    Public Sub RunMassPANValidator_HandsTheYearAndDataPathToItsHelper()
+    Public Sub RunMassPANValidator_HandsTheOpenYearAndDataPathToItsHelper()
         Dim ready As String = InstallFolder.Prepare()
         Dim helper As String = Path.Combine(ready, "SupportPrg", "MassPANValidator")
         Directory.CreateDirectory(helper)
@@ -38,11 +38,16 @@ Public Class HelperProgramTests
         Dim data As String = InstallFolder.NewFolder("pan")
         Directory.CreateDirectory(Path.Combine(data, "OtherData"))
         TelvaNix.filemodule.data_folder_path = data
-        TelvaNix.filemodule.ay_First_part = 2024
+        ' The year open is not the newest one: the helper is given the year open.
+        Dim openYear As Object() = {TelvaNix.filemodule.AssYear, TelvaNix.filemodule.ay_First_part}
+        TelvaNix.filemodule.AssYear = "2023-2024"
+        TelvaNix.filemodule.ay_First_part = 2023
 
         TelvaNix.modFunction4.RunMassPANValidator()
+        TelvaNix.filemodule.AssYear = CStr(openYear(0))
+        TelvaNix.filemodule.ay_First_part = CInt(openYear(1))
 
-        Assert.StartsWith("PANValidation.exe 2024-2025|" & data & "|", WaitForText(Path.Combine(helper, "HelperProgram.log")))
+        Assert.StartsWith("PANValidation.exe 2023-2024|" & data & "|", WaitForText(Path.Combine(helper, "HelperProgram.log")))
         ' The program holds the data folder for the validation while its helper runs.
         Assert.True(File.Exists(Path.Combine(data, "OtherData", "MassPan.txt")))
     End Sub
