@@ -489,7 +489,7 @@ Partial Module modFunction4
                             If act_groupnum <> -1 Then
                                 GroupFrm = UCase(Trim(getArgColVal("GST_FORMNAME", DDEstring)))
                                 readwrite_GSTcomp("W", act_groupnum, 35, "WEB_REQ_DT", Format(Now(), "dd-MMM-yyyy HH:mm:ss"), , , , GroupFrm)
-                                readwrite_GSTcomp("W", act_groupnum, 35, "WEB_REQ_DT_ORG", Format(Now(), "dd-MMM-yyyy hh:mm:ss"), , , , GroupFrm)
+                                readwrite_GSTcomp("W", act_groupnum, 35, "WEB_REQ_DT_ORG", Format(Now(), "dd-MMM-yyyy HH:mm:ss"), , , , GroupFrm)
                                 If UCase(Trim(getArgColVal("SHOWINPAPERRETURN", DDEstring))) = "YES" Then
                                     readwrite_GSTcomp("W", act_groupnum, 35, "SHOWINPAPERRETURN", "YES", , , , GroupFrm)
                                     If UCase(Trim(getArgColVal("GET2APR", DDEstring))) = "YES" Then
