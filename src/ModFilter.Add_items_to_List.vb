@@ -198,7 +198,7 @@ Partial Module ModFilter
 										Text_name = "-"
 									End If
 								End If
-								Condch = rssalitems.Fields("condition").Value
+								Condch = rssalitems.Fields("condition").Value.ToString
 								groupvaluech = rssalitems.Fields("Index").Value.ToString
 								wndow = rssalitems.Fields("Input").Value
 								usercategory = rssalitems.Fields("category").Value
@@ -265,7 +265,7 @@ Partial Module ModFilter
 								Text_name = "-"
 							End If
 						End If
-						Condch = rssalitems.Fields("condition").Value
+						Condch = rssalitems.Fields("condition").Value.ToString
 						groupvaluech = rssalitems.Fields("Index").Value
 						wndow = rssalitems.Fields("Input").Value
 						usercategory = rssalitems.Fields("category").Value
