@@ -76,7 +76,7 @@ Public Class ShippedTablesTests
         Dim folder As String = UserFolder("addtolist")
         ' The user's own item of an earlier version, its index without a star, and the program's
         ' list row that the employer's name cell takes its items from (F3, Add to List, on the main
-        ' grid hands the add the group's list that selectlistrecords made).
+        ' grid hands the add the group's list that selectlistrecords made), its condition left empty.
         Execute(TelvaNix.filemodule.condue, "insert into ulistitem ([index], fieldname, input, category) values (?, ?, ?, ?)", "12", "Acme Traders", "2", "EMPLOYER")
         Dim savedCon As ADODB.Connection = TelvaNix.filemodule.con, savedData As String = TelvaNix.filemodule.data_folder_path
         Dim main As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
@@ -84,7 +84,7 @@ Public Class ShippedTablesTests
             File.Copy(Path.Combine(InstallFolder.Prepare(), "dbmain", "main2425.mdb"), Path.Combine(folder, "main2425.mdb"))
             TelvaNix.filemodule.con = New ADODB.Connection
             Assert.True(TelvaNix.ModFilter.OpenMdbConnection(TelvaNix.filemodule.con, Path.Combine(folder, "main2425.mdb")))
-            Execute(TelvaNix.filemodule.con, "insert into listitems ([index], fieldname, input, category, condition) values (?, ?, ?, ?, ?)", "1.*.01.00.00.00", "Government", "2", "EMPLOYER", "-")
+            Execute(TelvaNix.filemodule.con, "insert into listitems ([index], fieldname, input, category) values (?, ?, ?, ?)", "1.*.01.00.00.00", "Government", "2", "EMPLOYER")
             ' The data path's own copy of the user list, which the add writes as well.
             TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("addtolist-data")
             Directory.CreateDirectory(Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData"))
@@ -110,7 +110,7 @@ Public Class ShippedTablesTests
             Dim rs As New ADODB.Recordset
             rs.Open("select [index], category, condition from ulistitem where fieldname='Sharma Exports'", TelvaNix.filemodule.condue, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             Assert.False(rs.EOF)
-            Assert.Equal("1.*.01.00.00.00|EMPLOYER|USER -", rs.Fields("index").Value & "|" & rs.Fields("category").Value & "|" & rs.Fields("condition").Value)
+            Assert.Equal("1.*.01.00.00.00|EMPLOYER|USER ", rs.Fields("index").Value & "|" & rs.Fields("category").Value & "|" & rs.Fields("condition").Value)
             rs.Close()
         Finally
             TelvaNix.filemodule.con.Close()
