@@ -257,8 +257,8 @@ exit_err:
 
 	''' <summary>
 	''' tblstr goes into the query in brackets, so it must be a table name, normally from
-	''' Get_PincodeTbl. Any matching row makes the pincode valid. An empty table name, a year below
-	''' the threshold or an error all give False.
+	''' Get_PincodeTbl. Any matching row makes the pincode valid. A year below the threshold, where
+	''' pincodes are not checked, gives True; an empty table name or an error gives False.
 	''' </summary>
 	Public Function chk_ValidPincode(ByVal tblstr As String, ByVal pincodestr As String) As Boolean
 		'Included For determining the Pincode is in pincode master
@@ -269,7 +269,7 @@ exit_err:
 
         Dim ConstrequiredState As Byte
 
-        If ay_First_part < "2050" Then GoTo exit_err
+        If ay_First_part < "2050" Then Return True
         chk_ValidPincode = False
         If Trim(tblstr) = "" Then Exit Function
         If conPinCode.State = ADODB.ObjectStateEnum.adStateClosed Then
