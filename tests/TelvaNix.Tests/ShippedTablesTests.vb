@@ -121,6 +121,34 @@ Public Class ShippedTablesTests
     End Sub
 
     <Fact>
+    Public Sub DeleteInvalidPincodes_InAYearWhosePincodesAreNotChecked_KeepsTheUsersPincodes()
+        ' The user's pincode list in the data path's copy of UserList.mdb, which the start's
+        ' clean-up of invalid pincodes reads; the year open is 2024, below the year from which
+        ' pincodes are checked.
+        Dim folder As String = UserFolder("pinlist")
+        Execute(TelvaNix.filemodule.condue, "insert into pinlist (list) values (?)", "560001")
+        TelvaNix.filemodule.condue.Close()
+        Dim savedData As String = TelvaNix.filemodule.data_folder_path
+        Try
+            TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("pinlist-data")
+            Directory.CreateDirectory(Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData"))
+            File.Copy(Path.Combine(folder, "UserList.mdb"), Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData", "UserList.mdb"))
+            TelvaNix.modFunction3.DeleteInvalid_PincodesInUserlist()
+
+            Dim con As New ADODB.Connection
+            Assert.True(TelvaNix.ModFilter.OpenDBConnection_Common(con, Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData", "UserList.mdb"), False, False))
+            Dim rs As New ADODB.Recordset
+            rs.Open("select list from pinlist", con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+            Assert.False(rs.EOF)
+            Assert.Equal("560001", rs.Fields("list").Value)
+            rs.Close()
+            con.Close()
+        Finally
+            TelvaNix.filemodule.data_folder_path = savedData
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DueDates_TheSavedDueDateGoesIntoTheOpenedFile()
         Dim folder As String = UserFolder("duedates")
         TelvaNix.filemodule.conothers = New ADODB.Connection
