@@ -302,7 +302,6 @@ chkerror:
         End If
         close_recordsetcommon(rst, 0, 0, False)
         Exit Function
-exit_err:
     End Function
     ''' <summary>
     ''' PathName drops everything from the last "_#" onward, so "abc_#1" gives "abc". PinCodemdbPath
