@@ -224,12 +224,12 @@ Public Class EReturnTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub ImportListWithColumns_ALabelNewToTheListThatSortsAfterEveryOtherGetsTheLastColumn()
-        ' The import's detail rows of one list: column 9 the entry, 10 its column label, 14 the
-        ' value. The second entry skips B and brings C, new to the list and sorting after A and B.
+    ''' <summary>
+    ''' import_listWithcols on the detail rows of one list, each "entry|label|value" (columns 9, 10
+    ''' and 14), with its arguments after the call: 5 the entries' values, 6 the target columns.
+    ''' </summary>
+    Private Shared Function ImportListWithColumns(ByVal rows() As String) As Object()
         InstallFolder.Prepare()
-        Dim rows() As String = {"v1|A|1", "v1|B|2", "v2|A|3", "v2|C|4", "v3|A|5", "v3|C|6"}
         Dim details As New AxwingridCAERPV1.Axwingrid
         details.Rows = rows.Length
         details.Cols = 15
@@ -243,6 +243,13 @@ Public Class EReturnTests
         Next
         Dim args As Object() = {0, details, "LIST", "SW", False, "", ""}
         GetType(TelvaNix.modFunction2).GetMethod("import_listWithcols", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, args)
+        Return args
+    End Function
+
+    <Fact>
+    Public Sub ImportListWithColumns_ALabelNewToTheListThatSortsAfterEveryOtherGetsTheLastColumn()
+        ' The second entry skips B and brings C, new to the list and sorting after A and B.
+        Dim args As Object() = ImportListWithColumns({"v1|A|1", "v1|B|2", "v2|A|3", "v2|C|4", "v3|A|5", "v3|C|6"})
         ' C is the last target column; the entries without B hold an empty value under it.
         Assert.Equal("BASE^A^B^C", args(6))
         Assert.Equal("v1" & vbTab & "1" & vbTab & "2" & vbCrLf & "v2" & vbTab & "3" & vbTab & vbTab & "4" & vbCrLf & "v3" & vbTab & "5" & vbTab & vbTab & "6", args(5))
@@ -252,21 +259,7 @@ Public Class EReturnTests
     Public Sub ImportListWithColumns_ANewLabelInTheMiddleMovesTheLaterValuesOfEveryEntryAfterAShortOne()
         ' The first entry has C only; the second brings D and F; the third E, which goes between
         ' D and F, so the second entry's F value moves one column on, past the first's end.
-        InstallFolder.Prepare()
-        Dim rows() As String = {"v1|C|1", "v2|C|2", "v2|D|3", "v2|F|4", "v3|C|5", "v3|D|6", "v3|E|7"}
-        Dim details As New AxwingridCAERPV1.Axwingrid
-        details.Rows = rows.Length
-        details.Cols = 15
-        For r As Integer = 0 To rows.Length - 1
-            details.set_TextMatrix(r, 6, "SW")
-            details.set_TextMatrix(r, 7, "LIST")
-            details.set_TextMatrix(r, 8, "BASE")
-            details.set_TextMatrix(r, 9, Split(rows(r), "|")(0))
-            details.set_TextMatrix(r, 10, Split(rows(r), "|")(1))
-            details.set_TextMatrix(r, 14, Split(rows(r), "|")(2))
-        Next
-        Dim args As Object() = {0, details, "LIST", "SW", False, "", ""}
-        GetType(TelvaNix.modFunction2).GetMethod("import_listWithcols", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, args)
+        Dim args As Object() = ImportListWithColumns({"v1|C|1", "v2|C|2", "v2|D|3", "v2|F|4", "v3|C|5", "v3|D|6", "v3|E|7"})
         Assert.Equal("BASE^C^D^E^F", args(6))
         Assert.Equal("v1" & vbTab & "1" & vbCrLf & "v2" & vbTab & "2" & vbTab & "3" & vbTab & vbTab & "4" & vbCrLf & "v3" & vbTab & "5" & vbTab & "6" & vbTab & "7", args(5))
     End Sub
