@@ -132,14 +132,9 @@ Partial Friend Class frmfbt
                             End If
                         Next Rowarr
                     End With
-                    ' Excel refuses a name an earlier sheet already has, so such a name gets this
+                    ' Excel refuses a name another sheet already has, so such a name gets this
                     ' sheet's number, e.g. "Payroll (3)".
-                    For Rowarr = 1 To wrkbk.Worksheets.count - 1
-                        If StrComp(wrkbk.Worksheets(Rowarr).Name, charttext1, CompareMethod.Text) = 0 Then
-                            charttext1 = VB.Left(charttext1, 25) & " (" & ctr + 1 & ")"
-                            Exit For
-                        End If
-                    Next Rowarr
+                    If XlSheetExists(Nothing, wrkbk, charttext1, False) Then charttext1 = VB.Left(charttext1, 25) & " (" & ctr + 1 & ")"
                     wrksht1.Name = charttext1
                     ' Steps back one row so the row that began the new category is copied again,
                     ' this time into the new sheet's array.
