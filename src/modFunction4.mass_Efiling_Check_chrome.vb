@@ -230,6 +230,7 @@ Partial Module modFunction4
 
                         ' The birth date is looked up only when the login table has rows.
                         If Not (rssav.EOF) Or Not (rssav.BOF) Then
+                            rssav.MoveFirst()
                             Search_Str = rs1.Fields("PAN").Value
                             rssav.Find("[PAN] ='" & Search_Str & "'")
                             If Not rssav.EOF Then
