@@ -234,7 +234,7 @@ Partial Module modFunction4
                             Search_Str = rs1.Fields("PAN").Value
                             rssav.Find("[PAN] ='" & Search_Str & "'")
                             If Not rssav.EOF Then
-                                If Not IsDBNull(rssav.Fields("PAN").Value) Then
+                                If Not IsDBNull(rssav.Fields("DOB__DOI__DOF").Value) Then
                                     .set_TextMatrix(.rows - 1, 4, rssav.Fields("DOB__DOI__DOF").Value)
                                 End If
                             End If
