@@ -202,6 +202,45 @@ Public Class DataTests
         rs.Close()
         con.Close()
     End Sub
+
+    <Fact>
+    Public Sub mass_Efiling_Check_chrome_WritesEachPendingPansBirthDateWhateverTheOrderOfTheMisRows()
+        Dim con As ADODB.Connection = NewDatabase("CommonMIS.mdb")
+        con.Execute("create table efiling2425 (PAN text(10), name text(50), efilingStatus_checked text(5))")
+        con.Execute("create table static_MIS (username text(10), password_enc text(20))")
+        con.Execute("create table MIS45 (PAN text(10), DOB__DOI__DOF text(10))")
+        For Each pan As String In New String() {"AAAPA1111A", "BBBPB2222B", "CCCPC3333C"}
+            con.Execute("insert into efiling2425 values ('" & pan & "', 'Asha', null)")
+            con.Execute("insert into static_MIS values ('" & pan & "', 'x" & pan & "')")
+        Next
+        ' The MIS rows in another order than the pending PANs, one of them with no birth date.
+        con.Execute("insert into MIS45 values ('CCCPC3333C', '03/03/1983')")
+        con.Execute("insert into MIS45 values ('BBBPB2222B', null)")
+        con.Execute("insert into MIS45 values ('AAAPA1111A', '01/01/1981')")
+        Dim saved As Object() = {TelvaNix.filemodule.ConCommonMIS, TelvaNix.filemodule.ConStaticMIS, TelvaNix.filemodule.Miscdb_Folder_Path}
+        TelvaNix.filemodule.ConCommonMIS = con
+        TelvaNix.filemodule.ConStaticMIS = con
+        TelvaNix.filemodule.Miscdb_Folder_Path = InstallFolder.NewFolder("user")
+        Dim work As String = TelvaNix.filemodule.Miscdb_Folder_Path & "\MASSSSTATUSFILE.txt"
+        Try
+            ' The resume of 2024-2025, which asks nothing before it lists the pending PANs.
+            TelvaNix.modFunction4.mass_Efiling_Check_chrome(False, True, "2024-2025", True)
+        Finally
+            TelvaNix.filemodule.ConCommonMIS = CType(saved(0), ADODB.Connection)
+            TelvaNix.filemodule.ConStaticMIS = CType(saved(1), ADODB.Connection)
+            TelvaNix.filemodule.Miscdb_Folder_Path = CStr(saved(2))
+            con.Close()
+        End Try
+        ' The work file the automation is given: PAN in column 0, birth date in column 4.
+        Dim grid As New TelvaNix.winhidegrid
+        Assert.True(TelvaNix.modTB.FileReadWrite(work, True, 25, "", "RA", Nothing, "", grid))
+        Dim dates As New List(Of String)
+        For r As Integer = 0 To grid.Rows - 1
+            dates.Add(grid.get_TextMatrix(r, 0) & "=" & grid.get_TextMatrix(r, 4))
+        Next
+        dates.Sort()
+        Assert.Equal("AAAPA1111A=01/01/1981|BBBPB2222B=|CCCPC3333C=03/03/1983", String.Join("|", dates))
+    End Sub
 End Class
 
 ''' <summary>Changing the assessment year opens that year's databases (the start and Tools → Change AY).</summary>
