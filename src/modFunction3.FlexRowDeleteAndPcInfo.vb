@@ -21,8 +21,8 @@ Partial Module modFunction3
         If TRow Then
             If Not IsDBNull(rsvmc("row").Value) Then
                 ' RemoveItem shifts the next row up into TRow, so TRow only advances when a row is
-                ' kept. The loop runs while column 14 still holds the same row value.
-                While msfg1.get_TextMatrix(TRow, TokenSessionReference) = rsvmc("row").Value
+                ' kept. The loop runs while a row is left and column 14 still holds the same row value.
+                While TRow <= msfg1.Rows - 1 AndAlso msfg1.get_TextMatrix(TRow, TokenSessionReference) = rsvmc("row").Value
                     If msfg1.get_TextMatrix(TRow, 9) = "0" Then
                         VersionCon_FileSave = 1
                         ModFilter.ChkRemovalRow(msfg1, TRow, "versionminorconversion2")
@@ -40,8 +40,8 @@ Partial Module modFunction3
             Else
                 ' The pending list is "|"-separated, so both sides are wrapped in "|" to match
                 ' whole entries, case-insensitively. For example, "A" is found in "|A|B|", but
-                ' "AB" is not.
-                If InStr(1, "|" & PF_Pending_MAIN & "|", "|" & msfg1.get_TextMatrix(TRow, TokenSessionReference) & "|", vbTextCompare) = 0 Then
+                ' "AB" is not. A category at the grid's end has no next row, so nothing is queued.
+                If TRow <= msfg1.Rows - 1 AndAlso InStr(1, "|" & PF_Pending_MAIN & "|", "|" & msfg1.get_TextMatrix(TRow, TokenSessionReference) & "|", vbTextCompare) = 0 Then
                     PF_Pending_MAIN = PF_Pending_MAIN & "|" & msfg1.get_TextMatrix(TRow, TokenSessionReference)
                 End If
             End If
