@@ -38,6 +38,36 @@ Public Class FileMenuTests
     End Sub
 
     <Fact>
+    Public Sub VersionConversion_DeletingTheEmptyRowsOfTheLastCategory_EndsWithoutAnError()
+        ' A rule of an older file deletes the empty rows (column 9 "0") of category 2.01*, which
+        ' are the grid's last rows.
+        Dim con As ADODB.Connection = DataTests.NewDatabase("Others.mdb")
+        con.Execute("create table ver_mc ([row] text(20))")
+        con.Execute("insert into ver_mc values ('2.01*')")
+        Dim rule As New ADODB.Recordset
+        rule.Open("select * from ver_mc", con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        grid.Rows = 4
+        grid.Cols = 15
+        grid.set_TextMatrix(1, 14, "1.01*")
+        For r As Integer = 2 To 3
+            grid.set_TextMatrix(r, 9, "0")
+            grid.set_TextMatrix(r, 14, "2.01*")
+        Next
+        Dim failed, changed As Byte, pending As String = ""
+        Dim year As Integer = filemodule.ay_First_part
+        filemodule.ay_First_part = 2024
+        Try
+            modFunction3.VC_Del_Flexrows__NotSrcwse_Mainwind(grid, failed, changed, pending, New ADODB.Recordset, rule, "")
+        Finally
+            filemodule.ay_First_part = year
+            con.Close()
+        End Try
+        Assert.Equal(0, CInt(failed))
+        Assert.Equal(2, grid.Rows)
+    End Sub
+
+    <Fact>
     Public Sub VersionConversion_WithBusinessSelected_KeepsTheRowsWithABlankHead()
         ' An older file (4.8.8) opening with Business selected; rows 20 and 21 carry no head.
         Dim fm = TelvaNix.My.MyProject.Forms.frmmain
