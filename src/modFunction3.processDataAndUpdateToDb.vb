@@ -96,7 +96,9 @@ Partial Module modFunction3
             End If
         Next
 
-1:      msfgprocessingstatus1.AddItem("")
+        ' Without the caller's status grid, the rows are gathered in a hidden one of their own.
+1:      If msfgprocessingstatus1 Is Nothing Then msfgprocessingstatus1 = New winhidegrid With {.Rows = 0, .Cols = rsACKProcessing1.Fields.Count}
+        msfgprocessingstatus1.AddItem("")
         ' Field 0 is skipped, so column 0 of the status grid stays empty. The first added row
         ' holds the field names.
         For i = 1 To rsACKProcessing1.Fields.Count - 1
