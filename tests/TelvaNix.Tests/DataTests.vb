@@ -181,6 +181,40 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub processDataAndUpdateToDb_WithoutAStatusGrid_StillTidiesThePortalsRows()
+        Dim con As ADODB.Connection = NewDatabase("CommonMIS.mdb")
+        con.Execute("create table Efiling2425 (PAN text(15), AckNo text(20), Status text(255))")
+        ' The settings row: the portal's Status goes to the table's Status without its FONT tags.
+        Dim settings As New AxwingridCAERPV1.Axwingrid, page As New AxwingridCAERPV1.Axwingrid
+        settings.Rows = 2
+        settings.Cols = 6
+        Dim names() As String = {"", "fromCol", "toCol", "argument", "removeAttribute", "ACKcol"}
+        Dim values() As String = {"", "Status", "Status", "", "#FONT$Status|", "Ack. No."}
+        For c As Integer = 1 To 5
+            settings.set_TextMatrix(0, c, names(c))
+            settings.set_TextMatrix(1, c, values(c))
+        Next
+        ' The page as read: its header row and one return filed earlier.
+        page.Rows = 2
+        page.Cols = 4
+        names = {"", "Ack. No.", "Status", "Filing Date"}
+        values = {"", "123456789012345", "<font color=green>Processed</font>", "01-Apr-2024"}
+        For c As Integer = 1 To 3
+            page.set_TextMatrix(0, c, names(c))
+            page.set_TextMatrix(1, c, values(c))
+        Next
+        Dim saved As ADODB.Connection = TelvaNix.filemodule.ConCommonMIS
+        TelvaNix.filemodule.ConCommonMIS = con
+        Try
+            TelvaNix.modFunction3.processDataAndUpdateToDb(settings, page, "Efiling2425", "", "AAAPA1111A", "", "Asha", "AAAPA1111A")
+        Finally
+            TelvaNix.filemodule.ConCommonMIS = saved
+        End Try
+        con.Close()
+        Assert.Equal("Processed", page.get_TextMatrix(1, 2))
+    End Sub
+
+    <Fact>
     Public Sub VC_update_Digitalsign_efiling_LeavesAnAckNoWithNeitherFlagAsItWas()
         Dim con As ADODB.Connection = NewDatabase("CommonMIS.mdb")
         con.Execute("create table Efiling1516 (AckNo text(15), PAN text(10), DigitalSignature text(5), Date_time text(30))")
