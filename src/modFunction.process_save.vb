@@ -152,7 +152,7 @@ Partial Module modFunction
             CommonDialog1.InitialDirectory = check_dir
         End If
 
-        If curfile = "" Or tflag = True Then
+        If curfile = "" Or tflag = True Or Not fso.FileExists(curfile) Then
             If Trim(file_name) = "" Then
                 If importall = 0 Then
                     If GST_Software = 0 And Trim(frmmain.txtname(0).Text) = "" Then
