@@ -96,4 +96,35 @@ Public Class FileMenuTests
             grid.Cols = size(1)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Save_AfterTheOpenFileWasDeleted_SavesUnderTheClientsName()
+        MainWindow.Open()
+        ' A return with unsaved changes whose file was deleted since it was opened; the grids are
+        ' laid out as opening a file lays them (the form definitions that fill them are the maker's).
+        Dim fm = TelvaNix.My.MyProject.Forms.frmmain, mdi = TelvaNix.My.MyProject.Forms.MDIItax
+        Dim grid = fm.msfg1, size As Integer() = {fm.msfg1.Rows, fm.msfg1.Cols}
+        grid.Rows = 0
+        grid.Rows = 10
+        grid.Cols = 40
+        ModFilter.ClearITRGrid(mdi.MSFGFRM1(1))
+        ModFilter.ClearITRGrid(mdi.MSFGFRM1(2))
+        mdi.GrdTrBalMain(0).Cols = 34
+        mdi.GrdTrBalMain(1).Cols = 13
+        Dim yearDir As String = data_folder_path & "\" & fm.txtname(2).Text
+        fm.txtname(0).Text = "Asha"
+        curfile = yearDir & "\Ravi.tax"
+        changes_saved = False
+        Try
+            fm.mnusubfile(modTB.menu_index(fm.mnusubfile, "FILESAVE")).PerformClick()
+            Assert.Single(Directory.GetFiles(yearDir, "Asha*.tax"))
+        Finally
+            For Each saved As String In Directory.GetFiles(yearDir, "Asha*.tax") : File.Delete(saved) : Next
+            curfile = ""
+            fm.txtname(0).Text = ""
+            grid.Rows = 0
+            grid.Rows = size(0)
+            grid.Cols = size(1)
+        End Try
+    End Sub
 End Class
