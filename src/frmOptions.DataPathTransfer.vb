@@ -7,7 +7,7 @@ Partial Friend Class frmOptions
 	''' <summary>
 	''' Copies the listed data folders from Old_Data_Path to New_Data_Path. When the destination
 	''' already has data, both sides are backed up first. The copied source folders are then
-	''' deleted, and a ShiftedTo.txt marker is left in the old path.
+	''' deleted, unless a file failed to copy, and a ShiftedTo.txt marker is left in the old path.
 	''' </summary>
 	Public Function transfer_to_new_datapath(ByRef Old_Data_Path As String, ByRef New_Data_Path As String, ByRef pb As System.Windows.Forms.ProgressBar, ByRef ShowMessage As Boolean, Optional ByRef bDontOverWrite As Byte = 0) As Boolean
         On Error GoTo ErrHandler
@@ -28,6 +28,7 @@ Partial Friend Class frmOptions
         Dim strMsgSrcOverWritten As String = ""
         Dim DelFile As Byte
         Dim ITkeptfile As Byte = 0
+        Dim bCopyErr As Boolean
 
         Dim sfolderpath As String
         Dim sfolderpathfnm As String
@@ -108,7 +109,7 @@ Partial Friend Class frmOptions
                             Date_files_path = Old_Data_Path & "\" & sfolderpathfnm  ' Date_files_path = Sourcepath(TAXDATA)\Other
                             DestFolderPath = New_Data_Path & "\" & sfolderpathfnm     ' Destination path(TAXDATA)\Other
                             If fs.FolderExists(Date_files_path) Then  ' Sourcepath(TAXDATA) exist & it contains "Other" folder
-                                copy_folder(Date_files_path, DestFolderPath, pb, False, False)
+                                copy_folder(Date_files_path, DestFolderPath, pb, False, bCopyErr)
                             End If
                             sfolderpath = Mid(sfolderpath, InStr(1, sfolderpath, ",", CompareMethod.Binary) + 1)
                             If pb.Value + 1 >= pb.Maximum Then
@@ -116,14 +117,15 @@ Partial Friend Class frmOptions
                             End If
                             pb.Value = pb.Value + 1
                         Loop
-                        ' Source folders are deleted only after every folder has been copied.
-                        ' DelFile = 1 adds the files-in-use paragraph to the final message.
+                        ' Source folders are deleted only after every folder has been copied, and
+                        ' none when a file failed to copy (bCopyErr). DelFile = 1 adds the
+                        ' files-in-use paragraph to the final message.
                         sfolderpath = Str_to_sub
                         Do While InStr(1, sfolderpath, ",", CompareMethod.Binary) > 0
                             sfolderpathfnm = Mid(sfolderpath, 1, InStr(1, sfolderpath, ",", CompareMethod.Binary) - 1)
                             sfolderpath = Mid(sfolderpath, InStr(1, sfolderpath, ",", CompareMethod.Binary) + 1)
                             Date_files_path = Old_Data_Path & "\" & sfolderpathfnm  ' Date_files_path = Sourcepath(TAXDATA)\Other
-                            If DelFolder(Date_files_path) = 1 Then
+                            If bCopyErr OrElse DelFolder(Date_files_path) = 1 Then
                                 DelFile = 1
                             End If
                             If pb.Value + 1 >= pb.Maximum Then
@@ -221,15 +223,16 @@ Partial Friend Class frmOptions
                         Loop
 
                         ' The whole old folder is backed up to SourceOld before the loop below
-                        ' deletes its subfolders. Keep this step ahead of the deletions.
-                        copy_folder(Old_Data_Path, SrcOld_DataPath & "\Tax Data", pb, False, False)
+                        ' deletes its subfolders. Keep this step ahead of the deletions. When a file
+                        ' failed to copy (bCopyErr), every subfolder is kept.
+                        copy_folder(Old_Data_Path, SrcOld_DataPath & "\Tax Data", pb, False, bCopyErr)
                         CreateShortCutAtDest(GetLongPath(SrcOld_DataPath), DatafoldersBackupPath, "SourceOld")
                         sfolderpath = Str_to_sub  'sfolderpath = Other,Src,process
                         Do While InStr(1, sfolderpath, ",", CompareMethod.Binary) > 0
                             sfolderpathfnm = Mid(sfolderpath, 1, InStr(1, sfolderpath, ",", CompareMethod.Binary) - 1) ' sfolderpathfnm = Other
                             sfolderpath = Mid(sfolderpath, InStr(1, sfolderpath, ",", CompareMethod.Binary) + 1)
                             Date_files_path = Old_Data_Path & "\" & sfolderpathfnm  ' Date_files_path = Sourcepath(TAXDATA)\Other
-                            If DelFolder(Date_files_path) = 1 Then
+                            If bCopyErr OrElse DelFolder(Date_files_path) = 1 Then
                                 DelFile = 1
                             End If
                             If pb.Value + 1 >= pb.Maximum Then
