@@ -30,6 +30,28 @@ Public Class DataMoveTests
     End Sub
 
     <Fact>
+    Public Sub transfer_to_new_datapath_KeepsTheOldDataWhenAFileInItIsInUse()
+        ' Tools → Options, a new data path, while another program holds a file of the old one open.
+        InstallFolder.Prepare()
+        Dim keep As String = TelvaNix.filemodule.data_folder_path
+        Dim keepST As String = TelvaNix.filemodule.ServiceTax_data_folder_path
+        Dim old As String = InstallFolder.NewFolder("olddp")
+        Dim newdp As String = InstallFolder.NewFolder("newdp")
+        Assert.True(TelvaNix.modTB.datapathsetting(old, "", True))
+        Assert.True(TelvaNix.modTB.datapathsetting(newdp, "", True))
+        TelvaNix.filemodule.data_folder_path = keep
+        Dim inUse As String = Path.Combine(old, "OtherData", "Notes.txt")
+        File.WriteAllText(inUse, "notes")
+        Dim frm As TelvaNix.frmOptions = TelvaNix.My.MyProject.Forms.frmOptions
+        Using New FileStream(inUse, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            frm.transfer_to_new_datapath(old, newdp, frm.pb, False)
+        End Using
+        TelvaNix.filemodule.ServiceTax_data_folder_path = keepST
+        Assert.Equal("notes", File.ReadAllText(inUse))
+        InstallFolder.Unload(frm)
+    End Sub
+
+    <Fact>
     Public Sub ChkAndContinueDPMerge_TakesANewDataPathThatDoesNotExistYet()
         ' Tools → Options, a new data path typed as a folder the shift is to make.
         InstallFolder.Prepare()
