@@ -337,7 +337,8 @@ Namespace OfficeHosts
 
         ''' <summary>
         ''' A cell counted from the range's first cell: Item(row, column), or Item(n), the n-th cell
-        ''' going along the rows. Setting it sets that cell's value.
+        ''' going along the rows. Setting it sets that cell's value. A cell before the sheet's first
+        ''' row or column is an error, as in Excel.
         ''' </summary>
         Default Public Property Item(ByVal RowIndex As Object, Optional ByVal ColumnIndex As Object = Nothing) As Object
             Get
@@ -349,6 +350,7 @@ Namespace OfficeHosts
                 Else
                     c = CInt(ColumnIndex)
                 End If
+                If Row + r - 1 < 1 OrElse Column + c - 1 < 1 Then Throw New COMException("Application-defined or object-defined error", &H800A03EC)
                 Return Sheet.Area(Row + r - 1, Column + c - 1, Row + r - 1, Column + c - 1)
             End Get
             Set(ByVal value As Object)
