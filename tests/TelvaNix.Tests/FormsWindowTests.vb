@@ -95,4 +95,38 @@ Public Class FormsWindowTests
             con.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ITRImportFlexRows_ASheetWithoutItsFirstDataRow_ReportsTheErrorAndPutsTheSelectionBack()
+        InstallFolder.Prepare()
+        Dim con As ADODB.Connection = FormsDatabase()
+        Dim saved As Object() = {TelvaNix.filemodule.ConOtherAY, TelvaNix.filemodule.frmforms_form_name, TelvaNix.filemodule.ay_First_part, TelvaNix.filemodule.rowsel, TelvaNix.filemodule.colsel}
+        TelvaNix.filemodule.ConOtherAY = con
+        TelvaNix.filemodule.frmforms_form_name = "FORM10E"
+        TelvaNix.filemodule.ay_First_part = 2023
+        ' The sheet names itself "Loans" in B1; C1, which gives its first data row, is empty.
+        Dim book As Object = CreateObject("Excel.Application").Workbooks.Add()
+        book.Worksheets(1).Cells(1, 2).Value = "Loans"
+        ' The grid's repeating section, whose row names that sheet in column 20.
+        Dim g As New AxwingridCAERPV1.Axwingrid
+        g.Rows = 2 : g.Cols = 35
+        g.set_TextMatrix(1, 9, "0")
+        g.set_TextMatrix(1, 20, "±X±Loans±X±")
+        Dim errOcc As Boolean
+        Try
+            ' The Forms window is open, as when its Excel import runs, on cell (5, 3).
+            TelvaNix.My.MyProject.Forms.frmforms.Select()
+            TelvaNix.filemodule.rowsel = 5 : TelvaNix.filemodule.colsel = 3
+            TelvaNix.modFunction2.ITRImportFlexRows(g, "LOANS", book, New System.Windows.Forms.ProgressBar, New System.Windows.Forms.TextBox, errOcc)
+            Assert.True(errOcc)
+            Assert.Equal({5, 3}, {TelvaNix.filemodule.rowsel, TelvaNix.filemodule.colsel})
+        Finally
+            InstallFolder.Unload(TelvaNix.My.MyProject.Forms.frmforms)
+            TelvaNix.filemodule.ConOtherAY = CType(saved(0), ADODB.Connection)
+            TelvaNix.filemodule.frmforms_form_name = CStr(saved(1))
+            TelvaNix.filemodule.ay_First_part = CInt(saved(2))
+            TelvaNix.filemodule.rowsel = CInt(saved(3)) : TelvaNix.filemodule.colsel = CInt(saved(4))
+            con.Close()
+        End Try
+    End Sub
 End Class
