@@ -83,7 +83,7 @@ ErrHandler:
     ''' sits in column 20 between two "±X±" markers, for example "±X±Loans±X±" gives "Loans". Cell
     ''' C1 of that sheet gives the first data row. Only the first matching sheet is imported,
     ''' because the outer loop exits after it. The caller's rowsel and colsel are put back at the
-    ''' end.
+    ''' end, and also after a runtime error, which sets ErrOcc.
     ''' </summary>
     Public Sub ITRImportFlexRows(ByRef msfg1 As AxwingridCAERPV1.Axwingrid, ByRef subwindow_name As String, ByRef xlWB As Object, ByRef pb As System.Windows.Forms.ProgressBar, ByRef txtTextbox As System.Windows.Forms.TextBox, ByRef ErrOcc As Boolean, Optional ByVal flex_cat As String = "")
 
@@ -201,6 +201,9 @@ ErrHandler:
 ErrHandler:
 1010:   SpecialErrorMsgLog(Err.Description, "ITRImportFlexRows", "ColNumber=" & filemodule.colsel & " rowsel=" & filemodule.rowsel & " subwindow_name=" & subwindow_name & _
       " ErrOcc=" & ErrOcc & " flex_cat=" & flex_cat & ",Erl=" & Erl(), msfg1, True, False, False, False, -1)
+1020:   ErrOcc = True
+1030:   filemodule.rowsel = sel_row
+1040:   filemodule.colsel = tmprow
     End Sub
 
     Public Sub LoadSubtableTogrid(ByRef msfg As AxwingridCAERPV1.Axwingrid, ByRef subwindowname As String)
