@@ -311,7 +311,7 @@ label_exit1A:
 					Act_user_list = "'" & mywindowname & "','" & groupvaluech & "','" & Replace(mystr, "'", "''") & "','" & wndow & "','" & usercategory & "','" & shorttext & "','-','" & "USER " & Condch & "','" & "-" & "','" & Status & "','" & forms & "','" & Year2 & "','" & Year3 & "','" & Data_version & "','" & filemodule.batchno & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "','" & "" & "'"
 					
 					' The shared UserList.mdb is written first. There is no transaction, so if the
-					' local insert fails the shared row stays and the error is only logged.
+					' local insert fails the shared row stays, the error is logged and False comes back.
 					wherestr = "insert into [" & filemodule.Miscdb_Folder_Path & "\UserList.mdb" & ";PWD=" & filemodule.db_password & "].listitemsfrm" & " values(" & Act_user_list & ")"
 					
 					filemodule.con.Execute(wherestr)
@@ -374,6 +374,7 @@ label_exit1A:
 		Exit Function
 		
 ErrHandler: 
+		Add_items_to_List = False
 		Call msglog(Err.Description & Space(10) & "Add_items_to_List", False, True)
 		Call close_recordsetcommon(Rs_user_list, 0, 0, True)
 		
