@@ -71,13 +71,13 @@ Public Class ShippedTablesTests
         Assert.Equal(0, hiddenWidth)
     End Sub
 
-    <Fact>
-    Public Sub AddToList_WritesTheTypedItemToTheUserListPastAnOldItemWhoseIndexHasNoStar()
-        Dim folder As String = UserFolder("addtolist")
-        ' The user's own item of an earlier version, its index without a star, and the program's
-        ' list row that the employer's name cell takes its items from (F3, Add to List, on the main
-        ' grid hands the add the group's list that selectlistrecords made), its condition left empty.
-        Execute(TelvaNix.filemodule.condue, "insert into ulistitem ([index], fieldname, input, category) values (?, ?, ?, ?)", "12", "Acme Traders", "2", "EMPLOYER")
+    ''' <summary>
+    ''' F3, Add to List, on the main grid's employer's name cell (column 2) that the user filled:
+    ''' the program's list row that the cell takes its items from (selectlistrecords hands the add
+    ''' the group's list), its condition left empty, and a new data path, with its own copy of the
+    ''' user list (which the add writes as well) when withOwnList. Answers what the add answers.
+    ''' </summary>
+    Private Shared Function AddEmployersName(ByVal folder As String, ByVal withOwnList As Boolean) As Boolean
         Dim savedCon As ADODB.Connection = TelvaNix.filemodule.con, savedData As String = TelvaNix.filemodule.data_folder_path
         Dim main As AxwingridCAERPV1.Axwingrid = TelvaNix.My.MyProject.Forms.frmmain.msfg1
         Try
@@ -85,14 +85,15 @@ Public Class ShippedTablesTests
             TelvaNix.filemodule.con = New ADODB.Connection
             Assert.True(TelvaNix.ModFilter.OpenMdbConnection(TelvaNix.filemodule.con, Path.Combine(folder, "main2425.mdb")))
             Execute(TelvaNix.filemodule.con, "insert into listitems ([index], fieldname, input, category) values (?, ?, ?, ?)", "1.*.01.00.00.00", "Government", "2", "EMPLOYER")
-            ' The data path's own copy of the user list, which the add writes as well.
             TelvaNix.filemodule.data_folder_path = InstallFolder.NewFolder("addtolist-data")
-            Directory.CreateDirectory(Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData"))
-            File.Copy(Path.Combine(folder, "UserList.mdb"), Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData", "UserList.mdb"))
+            If withOwnList Then
+                Directory.CreateDirectory(Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData"))
+                File.Copy(Path.Combine(folder, "UserList.mdb"), Path.Combine(TelvaNix.filemodule.data_folder_path, "OtherData", "UserList.mdb"))
+            End If
             TelvaNix.modFunction.selectlistrecords()
 
-            ' The open file's main grid: the employer's head row, then the row whose name cell
-            ' (column 2) the user filled and pressed F3 on.
+            ' The open file's main grid: the employer's head row, then the row whose name cell the
+            ' user filled and pressed F3 on.
             main.Rows = 0
             main.Rows = 4
             main.Cols = 30
@@ -105,17 +106,39 @@ Public Class ShippedTablesTests
             TelvaNix.filemodule.rowsel = 2
             main.Row = 2
             main.Col = 2
-            TelvaNix.ModFilter.Add_items_to_List(main, TelvaNix.filemodule.rssalaryitems(1), 2, 2, Nothing)
+            Return TelvaNix.ModFilter.Add_items_to_List(main, TelvaNix.filemodule.rssalaryitems(1), 2, 2, Nothing)
+        Finally
+            TelvaNix.filemodule.con.Close()
+            TelvaNix.filemodule.con = savedCon
+            TelvaNix.filemodule.data_folder_path = savedData
+        End Try
+    End Function
 
+    <Fact>
+    Public Sub AddToList_WritesTheTypedItemToTheUserListPastAnOldItemWhoseIndexHasNoStar()
+        Dim folder As String = UserFolder("addtolist")
+        ' The user's own item of an earlier version, its index without a star.
+        Execute(TelvaNix.filemodule.condue, "insert into ulistitem ([index], fieldname, input, category) values (?, ?, ?, ?)", "12", "Acme Traders", "2", "EMPLOYER")
+        Try
+            AddEmployersName(folder, True)
             Dim rs As New ADODB.Recordset
             rs.Open("select [index], category, condition from ulistitem where fieldname='Sharma Exports'", TelvaNix.filemodule.condue, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             Assert.False(rs.EOF)
             Assert.Equal("1.*.01.00.00.00|EMPLOYER|USER ", rs.Fields("index").Value & "|" & rs.Fields("category").Value & "|" & rs.Fields("condition").Value)
             rs.Close()
         Finally
-            TelvaNix.filemodule.con.Close()
-            TelvaNix.filemodule.con = savedCon
-            TelvaNix.filemodule.data_folder_path = savedData
+            TelvaNix.filemodule.condue.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AddToList_AnswersNotAddedWhenTheDataPathsUserListCannotBeWritten()
+        ' A data path with no user list of its own, so the add's second write fails after the
+        ' shared list took the item.
+        Dim folder As String = UserFolder("addfails")
+        Try
+            Assert.False(AddEmployersName(folder, False))
+        Finally
             TelvaNix.filemodule.condue.Close()
         End Try
     End Sub
