@@ -266,8 +266,8 @@ errHandler:      ' Error-handling routine.
             If ay_First_part >= 2015 Then
                 ' RemoveItem has shifted the rows up, so column 8 at srow now belongs to the row
                 ' that followed the deleted one, and that row's code is what gets queued or
-                ' recalculated.
-                If InStr(1, "|" & PF_Pending_MAIN & "|", "|" & msfg1.get_TextMatrix(srow, 8) & "|", CompareMethod.Text) = 0 Then
+                ' recalculated. A row deleted at the grid's end has no next row, so nothing is queued.
+                If srow <= msfg1.Rows - 1 AndAlso InStr(1, "|" & PF_Pending_MAIN & "|", "|" & msfg1.get_TextMatrix(srow, 8) & "|", CompareMethod.Text) = 0 Then
                     ' PF_Pending_MAIN is a "|"-joined list. Wrapping both sides in "|" matches
                     ' whole codes only, case-insensitively, so each code is queued once; for
                     ' example, "|1.01" already holds 1.01.
