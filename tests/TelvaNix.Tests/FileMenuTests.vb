@@ -41,11 +41,6 @@ Public Class FileMenuTests
     Public Sub VersionConversion_DeletingTheEmptyRowsOfTheLastCategory_EndsWithoutAnError()
         ' A rule of an older file deletes the empty rows (column 9 "0") of category 2.01*, which
         ' are the grid's last rows.
-        Dim con As ADODB.Connection = DataTests.NewDatabase("Others.mdb")
-        con.Execute("create table ver_mc ([row] text(20))")
-        con.Execute("insert into ver_mc values ('2.01*')")
-        Dim rule As New ADODB.Recordset
-        rule.Open("select * from ver_mc", con, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         Dim grid As New AxwingridCAERPV1.Axwingrid
         grid.Rows = 4
         grid.Cols = 15
@@ -55,16 +50,42 @@ Public Class FileMenuTests
             grid.set_TextMatrix(r, 14, "2.01*")
         Next
         Dim failed, changed As Byte, pending As String = ""
+        RunVerMcRule("2.01*", Sub(rule) modFunction3.VC_Del_Flexrows__NotSrcwse_Mainwind(grid, failed, changed, pending, New ADODB.Recordset, rule, ""))
+        Assert.Equal(0, CInt(failed))
+        Assert.Equal(2, grid.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub VersionConversion_DeletingTheGridsLastFixedRow_EndsWithoutAnError()
+        ' A "#D" rule of an older file deletes fixed row 1.02, the grid's last row.
+        Dim grid As New AxwingridCAERPV1.Axwingrid
+        grid.Rows = 3
+        grid.Cols = 9
+        grid.set_TextMatrix(1, 8, "1.01")
+        grid.set_TextMatrix(2, 8, "1.02")
+        Dim failed, changed As Byte, pending As String = ""
+        RunVerMcRule("1.02", Sub(rule) modFunction3.VC_DeleteFixedRow_Mainwind(rule, changed, grid, pending, failed))
+        Assert.Equal(0, CInt(failed))
+        Assert.Equal(2, grid.Rows)
+    End Sub
+
+    ''' <summary>Runs a version conversion step in AY 2024-25 on a ver_mc rule for the row key.</summary>
+    Private Shared Sub RunVerMcRule(ByVal row As String, ByVal runStep As Action(Of ADODB.Recordset))
+        Dim con As ADODB.Connection = DataTests.NewDatabase("Others.mdb")
+        con.Execute("create table ver_mc ([row] text(20))")
+        Dim rule As New ADODB.Recordset
+        rule.Open("select * from ver_mc", con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        rule.AddNew()
+        rule.Fields("row").Value = row
+        rule.Update()
         Dim year As Integer = filemodule.ay_First_part
         filemodule.ay_First_part = 2024
         Try
-            modFunction3.VC_Del_Flexrows__NotSrcwse_Mainwind(grid, failed, changed, pending, New ADODB.Recordset, rule, "")
+            runStep(rule)
         Finally
             filemodule.ay_First_part = year
             con.Close()
         End Try
-        Assert.Equal(0, CInt(failed))
-        Assert.Equal(2, grid.Rows)
     End Sub
 
     <Fact>
